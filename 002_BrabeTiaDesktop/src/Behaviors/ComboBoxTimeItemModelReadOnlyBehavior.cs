@@ -1,0 +1,50 @@
+using System.Windows;
+using System.Windows.Controls;
+using System.Windows.Input;
+
+namespace BrabeTia.Desktop.Behaviors
+{
+    public class ComboBoxTimeItemModelReadOnlyBehavior : DependencyObject
+    {
+        public static readonly DependencyProperty EnabledProperty =
+            DependencyProperty.RegisterAttached("Enabled", typeof(bool), typeof(ComboBoxTimeItemModelReadOnlyBehavior),
+                new UIPropertyMetadata(false, EnabledPropertyChangedCallback));
+
+        public static bool GetEnabled(DependencyObject obj)
+        {
+            return (bool)obj.GetValue(EnabledProperty);
+        }
+
+        public static void SetEnabled(DependencyObject obj, bool value)
+        {
+            obj.SetValue(EnabledProperty, value);
+        }
+
+        private static void EnabledPropertyChangedCallback(DependencyObject dependencyObject,
+            DependencyPropertyChangedEventArgs dependencyPropertyChangedEventArgs)
+        {
+            // Only a Grid host is affected; on any other element type the property does nothing.
+            if (!(dependencyObject is Grid namedGrid))
+                return;
+
+            // Tab passes in both key phases so focus can still move past the read-only picker.
+            // Every other key is swallowed before the inner controls see it.
+            namedGrid.PreviewKeyDown += (s, e) =>
+            {
+                if (e.Key != Key.Tab)
+                    e.Handled = true;
+            };
+
+            namedGrid.PreviewKeyUp += (s, e) =>
+            {
+                if (e.Key != Key.Tab)
+                    e.Handled = true;
+            };
+
+            // The grid ignores mouse hits while Enabled is true.
+            namedGrid.IsHitTestVisible = !(bool)dependencyObject.GetValue(EnabledProperty);
+            namedGrid.Cursor = Cursors.Arrow;
+            namedGrid.Opacity = 0.7;
+        }
+    }
+}

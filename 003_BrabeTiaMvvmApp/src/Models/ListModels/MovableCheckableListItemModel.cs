@@ -1,0 +1,6 @@
+namespace BrabeTia.MvvmApp.Models.ListModels
+{
+    public class MovableCheckableListItemModel : CheckableListItemModel
+    {
+    }
+}

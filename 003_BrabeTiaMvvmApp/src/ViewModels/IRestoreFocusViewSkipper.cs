@@ -1,0 +1,11 @@
+namespace BrabeTia.MvvmApp.ViewModels
+{
+    public interface IRestoreFocusViewSkipper
+    {
+        // Special focus switching behaivor
+
+        bool CalledFromSearchView { get; set; }
+
+        bool CalledFromValidationFail { get; set; }
+    }
+}

@@ -1,0 +1,51 @@
+Partial Class Mainform
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Dev_Choice As System.Windows.Forms.ComboBox
+    Friend WithEvents PropertyGrid1 As System.Windows.Forms.PropertyGrid
+    Friend WithEvents Timer3 As System.Windows.Forms.Timer
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Timer6 As System.Windows.Forms.Timer
+    Friend WithEvents lb_counter As System.Windows.Forms.Label
+    Friend WithEvents Button_Default As System.Windows.Forms.Button
+    Friend WithEvents Button_Reset As System.Windows.Forms.Button
+    Friend WithEvents Button_Identify As System.Windows.Forms.Button
+    Friend WithEvents Button_new As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
+    Friend WithEvents Timer5 As System.Windows.Forms.Timer
+    Friend WithEvents BtnIPSort As System.Windows.Forms.Button
+    Friend WithEvents BtnNameSort As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Timer7 As System.Windows.Forms.Timer
+    Friend WithEvents StandardPollTimer As System.Windows.Forms.Timer
+    Friend WithEvents CB_Dev_Ort As System.Windows.Forms.ComboBox
+    Friend WithEvents Blinktimer As System.Windows.Forms.Timer
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents DateiToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GerätelisteEinlesenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GerätelisteSpeichernToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ProgrammeinstellungenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BeendenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SpracheToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GeraetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IdentifizierenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WerkseinstellungenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UpdateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NetzwerkinformationenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DiagnoseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AnsichtToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AktualisierenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,19 @@
+Namespace Protocol
+    ''' <summary>
+    ''' Values are written out and not sorted, and all of them fit in 16 bits.
+    ''' </summary>
+    Public Enum OEM
+        OemDaldarelTool = &H0
+        OemUnknownOrNotRegistred = &HFF
+        OemDaldarelMasterGate = &H472
+        OemDaldarelRailController = &H473
+        OemMasterSwitch = &H850
+        OemMasterPort = &H851
+        OemMasterPortPs = &H852
+        OemMasterDmxV = &H853
+        OemDALDARELPowerDim = &H475
+        OemMasterPortRM = &HF40
+        OemGlobal = &HFFFF
+    End Enum
+
+End Namespace

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Core.Exceptions
+{
+	public class LockConfigException : Exception
+	{
+		public LockConfigException() : base()
+		{
+
+		}
+	}
+}

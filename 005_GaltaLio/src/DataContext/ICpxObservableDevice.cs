@@ -1,0 +1,12 @@
+using GaltaLio.Tcl.Domain.Configuration;
+
+namespace GaltaLio.DataContext
+{
+	public interface ICpxObservableDevice : IObservableDevice
+	{
+		ISmartHomeConfiguration SmartHomeConfiguration
+		{
+			get; set;
+		}
+	}
+}

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class ConnectionException : Exception
+	{
+		public ConnectionException() : base()
+		{
+
+		}
+	}
+}

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+    public class FirmwareIncompatibleException : Exception
+    {
+        public FirmwareIncompatibleException() : base()
+        {
+
+        }
+    }
+}

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class HistoryOverridenException : Exception
+	{
+		public HistoryOverridenException() : base()
+		{
+			
+		}
+	}
+}

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class SerialPortException : Exception
+	{
+		public SerialPortException(string message) : base(message)
+		{
+
+		}
+	}
+}

@@ -1,0 +1,12 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class WrongCrcException : Exception
+	{
+		public WrongCrcException() : base()
+		{
+
+		}
+	}
+}

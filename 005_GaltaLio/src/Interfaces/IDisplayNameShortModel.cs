@@ -1,0 +1,7 @@
+namespace GaltaLio.Interfaces
+{
+	public interface IDisplayNameShortModel
+	{
+		string DisplayNameShort { get; }
+	}
+}

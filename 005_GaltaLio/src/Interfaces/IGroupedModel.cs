@@ -1,0 +1,9 @@
+using GaltaLio.Models;
+
+namespace GaltaLio.Interfaces
+{
+	public interface IGroupedModel
+	{
+		ModelGroup Group { get; set; }
+	}
+}

@@ -1,0 +1,8 @@
+namespace GaltaLio.Interfaces.SerialPort
+{
+    public interface ISerialPortChecker
+    {
+        bool IsMonitoringPortInUse { get; }
+        bool IsConfigurationPortInUse { get; }
+    }
+}

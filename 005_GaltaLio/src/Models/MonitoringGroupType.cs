@@ -1,0 +1,17 @@
+namespace GaltaLio.Models
+{
+	public enum MonitoringGroupType
+	{
+		None = 0,
+
+		Zone,
+
+		Output,
+
+		Partition,
+
+		DualSim,
+
+		SingleSim
+	}
+}

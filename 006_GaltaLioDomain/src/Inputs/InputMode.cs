@@ -1,0 +1,32 @@
+using GaltaLio.Utils.Attributes;
+using System.ComponentModel;
+
+namespace GaltaLio.Domain.Inputs
+{
+    /// <summary>
+    /// Bit 0 set means NO, clear means NC. 0x02 adds EOL, 0x06 is DEOL and 0x04 alone is TEOL.
+    /// These numbers differ from ZoneStatusZoneMode.
+    /// </summary>
+    public enum InputMode
+    {
+        [Description("NO")]
+        NO = 0x01,
+        [Description("NC")]
+        NC = 0x00,
+        [Description("EOL_NO")]
+        EOL_NO = 0x03,
+        [Description("EOL_NC")]
+        EOL_NC = 0x02,
+        [Description("DEOL_NO")]
+        DEOL_NO = 0x07,
+        [Description("DEOL_NC")]
+        DEOL_NC = 0x06,
+        /// <summary>
+        /// Separate bit, outside the wired wiring codes.
+        /// </summary>
+        [Description("Wireless")]
+        Wireless = 0x40,
+        [Description("TEOL")]
+        TEOL = 0x04
+    }
+}

@@ -1,0 +1,16 @@
+namespace GaltaLio.Domain.Snap
+{
+    /// <summary>
+    /// Correct is 0; the failures follow in declaration order.
+    /// </summary>
+    public enum ChangeMemoryMapResult
+    {
+        Correct,
+        AuthorizationError,
+        MemoryRangeError,
+        FlashWriteError,
+        MemorySizeError,
+        BufferSizeError,
+        Error
+    }
+}

@@ -1,0 +1,36 @@
+using GaltaLio.Domain.WirelessDevices;
+using System.IO;
+
+namespace GaltaLio.Domain.Snap.Packets
+{
+	public class SnapPacket_Kat : SnapPacketBase
+	{
+		public override string Name => "Kat";
+
+		public WirelessDeviceBase WirelessDevice { get; set; }
+
+		public bool Result { get; private set; }
+
+		public char ErrorCode { get; private set; }
+
+		public override void Deserialize(BinaryReader reader)
+		{
+			base.Deserialize(reader);
+
+			// Any byte but ASCII '0' is success. An error char follows only on failure.
+			Result = reader.ReadByte() != '0';
+			if (!Result)
+			{
+				ErrorCode = reader.ReadChar();
+			}
+		}
+
+		public override void Serialize(BinaryWriter writer)
+		{
+			base.Serialize(writer);
+
+			// WirelessDevice must be set before serializing.
+			WirelessDevice.Serialize(writer);
+		}
+	}
+}

@@ -1,0 +1,36 @@
+using System.IO;
+
+namespace GaltaLio.Domain.Snap.Packets
+{
+    public class SnapPacket_Kdt : SnapPacketBase
+    {
+        public override string Name => "Kdt";
+
+        public byte Id { get; set; }
+
+        public bool Result { get; private set; }
+
+        public char ErrorCode { get; private set; }
+
+        public override void Deserialize(BinaryReader reader)
+        {
+            base.Deserialize(reader);
+
+            // Any byte but ASCII '0' is success. An error char follows only on failure, so
+            // ErrorCode stays '\0' otherwise.
+            Result = reader.ReadByte() != '0';
+            if (!Result)
+            {
+                ErrorCode = reader.ReadChar();
+            }
+        }
+
+        public override void Serialize(BinaryWriter writer)
+        {
+            base.Serialize(writer);
+
+            // Id goes out as one raw byte, not as hex text.
+            writer.Write(Id);
+        }
+    }
+}

@@ -1,0 +1,30 @@
+using GaltaLio.Domain.WirelessDevices;
+using System.Collections.Generic;
+using System.IO;
+
+namespace GaltaLio.Domain.Snap.Packets
+{
+	public class SnapPacket_Klk : SnapPacketBase
+	{
+		public override string Name => "Klk";
+
+		public ICollection<WirelessDeviceBase> WirelessDevices { get; private set; }
+
+		public override void Deserialize(BinaryReader reader)
+		{
+			// Created before reading, so a zero count yields an empty list.
+			WirelessDevices = new List<WirelessDeviceBase>();
+
+			base.Deserialize(reader);
+			// The count is one byte, so at most 255 records are read, each as an unknown device
+			// type.
+			var count = reader.ReadByte();
+			for (var i = 0; i < count; i++)
+			{
+				var device = new UnknownWirelessDevice();
+				device.Deserialize(reader);
+				WirelessDevices.Add(device);
+			}
+		}
+	}
+}

@@ -1,0 +1,7 @@
+namespace GaltaLio.Domain.WirelessDevices
+{
+    public interface IDetectorWithFrequentAlarms
+    {
+        bool VeryFrequentAlarms { get; set; }
+    }
+}

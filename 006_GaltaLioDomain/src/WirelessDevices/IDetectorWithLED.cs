@@ -1,0 +1,7 @@
+namespace GaltaLio.Domain.WirelessDevices
+{
+    public interface IDetectorWithLED
+    {
+        bool SignalAlarmWithLED { get; set; }
+    }
+}

@@ -1,0 +1,16 @@
+namespace GaltaLio.Services
+{
+    public interface ISmartTagService
+    {
+        /// <summary>
+        /// Pairs with GetMaxCountSmartTags and GetCurrentCountSmartTags.
+        /// </summary>
+        uint GetFirstIndex();
+
+        bool CanAddSmartTag();
+
+        int GetMaxCountSmartTags();
+
+        int GetCurrentCountSmartTags();
+    }
+}

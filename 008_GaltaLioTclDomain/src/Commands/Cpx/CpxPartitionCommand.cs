@@ -1,0 +1,9 @@
+namespace GaltaLio.Tcl.Domain.Commands.Cpx
+{
+    /// <summary>
+    /// Class with no members.
+    /// </summary>
+    class CpxPartitionCommand
+    {
+    }
+}

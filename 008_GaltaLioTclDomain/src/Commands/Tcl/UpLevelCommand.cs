@@ -1,0 +1,9 @@
+namespace GaltaLio.Tcl.Domain.Commands.Tcl
+{
+    /// <summary>
+    /// Class with no members.
+    /// </summary>
+    class UpLevelCommand
+    {
+    }
+}

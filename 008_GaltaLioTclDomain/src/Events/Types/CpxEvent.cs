@@ -1,0 +1,27 @@
+using GaltaLio.Utils;
+
+namespace GaltaLio.Tcl.Domain.Events.Types
+{
+    public class CpxEvent : TclEvent, ITclSimpleEvent
+    {
+        public override TclEventSource Source => TclEventSource.CPX;
+
+        public override bool Equals(object obj)
+        {
+            // The type check stops a CpxEvent from equalling another event type that has the same
+            // values.
+            return (obj is CpxEvent) && base.Equals(obj);
+        }
+
+        public override object Clone()
+        {
+            var me = this;
+            return new CpxEvent
+            {
+                Name = me.Name.StringClone(),
+                Detail = me.Detail.StringClone(),
+                Text = me.Text.StringClone()
+            };
+        }
+    }
+}

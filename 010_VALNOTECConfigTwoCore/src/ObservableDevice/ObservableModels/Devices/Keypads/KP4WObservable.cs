@@ -1,0 +1,18 @@
+using GaltaLio.Domain.Inputs;
+
+namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels.Devices.Keypads
+{
+    /// <summary>
+    /// Клавиатура
+    /// </summary>
+    public class KP4WObservable : WirelessKeypadObservable
+    {
+        /// <summary>
+        /// Конструктор
+        /// </summary>
+        /// <param name="input">Входная модель</param>
+        public KP4WObservable(WirelessInput input) : base(input)
+        {
+        }
+    }
+}

@@ -1,0 +1,40 @@
+using GaltaLio.Domain.SmartDevices;
+
+namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
+{
+	/// <summary>
+	/// Door/window sensor holding basic and alarm states.
+	/// </summary>
+	public class SmartDeviceDoorWindowObservable : SmartDeviceObservable, ISmartDeviceBasic, ISmartDeviceAlarm
+	{
+		#region Backing Data
+
+		private int _basicState;
+
+		private int _alarmState;
+		#endregion
+
+		#region Properties
+
+		public int BasicState
+		{
+			get { return _basicState; }
+			set { SetProperty(ref _basicState, value); }
+		}
+
+		public int AlarmState
+		{
+			get { return _alarmState; }
+			set { SetProperty(ref _alarmState, value); }
+		}
+
+		#endregion
+
+		public SmartDeviceDoorWindowObservable(SmartDeviceDoorWindow device)
+	: base(device as ISmartDevice)
+		{
+			BasicState = device.BasicState;
+			AlarmState = device.AlarmState;
+		}
+	}
+}

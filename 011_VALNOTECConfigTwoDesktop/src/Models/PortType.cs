@@ -1,0 +1,10 @@
+namespace VALNOTEC.Config.Two.Desktop.Models {
+    /// <summary>
+    /// Connection kinds for reaching a device.
+    /// </summary>
+    public enum PortType {
+        Bluetooth,
+        RS232,
+        USB
+    }
+}

@@ -1,0 +1,40 @@
+using VALNOTEC.Config.Two.Desktop.ViewModels.OthersViewModels.InfoViewModels;
+using VALNOTEC.Config.Two.Views;
+using BrabeTia.Desktop.Services;
+using GaltaLio.Resources;
+using GaltaLio.Services;
+using GaltaLio.Services.HttpService;
+using GaltaLio.Utils.Logger;
+using GaltaLio.Utils.Logger.Logger;
+using GaltaLio.Utils.Logger.LogMessages;
+using MvvmCross;
+using System.Windows;
+
+namespace VALNOTEC.Config.Two.Desktop.Views
+{
+    /// <summary>
+    /// Interaction logic for ReportIssueWindow.xaml
+    /// </summary>
+    public partial class ReportIssueWindow : Window
+    {
+        public ReportIssueWindow()
+        {
+            IFileService fileService = Mvx.IoCProvider.Resolve<IFileService>();
+            IHttpService httpService = Mvx.IoCProvider.Resolve<IHttpService>();
+            IWindowsDialogService windowsDialogService = Mvx.IoCProvider.Resolve<IWindowsDialogService>();
+            ILoggerService loggerService = Mvx.IoCProvider.Resolve<ILoggerService>();
+            IDeviceService deviceService = Mvx.IoCProvider.Resolve<IDeviceService>();
+
+            // The two nulls are dependencies this window leaves unsupplied, and the final argument
+            // hands the window's own Close to the view model so it can end the dialog.
+            ReportIssueDesktopViewModel reportIssueViewModel = new ReportIssueDesktopViewModel(null, fileService, httpService, loggerService, null, deviceService, windowsDialogService, true, Close)
+            {
+                Title = Resource.ApplicationError
+            };
+            // The view model is wrapped in its view before InitializeComponent, so the XAML
+            // bindings find the DataContext already set when they are first evaluated.
+            DataContext = new ReportIssueDesktopView { ViewModel = reportIssueViewModel };
+            InitializeComponent();
+        }
+    }
+}
