@@ -1,0 +1,17 @@
+using GaltaLio.Utils;
+using Xunit;
+
+namespace Core.Tests
+{
+    public class HexConvertersTests
+    {
+        [Fact]
+        public void SnapHexTextRoundTrips()
+        {
+            byte[] frame = { 0x54, 0x50, 0x3A, 0x00, 0xFF };
+            string hex = frame.ToHexString();
+            Assert.Equal("54503A00FF", hex);
+            Assert.Equal(frame, ("0x" + hex).HexToByteArray(omit0x: true));
+        }
+    }
+}
