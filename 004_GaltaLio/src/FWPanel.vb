@@ -148,7 +148,7 @@ Public Class FWPanel
         Loop Until x > 33
         ' Without a "#", the file is rejected and the tile is released, as in the size check.
         If versionstr = Nothing Then
-            If Not quiet Then Longmessage(My.Resources.Strings.Str_Firmware_Datei_enthaelt_keine_Revisionsinformationen + vbNewLine + My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, "", "Danger.bmp", False, MsgBoxStyle.OkOnly)
+            If Not quiet Then CCoreHelper.Longmessage(My.Resources.Strings.Str_Firmware_Datei_enthaelt_keine_Revisionsinformationen + vbNewLine + My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, "", "Danger.bmp", False, MsgBoxStyle.OkOnly)
             x = 0
             file = Nothing
             mybyte = Nothing

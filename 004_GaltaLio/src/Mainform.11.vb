@@ -451,7 +451,7 @@ Partial Public Class Mainform
         If messagelock > 0 Then
             Exit Sub
         End If
-        Settingsbox()
+        Helper.CCoreHelper.Settingsbox()
     End Sub
 
     ''' <summary>

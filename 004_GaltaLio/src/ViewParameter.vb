@@ -627,7 +627,7 @@ Friend Class ViewParameter
                     ' nwprot comes from the tree reply, not from the port state. With Art-Net the
                     ' Eth_MACn arrays are shown as MAC addresses, and otherwise their first four
                     ' bytes are shown as an IP address.
-                    If nwprot = NWProtocol.ArtNet Then
+                    If nwprot = Protocol.Nwprot.ArtNet Then
                         ' _src selects the source array, 0 to 3. Any other value leaves the texts
                         ' unchanged.
                         Select Case _src

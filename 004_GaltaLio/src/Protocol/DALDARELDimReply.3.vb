@@ -13,7 +13,7 @@ Partial Public Class DALDARELDimReply
     ''' Writes one XML element for a setup entry. The prefix of ElementString picks the layout, and
     ''' attribtype is used only by the plain fallback branch.
     ''' </summary>
-    Private Sub Write_XML_Entry(ByVal TW As System.Xml.XmlTextWriter, ByVal ElementString As String, ByVal attribtype As String, ByVal wert0 As Object, Optional ByVal wert00 As Object = Nothing)
+    Private Sub Write_XML_Entry(ByVal TW As System.Xml.XmlTextWriter, ByVal ElementString As String, Optional ByVal attribtype As String = Nothing, Optional ByVal wert0 As Object = Nothing, Optional ByVal wert00 As Object = Nothing)
         Dim DALDARELDimReplyChanlvar As DALDARELDimReplyChan
         Dim DALDARELRelReplyChanlvar As DALDARELRelReplyChan
         Dim DALDARELDimReplyRelvar As GaltaLio.Protocol.DALDARELDimReplyRel

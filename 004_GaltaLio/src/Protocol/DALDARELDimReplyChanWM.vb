@@ -74,8 +74,8 @@ Public Class DALDARELDimReplyChanWM
 
         'Initialisierung der Standartwerte
         valMode = DimmerMode._0_0_0_0_0_0_1_1
-        valCurve_en = DimmerCurve_en._0_0_0_0_0_0_0_0
-        valCurve = DimmerCurve._0_0_0
+        valCurve_en = DimmerCurve_en._a0
+        valCurve = DimmerCurve._a0
         valSwlvl1 = CONSTANT.Level_to_DMX(50)
         valMinlvl = 0
         valMaxlvl = CONSTANT.Level_to_DMX(100)

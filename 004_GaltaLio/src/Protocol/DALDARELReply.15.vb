@@ -67,7 +67,7 @@ Namespace Protocol
                         CustomProperties.Add(New Descriptor_MGRemoteProt("1. Ethernet"))
                         ' The remote address and timeout rows are listed only while a remote
                         ' protocol other than no_connection is chosen.
-                        If MGRemoteProt <> remtype.no_connection Then
+                        If MGRemoteProt <> MG_Remote_Prot._off Then
                             CustomProperties.Add(New Descriptor_Remote_IP("1. Ethernet"))
                             CustomProperties.Add(New Descriptor_Remote_Timeout("1. Ethernet"))
                         End If
@@ -234,7 +234,7 @@ Namespace Protocol
                         CustomProperties.Add(New Descriptor_Broker_Domain("1. Ethernet"))
                         CustomProperties.Add(New Descriptor__Scope("1. Ethernet"))
                         CustomProperties.Add(New Descriptor_MGRemoteProt("1. Ethernet"))
-                        If MGRemoteProt <> remtype.no_connection Then
+                        If MGRemoteProt <> MG_Remote_Prot._off Then
                             CustomProperties.Add(New Descriptor_Remote_IP("1. Ethernet"))
                             CustomProperties.Add(New Descriptor_Remote_Timeout("1. Ethernet"))
                         End If
@@ -376,7 +376,7 @@ Namespace Protocol
                         CustomProperties.Add(New Descriptor_GW("2. Ethernet"))
                         CustomProperties.Add(New Descriptor_DNS("2. Ethernet"))
                         CustomProperties.Add(New Descriptor_MGRemoteProt("2. Ethernet"))
-                        If MGRemoteProt <> remtype.no_connection Then
+                        If MGRemoteProt <> MG_Remote_Prot._off Then
                             CustomProperties.Add(New Descriptor_Remote_IP("2. Ethernet"))
                             CustomProperties.Add(New Descriptor_Remote_Timeout("2. Ethernet"))
                         End If
@@ -522,7 +522,7 @@ Namespace Protocol
                         CustomProperties.Add(New Descriptor_GW("3. Ethernet"))
                         CustomProperties.Add(New Descriptor_DNS("3. Ethernet"))
                         CustomProperties.Add(New Descriptor_MGRemoteProt("3. Ethernet"))
-                        If MGRemoteProt <> remtype.no_connection Then
+                        If MGRemoteProt <> MG_Remote_Prot._off Then
                             CustomProperties.Add(New Descriptor_Remote_IP("3. Ethernet"))
                             CustomProperties.Add(New Descriptor_Remote_Timeout("3. Ethernet"))
                         End If

@@ -22,7 +22,7 @@ Partial Public Class DALDARELReply
     ''' their empty and False values.
     ''' </summary>
     Dim strOldPinMG As String = String.Empty
-    Dim oldpin As Boolean = False
+    Public oldpin As Boolean = False
 
     ''' <summary>
     ''' Holds 33 entries, indices 0 through 32, all zero until filled elsewhere.

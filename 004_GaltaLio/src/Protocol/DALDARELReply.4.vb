@@ -13,7 +13,7 @@ Partial Public Class DALDARELReply
     ''' and, for MasterGate and PowerDim, the board revision decide which elements appear. The short
     ''' name and logging settings are appended for every model.
     ''' </summary>
-    Public Sub MakeXML(strxmlfile As String, snap As Boolean, shortname As String)
+    Public Sub MakeXML(strxmlfile As String, snap As Boolean, Optional shortname As String = Nothing)
         Dim name As String = Nothing, modus As String = Nothing
         ' The path is cut at every backslash and every dot, and only the first piece is used.
         ' Example: "auto\dev.xml" gives "auto", and "dev.xml" gives "dev".

@@ -20,7 +20,7 @@ Namespace Protocol
             Dim result As Returnstructure
 
             ' These values are what the caller gets back when the dialog is cancelled.
-            result.oem = CChipOEM.unknown
+            result.oem = OEM.OemUnknownOrNotRegistred
             result.type = ""
 
             result.xml_ok = False

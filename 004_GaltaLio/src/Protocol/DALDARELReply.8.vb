@@ -3,7 +3,7 @@ Partial Public Class DALDARELReply
     Implements System.ComponentModel.ICustomTypeDescriptor
 
 
-    Function prepare_to_parse(ByVal ip As String) As String
+    Shared Function prepare_to_parse(ByVal ip As String) As String
 
         If ip Is Nothing Then Return "0.0.0.0"
         ' Text starting with "XML" is treated like a missing address.

@@ -483,6 +483,8 @@ Namespace Protocol
         _a0 = 0
         <Description("NonDim")> _
         _a1 = 1
+        <Description("Dim (WM)")> _
+        _0_0_0_0_0_0_1_1 = 3
     End Enum
 
     ''' <summary>
@@ -561,7 +563,7 @@ Namespace Protocol
     End Enum
 
     ''' <summary>
-    ''' Values 2 and 3 are not defined here. auto is 1 and the fixed speeds use 4 to 7.
+    ''' auto is 1 (2 and 3 are read as auto) and the fixed speeds use 4 to 7.
     ''' </summary>
     <Flags(), TypeConverter(GetType(EnumDescriptionConverter))> _
     Public Enum FanControl As Byte
@@ -569,6 +571,10 @@ Namespace Protocol
         Off = 0
         <Description("auto")> _
         Auto1 = 1
+        <Browsable(False)> _
+        Auto2 = 2
+        <Browsable(False)> _
+        Auto3 = 3
         <Description("langsam")> _
         Slow = 4
         <Description("mittel")> _
@@ -630,6 +636,10 @@ Namespace Protocol
         Medium1 = 3
         <Description("schneller")> _
         Medium2 = 5
+        <Browsable(False)> _
+        High2 = 4
+        <Browsable(False)> _
+        High3 = 6
         <Description("voll")> _
         Full = 7
     End Enum
@@ -646,6 +656,10 @@ Namespace Protocol
         Medium1 = 3
         <Description("faster")> _
         Medium2 = 5
+        <Browsable(False)> _
+        High2 = 4
+        <Browsable(False)> _
+        High3 = 6
         <Description("full")> _
         Full = 7
     End Enum
@@ -682,6 +696,10 @@ Namespace Protocol
         Off = 0
         <Description("auto")> _
         Auto1 = 1
+        <Browsable(False)> _
+        Auto2 = 2
+        <Browsable(False)> _
+        Auto3 = 3
         <Description("slow")> _
         Slow = 4
         <Description("medium")> _
@@ -734,6 +752,8 @@ Namespace Protocol
         onignore = 6
         <Description("An (invers/ignorieren)")> _
         ArtNet = 4
+        <Browsable(False)> _
+        unknown = &HFF
     End Enum
 
     ''' <summary>
@@ -751,6 +771,8 @@ Namespace Protocol
         onignore = 6
         <Description("on (invers/ignore)")> _
         ArtNet = 4
+        <Browsable(False)> _
+        unknown = &HFF
     End Enum
 
     ''' <summary>

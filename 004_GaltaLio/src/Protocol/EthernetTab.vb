@@ -87,7 +87,7 @@ Public Class EthernetTab : Inherits System.Windows.Forms.Design.PropertyTab
 
                 ' The list reflects the values at the moment it is built. The remote entries
                 ' appear or vanish only when the grid asks for the properties again.
-                If CType(component, DALDARELReply).RCRemoteProt <> Remote.keine Then
+                If CType(component, DALDARELReply).RCRemoteProt <> RC_Remote_Prot._off Then
                     protcol.Add(New DALDARELReply.Descriptor_Remote_IP("1. Ethernet"))
                     protcol.Add(New DALDARELReply.Descriptor_Remote_Timeout("1. Ethernet"))
                 End If

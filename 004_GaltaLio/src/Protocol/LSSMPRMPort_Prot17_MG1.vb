@@ -90,7 +90,7 @@ Namespace Protocol
             valRevision = boardrev
             valRDMOut_Enable = onoff.off
             valRDM_Discovery_Enable = onoff.off
-            valDMXOutTimeout = RM_Timeouts_Out.s1
+            valDMXOutTimeout = RM_Timeouts_Out.a_1
             For i = 0 To 14
                 valDMXOutUniverse(i) = 0
             Next
@@ -136,7 +136,7 @@ Namespace Protocol
                 valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
             End If
             valRDMIn_Enable = onoff.off
-            valDMXInTimeout = RM_Timeouts_In.s2
+            valDMXInTimeout = RM_Timeouts_In.a_2
             valNetTXUniverse = 0
             valNetTXPriority = 0
             valNetTXMode = off_buffer_direct.off

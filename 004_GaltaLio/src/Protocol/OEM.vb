@@ -13,6 +13,13 @@ Namespace Protocol
         OemMasterDmxV = &H853
         OemDALDARELPowerDim = &H475
         OemMasterPortRM = &HF40
+        OemMasterPortILC = &H854
+        PriviraLichtsteuerungen = &HF41
+        JALDABEX = &HF42
+        GarraRa = &HF43
+        TITAN = &HF44
+        AlvibexAlvibex_G2 = &HF45
+        Landavex = &HF46
         OemGlobal = &HFFFF
     End Enum
 

@@ -16,8 +16,8 @@ Public Class PSUTab
     Public Overloads Overrides Function GetProperties(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal component As Object, ByVal attributes() As System.Attribute) As System.ComponentModel.PropertyDescriptorCollection
 
         Select Case True
-            Case TypeOf component Is GaltaLio.DALDARELReply
-            Case TypeOf component Is GaltaLio.PSU_Output
+            Case TypeOf component Is GaltaLio.Protocol.DALDARELReply
+            Case TypeOf component Is GaltaLio.Protocol.PSU_Output
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
                 If Not tc Is Nothing Then

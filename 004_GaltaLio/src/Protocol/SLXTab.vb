@@ -19,11 +19,11 @@ Public Class SLXTab
         ' The listed types fall through to the scene-memory list below. Any other object gets its
         ' converter's properties, or the default ones if it has no converter.
         Select Case True
-            Case TypeOf component Is GaltaLio.DALDARELReply
-            Case TypeOf component Is GaltaLio.HardwareInfo
-            Case TypeOf component Is GaltaLio.CountersInfo
-            Case TypeOf component Is GaltaLio.SoftwareInfo
-            Case TypeOf component Is GaltaLio.NetworkInfo
+            Case TypeOf component Is GaltaLio.Protocol.DALDARELReply
+            Case TypeOf component Is GaltaLio.Protocol.HardwareInfo
+            Case TypeOf component Is GaltaLio.Protocol.CountersInfo
+            Case TypeOf component Is GaltaLio.Protocol.SoftwareInfo
+            Case TypeOf component Is GaltaLio.Protocol.NetworkInfo
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
                 If Not tc Is Nothing Then

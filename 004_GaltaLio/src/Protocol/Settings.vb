@@ -500,6 +500,16 @@ Public Class Settings
     End Property
 
     ''' <summary>
+    ''' Category name of the RM port output rows in the property grid.
+    ''' </summary>
+    <Browsable(False)>
+    Public ReadOnly Property Name_MA() As String
+        Get
+            Return "MA"
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Resets only the language, update mode, poll interval, sACN range start, communication
     ''' timeout and timeout factor; every other setting keeps its current value. The fields are
     ''' assigned directly, bypassing the setter checks, and nothing reaches the registry until
