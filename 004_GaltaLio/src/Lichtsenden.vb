@@ -20,39 +20,39 @@ Partial Public Class Lichtsenden
     Private _running As Boolean
     Private _clickedOK As Boolean
 
-    Friend WithEvents MasterScrollBar As MyHScroll2
-    Friend WithEvents VScrollBar1 As MyHScroll2
-    Friend WithEvents VScrollBar2 As MyHScroll2
-    Friend WithEvents VScrollBar3 As MyHScroll2
-    Friend WithEvents VScrollBar4 As MyHScroll2
-    Friend WithEvents VScrollBar5 As MyHScroll2
-    Friend WithEvents VScrollBar6 As MyHScroll2
-    Friend WithEvents VScrollBar7 As MyHScroll2
-    Friend WithEvents VScrollBar8 As MyHScroll2
-    Friend WithEvents VScrollBar9 As MyHScroll2
-    Friend WithEvents VScrollBar10 As MyHScroll2
-    Friend WithEvents VScrollBar11 As MyHScroll2
-    Friend WithEvents VScrollBar12 As MyHScroll2
-    Friend WithEvents VScrollBar13 As MyHScroll2
-    Friend WithEvents VScrollBar14 As MyHScroll2
-    Friend WithEvents VScrollBar15 As MyHScroll2
-    Friend WithEvents VScrollBar16 As MyHScroll2
-    Friend WithEvents VScrollBar17 As MyHScroll2
-    Friend WithEvents VScrollBar18 As MyHScroll2
-    Friend WithEvents VScrollBar19 As MyHScroll2
-    Friend WithEvents VScrollBar20 As MyHScroll2
-    Friend WithEvents VScrollBar21 As MyHScroll2
-    Friend WithEvents VScrollBar22 As MyHScroll2
-    Friend WithEvents VScrollBar23 As MyHScroll2
-    Friend WithEvents VScrollBar24 As MyHScroll2
-    Friend WithEvents VScrollBar25 As MyHScroll2
-    Friend WithEvents VScrollBar26 As MyHScroll2
-    Friend WithEvents VScrollBar27 As MyHScroll2
-    Friend WithEvents VScrollBar28 As MyHScroll2
-    Friend WithEvents VScrollBar29 As MyHScroll2
-    Friend WithEvents VScrollBar30 As MyHScroll2
-    Friend WithEvents VScrollBar31 As MyHScroll2
-    Friend WithEvents VScrollBar32 As MyHScroll2
+    Friend WithEvents MasterScrollBar As MyScroll2
+    Friend WithEvents VScrollBar1 As MyScroll2
+    Friend WithEvents VScrollBar2 As MyScroll2
+    Friend WithEvents VScrollBar3 As MyScroll2
+    Friend WithEvents VScrollBar4 As MyScroll2
+    Friend WithEvents VScrollBar5 As MyScroll2
+    Friend WithEvents VScrollBar6 As MyScroll2
+    Friend WithEvents VScrollBar7 As MyScroll2
+    Friend WithEvents VScrollBar8 As MyScroll2
+    Friend WithEvents VScrollBar9 As MyScroll2
+    Friend WithEvents VScrollBar10 As MyScroll2
+    Friend WithEvents VScrollBar11 As MyScroll2
+    Friend WithEvents VScrollBar12 As MyScroll2
+    Friend WithEvents VScrollBar13 As MyScroll2
+    Friend WithEvents VScrollBar14 As MyScroll2
+    Friend WithEvents VScrollBar15 As MyScroll2
+    Friend WithEvents VScrollBar16 As MyScroll2
+    Friend WithEvents VScrollBar17 As MyScroll2
+    Friend WithEvents VScrollBar18 As MyScroll2
+    Friend WithEvents VScrollBar19 As MyScroll2
+    Friend WithEvents VScrollBar20 As MyScroll2
+    Friend WithEvents VScrollBar21 As MyScroll2
+    Friend WithEvents VScrollBar22 As MyScroll2
+    Friend WithEvents VScrollBar23 As MyScroll2
+    Friend WithEvents VScrollBar24 As MyScroll2
+    Friend WithEvents VScrollBar25 As MyScroll2
+    Friend WithEvents VScrollBar26 As MyScroll2
+    Friend WithEvents VScrollBar27 As MyScroll2
+    Friend WithEvents VScrollBar28 As MyScroll2
+    Friend WithEvents VScrollBar29 As MyScroll2
+    Friend WithEvents VScrollBar30 As MyScroll2
+    Friend WithEvents VScrollBar31 As MyScroll2
+    Friend WithEvents VScrollBar32 As MyScroll2
 
     Friend WithEvents HScrollBar1 As MyHScroll2
 
