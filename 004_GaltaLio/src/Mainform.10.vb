@@ -212,9 +212,12 @@ Partial Public Class Mainform
         ' This walks into the PropertyGrid's internal child controls by position (child 2, then
         ' its child 0) to widen that control to 22 pixels. It depends on that internal order. It
         ' runs before the Try, so a failure here is not caught by the handlers at the end.
-        Dim evh As Control = PropertyGrid1.Controls(2)
-        Dim d As Control = evh.Controls(0)
-        vbar = d
+        ' Mono's PropertyGrid has no such child; there vbar keeps its own scroll bar.
+        If Environment.OSVersion.ToString.StartsWith("Microsoft") Then
+            Dim evh As Control = PropertyGrid1.Controls(2)
+            Dim d As Control = evh.Controls(0)
+            vbar = d
+        End If
         vbar.Width = 22
 
         Dim applicationArgs As ReadOnlyCollection(Of String) = My.Application.CommandLineArgs
@@ -228,15 +231,20 @@ Partial Public Class Mainform
             End If
         Next
 
-        Dim osv As New ManagementObjectSearcher("SELECT Caption, Version FROM Win32_OperatingSystem")
-        Dim osvc As ManagementObjectCollection = osv.Get()
         Dim osvn As String = String.Empty
+        ' WMI is Windows only; elsewhere the OS line comes from Environment.OSVersion.
+        If Environment.OSVersion.ToString.StartsWith("Microsoft") Then
+            Dim osv As New ManagementObjectSearcher("SELECT Caption, Version FROM Win32_OperatingSystem")
+            Dim osvc As ManagementObjectCollection = osv.Get()
 
-        ' If WMI returns several rows, the last one wins. If it returns none, the OS line is
-        ' logged empty.
-        For Each mo As ManagementObject In osvc
-            osvn = mo.GetPropertyValue("Caption").ToString & ", Version " & mo.GetPropertyValue("Version").ToString
-        Next
+            ' If WMI returns several rows, the last one wins. If it returns none, the OS line is
+            ' logged empty.
+            For Each mo As ManagementObject In osvc
+                osvn = mo.GetPropertyValue("Caption").ToString & ", Version " & mo.GetPropertyValue("Version").ToString
+            Next
+        Else
+            osvn = Environment.OSVersion.ToString
+        End If
 
         Try
             Helper.CCoreHelper.DebugPrint("")
@@ -575,7 +583,7 @@ Partial Public Class Mainform
                     Helper.CCoreHelper.DebugPrint("  Socket for " & alleaddr(i).ipaddr)
                     ' Each address gets its own send socket, which is closed at the end of that
                     ' iteration.
-                    SendSocket = New UdpClient()
+                    SendSocket = New UdpClient() With {.EnableBroadcast = True}
                 Catch ex As SocketException
                     Helper.CCoreHelper.DebugPrint("SocketException 0x101C3: " & ex.ToString)
                     Helper.CCoreHelper.DebugPrint(ex.Message.ToString)

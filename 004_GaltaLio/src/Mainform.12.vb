@@ -472,7 +472,7 @@ Partial Public Class Mainform
         If alleaddr Is Nothing Then Exit Sub
 
         For n As Int16 = 0 To alleaddr.Length - 1
-            SendSocket = New Net.Sockets.UdpClient
+            SendSocket = New Net.Sockets.UdpClient With {.EnableBroadcast = True}
             ' ReuseAddress has to be set before Bind so the bind can share port 6454 with another
             ' socket already using it.
             SendSocket.Client.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, True)

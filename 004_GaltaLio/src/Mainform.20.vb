@@ -258,7 +258,7 @@ Partial Public Class Mainform
                 ' A new socket is made for every click and closed after the one send. ReuseAddress
                 ' lets it bind the same local address and port 6454 that ListenSocket(0) already
                 ' holds.
-                SendSocket = New UdpClient()
+                SendSocket = New UdpClient() With {.EnableBroadcast = True}
                 SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
                 mypointBC = New Net.IPEndPoint(System.Net.IPAddress.Parse(Helper.CCoreHelper.prepare_to_parse(alleaddr(0).ipaddr)), 6454)
                 SendSocket.Client.Bind(mypointBC)

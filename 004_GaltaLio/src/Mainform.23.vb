@@ -62,7 +62,7 @@ Partial Public Class Mainform
             ipep = New IPEndPoint(IPAddress.Parse(prepare_to_parse(addr(i).ipaddr)), 6454) ' nun einfach IP + Port
             ipbcast = New IPEndPoint(IPAddress.Parse(prepare_to_parse(addr(i).bcastaddr)), 6454) ' nun einfach IP + Port
             ipep255 = New IPEndPoint(IPAddress.Parse(prepare_to_parse("255.255.255.255")), 6454)
-            sock = New UdpClient()
+            sock = New UdpClient() With {.EnableBroadcast = True}
             '!!!! SO_REUSEADDR must be set before the bind
             sock.Client.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReuseAddress, True)
             ' A failed bind ends the whole loop, so adapters after this one get no poll.
