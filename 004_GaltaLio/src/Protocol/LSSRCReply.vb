@@ -210,13 +210,9 @@ Public Class LSSRCReply
             Return b(0).ToString("000") & "." & b(1).ToString("000") & "." & b(2).ToString("000") & "." & b(3).ToString("000")
         End Get
         Set(ByVal value As String)
-            valIP = IPAddress.Parse(CCoreHelper_prepare(value))
+            valIP = IPAddress.Parse(Helper.CCoreHelper.prepare_to_parse(value))
         End Set
     End Property
-
-    Private Shared Function CCoreHelper_prepare(ByVal ip As String) As String
-        Return Helper.CCoreHelper.prepare_to_parse(ip)
-    End Function
 
     <Browsable(False)>
     Public Property LocalIP() As IPAddress
