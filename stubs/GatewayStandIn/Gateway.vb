@@ -252,7 +252,6 @@ Public Class Gateway
                 ack = 0   ' the same block again: acknowledged, kept once
             ElseIf blk <> ((FwBlock + 1) And 255) Then
                 Note("firmware block refused: block " & blk & " after " & FwBlock)
-                FwBuf = Nothing
             Else
                 FwBuf.Write(d, 40, 1024)
                 FwBlock = blk
@@ -269,6 +268,7 @@ Public Class Gateway
                 End If
             End If
         End If
+        If ack = 255 Then FwBuf = Nothing   ' a refused block ends the transfer
         Dim p(35) As Byte
         Head(p, &HF300) : p(11) = 14 : p(14) = ack
         Send(p, from)
