@@ -176,6 +176,8 @@ Public Class Gateway
         Array.Copy(d, 20, Dal, 20, 216)
         Dal(658) = d(236) : Dal(661) = d(239) : Dal(672) = d(242) : Dal(673) = d(243)
         Array.Copy(d, 288, Dal, 786, 620)
+        Dim asked As New IPAddress(d.Skip(16).Take(4).ToArray())
+        If Not asked.Equals(Ip) Then Note("address " & asked.ToString() & " not taken: a stand-in keeps its own")
         Note("settings 0x4C53 stored")
     End Sub
 
@@ -359,6 +361,7 @@ Public Class Gateway
         Head(p, &H4C52) : Put16(p, 10, Build) : Put16(p, 14, Oem)
         Ip.GetAddressBytes().CopyTo(p, 16)
         Mac.CopyTo(p, 236)
+        Str(p, 328, Revision, 3)
         p(322) = &H24 : p(323) = 6 : p(324) = 1 : Str(p, 338, "12:00:00", 8)
         Put32(p, 360, CInt(Uptime().TotalSeconds)) : Put32(p, 364, Starts)
         Str(p, 482, SwVersion, 24) : Str(p, 506, SwDate.ToString("yyyy-MM-dd HH:mm:ss"), 24)
@@ -427,10 +430,10 @@ Public Class Gateway
     Private Function DalDefaults() As Byte()
         Dim p(1405) As Byte
         p(20) = 255                                     ' subnet 255.0.0.0
-        p(31) = 40 : Put16(p, 32, 3) : Put16(p, 34, 176) : Put16(p, 36, 12)
-        For i As Integer = 0 To 7                       ' input and output ports on universes 0..7
-            Put16(p, 40 + 10 * i, i) : Put16(p, 46 + 10 * i, 100)
-            p(118 + 10 * i) = 1 : Put16(p, 120 + 10 * i, i)
+        p(31) = 40 : Put16(p, 32, 3) : Put16(p, 34, 200) : Put16(p, 36, 20)
+        For i As Integer = 0 To 7                       ' ports on universes 1..8 (0 is off)
+            Put16(p, 40 + 10 * i, i + 1) : Put16(p, 46 + 10 * i, 100)
+            p(118 + 10 * i) = 1 : Put16(p, 120 + 10 * i, i + 1)
         Next
         p(198) = &H11 : p(199) = 60 : p(200) = 30 : p(201) = 10
         Put16(p, 230, 9)                                ' linear LED curve, Art-Net remote control on
@@ -458,8 +461,8 @@ Public Class Gateway
                 p(17) = 1
                 For n As Integer = 0 To 15
                     Dim b As Integer = 18 + 30 * n
-                    p(b) = 1 : p(b + 1) = 3 : Put16(p, b + 4, n) : Put16(p, b + 6, 255)
-                    Put16(p, b + 10, n) : Put16(p, b + 12, 100) : Put16(p, b + 16, 512)
+                    p(b) = 1 : p(b + 1) = 3 : Put16(p, b + 4, n + 1) : Put16(p, b + 6, 255)
+                    Put16(p, b + 12, 100) : Put16(p, b + 16, 512) : Put16(p, b + 18, 200) : Put16(p, b + 20, 20)
                 Next
                 Return p
             Case Family.Rc
