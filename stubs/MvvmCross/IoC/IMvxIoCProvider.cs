@@ -16,6 +16,8 @@ namespace MvvmCross.IoC
         T IoCConstruct<T>();
         /// <summary>As above; arguments keyed by constructor parameter name go before resolution.</summary>
         T IoCConstruct<T>(IDictionary<string, object> arguments);
+        /// <summary>As above; the public properties of arguments are the named arguments.</summary>
+        T IoCConstruct<T>(object arguments);
         object IoCConstruct(Type type, IDictionary<string, object> arguments = null);
         /// <summary>Transient: each resolve constructs a new TTo.</summary>
         void RegisterType<TFrom, TTo>() where TTo : TFrom;

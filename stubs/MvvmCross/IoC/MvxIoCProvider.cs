@@ -94,6 +94,10 @@ namespace MvvmCross.IoC
 
         public T IoCConstruct<T>(IDictionary<string, object> arguments) => (T)IoCConstruct(typeof(T), arguments);
 
+        public T IoCConstruct<T>(object arguments) =>
+            IoCConstruct<T>(arguments.GetType().GetProperties().Where(p => p.GetIndexParameters().Length == 0)
+                .ToDictionary(p => p.Name, p => p.GetValue(arguments)));
+
         public object IoCConstruct(Type type, IDictionary<string, object> arguments = null)
         {
             foreach (var constructor in type.GetConstructors().OrderByDescending(c => c.GetParameters().Length))

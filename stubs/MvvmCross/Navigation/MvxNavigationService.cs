@@ -26,8 +26,9 @@ namespace MvvmCross.Navigation
     /// </summary>
     public interface IMvxNavigationService
     {
-        Task Navigate(IMvxViewModel viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default);
-        Task Navigate<TViewModel>(IMvxBundle presentationBundle = null, CancellationToken token = default) where TViewModel : IMvxViewModel;
+        /// <summary>True when the presenter showed the view model.</summary>
+        Task<bool> Navigate(IMvxViewModel viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default);
+        Task<bool> Navigate<TViewModel>(IMvxBundle presentationBundle = null, CancellationToken token = default) where TViewModel : IMvxViewModel;
         Task<TResult> Navigate<TResult>(IMvxViewModelResult<TResult> viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default);
         Task<TResult> Navigate<TParameter, TResult>(IMvxViewModel<TParameter, TResult> viewModel, TParameter param, IMvxBundle presentationBundle = null, CancellationToken token = default);
         Task<bool> Close(IMvxViewModel viewModel, CancellationToken cancellationToken = default);
@@ -49,13 +50,13 @@ namespace MvvmCross.Navigation
         private static IMvxViewPresenter Presenter =>
             Mvx.IoCProvider.CanResolve<IMvxViewPresenter>() ? Mvx.IoCProvider.Resolve<IMvxViewPresenter>() : null;
 
-        public virtual Task Navigate(IMvxViewModel viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default)
+        public virtual Task<bool> Navigate(IMvxViewModel viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default)
         {
             viewModel.Prepare();
             return Show(viewModel);
         }
 
-        public virtual Task Navigate<TViewModel>(IMvxBundle presentationBundle = null, CancellationToken token = default) where TViewModel : IMvxViewModel =>
+        public virtual Task<bool> Navigate<TViewModel>(IMvxBundle presentationBundle = null, CancellationToken token = default) where TViewModel : IMvxViewModel =>
             Show(ViewModelLoader.LoadViewModel(new MvxViewModelRequest(typeof(TViewModel))));
 
         public virtual Task<TResult> Navigate<TResult>(IMvxViewModelResult<TResult> viewModel, IMvxBundle presentationBundle = null, CancellationToken token = default) =>
@@ -77,13 +78,13 @@ namespace MvvmCross.Navigation
             }
         }
 
-        private async Task Show(IMvxViewModel viewModel)
+        private async Task<bool> Show(IMvxViewModel viewModel)
         {
             var initialize = viewModel.Initialize();
             var presenter = Presenter;
-            if (presenter != null)
-                await presenter.Show(new MvxViewModelInstanceRequest(viewModel));
+            var shown = presenter == null || await presenter.Show(new MvxViewModelInstanceRequest(viewModel));
             await initialize;
+            return shown;
         }
 
         public virtual async Task<bool> Close(IMvxViewModel viewModel, CancellationToken cancellationToken = default)

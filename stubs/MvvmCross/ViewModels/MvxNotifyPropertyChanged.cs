@@ -42,6 +42,6 @@ namespace MvvmCross.ViewModels
         protected Task RaisePropertyChanged(string whichProperty = "") =>
             AsyncDispatcher.ExecuteOnMainThreadAsync(() => PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(whichProperty)));
 
-        protected Task RaiseAllPropertiesChanged() => RaisePropertyChanged(string.Empty);
+        public Task RaiseAllPropertiesChanged() => RaisePropertyChanged(string.Empty);
     }
 }
