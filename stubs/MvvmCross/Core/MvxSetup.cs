@@ -10,14 +10,18 @@ using MvvmCross.Views;
 namespace MvvmCross.Core
 {
     /// <summary>
-    /// InitializePrimary makes the container with its default services; InitializeSecondary creates and
+    /// InitializePrimary makes the container with its default services (unless one exists); InitializeSecondary creates and
     /// initializes the application and builds the view lookup; Start runs the registered IMvxAppStart.
     /// </summary>
     public abstract class MvxSetup
     {
         protected IMvxApplication App { get; private set; }
 
-        public virtual void InitializePrimary() => MvxIoCProvider.Initialize();
+        public virtual void InitializePrimary()
+        {
+            if (MvxIoCProvider.Instance == null)
+                MvxIoCProvider.Initialize();
+        }
 
         public virtual void InitializeSecondary()
         {
