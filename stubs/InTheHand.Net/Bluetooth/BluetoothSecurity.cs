@@ -4,11 +4,10 @@ namespace InTheHand.Net.Bluetooth
 {
     public static class BluetoothSecurity
     {
+        /// <summary>True when the device was paired with the PIN; false without a radio or an address.</summary>
         public static bool PairRequest(BluetoothAddress device, string pin)
         {
-            if (device == null || string.IsNullOrEmpty(pin))
-                return false;
-            return Sockets.BluetoothClient.RadioAvailable;
+            return device != null && pin != null && Sockets.BluetoothClient.RadioAvailable;
         }
     }
 }
