@@ -118,7 +118,7 @@ namespace GaltaLio.Utils
             return value;
         }
 
-        public static bool IsOnlyDigits(string text)
+        public static bool IsOnlyDigits(this string text)
         {
             var regex = new Regex(@"^\d+$");
             return regex.IsMatch(text);
@@ -228,13 +228,13 @@ namespace GaltaLio.Utils
             return regex.IsMatch(text);
         }
 
-        public static bool IsValidEncryptionKey(string text, int correctLength)
+        public static bool IsValidEncryptionKey(this string text, int correctLength)
         {
             var regex = new Regex(@"^[\da-fA-F]{MAX_SIZE}$".Replace("MAX_SIZE", correctLength.ToString()));
             return regex.IsMatch(text);
         }
 
-        public static bool IsValidEncryptionKey(string text, int minLength, int maxLength)
+        public static bool IsValidEncryptionKey(this string text, int minLength, int maxLength)
         {
             var regex =
                 new Regex(@"^[\da-fA-F]{MIN_SIZE,MAX_SIZE}$".Replace("MAX_SIZE", maxLength.ToString())
@@ -265,7 +265,7 @@ namespace GaltaLio.Utils
             return sn;
         }
 
-        public static string WirelessDeviceSerialNumberToString(uint value, bool addPrefix = false)
+        public static string WirelessDeviceSerialNumberToString(this uint value, bool addPrefix = false)
         {
             var result = "";
             if (value > 0)
@@ -297,7 +297,7 @@ namespace GaltaLio.Utils
             return 9;
         }
 
-        public static bool IsPhoneNumber(string text)
+        public static bool IsPhoneNumber(this string text)
         {
             var regex = new Regex(@"^\+?\d+$");
             return regex.IsMatch(text);
@@ -308,7 +308,7 @@ namespace GaltaLio.Utils
             return string.IsNullOrEmpty(text) || IsPhoneNumber(text);
         }
 
-        public static byte[] ReadAllBytes(BinaryReader reader)
+        public static byte[] ReadAllBytes(this BinaryReader reader)
         {
             using (var ms = new MemoryStream())
             {
@@ -322,7 +322,7 @@ namespace GaltaLio.Utils
         }
 
         // http://stackoverflow.com/questions/1415140/can-my-enums-have-friendly-names
-        public static string GetAttributeDescription(Enum en)
+        public static string GetAttributeDescription(this Enum en)
         {
             Type type = en.GetType();
 
@@ -353,7 +353,7 @@ namespace GaltaLio.Utils
             return en.ToString();
         }
 
-        public static bool GetAttributeDelayed(Enum en)
+        public static bool GetAttributeDelayed(this Enum en)
         {
             Type type = en.GetType();
 
@@ -372,7 +372,7 @@ namespace GaltaLio.Utils
         }
 
         // http://stackoverflow.com/questions/1415140/can-my-enums-have-friendly-names
-        public static string GetOsmDeviceType(Enum en)
+        public static string GetOsmDeviceType(this Enum en)
         {
             Type type = en.GetType();
 
@@ -390,7 +390,7 @@ namespace GaltaLio.Utils
             return string.Empty;
         }
 
-        public static uint ReverseBytes(uint value)
+        public static uint ReverseBytes(this uint value)
         {
             if (BitConverter.IsLittleEndian)
             {
@@ -411,7 +411,7 @@ namespace GaltaLio.Utils
             return value;
         }
 
-        public static string ValueToPercentString(int value, bool emptyIfZero = false)
+        public static string ValueToPercentString(this int value, bool emptyIfZero = false)
         {
             return emptyIfZero && value == 0 ? string.Empty
                 : (Thread.CurrentThread.CurrentUICulture.Name == "tr-TR" // or any other language that puts percentage in front
@@ -419,12 +419,12 @@ namespace GaltaLio.Utils
                 : value + "%"); // default
         }
 
-        public static bool CheckBitmask(uint flags, uint bitMask)
+        public static bool CheckBitmask(this uint flags, uint bitMask)
         {
             return (flags & bitMask) != 0;
         }
 
-        public static uint SetBitmask(uint flags, uint bitMask, bool value)
+        public static uint SetBitmask(this uint flags, uint bitMask, bool value)
         {
             if (value)
             {
@@ -474,7 +474,7 @@ namespace GaltaLio.Utils
             return --digit;
         }
 
-        public static string HtmlEscape(string xml)
+        public static string HtmlEscape(this string xml)
         {
             return
                 xml.Replace("&", "&amp;")
@@ -506,12 +506,12 @@ namespace GaltaLio.Utils
             return keys.Last();
         }
 
-        public static string EnumDescriptionToString(object value)
+        public static string EnumDescriptionToString(this object value)
         {
             return EnumDescriptionToString(value, CultureInfo.CurrentCulture);
         }
 
-        public static string EnumDescriptionToString(object value, CultureInfo culture)
+        public static string EnumDescriptionToString(this object value, CultureInfo culture)
         {
             if (value == null)
             {
@@ -571,7 +571,7 @@ namespace GaltaLio.Utils
             return stringBytes;
         }
 
-        public static string ShortenStringToByteSize(string text, int byteCount)
+        public static string ShortenStringToByteSize(this string text, int byteCount)
         {
             var bytes = ShortenStringAsBytes(Encoding.UTF8.GetBytes(text), byteCount);
             return Encoding.UTF8.GetString(bytes);
@@ -603,7 +603,7 @@ namespace GaltaLio.Utils
             return text;
         }
 
-        public static string EncloseInQuotations(string text)
+        public static string EncloseInQuotations(this string text)
         {
             char quote = '"';
             // src http://stackoverflow.com/a/11432304
@@ -689,7 +689,7 @@ namespace GaltaLio.Utils
                 NumberStyles.Float, CultureInfo.InvariantCulture);
         }
 
-        public static uint GetPartitionsMask(IDictionary<short, bool> partitions)
+        public static uint GetPartitionsMask(this IDictionary<short, bool> partitions)
         {
             uint mask = 0;
             for (short i = 0; i < partitions.Count; i++)
@@ -757,7 +757,7 @@ namespace GaltaLio.Utils
             return new TimeSpan(0, 0, 0, 0, miliseconds);
         }
 
-        public static string LongDateTimeString(DateTime time)
+        public static string LongDateTimeString(this DateTime time)
         {
             return time.ToString("HH:mm:ss.fff");
         }
@@ -888,7 +888,7 @@ namespace GaltaLio.Utils
             return templateString.Trim();
         }
 
-        public static string StringClone(string baseString, bool emptyIfNull = false)
+        public static string StringClone(this string baseString, bool emptyIfNull = false)
         {
             if (baseString == null)
             {
