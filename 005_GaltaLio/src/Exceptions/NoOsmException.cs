@@ -1,0 +1,8 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class NoOsmException : Exception
+	{
+	}
+}

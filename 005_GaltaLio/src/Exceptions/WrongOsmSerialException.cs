@@ -1,0 +1,8 @@
+using System;
+
+namespace GaltaLio.Exceptions
+{
+	public class WrongOsmSerialException : Exception
+	{
+	}
+}
