@@ -1,0 +1,25 @@
+using System.Text;
+using GaltaLio.Resources;
+using GaltaLio.Utils;
+using Xunit;
+
+namespace Core.Tests
+{
+    public class ResourcesTests
+    {
+        [Fact]
+        public void StringsAndAssetsLoadThroughDesignerClasses()
+        {
+            Assert.Equal("Partition 3", string.Format(Resource.PartitionDefaultNameTemplate, 3));
+            Assert.Contains("<XmlDeviceEvents>", Assets.Events_CPX);
+            Assert.Equal("PNG", Encoding.ASCII.GetString(Assets.NoneImage, 1, 3));
+            Assert.StartsWith("<svg", Encoding.ASCII.GetString(Assets.SVG_Home));
+        }
+
+        [Fact]
+        public void EnumDescriptionIsLookedUpAsResourceKey()
+        {
+            Assert.Equal(Resource.WiredOutputs, GroupType.WiredOutput.EnumDescriptionToString());
+        }
+    }
+}
