@@ -137,6 +137,11 @@ namespace GaltaLio.Domain.Connection
         /// Nobody is authorized, device is temporarily blocked for some seconds
         /// Compare to unexpected response
         /// </summary>
-        DeviceTemporarilyBlocked = 'l' // 108
+        DeviceTemporarilyBlocked = 'l', // 108
+
+        /// <summary>
+        /// Reply byte that is none of the above
+        /// </summary>
+        R_ = 0
     }
 }

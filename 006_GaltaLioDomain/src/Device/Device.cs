@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Inputs;
-using GaltaLio.Domain.Modules;
 using GaltaLio.Domain.Monitoring;
 using GaltaLio.Domain.Outputs;
 using GaltaLio.Utils;

@@ -13,6 +13,7 @@ namespace GaltaLio.Domain.Device
         UBLOX_MODEM,
         QUECTEL_MODEM,
         TELIT_MODEM,
-        ESPRESSIF_MODEM
+        ESPRESSIF_MODEM,
+        ZTE_AC2726
     }
 }

@@ -70,7 +70,7 @@ namespace GaltaLio.Domain.Device
                                     && hw.HasPlatformCBasedModule
                                     && !hw.DownloadingEnabled
                                     && !hw.BatterySupervisorDisable
-                                    && hw.Modem != DeviceModem.DEVICE_MODEM_TYPE_NONE
+                                    && hw.Modem != DeviceModem.Unknown
                                     && hw.Outputs == 3
                                     && hw.Inputs == 9,
                     RecvBufferSize = 256,

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using GaltaLio.Domain.Inputs;
-using GaltaLio.Domain.Interface;
 using GaltaLio.Domain.Monitoring.MonitoringEvent;
 using GaltaLio.Domain.Monitoring.MonitoringEvent.Transmitter;
 using GaltaLio.Domain.Outputs;

@@ -120,7 +120,7 @@ namespace GaltaLio.Domain.Monitor
         /// </summary>
         public bool Empty()
         {
-            return type == EventDataType.NotType
+            return type == EventDataType.None
                    || ((type == EventDataType.ByteArray || type == EventDataType.BinaryString)
                        && (valueByteArray == null || valueByteArray.Length == 0));
         }

@@ -22,7 +22,7 @@ namespace GaltaLio.Domain.MemoryMap.Params
 
         public bool Equals(GroupParam other) => base.Equals(other)
             && Items != null
-            && DifferenceWith(Items, other.Items).Count() == 0;
+            && Items.DifferenceWith(other.Items).Count() == 0;
 
         public override int GetHashCode() => base.GetHashCode();
     }

@@ -15,6 +15,12 @@ namespace GaltaLio.Domain.MemoryMap.Params
         public object ObjectValue { get; set; }
         public virtual ParamGroup Group { get; set; }
 
+        /// <summary>
+        /// Placeholder index for parameters spread over memory blocks; their constructors set the
+        /// real Index from the block table.
+        /// </summary>
+        protected const int HackedIndex = -1;
+
         protected Param() { }
 
         protected Param(int index)

@@ -15,7 +15,7 @@ namespace GaltaLio.Domain.Monitor.MonitorEvents
         private readonly int _dataLength;
 
         public byte Index { get; private set; }
-        public MonitoringEvent.CommunicationEventType Type { get; private set; }
+        public Monitoring.MonitoringEvent.CommunicationEventType Type { get; private set; }
         public byte[] Data { get; private set; }
 
         public override string ImageResourceName => "ServerNetwork";
@@ -33,7 +33,7 @@ namespace GaltaLio.Domain.Monitor.MonitorEvents
         /// <summary>
         /// Index is always 0 here, and Deserialize never sets it either.
         /// </summary>
-        public CommunicationMonitorEvent(EventFrame eventFrame, MonitoringEvent.CommunicationEventType type, byte[] data) : this(eventFrame)
+        public CommunicationMonitorEvent(EventFrame eventFrame, Monitoring.MonitoringEvent.CommunicationEventType type, byte[] data) : this(eventFrame)
         {
             Index = 0;
             Type = type;
@@ -47,7 +47,7 @@ namespace GaltaLio.Domain.Monitor.MonitorEvents
 
         public override void Deserialize(BinaryReader reader)
         {
-            Type = (MonitoringEvent.CommunicationEventType)reader.ReadByte();
+            Type = (Monitoring.MonitoringEvent.CommunicationEventType)reader.ReadByte();
             Data = reader.ReadBytes(_dataLength);
         }
 

@@ -1,6 +1,4 @@
 using GaltaLio.Domain.MemoryMap.Params;
-using GaltaLio.Domain.SectionInfo;
-using GaltaLio.Tcl.Configurations;
 
 namespace GaltaLio.Domain.MemoryMap.Parameters.CPX
 {

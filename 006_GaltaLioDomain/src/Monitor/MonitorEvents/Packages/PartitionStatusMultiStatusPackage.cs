@@ -37,7 +37,7 @@ namespace GaltaLio.Domain.Monitor.MonitorEvents.Packages
 			{
 				// Transmitter devices only report alarmed or disarmed, so any non-zero nibble
 				// counts as alarmed. Other devices cast the nibble straight to PartitionState.
-				PartitionState partitionState = _device is ITransmitterDevice ? (lStatus & 0x0F) != 0 ? PartitionState.Alarmed : PartitionState.Disarmed : (PartitionState)(lStatus & 0x0F);
+				PartitionState partitionState = _device is ITransmitterDevice ? (lStatus & 0x0F) != 0 ? PartitionState.ArmAway : PartitionState.Disarmed : (PartitionState)(lStatus & 0x0F);
 				Partitions[i] = partitionState;
 				i++;
 				lStatus >>= 4;

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Emi.Xml;
-using GaltaLio.Domain.Interfaces;
 using GaltaLio.Resources;
 
 namespace GaltaLio.Domain.WirelessDevices.MagneticContacts.Models

@@ -1,6 +1,5 @@
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Emi.Xml;
-using GaltaLio.Domain.Interfaces;
 using GaltaLio.Resources;
 using System.Collections.Generic;
 

@@ -1,5 +1,4 @@
 using System;
-using GaltaLio.Domain.Monitoring.WatchdogSettings;
 
 namespace GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams
 {

@@ -1,0 +1,12 @@
+namespace GaltaLio.Domain
+{
+    /// <summary>
+    /// Header of a group of list rows.
+    /// </summary>
+    public interface IListGroupItem
+    {
+        long GroupId { get; set; }
+
+        string GroupTitle { get; }
+    }
+}

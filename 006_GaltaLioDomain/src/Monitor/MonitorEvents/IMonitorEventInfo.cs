@@ -1,0 +1,9 @@
+namespace GaltaLio.Domain.Monitor.MonitorEvents
+{
+    /// <summary>
+    /// Marks monitor events that carry a panel event (type and number) with its info.
+    /// </summary>
+    public interface IMonitorEventInfo
+    {
+    }
+}

@@ -1,0 +1,11 @@
+using GaltaLio.Domain.WirelessDevices;
+
+namespace GaltaLio.Domain.SmartTag
+{
+    /// <summary>
+    /// Key tag assigned to a user.
+    /// </summary>
+    public interface ISmartTag : IUserAssignableWirelessDevice
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace GaltaLio.Tcl.Domain.Rules.Triggers
+{
+    /// <summary>
+    /// What starts a rule.
+    /// </summary>
+    public interface ITclTrigger
+    {
+    }
+}
