@@ -52,6 +52,60 @@ namespace GaltaLio.Domain.Device
         /// <summary>
         /// Lies above ScmdNrOfIds, so it falls outside the 0..47 counted range.
         /// </summary>
-        FirmwareReferenceKey = 68
+        FirmwareReferenceKey = 68,
+
+        // The names the services use for the items above (SNAP and the OSM attributes share the
+        // numbers; the identification words go to DeviceService.GetDeviceUsingBasicInfo in the
+        // order prodId, prodVer, softModules, flash).
+        SerialNumber = ScmdIdSerial,
+        SERIAL_NUMBER = ScmdIdSerial,
+        ModuleVersion = FirmwareVersion,
+        HardwareVersion = ScmdIdProdId,
+        ProductID = ScmdIdProdId,
+        Hardware = ScmdIdProdId,
+        Vendor = ScmdIdProdId,
+        DEVICE_TYPE = ScmdIdProdId,
+        SoftwareVersion = ScmdIdProdVer,
+        Hardware2 = ScmdIdProdVer,
+        Product = ScmdIdProdVer,
+        DEVICE_VARIATION = ScmdIdProdVer,
+        CpxLiteFirmwareVersion = ScmdIdSnapSoftModules,
+        Firmware = ScmdIdSnapSoftModules,
+        BoardVersion = ScmdIdSnapSoftModules,
+        DEVICE_VERSION = ScmdIdSnapSoftModules,
+        MemoryMapVersion = ScmdIdFlashSize,
+        ModuleId = ScmdIdFlashSize,
+        ApplicationVersion = ScmdIdFlashSize,
+        HardwareVersionRaw = ScmdIdBoardVer,
+        BootloaderVersion = ScmdIdBootVersion,
+        BOOT_CODE_VERSION = ScmdIdBootVersion,
+        MemoryMapMaximalSize = ScmdIdMapBlockSize,
+        HistoryStart = ScmdIdEfifoBegin,
+        HistoryEnd = ScmdIdEfifoEnd,
+        FifoVersion = ScmdIdEfifoVersion,
+        MultiFifoVersion = ScmdIdEfifoVersion,
+
+        // Items the services ask for that have no number above; numbered here from 100.
+        HistoryCurrentLogicalPage = 100,
+        HistoryPagesEnd = 101,
+        BootloaderKeyLength = 102,
+        NvNumUsers = 103,
+        FwCode = 104,
+        Code = 105,
+        ConfigVersion = 106,
+        DOWNLOAD_MODE = 107,
+        OPERATIONAL_MEMORY = 108,
+        OPERATIONAL_MEMORY_FREE = 109,
+        PHONE_NUMBER = 110,
+        PRODUCTION_DATE = 111,
+        OCS_W = 112,
+        OCS_EX = 113,
+        OCS_EX2 = 114,
+        OCS_EX3 = 115,
+        EFIFO_ARCHIVE_SIZE = 116,
+        EFIFO_ARCHIVE_SIZE_EX = 117,
+        EFIFO_ARCHIVE_START_INDEX = 118,
+        EFIFO_ARCHIVE_START_INDEX_EX = 119,
+        EFIFO_ARCHIVE_WRITE_INDEX = 120
     }
 }

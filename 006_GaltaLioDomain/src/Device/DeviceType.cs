@@ -149,5 +149,103 @@ namespace GaltaLio.Domain.Device
 
         [EnumMember(Value = "LX2M")]
         LX2M = 39,
+
+        // Members that no name above stands for.
+        CPX = 100,
+        HAC = 101,
+
+        // The names other parts use for the members above.
+        [Description("None")]
+        [EnumMember(Value = "Unknown")]
+        NotRecognized = None,
+        [Description("None")]
+        [EnumMember(Value = "Unknown")]
+        Unknown = None,
+        [Description("None")]
+        [EnumMember(Value = "Unknown")]
+        Undefined = None,
+        [Description("None")]
+        [EnumMember(Value = "Unknown")]
+        undefinedDeviceType = None,
+        [Description("None")]
+        [EnumMember(Value = "Unknown")]
+        Blank = None,
+        [EnumMember(Value = "LX2NB")]
+        Lx2NB = LX2NB,
+        [EnumMember(Value = "LX20")]
+        LUX20 = LX20,
+        [EnumMember(Value = "ActiveGuard")]
+        Ag = ActiveGuard,
+        [EnumMember(Value = "ActiveTrack")]
+        At = ActiveTrack,
+        [EnumMember(Value = "ActiveTrack2")]
+        At2 = ActiveTrack2,
+        [EnumMember(Value = "ActiveTrackBP")]
+        At2p = ActiveTrackBP,
+        [EnumMember(Value = "CPX300W")]
+        Cpx300w = CPX300W,
+        [EnumMember(Value = "CPX300W")]
+        Cpx300 = CPX300W,
+        [EnumMember(Value = "CPX300W")]
+        CpxCe300W = CPX300W,
+        [Description("CallistoW")]
+        [EnumMember(Value = "CPX200NB")]
+        Cpx200nb = CPX200NB,
+        [Description("CallistoW")]
+        [EnumMember(Value = "CPX200NB")]
+        CPX200_NB = CPX200NB,
+        [Description("Callisto32")]
+        [EnumMember(Value = "CPX230NWB")]
+        Cpx230nwb = CPX230NWB,
+        [Description("Callisto32")]
+        [EnumMember(Value = "CPX230NWB")]
+        CPX230NW = CPX230NWB,
+        [Description("Callisto32")]
+        [EnumMember(Value = "CPX230NWB")]
+        Cpx230NoRf = CPX230NWB,
+        [EnumMember(Value = "EPX400")]
+        Epx400 = EPX400,
+        [EnumMember(Value = "EPX400")]
+        EPX_400 = EPX400,
+        [EnumMember(Value = "EPX400")]
+        EPS_EPX400 = EPX400,
+        [Description("EPX400-xC")]
+        [EnumMember(Value = "EPX400XC")]
+        Epx400xC = EPX400XC,
+        [Description("EPX400-xC")]
+        [EnumMember(Value = "EPX400XC")]
+        EPX_400_XC = EPX400XC,
+        [Description("LX400-xC")]
+        [EnumMember(Value = "LX400XC")]
+        Lx400xC = LX400XC,
+        [Description("LX400-xC")]
+        [EnumMember(Value = "LX400XC")]
+        Lx4XX_C = LX400XC,
+        [Description("EPX400-A20CU")]
+        Epx400a20cu = EPX400A20CU,
+        [Description("EPX400-A20CU")]
+        Epx400A20CU = EPX400A20CU,
+        [EnumMember(Value = "LX20B")]
+        LX20b = LX20B,
+        [EnumMember(Value = "LX20B")]
+        LX_20_B = LX20B,
+        [EnumMember(Value = "LX30B")]
+        LX30b = LX30B,
+        [EnumMember(Value = "LX30B")]
+        Lx30B = LX30B,
+        [EnumMember(Value = "PX200NB")]
+        Px200nb = PX200NB,
+        [EnumMember(Value = "PX200NB")]
+        Px200_NB = PX200NB,
+        [EnumMember(Value = "PX200NB")]
+        PX200_NB = PX200NB,
+        [EnumMember(Value = "WX2NB")]
+        Wx2nb = WX2NB,
+        [EnumMember(Value = "LX3NB")]
+        LX3_NB = LX3NB,
+        [EnumMember(Value = "LX3NB")]
+        Lx3_NB = LX3NB,
+        [EnumMember(Value = "LX2M")]
+        Lx2M = LX2M
     }
 }
