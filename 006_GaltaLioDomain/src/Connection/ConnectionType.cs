@@ -20,6 +20,35 @@ namespace GaltaLio.Domain.Connection
         LxProg,
         [Description("Modem")]
         Modem,
-        None
+        None,
+
+        // Members that no name above stands for.
+        Direct = 7,
+        Bluetooth = 8,
+        Ethernet = 9,
+        Cable = 10,
+        F4 = 11,
+        WiredCoordinator = 12,
+        NoteCNXSerialPort = 13,
+
+        // The names other parts use for the members above.
+        [Description("SpProg")]
+        AirConnection = SpProg,
+        [Description("MiniProg")]
+        UsbMiniProg = MiniProg,
+        [Description("MiniProg")]
+        ZigBee = MiniProg,
+        [Description("GdProg")]
+        Optical = GdProg,
+        [Description("OsmServer")]
+        TcpIpOsm = OsmServer,
+        [Description("OsmServer")]
+        Osm = OsmServer,
+        [Description("OsmServer")]
+        OSM = OsmServer,
+        [Description("OsmServer")]
+        OsmService = OsmServer,
+        [Description("OsmServer")]
+        Server = OsmServer
     }
 }

@@ -27,6 +27,42 @@ namespace GaltaLio.Domain.Inputs
         [Description("Wireless")]
         Wireless = 0x40,
         [Description("TEOL")]
-        TEOL = 0x04
+        TEOL = 0x04,
+
+        // Members that no name above stands for.
+        HasAlarm = 0x08,
+        Alarm = 0x09,
+        Sensor = 0x0A,
+        InputTransmitterTrouble = 0x0B,
+        BistableImpulseP = 0x0C,
+        BistableImpulse = 0x0D,
+        Pir = 0x0E,
+        Siren = 0x0F,
+        Enabled = 0x10,
+        Monostable = 0x11,
+        Bistable = 0x12,
+        Vass = 0x13,
+        Normal = 0x14,
+        FourW = 0x15,
+
+        // The names other parts use for the members above.
+        [Description("NO")]
+        NormallyOpen = NO,
+        [Description("NO")]
+        AutoFull = NO,
+        [Description("NC")]
+        NormallyClose = NC,
+        [Description("NC")]
+        NormallyClosed = NC,
+        [Description("EOL_NO")]
+        AutoResistor = EOL_NO,
+        [Description("EOL_NC")]
+        NormallyClosedResistor = EOL_NC,
+        [Description("DEOL_NO")]
+        AutoResistorMask = DEOL_NO,
+        [Description("DEOL_NC")]
+        NormallyClosedResistorMask = DEOL_NC,
+        [Description("Wireless")]
+        WirelessDevice = Wireless
     }
 }

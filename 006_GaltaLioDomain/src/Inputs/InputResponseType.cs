@@ -51,5 +51,46 @@ namespace GaltaLio.Domain.Inputs
         NightWithPrealarm,
         [Description("ArmingDisarmingByStateChange")]
         ArmingDisarmingByStateChange,
+
+        // Members that no name above stands for.
+        InputResponseExitDelay = 16,
+        InputResponseEntryDelay1 = 17,
+        InputResponseEntryDelay2 = 18,
+        InputResponseEntryDelay1_SilentExit = 19,
+        InputResponseEntryDelay2_SilentExit = 20,
+        InputResponseInstantOn = 21,
+        InputResponseCold24Hour = 22,
+        InputResponseWaterValve = 23,
+        InputResponseTotalDuress = 24,
+        RandomInput = 25,
+        Alarm = 26,
+        Alarm1 = 27,
+        Ignore = 28,
+        Ignore1 = 29,
+        Exit = 30,
+        Full = 31,
+        Entry = 32,
+        NormallyOpen24H = 33,
+        NormallyClose24H = 34,
+        NormallyOpenSeal24H = 35,
+        NormallyCloseSeal24H = 36,
+        NormallyOpen24HDoesNotCountInStatistics = 37,
+        NormallyClose24HDoesNotCountInStatistics = 38,
+        KEYSWITCH_ALARM_SILENCE = 39,
+
+        // The names other parts use for the members above.
+        [Description("Locked")]
+        InputResponseNullType = Locked,
+        [Description("Locked")]
+        Permanent = Locked,
+        [Description("Locked")]
+        LockedInput = Locked,
+        [Description("Instant")]
+        Immediate = Instant,
+        [Description("Instant")]
+        InputResponseNormal = Instant,
+        DelayedInput = Delayed,
+        [Description("Burglary24h")]
+        InputResponse24Hour = Burglary24h
     }
 }
