@@ -3,7 +3,7 @@ namespace GaltaLio.Services
     using Newtonsoft.Json;
     using System;
 
-    public class JsonSerializeService : ISerializeService
+    public class JsonSerializeService : IJsonSerializeService
     {
         public object Serialize(object deserialized)
         {

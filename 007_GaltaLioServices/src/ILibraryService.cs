@@ -1,0 +1,6 @@
+namespace GaltaLio.Services
+{
+    public interface ILibraryService
+    {
+    }
+}
