@@ -18,7 +18,7 @@ namespace GaltaLio.Services
 
         private readonly byte[] _randomChain = new byte[64];
 
-        public byte[] DecodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex)
+        public byte[] DecodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex = 0)
         {
             if (memoryMap == null)
                 return null;
@@ -32,7 +32,7 @@ namespace GaltaLio.Services
             return result;
         }
 
-        public byte[] EncodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex)
+        public byte[] EncodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex = 0)
         {
             return DecodeMemoryMap(memoryMap, serialNumber, randomChainStartIndex);
         }

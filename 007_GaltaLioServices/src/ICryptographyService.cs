@@ -12,8 +12,8 @@ namespace GaltaLio.Services
         /// serialNumber is unsigned and randomChainStartIndex is signed. Cast values that come from
         /// other integer types to match.
         /// </summary>
-        byte[] DecodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex);
-        byte[] EncodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex);
+        byte[] DecodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex = 0);
+        byte[] EncodeMemoryMap(byte[] memoryMap, uint serialNumber, int randomChainStartIndex = 0);
         byte[] DecodeUsers(byte[] encodedUsersData, byte[] additionalData);
         byte[] EncodeUsers(byte[] decodedUsersData, byte[] additionalData);
         byte[] AES128Decode(byte[] encodedData);
