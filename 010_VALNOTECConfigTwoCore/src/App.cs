@@ -39,6 +39,7 @@ namespace VALNOTEC.Config.Two.Core
             CreatableTypes(typeof(DeviceService).Assembly).EndingWith("Service").AsInterfaces().RegisterAsLazySingleton();
 
             Mvx.IoCProvider.RegisterSingleton<IMessenger>(() => new MvxMessengerHub());
+            Mvx.IoCProvider.LazyConstructAndRegisterSingleton<IMvxNavigationService, Services.NavigationService>();
 
             // Built right away, unlike the lazy singletons around it.
             Mvx.IoCProvider.ConstructAndRegisterSingleton<IDataContext, DataContext>();

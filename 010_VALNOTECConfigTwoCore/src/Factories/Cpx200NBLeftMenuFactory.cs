@@ -13,7 +13,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
 	/// </summary>
 	public class Cpx200NBLeftMenuFactory : ILeftMenuFactory
 	{
-		public DeviceType Type => DeviceType.CPX200_NB;
+		public DeviceType Type => DeviceType.CPX200NB;
 
 		/// <summary>
 		/// Every call builds new view models through the IoC container, so the menu should be built
@@ -27,21 +27,21 @@ namespace VALNOTEC.Config.Two.Core.Factories
 			return new List<MenuItemBaseModel>
 			{
 				new MenuNodeModel { Text = Resource.Hardware.ToUpper() },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SummaryViewModel>(),                IconName = "ClipboardTextOutline", IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_SUMMARY },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<ControlPanelSettingsViewModel>(),   IconName = "Settings",            IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_CP_SETTINGS },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<PartitionsViewModel>(),             IconName = "HomeGroup",            IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_PARTITIONS },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<ZonesAndDevicesViewModel>(), IconName = "RouterWireless",    IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_ZONES_AND_DEVICES },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<UsersViewModel>(),                  IconName = "AccountMultiple",      IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_USERS },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsViewModel>(),            IconName = "MessageSettingsVariant",   IsEnabled = true,  Type = MenuItemType.MENU_HARDWARE_SMS_SETTINGS },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SummaryViewModel>(),                IconName = "ClipboardTextOutline", IsEnabled = true,  Type = MenuItemType.Summary },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<ControlPanelSettingsViewModel>(),   IconName = "Settings",            IsEnabled = true,  Type = MenuItemType.ControlPanelSettings },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<PartitionsViewModel>(),             IconName = "HomeGroup",            IsEnabled = true,  Type = MenuItemType.Partitions },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<ZonesAndDevicesViewModel>(), IconName = "RouterWireless",    IsEnabled = true,  Type = MenuItemType.ZonesAndDevices },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<UsersViewModel>(),                  IconName = "AccountMultiple",      IsEnabled = true,  Type = MenuItemType.Users },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsViewModel>(),            IconName = "MessageSettingsVariant",   IsEnabled = true,  Type = MenuItemType.SmsSettings },
 				new MenuSeparatorModel(),
 				new MenuNodeModel { Text = Resource.MonitoringCenter.ToUpper() },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<TcpIpMonitoringViewModel>(),        IconName = "CalendarText",         Type = MenuItemType.MENU_MONITORING_TCPIP_MONITORING_STATION },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsMonitoringViewModel>(),          IconName = "CalendarText",         Type = MenuItemType.MENU_MONITORING_GSM_MONITORING_STATION },
-				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<EventsModifiersViewModel>(),       IconName = "TooltipEdit",          IsEnabled = true,  Type = MenuItemType.MENU_MONITORING_EVENTS_MODIFIERS },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<TcpIpMonitoringViewModel>(),        IconName = "CalendarText",         Type = MenuItemType.TcpIpMonitoring },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsMonitoringViewModel>(),          IconName = "CalendarText",         Type = MenuItemType.SmsMonitoring },
+				new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<EventsModifiersViewModel>(),       IconName = "TooltipEdit",          IsEnabled = true,  Type = MenuItemType.EventsModifiers },
 				new MenuSeparatorModel { HiddenForInstaller = true },
-				new MenuNodeModel { Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsViewModel>(),     IconName = "PencilCircleOutline",        Type = MenuItemType.MENU_CONNECTION_CHANNELS, HiddenForInstaller = true },
-                new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkViewModel>(),        IconName = "RadioTower",           Type = MenuItemType.MENU_CELLULAR_NETWORK, HiddenForInstaller = true },
-                new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsModeViewModel>(),                IconName = "MessageTextOutline",   Type = MenuItemType.MENU_SMS_MODE, HiddenForInstaller = true }
+				new MenuNodeModel { Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsViewModel>(),     IconName = "PencilCircleOutline",        Type = MenuItemType.ConnectionChannels, HiddenForInstaller = true },
+                new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkViewModel>(),        IconName = "RadioTower",           Type = MenuItemType.CellularNetwork, HiddenForInstaller = true },
+                new MenuItemModel { Content = Mvx.IoCProvider.IoCConstruct<SmsModeViewModel>(),                IconName = "MessageTextOutline",   Type = MenuItemType.SmsMode, HiddenForInstaller = true }
 			};
 		}
 	}

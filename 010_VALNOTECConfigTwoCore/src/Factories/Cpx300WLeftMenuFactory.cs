@@ -17,9 +17,9 @@ namespace VALNOTEC.Config.Two.Core.Factories
     {
         /// <summary>
         /// GetLeftMenuItems is tied to this device type. Only this factory should return
-        /// DeviceType.Cpx300.
+        /// DeviceType.CPX300W.
         /// </summary>
-        public DeviceType Type => DeviceType.Cpx300;
+        public DeviceType Type => DeviceType.CPX300W;
 
         /// <summary>
         /// New view models are built on every call. The one exception is Smart Home, which comes
@@ -85,7 +85,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = (BaseViewModel)Mvx.IoCProvider.Resolve<ISmartHomeViewModel>(),
                     IconName = "HomeAutomation",
                     IsEnabled = true,
-                    Type = MenuItemType.SmartHome
+                    Type = MenuItemType.SmartDevices
                 },
                 new MenuSeparatorModel(),
                 new MenuNodeModel
@@ -134,7 +134,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<WifiViewModel>(),
                     IconName = "Wifi",
-                    Type = MenuItemType.Wifi,
+                    Type = MenuItemType.WiFi,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel

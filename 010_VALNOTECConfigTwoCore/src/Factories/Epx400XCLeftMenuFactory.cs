@@ -20,7 +20,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Each factory must return a different type value here, because LeftMenuFactory returns
         /// the menu from the first factory whose value matches.
         /// </summary>
-        public DeviceType Type => DeviceType.EPX_400_XC;
+        public DeviceType Type => DeviceType.EPX400XC;
 
         #endregion
 
@@ -48,35 +48,35 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.SUMMARY
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSettingsViewModel>(),
                     IconName = "Settings",
                     IsEnabled = true,
-                    Type = MenuItemType.DEVICE_SETTINGS
+                    Type = MenuItemType.TransmitterSettings
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<PartitionsTransmitterViewModel>(),
                     IconName = "HomeGroup",
                     IsEnabled = true,
-                    Type = MenuItemType.PARTITIONS
+                    Type = MenuItemType.Partitions
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<InputsOutputsTransmitterViewModel>(),
                     IconName = "RouterWireless",
                     IsEnabled = true,
-                    Type = MenuItemType.INPUT_OUTPUT
+                    Type = MenuItemType.InputsOutputs
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.SMS_SETTINGS,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -84,7 +84,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<Rs232ViewModel>(),
                     IconName = "Rs232",
                     IsEnabled = true,
-                    Type = MenuItemType.RS_232,
+                    Type = MenuItemType.Rs232,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -92,7 +92,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<PhoneLineViewModel>(),
                     IconName = "PhoneClassic",
                     IsEnabled = true,
-                    Type = MenuItemType.PHONE_LINE,
+                    Type = MenuItemType.PhoneLine,
                     HiddenForInstaller = true
                 },
                 new MenuSeparatorModel(),
@@ -104,27 +104,27 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.TCP_IP
+                    Type = MenuItemType.TcpIpMonitoring
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.SMS
+                    Type = MenuItemType.SmsMonitoring
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<MonitoringAdvancedViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.ADVANCED_SMS
+                    Type = MenuItemType.MonitoringAdvanced
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterEventsModifiersViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.EVENTS_MODIFIERS
+                    Type = MenuItemType.EventsModifiers
                 },
                 new MenuSeparatorModel
                 {
@@ -135,28 +135,28 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Text = Resource.ConnectionChannels.ToUpper(),
                     Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(),
                     IconName = "PencilCircleOutline",
-                    Type = MenuItemType.CONNECTION_CHANNELS,
+                    Type = MenuItemType.ConnectionChannels,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<EthernetTransmitterViewModel>(),
                     IconName = "EthernetCable",
-                    Type = MenuItemType.ETHERNET,
+                    Type = MenuItemType.Ethernet,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkProfilesTransmitterViewModel>(),
                     IconName = "RadioTower",
-                    Type = MenuItemType.CELLULAR_NETWORK,
+                    Type = MenuItemType.CellularNetwork,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<SmsModeProfilesTransmitterViewModel>(),
                     IconName = "MessageTextOutline",
-                    Type = MenuItemType.SMS_MODE,
+                    Type = MenuItemType.SmsMode,
                     HiddenForInstaller = true
                 }
             };

@@ -22,7 +22,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Key this factory is matched on; it must stay unique among ILeftMenuFactory
         /// implementations, or two factories would claim the same model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx2M;
+        public DeviceType Type => DeviceType.LX2M;
 
         /// <summary>
         /// Every call builds a fresh list and asks the IoC container to construct every screen view
@@ -43,7 +43,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.Monitoring
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
@@ -72,7 +72,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.GsmSettings,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -90,13 +90,13 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdTcpIpSettings
+                    Type = MenuItemType.TcpIpMonitoring
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdGprsSettings
+                    Type = MenuItemType.SmsMonitoring
                 },
                 new MenuItemModel
                 {
@@ -110,7 +110,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterEventsModifiersViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.CustomMonitoringModifier
+                    Type = MenuItemType.EventsModifiers
                 },
                 new MenuSeparatorModel{HiddenForInstaller = true},
 
@@ -119,7 +119,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Text = Resource.ConnectionChannels.ToUpper(),
                     Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(),
                     IconName = "PencilCircleOutline",
-                    Type = MenuItemType.PriorityPath,
+                    Type = MenuItemType.ConnectionChannels,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel

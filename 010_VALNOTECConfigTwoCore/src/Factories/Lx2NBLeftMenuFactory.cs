@@ -19,7 +19,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// <summary>
         /// Key this factory is matched on; it must not be shared with another ILeftMenuFactory.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx2NB;
+        public DeviceType Type => DeviceType.LX2NB;
 
         /// <summary>
         /// Builds a new list per call, constructing each screen's view model through the IoC
@@ -39,7 +39,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.Monitoring
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
@@ -68,7 +68,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.GsmSettings,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -86,13 +86,13 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdTcpIpSettings
+                    Type = MenuItemType.TcpIpMonitoring
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdGprsSettings
+                    Type = MenuItemType.SmsMonitoring
                 },
                 new MenuItemModel
                 {
@@ -108,7 +108,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Text = Resource.ConnectionChannels.ToUpper(),
                     Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(),
                     IconName = "PencilCircleOutline",
-                    Type = MenuItemType.PriorityPath,
+                    Type = MenuItemType.ConnectionChannels,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel

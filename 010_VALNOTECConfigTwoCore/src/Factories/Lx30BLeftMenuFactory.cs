@@ -20,7 +20,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// <summary>
         /// Key this factory is matched on; it must be unique among the menu factories.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx30B;
+        public DeviceType Type => DeviceType.LX30B;
 
         /// <summary>
         /// Each call returns a new list and constructs every screen's view model immediately
@@ -43,7 +43,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.Monitoring
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
@@ -72,7 +72,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.GsmSettings,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -98,13 +98,13 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdTcpIpSettings
+                    Type = MenuItemType.TcpIpMonitoring
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(),
                     IconName = "CalendarText",
-                    Type = MenuItemType.ContactIdGprsSettings
+                    Type = MenuItemType.SmsMonitoring
                 },
                 new MenuItemModel
                 {
@@ -118,7 +118,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterEventsModifiersViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.CustomMonitoringModifier
+                    Type = MenuItemType.EventsModifiers
                 },
                 new MenuSeparatorModel{HiddenForInstaller = true},
 
@@ -127,7 +127,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Text = Resource.ConnectionChannels.ToUpper(),
                     Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(),
                     IconName = "PencilCircleOutline",
-                    Type = MenuItemType.PriorityPath,
+                    Type = MenuItemType.ConnectionChannels,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel

@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// The device type this factory answers for. A factory is presumably picked by matching
         /// this value, so two factories returning the same type would compete for one model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx3_NB;
+        public DeviceType Type => DeviceType.LX3NB;
 
         /// <summary>
         /// Builds a fresh list on every call, so each view model is constructed anew through the
@@ -38,35 +38,35 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSummaryItem
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSettingsViewModel>(),
                     IconName = "Settings",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItem
+                    Type = MenuItemType.TransmitterSettings
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<PartitionsTransmitterViewModel>(),
                     IconName = "HomeGroup",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuPartitionsItem
+                    Type = MenuItemType.Partitions
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<InputsOutputsDynamicViewModel>(),
                     IconName = "RouterWireless",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuInputsOutputs
+                    Type = MenuItemType.InputsOutputs
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSmsSettingsItem,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -74,7 +74,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<PhoneLineViewModel>(),
                     IconName = "PhoneClassic",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuPhoneLine,
+                    Type = MenuItemType.PhoneLine,
                     HiddenForInstaller = true
                 },
                 new MenuSeparatorModel(),
@@ -83,34 +83,34 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 new MenuNodeModel
                     {Text = Resource.MonitoringCenter.ToUpper()},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.MenuTCPTest},
+                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.TcpIpMonitoring},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.MenuSmsTest},
+                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.SmsMonitoring},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<DescriptionOfEventsViewModel>(), IconName = "CalendarText", Type = MenuItemType.MenuDescription},
+                    {Content = Mvx.IoCProvider.IoCConstruct<DescriptionOfEventsViewModel>(), IconName = "CalendarText", Type = MenuItemType.DescriptionOfEvents},
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<MonitoringAdvancedViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItemMonitoring
+                    Type = MenuItemType.MonitoringAdvanced
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterEventsModifiersViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItemModifiers
+                    Type = MenuItemType.EventsModifiers
                 },
                 new MenuSeparatorModel {HiddenForInstaller = true },
 
                 /* connection channels */
                 new MenuNodeModel
-                    {Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(), IconName = "PencilCircleOutline", Type = MenuItemType.MenuConnectionChannels, HiddenForInstaller = true},
+                    {Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(), IconName = "PencilCircleOutline", Type = MenuItemType.ConnectionChannels, HiddenForInstaller = true},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkProfilesTransmitterViewModel>(), IconName = "RadioTower", Type = MenuItemType.MenuCellularNetworkProfiles, HiddenForInstaller = true},
+                    {Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkProfilesTransmitterViewModel>(), IconName = "RadioTower", Type = MenuItemType.CellularNetwork, HiddenForInstaller = true},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<SmsModeProfilesTransmitterViewModel>(), IconName = "MessageTextOutline", Type = MenuItemType.MenuSmsModeProfiles, HiddenForInstaller = true}
+                    {Content = Mvx.IoCProvider.IoCConstruct<SmsModeProfilesTransmitterViewModel>(), IconName = "MessageTextOutline", Type = MenuItemType.SmsMode, HiddenForInstaller = true}
             };
         }
     }

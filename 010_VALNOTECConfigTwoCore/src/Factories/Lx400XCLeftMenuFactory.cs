@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Must stay unique among the factories, since this value ties the menu to the connected
         /// device model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx4XX_C;
+        public DeviceType Type => DeviceType.LX400XC;
 
         /// <summary>
         /// Each call constructs every view model again through the IoC container, so calling this
@@ -39,35 +39,35 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<SummaryTransmitterViewModel>(),
                     IconName = "ClipboardTextOutline",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSummaryItem
+                    Type = MenuItemType.Summary
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterSettingsViewModel>(),
                     IconName = "Settings",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItem
+                    Type = MenuItemType.TransmitterSettings
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<PartitionsTransmitterViewModel>(),
                     IconName = "HomeGroup",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuPartitionsItem
+                    Type = MenuItemType.Partitions
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<InputsOutputsTransmitterViewModel>(),
                     IconName = "RouterWireless",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuInputsOutputs
+                    Type = MenuItemType.InputsOutputs
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<SmsSettingsTransmitterViewModel>(),
                     IconName = "MessageSettingsVariant",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSmsSettingsItem,
+                    Type = MenuItemType.SmsSettings,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -75,7 +75,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<Rs232ViewModel>(),
                     IconName = "Rs232",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuRs232Settings,
+                    Type = MenuItemType.Rs232,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
@@ -83,7 +83,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = Mvx.IoCProvider.IoCConstruct<PhoneLineViewModel>(),
                     IconName = "PhoneClassic",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuPhoneLine,
+                    Type = MenuItemType.PhoneLine,
                     HiddenForInstaller = true
                 },
                 new MenuSeparatorModel(),
@@ -92,34 +92,34 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 new MenuNodeModel
                     {Text = Resource.MonitoringCenter.ToUpper()},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.MenuTCPTest},
+                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterTcpIpMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.TcpIpMonitoring},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.MenuSmsTest},
+                    {Content = Mvx.IoCProvider.IoCConstruct<TransmitterSmsMonitoringViewModel>(), IconName = "CalendarText", Type = MenuItemType.SmsMonitoring},
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<MonitoringAdvancedViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItemMonitoring
+                    Type = MenuItemType.MonitoringAdvanced
                 },
                 new MenuItemModel
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<TransmitterEventsModifiersViewModel>(),
                     IconName = "TooltipEdit",
                     IsEnabled = true,
-                    Type = MenuItemType.MenuSettingsItemModifiers
+                    Type = MenuItemType.EventsModifiers
                 },
                 new MenuSeparatorModel {HiddenForInstaller = true },
 
                 /* connection channels */
                 new MenuNodeModel
-                    {Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(), IconName = "PencilCircleOutline", Type = MenuItemType.MenuConnectionChannels, HiddenForInstaller = true},
+                    {Text = Resource.ConnectionChannels.ToUpper(), Content = Mvx.IoCProvider.IoCConstruct<ConnectionChannelsTransmitterViewModel>(), IconName = "PencilCircleOutline", Type = MenuItemType.ConnectionChannels, HiddenForInstaller = true},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<EthernetTransmitterViewModel>(), IconName = "EthernetCable", Type = MenuItemType.MenuEthernet, HiddenForInstaller = true},
+                    {Content = Mvx.IoCProvider.IoCConstruct<EthernetTransmitterViewModel>(), IconName = "EthernetCable", Type = MenuItemType.Ethernet, HiddenForInstaller = true},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkProfilesTransmitterViewModel>(), IconName = "RadioTower", Type = MenuItemType.MenuCellularNetworkProfiles, HiddenForInstaller = true},
+                    {Content = Mvx.IoCProvider.IoCConstruct<CellularNetworkProfilesTransmitterViewModel>(), IconName = "RadioTower", Type = MenuItemType.CellularNetwork, HiddenForInstaller = true},
                 new MenuItemModel
-                    {Content = Mvx.IoCProvider.IoCConstruct<SmsModeProfilesTransmitterViewModel>(), IconName = "MessageTextOutline", Type = MenuItemType.MenuSmsModeProfiles, HiddenForInstaller = true}
+                    {Content = Mvx.IoCProvider.IoCConstruct<SmsModeProfilesTransmitterViewModel>(), IconName = "MessageTextOutline", Type = MenuItemType.SmsMode, HiddenForInstaller = true}
             };
         }
     }
