@@ -53,7 +53,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// <summary>
 		/// Clears both logical focus in the scope and keyboard focus.
 		/// </summary>
-		public static void ClearFocusFrom(DependencyObject elem)
+		public static void ClearFocusFrom(this DependencyObject elem)
 		{
 			FocusManager.SetFocusedElement(FocusManager.GetFocusScope(elem), null);
 			Keyboard.ClearFocus();
@@ -63,7 +63,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// Raises a synthetic MouseDown with timestamp zero; only handlers of that routed event see
 		/// it.
 		/// </summary>
-		public static void ClickElement(UIElement elem, object originalSource, MouseButton button = MouseButton.Left)
+		public static void ClickElement(this UIElement elem, object originalSource, MouseButton button = MouseButton.Left)
 		{
 			var eventArgs = new MouseButtonEventArgs(Mouse.PrimaryDevice, 0, button)
 			{
@@ -77,7 +77,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// <summary>
 		/// Items whose containers are not generated yet come back as null in the list.
 		/// </summary>
-		public static IList<T> GetAllViewItems<T>(ItemsControl listControl) where T : DependencyObject
+		public static IList<T> GetAllViewItems<T>(this ItemsControl listControl) where T : DependencyObject
 		{
 			int containerCount = listControl.Items.Count;
 			var ret = new List<T>();
@@ -102,7 +102,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// Walks up until an element matches type and name; stops at a non-FrameworkElement or the
 		/// root and returns that last element, not null.
 		/// </summary>
-		public static FrameworkElement VisualParentSearch<T>(DependencyObject source, bool exactClass, string name) where T : FrameworkElement
+		public static FrameworkElement VisualParentSearch<T>(this DependencyObject source, bool exactClass, string name) where T : FrameworkElement
 		{
 			FrameworkElement frameworkElement;
 			while (((frameworkElement = source as FrameworkElement) != null) && (VisualTreeHelper.GetParent(source) != null))
@@ -122,17 +122,17 @@ namespace BrabeTia.Desktop.Behaviors
 			return source as FrameworkElement;
 		}
 
-		public static T VisualParentSearch<T>(DependencyObject source) where T : FrameworkElement
+		public static T VisualParentSearch<T>(this DependencyObject source) where T : FrameworkElement
 		{
 			return VisualParentSearch<T>(source, true, null) as T;
 		}
 
-		public static T VisualParentSearch<T>(DependencyObject source, bool exactClass) where T : FrameworkElement
+		public static T VisualParentSearch<T>(this DependencyObject source, bool exactClass) where T : FrameworkElement
 		{
 			return VisualParentSearch<T>(source, exactClass, null) as T;
 		}
 
-		public static T VisualParentSearch<T>(DependencyObject source, string name) where T : FrameworkElement
+		public static T VisualParentSearch<T>(this DependencyObject source, string name) where T : FrameworkElement
 		{
 			return VisualParentSearch<T>(source, true, name) as T;
 		}
@@ -141,7 +141,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// Depth first; children are searched before their parent is added, so nested matches come
 		/// first.
 		/// </summary>
-		public static List<T> VisualChildrenSearch<T>(DependencyObject source, bool exactClass) where T : FrameworkElement
+		public static List<T> VisualChildrenSearch<T>(this DependencyObject source, bool exactClass) where T : FrameworkElement
 		{
 			var ret = new List<T>();
 			if (source != null)
@@ -183,7 +183,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// <summary>
 		/// Index is the match's position among its own parent's visual children.
 		/// </summary>
-		public static List<IndexedFrameworkElement> VisualChildrenSearchIndexed<T>(DependencyObject source, bool exactClass) where T : FrameworkElement
+		public static List<IndexedFrameworkElement> VisualChildrenSearchIndexed<T>(this DependencyObject source, bool exactClass) where T : FrameworkElement
 		{
 			var ret = new List<IndexedFrameworkElement>();
 			if (source != null)
@@ -208,12 +208,12 @@ namespace BrabeTia.Desktop.Behaviors
 			return ret;
 		}
 
-		public static List<T> VisualChildrenSearch<T>(DependencyObject source) where T : FrameworkElement
+		public static List<T> VisualChildrenSearch<T>(this DependencyObject source) where T : FrameworkElement
 		{
 			return VisualChildrenSearch<T>(source, true);
 		}
 
-		public static List<IndexedFrameworkElement> VisualChildrenSearchIndexed<T>(DependencyObject source) where T : FrameworkElement
+		public static List<IndexedFrameworkElement> VisualChildrenSearchIndexed<T>(this DependencyObject source) where T : FrameworkElement
         {
 			return VisualChildrenSearchIndexed<T>(source, true);
 		}
@@ -222,7 +222,7 @@ namespace BrabeTia.Desktop.Behaviors
 		/// Depth-first search for the first match by type or, when given, by name; with nothing
 		/// found it returns source itself.
 		/// </summary>
-		public static FrameworkElement VisualDownwardSearch<T>(DependencyObject source, bool exactClass, string name) where T : FrameworkElement
+		public static FrameworkElement VisualDownwardSearch<T>(this DependencyObject source, bool exactClass, string name) where T : FrameworkElement
 		{
 			if (source != null)
 			{
@@ -257,17 +257,17 @@ namespace BrabeTia.Desktop.Behaviors
 			return source as FrameworkElement;
 		}
 
-		public static T VisualDownwardSearch<T>(DependencyObject source) where T : FrameworkElement
+		public static T VisualDownwardSearch<T>(this DependencyObject source) where T : FrameworkElement
 		{
 			return VisualDownwardSearch<T>(source, true, null) as T;
 		}
 
-		public static T VisualDownwardSearch<T>(DependencyObject source, bool exactClass) where T : FrameworkElement
+		public static T VisualDownwardSearch<T>(this DependencyObject source, bool exactClass) where T : FrameworkElement
 		{
 			return VisualDownwardSearch<T>(source, exactClass, null) as T;
 		}
 
-		public static T VisualDownwardSearch<T>(DependencyObject source, string name) where T : FrameworkElement
+		public static T VisualDownwardSearch<T>(this DependencyObject source, string name) where T : FrameworkElement
 		{
 			return VisualDownwardSearch<T>(source, true, name) as T;
 		}
