@@ -24,7 +24,7 @@ namespace GaltaLio.Factories
 				Id = AdminUserId,
 				Name = Resource.Admin ?? "",
 				PhoneNumber = "",
-				Category = UserCategoryType.Universal,
+				Category = UserCategoryType.Administrator,
 				Code = new string(AdminCodeChar, codeLength),
 				Partitions = GaltaLio.Domain.Partitions.PartitionsAccess.GetAdminPartitionsAccess(partitionsCount),
 			};
@@ -46,7 +46,7 @@ namespace GaltaLio.Factories
 				Id = id,
 				Name = "",
 				PhoneNumber = "",
-				Category = UserCategoryType.Guest,
+				Category = UserCategoryType.NoDisarm,
 				Code = code
 			};
 		}
@@ -77,7 +77,7 @@ namespace GaltaLio.Factories
 
 		public static User GetBasicUser(IUser user)
 		{
-			return new BasicUser()
+			return new BasicUser(false)
 			{
 				Id = user.Id,
 				Name = user.Name.StringClone(),
@@ -93,7 +93,7 @@ namespace GaltaLio.Factories
 			{
 				Id = UnassignedUserId,
 				Name = string.Empty,
-				Category = UserCategoryType.Guest,
+				Category = UserCategoryType.NoDisarm,
 				Code = "",
 			};
 
@@ -106,7 +106,7 @@ namespace GaltaLio.Factories
 			{
 				Id = UnassignedUserId,
 				Name = string.Empty,
-				Category = UserCategoryType.Guest,
+				Category = UserCategoryType.NoDisarm,
 				Code = "",
 			};
 
