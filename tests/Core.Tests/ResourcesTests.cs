@@ -17,6 +17,16 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void CpxEventListLoadsIntoTheEventCatalogue()
+        {
+            var events = new GaltaLio.Domain.Device.Events.XmlDeviceEvents();
+            events.Deserialize(Assets.Events_CPX, new GaltaLio.Domain.Device.CpxDevice.Models.Cpx300w());
+            var list = events.EventsLists[events.EventClassIndex[GaltaLio.Domain.Monitor.MonitorEventClass.Event]];
+            Assert.Contains(list.EventTypes, t => t.Type == 30 && t.Code == "POWER_OUT_FAILURE");
+            Assert.Equal("MonitorEvent_Category_", events.GetSetting("ResourceCategoryPrefix"));
+        }
+
+        [Fact]
         public void EnumDescriptionIsLookedUpAsResourceKey()
         {
             Assert.Equal(Resource.WiredOutputs, GroupType.WiredOutput.EnumDescriptionToString());
