@@ -12,5 +12,23 @@ namespace GaltaLio.Domain.Device
         ValnotecOsm = 1,
         [Description("SiaIpDc09")]
         SiaIpDc09 = 2,
+
+        // Members that no name above stands for.
+        Sms = 3,
+        ModBusRtu = 4,
+
+        // The names other parts use for the members above.
+        [Description("ValnotecOsm")]
+        Valnotec = ValnotecOsm,
+        [Description("ValnotecOsm")]
+        OldProtocol = ValnotecOsm,
+        [Description("ValnotecOsm")]
+        Tcp = ValnotecOsm,
+        [Description("SiaIpDc09")]
+        Sia = SiaIpDc09,
+        [Description("SiaIpDc09")]
+        SIA = SiaIpDc09,
+        [Description("SiaIpDc09")]
+        SiaDc09 = SiaIpDc09
     }
 }

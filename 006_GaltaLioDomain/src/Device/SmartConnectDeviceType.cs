@@ -72,6 +72,31 @@ namespace GaltaLio.Domain.Device
         [Description("Secolink PAS832")]
         CPM_SECOLINK_PAS832 = 0x0432,
         [Description("Secolink P64")]
-        CPM_SECOLINK_P64 = 0x0464
+        CPM_SECOLINK_P64 = 0x0464,
+
+        // Members that no name above stands for.
+        UnipdN34 = 0x0501,
+        UnisatMod = 0x0502,
+        Modulo = 0x0503,
+        UnifaksSchuwakowa = 0x0504,
+        Unik = 0x0505,
+        UnikBis = 0x0506,
+        Sigma20 = 0x0507,
+        Sigma20R = 0x0508,
+        Sigma18 = 0x0509,
+        Sigma18Pt6004f = 0x050A,
+        Sigma20Pt6004f = 0x050B,
+        ApoloSygmux = 0x050C,
+        Vista120EBitWiegand = 0x050D,
+        Vista120ERsid = 0x050E,
+        Vista120EDallas = 0x050F,
+        VistaE140ManchesterBitu = 0x0510,
+        Dgp848RE = 0x0511,
+
+        // The names other parts use for the members above.
+        [Description("None")]
+        AnyDevice = CPM_NOT_CONNECTED,
+        [Description("Paradox Digiplex EVO")]
+        Evo192 = CPM_PARADOX_EVO
     }
 }

@@ -29,5 +29,29 @@ namespace GaltaLio.Domain.Outputs
         /// </summary>
         [Description("RemotelyControlled")]
         Remote,
+
+        // Members that no name above stands for.
+        DoorbellOutput = 9,
+        Fire = 10,
+        GoToAlarmOnCentralStation = 11,
+        GoToAlarmOnEmergency = 12,
+        Bell = 13,
+        Siren = 14,
+        Flash = 15,
+        Disarm = 16,
+        Strobe = 17,
+        SimpleOutput = 18,
+        MenuSelect = 19,
+        HomeScreen = 20,
+        GoToDuress = 21,
+        AlarmSilence = 22,
+        ArmDevice = 23,
+
+        // The names other parts use for the members above.
+        [Description("Unused")]
+        None = Unused,
+        RemoteOutput = Remote,
+        [Description("Alarm")]
+        Normal = Alarm
     }
 }

@@ -32,6 +32,41 @@ namespace GaltaLio.Domain.WirelessDevices
         RemoteController = 6,
 
         [Description("Siren")]
-        Siren = 7
+        Siren = 7,
+
+        // Members that no name above stands for.
+        Curtain = 8,
+        Passive = 9,
+        PassiveCurtain = 10,
+        LeakageSensor = 11,
+        DetectorGlass = 12,
+
+        // The names other parts use for the members above.
+        [Description("Keypad")]
+        KeyPad = Keypad,
+        [Description("MotionDetector")]
+        Motion = MotionDetector,
+        [Description("MotionDetector")]
+        MovementDetector = MotionDetector,
+        [Description("MotionDetector")]
+        DetectorPet = MotionDetector,
+        [Description("MotionDetectorPircam")]
+        Pircam = MotionDetectorPircam,
+        [Description("MotionDetectorPircam")]
+        DetectorPircam = MotionDetectorPircam,
+        [Description("MotionDetectorPircam")]
+        MovementCamDetector = MotionDetectorPircam,
+        [Description("MagneticContact")]
+        Door = MagneticContact,
+        [Description("MagneticContact")]
+        MultiScanner = MagneticContact,
+        [Description("SmartTagMarker")]
+        SmartTags = SmartTag,
+        [Description("Siren")]
+        WirelessSiren = Siren,
+        [Description("Detector")]
+        SmokeDetector = Detector,
+        [Description("Detector")]
+        DetectorSmoke = Detector
     }
 }
