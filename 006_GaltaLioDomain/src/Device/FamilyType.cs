@@ -24,5 +24,17 @@ namespace GaltaLio.Domain.Device
         GD = 4,
         [EnumMember(Value = "CP")]
         CP = 6,
+
+        // The names other parts use for the members above.
+        [EnumMember(Value = "LX")]
+        Transmitter = LX,
+        [EnumMember(Value = "PX")]
+        Receiver = PX,
+        [EnumMember(Value = "PX")]
+        Transceiver = PX,
+        [EnumMember(Value = "CP")]
+        ControlPanel = CP,
+        [EnumMember(Value = "CP")]
+        Panel = CP
     }
 }

@@ -11,6 +11,13 @@ namespace GaltaLio.Domain.Device
         EmbeddedWWWServer,
         TemporarilyBlockAccessAfterFailures,
         FirmwareVersionChange,
-        DeviceStateDisplayment
+        DeviceStateDisplayment,
+
+        // The names other parts use for the members above.
+        BlockAccess = TemporarilyBlockAccessAfterFailures,
+        WWWServer = EmbeddedWWWServer,
+        HttpServer = EmbeddedWWWServer,
+        Defaults = DefaultsRestoral,
+        Communication = CommunicationParameters
     }
 }

@@ -105,6 +105,32 @@ namespace GaltaLio.Domain.Monitor
         ReportWifi,
 
         [Description("MonitorEvent_Category_Wifi")]
-        WiFi
+        WiFi,
+
+        // Members that no name above stands for.
+        Feedback = 39,
+        EnrollAck = 40,
+        Unenroll = 41,
+        InputStatus = 42,
+        ZoneBypass = 43,
+        InputBypass = 44,
+        OutputStatus = 45,
+        SequenceActivity = 46,
+        ElectricalShock = 47,
+        PartitionArmedState = 48,
+        PartitionTriggered = 49,
+        PartitionPreAlarm = 50,
+        DeviceState = 51,
+        LowVoltage = 52,
+
+        // The names other parts use for the members above.
+        [Description("MonitorEvent_Category_ReportGprs")]
+        ReportGPRS = ReportGprs,
+        [Description("MonitorEvent_Category_ReportSms")]
+        ReportSMS = ReportSms,
+        [Description("MonitorEvent_Category_Wifi")]
+        Wifi = WiFi,
+        [Description("MonitorEvent_Category_EventFromWirelessDevice")]
+        EventWirelessInput = WirelessInputEvent
     }
 }

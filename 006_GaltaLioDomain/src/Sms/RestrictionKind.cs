@@ -14,5 +14,19 @@ namespace GaltaLio.Domain.Sms
         DoNotAccept = 1,
         [Description("FromSelectedNumbers")]
         FromSelectedNumbers = 2,
+
+        // The names other parts use for the members above.
+        [Description("FromAnyone")]
+        AcceptAnyNumber = FromAnyone,
+        [Description("FromAnyone")]
+        AcceptFromAll = FromAnyone,
+        [Description("DoNotAccept")]
+        Restricted = DoNotAccept,
+        [Description("DoNotAccept")]
+        Deny = DoNotAccept,
+        [Description("FromSelectedNumbers")]
+        IsOpenNumbersList = FromSelectedNumbers,
+        [Description("FromSelectedNumbers")]
+        Authorized = FromSelectedNumbers
     }
 }
