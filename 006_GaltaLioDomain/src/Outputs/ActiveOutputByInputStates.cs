@@ -14,6 +14,22 @@ namespace GaltaLio.Domain.Outputs
         [Description("WhenNoNetwork")]
         WhenNoNetwork,
         [Description("WhenNetworkAvailable")]
-        WhenNetworkAvailable
+        WhenNetworkAvailable,
+
+        // The names other parts use for the members above.
+        [Description("Unused")]
+        NotUsed = Unused,
+        [Description("Always")]
+        Both = Always,
+        [Description("Always")]
+        NotarmedAndInputsStatusesChangedAndAlarmed = Always,
+        [Description("WhenNetworkAvailable")]
+        Active = WhenNetworkAvailable,
+        [Description("WhenNetworkAvailable")]
+        NotarmedAndInputsStatusesChanged = WhenNetworkAvailable,
+        [Description("WhenNoNetwork")]
+        Notactive = WhenNoNetwork,
+        [Description("WhenNoNetwork")]
+        ArmedAndPendingAndInputsStatusesChangedAndAlarmed = WhenNoNetwork
     }
 }

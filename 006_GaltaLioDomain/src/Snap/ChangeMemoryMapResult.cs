@@ -11,6 +11,17 @@ namespace GaltaLio.Domain.Snap
         FlashWriteError,
         MemorySizeError,
         BufferSizeError,
-        Error
+        Error,
+
+        // Members that no name above stands for.
+        SnapCanceledByConnectionException = 7,
+
+        // The names other parts use for the members above.
+        Ok = Correct,
+        ErrorLocked = AuthorizationError,
+        ErrorFlashMemory = FlashWriteError,
+        ErrorMemory = MemoryRangeError,
+        ErrorState = MemorySizeError,
+        ErrorData = BufferSizeError
     }
 }

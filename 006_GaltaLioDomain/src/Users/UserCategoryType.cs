@@ -18,5 +18,18 @@ namespace GaltaLio.Domain.Users
 
         [Description("Installer")]
         Installer,
+
+        // Members that no name above stands for.
+        Guest = 4,
+
+        // The names other parts use for the members above.
+        [Description("RegularUser")]
+        User = Regular,
+        [Description("RegularUser")]
+        Universal = Regular,
+        [Description("Admin")]
+        Admin = Administrator,
+        [Description("ArmingOnly")]
+        ArmOnly = NoDisarm
     }
 }

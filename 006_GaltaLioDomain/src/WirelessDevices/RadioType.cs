@@ -6,6 +6,16 @@ namespace GaltaLio.Domain.WirelessDevices
     public enum RadioType
     {
         Radio433,
-        Radio868
+        Radio868,
+
+        // Members that no name above stands for.
+        R916 = 2,
+        Undefined = 0xFF,
+        None = 0xFF,
+
+        // The names other parts use for the members above.
+        R868 = Radio868,
+        Legacy = Radio433,
+        Old = Radio433
     }
 }

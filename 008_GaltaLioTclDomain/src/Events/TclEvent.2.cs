@@ -20,7 +20,11 @@ namespace GaltaLio.Tcl.Domain.Events
 
     public enum TclEventSource
     {
-        CPX, ZONE, TIME, ZW, SCENE
+        CPX, ZONE, TIME, ZW, SCENE,
+
+        // Members that no name above stands for.
+        Observable,
+        Config
     }
 
     /// <summary>

@@ -41,6 +41,22 @@ namespace GaltaLio.Tcl.Domain.Events.Types
         Saturday,
         
         [Description("SundayDescription")]
-        Sunday
+        Sunday,
+
+        // The names other parts use for the members above.
+        [Description("MondayDescription")]
+        FirstDayInWeek = Monday,
+        [Description("TuesdayDescription")]
+        SecondDayInWeek = Tuesday,
+        [Description("WednesdayDescription")]
+        ThirdDayInWeek = Wednesday,
+        [Description("ThursdayDescription")]
+        FourthDayInWeek = Thursday,
+        [Description("FridayDescription")]
+        FifthDayInWeek = Friday,
+        [Description("SaturdayDescription")]
+        SixthDayInWeek = Saturday,
+        [Description("SundayDescription")]
+        SeventhDayInWeek = Sunday
     }
 }

@@ -39,6 +39,18 @@ namespace GaltaLio.Domain.Monitor.MonitorEvents.Packages
         Wireless = 8,
        
         [Description("Unused2")]
-        Unused = 9
+        Unused = 9,
+
+        // Members that no name above stands for.
+        Disarmed = 10,
+        InstantArmFullPrt = 11,
+        InstantArm = 12,
+        StayArm = 13,
+        Fire = 14,
+        AlwaysOn24H = 15,
+        Silent24H = 16,
+        Audible24H = 17,
+        NoMode = 18,
+        Unknown = 19
     }
 }
