@@ -152,21 +152,21 @@ namespace GaltaLio.Services
       // Any missing field yields NotRecognized instead of a lookup with partial hardware data.
       if (strProdId == null || strProdVer == null || strSoftModules == null || strFlash == null)
       {
-        return DeviceType.NotRecognized;
+        return DeviceType.None;
       }
 
       // Passes true for alsoUnsupported, so this string overload recognizes unsupported models
       // too, unlike the uint overload below.
       var device = GetDeviceUsingBasicInfo(Converters.HexToUInt(strProdId), Converters.HexToUInt(strProdVer), Converters.HexToUInt(strSoftModules), Converters.HexToUInt(strFlash), true);
 
-      return device?.Type ?? DeviceType.NotRecognized;
+      return device?.Type ?? DeviceType.None;
     }
 
     public DeviceType GetDeviceTypeUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash)
     {
       var device = GetDeviceUsingBasicInfo(strProdId, strProdVer, strSoftModules, strFlash);
 
-      return device?.Type ?? DeviceType.NotRecognized;
+      return device?.Type ?? DeviceType.None;
     }
 
     public DeviceType GetDeviceTypeFromString(string device)
@@ -177,22 +177,22 @@ namespace GaltaLio.Services
       {
         if (device.ToLowerInvariant().Equals("active guard"))
         {
-          return DeviceType.Ag;
+          return DeviceType.ActiveGuard;
         }
 
         if (device.ToLowerInvariant().Equals("active track"))
         {
-          return DeviceType.At;
+          return DeviceType.ActiveTrack;
         }
 
         if (device.ToLowerInvariant().Equals("active track 2"))
         {
-          return DeviceType.At2;
+          return DeviceType.ActiveTrack2;
         }
 
         if (device.ToLowerInvariant().Equals("active track basic+"))
         {
-          return DeviceType.At2p;
+          return DeviceType.ActiveTrackBP;
         }
 
         if (device.ToLowerInvariant().Equals("gd30.2"))
@@ -206,7 +206,7 @@ namespace GaltaLio.Services
       }
       catch
       {
-        return DeviceType.NotRecognized;
+        return DeviceType.None;
       }
     }
 
@@ -379,19 +379,19 @@ namespace GaltaLio.Services
       // NotSupportedDeviceException.
       return selectedDeviceType switch
       {
-        DeviceType.Cpx300w => jsonSerializeService.Deserialize<Cpx300w>(blankContent),
-        DeviceType.Cpx200nb => jsonSerializeService.Deserialize<Cpx200nb>(blankContent),
-        DeviceType.Cpx230nwb => jsonSerializeService.Deserialize<Cpx230nwb>(blankContent),
-        DeviceType.Epx400 => jsonSerializeService.Deserialize<Epx400>(blankContent),
-        DeviceType.Epx400xC => jsonSerializeService.Deserialize<Epx400xC>(blankContent),
-        DeviceType.Lx400xC => jsonSerializeService.Deserialize<Lx400xC>(blankContent),
-        DeviceType.Epx400a20cu => jsonSerializeService.Deserialize<Epx400a20cu>(blankContent),
-        DeviceType.LX20b => jsonSerializeService.Deserialize<Lx20b>(blankContent),
-        DeviceType.Lx2NB => jsonSerializeService.Deserialize<Lx2nb>(blankContent),
+        DeviceType.CPX300W => jsonSerializeService.Deserialize<Cpx300w>(blankContent),
+        DeviceType.CPX200NB => jsonSerializeService.Deserialize<Cpx200nb>(blankContent),
+        DeviceType.CPX230NWB => jsonSerializeService.Deserialize<Cpx230nwb>(blankContent),
+        DeviceType.EPX400 => jsonSerializeService.Deserialize<Epx400>(blankContent),
+        DeviceType.EPX400XC => jsonSerializeService.Deserialize<Epx400xC>(blankContent),
+        DeviceType.LX400XC => jsonSerializeService.Deserialize<Lx400xC>(blankContent),
+        DeviceType.EPX400A20CU => jsonSerializeService.Deserialize<Epx400a20cu>(blankContent),
+        DeviceType.LX20B => jsonSerializeService.Deserialize<Lx20b>(blankContent),
+        DeviceType.LX2NB => jsonSerializeService.Deserialize<Lx2nb>(blankContent),
         DeviceType.LX3NB => jsonSerializeService.Deserialize<Lx3NB>(blankContent),
-        DeviceType.LX30b => jsonSerializeService.Deserialize<LX30b>(blankContent),
-        DeviceType.Px200nb => jsonSerializeService.Deserialize<Px200nb>(blankContent),
-        DeviceType.Wx2nb => jsonSerializeService.Deserialize<Wx2nb>(blankContent),
+        DeviceType.LX30B => jsonSerializeService.Deserialize<LX30b>(blankContent),
+        DeviceType.PX200NB => jsonSerializeService.Deserialize<Px200nb>(blankContent),
+        DeviceType.WX2NB => jsonSerializeService.Deserialize<Wx2nb>(blankContent),
         DeviceType.LX2M => jsonSerializeService.Deserialize<Lx2M>(blankContent),
         _ => throw new NotSupportedDeviceException(selectedDeviceType)
       };
@@ -591,14 +591,14 @@ namespace GaltaLio.Services
       var requiredModules = new DeviceModules();
 
       // Mobile network and Ethernet channels share a single module requirement.
-      if (device.ChannelTypes.Any(c => c.Type == ChannelType.MobileNetwork || c.Type == ChannelType.Ethernet))
+      if (device.ChannelTypes.Any(c => c.Type == ChannelType.CellularNetwork || c.Type == ChannelType.Ethernet))
       {
         requiredModules.Add(DeviceModule.CellularEthernetModuleId);
       }
 
-      if (device.ChannelTypes.Any(c => c.Type == ChannelType.Gsm))
+      if (device.ChannelTypes.Any(c => c.Type == ChannelType.Sms))
       {
-        requiredModules.Add(DeviceModule.GsmModuleId);
+        requiredModules.Add(DeviceModule.GSM_MODEM);
       }
 
       if (device.ChannelTypes.Any(c => c.Type == ChannelType.Cs14))
@@ -615,10 +615,10 @@ namespace GaltaLio.Services
           .Concat(cpxDevice.WirelessInputs.Select(wi => wi.WirelessDevice)) // Inputs
           .Concat(cpxDevice.WirelessOutputs.Select(wo => wo.WirelessDevice)); // Outputs
 
-        if (wirelessDevices.Any(d => d.RadioType == RadioType.R868))
+        if (wirelessDevices.Any(d => d.RadioType == RadioType.Radio868))
         {
           // 868 MHz devices require the combined 868/433 module.
-          requiredModules.Add(DeviceModule.Wireless868n433ModuleId);
+          requiredModules.Add(DeviceModule.RADIO_868);
         }
 
         if (wirelessDevices.Any(d => d.RadioType == RadioType.R916))

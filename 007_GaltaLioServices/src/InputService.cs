@@ -180,7 +180,7 @@ namespace GaltaLio.Services
         public int GetCurrentCountDetectors()
         {
             // Only glass, pet and smoke types count here; PIRCAM detectors are counted apart.
-            return _context.ObservableDevice.WirelessInputs.Count(c => c.WirelessDevice.Type == WirelessDeviceType.DetectorGlass || c.WirelessDevice.Type == WirelessDeviceType.DetectorPet || c.WirelessDevice.Type == WirelessDeviceType.DetectorSmoke);
+            return _context.ObservableDevice.WirelessInputs.Count(c => c.WirelessDevice.Type == WirelessDeviceType.DetectorGlass || c.WirelessDevice.Type == WirelessDeviceType.MotionDetector || c.WirelessDevice.Type == WirelessDeviceType.Detector);
         }
 
         public int GetCurrentCountKeypads()
@@ -195,7 +195,7 @@ namespace GaltaLio.Services
 
         public int GetCurrentCountDetectorsPircam()
         {
-            return _context.ObservableDevice.WirelessInputs.Count(c => c.WirelessDevice.Type == WirelessDeviceType.DetectorPircam);
+            return _context.ObservableDevice.WirelessInputs.Count(c => c.WirelessDevice.Type == WirelessDeviceType.MotionDetectorPircam);
         }
     }
 }

@@ -138,7 +138,7 @@ namespace GaltaLio.Services
         {
             try
             {
-                return _logService.GetEventName(monitorEvent, EventsDirection.Received);
+                return _logService.GetEventName(monitorEvent, EventsDirection.Normal);
             }
             catch(Exception e)
             {

@@ -63,9 +63,9 @@ namespace GaltaLio.Services
                 newDevice = GetDevice(deviceAttributes);
                 // The non-short-circuit | and & still run safely since newDevice is null-checked
                 // first; only transmitters and panels pass.
-                if ((newDevice == null) || !newDevice.Supported | ((newDevice.Properties.FamilyType != FamilyType.Transmitter) & (newDevice.Properties.FamilyType != FamilyType.Panel)))
+                if ((newDevice == null) || !newDevice.Supported | ((newDevice.Properties.FamilyType != FamilyType.LX) & (newDevice.Properties.FamilyType != FamilyType.CP)))
                 {
-                    throw new NotSupportedDeviceException(newDevice?.Type ?? DeviceType.Undefined);
+                    throw new NotSupportedDeviceException(newDevice?.Type ?? DeviceType.None);
                 }
 
                 Config config = new Config();
@@ -89,7 +89,7 @@ namespace GaltaLio.Services
                         if (!cancelled)
                         {
                             // A cancelled read leaves config as the empty Config created above.
-                            config = _memoryMapService.Deserialize(configData, false, DeviceType.Undefined);
+                            config = _memoryMapService.Deserialize(configData, false, DeviceType.None);
                         }
                     }
                 };
@@ -99,9 +99,9 @@ namespace GaltaLio.Services
                 {
                     DeviceType = deviceType,
                     AuthorizationType = AuthorizationType.Installer,
-                    SerialNumber = deviceAttributes.Value(DeviceInfo.SerialNumber),
+                    SerialNumber = deviceAttributes.Value(DeviceInfo.ScmdIdSerial),
                     Firmware = deviceAttributes.Value(DeviceInfo.FirmwareVersion),
-                    Hardware = deviceAttributes.Value(DeviceInfo.HardwareVersion),
+                    Hardware = deviceAttributes.Value(DeviceInfo.ScmdIdProdId),
                     Config = config
                 });
             }
@@ -131,10 +131,10 @@ namespace GaltaLio.Services
 
         private IDevice GetDevice(DeviceAttributesSet attributes)
         {
-            var hardware = attributes.GetStr(DeviceInfo.Hardware);
-            var hardware2 = attributes.GetStr(DeviceInfo.Hardware2);
-            var firmware = attributes.GetStr(DeviceInfo.Firmware);
-            var moduleId = attributes.GetStr(DeviceInfo.ModuleId);
+            var hardware = attributes.GetStr(DeviceInfo.ScmdIdProdId);
+            var hardware2 = attributes.GetStr(DeviceInfo.ScmdIdProdVer);
+            var firmware = attributes.GetStr(DeviceInfo.ScmdIdSnapSoftModules);
+            var moduleId = attributes.GetStr(DeviceInfo.ScmdIdFlashSize);
             // The final true is passed on to the device lookup with the raw attribute strings.
             return _deviceService.GetDeviceUsingBasicInfo(hardware, hardware2, firmware, moduleId, true);
         }
@@ -161,7 +161,7 @@ namespace GaltaLio.Services
                 {
                     throw new WrongDeviceTypeException();
                 }
-                if (!device.Supported || ((device.Properties.FamilyType != FamilyType.Transmitter) & (device.Properties.FamilyType != FamilyType.Panel)))
+                if (!device.Supported || ((device.Properties.FamilyType != FamilyType.LX) & (device.Properties.FamilyType != FamilyType.CP)))
                 {
                     throw new NotSupportedDeviceException(device.Type);
                 }
@@ -199,8 +199,8 @@ namespace GaltaLio.Services
                 _serviceContext.ActiveFirmwareTasks.Add(connectionId);
                 byte[] data = firmwareData;
 
-                if (osmDevice.Type != FamilyType.Transmitter && osmDevice.Type != FamilyType.Transceiver
-                                                 && osmDevice.Type != FamilyType.Panel)
+                if (osmDevice.Type != FamilyType.LX && osmDevice.Type != FamilyType.PX
+                                                 && osmDevice.Type != FamilyType.CP)
                 {
                     throw new NotSupportedDeviceException(osmDevice.Type);
                 }

@@ -179,7 +179,7 @@ namespace GaltaLio.Services
                 actions.OnGetUsers = (nvTableData) =>
                 {
                     // The value read here is passed on as the maximum number of users.
-                    var nvUsersMax = deviceAttributes.Value(DeviceInfo.SerialNumber);
+                    var nvUsersMax = deviceAttributes.Value(DeviceInfo.ScmdIdSerial);
 
                     if (nvTableData != null)
                     {
@@ -238,10 +238,10 @@ namespace GaltaLio.Services
                             device = _deviceService.CreateNewDevice(new CreateNewDeviceInputData()
                             {
                                 DeviceType = deviceType,
-                                AuthorizationType = AuthorizationType.Master,
-                                SerialNumber = deviceAttributes.Value(DeviceInfo.SerialNumber),
-                                Firmware = deviceAttributes.Value(DeviceInfo.ModuleVersion),
-                                Hardware = deviceAttributes.Value(DeviceInfo.Hardware),
+                                AuthorizationType = AuthorizationType.Admin,
+                                SerialNumber = deviceAttributes.Value(DeviceInfo.ScmdIdSerial),
+                                Firmware = deviceAttributes.Value(DeviceInfo.FirmwareVersion),
+                                Hardware = deviceAttributes.Value(DeviceInfo.ScmdIdProdId),
                                 Config = config,
                                 Users = users,
                             }, devices.Items);
@@ -251,10 +251,10 @@ namespace GaltaLio.Services
                             device = _deviceService.CreateNewDevice(new CreateNewDeviceInputData()
                             {
                                 DeviceType = deviceType,
-                                AuthorizationType = AuthorizationType.Master,
-                                SerialNumber = deviceAttributes.Value(DeviceInfo.SerialNumber),
-                                Firmware = deviceAttributes.Value(DeviceInfo.ModuleVersion),
-                                Hardware = deviceAttributes.Value(DeviceInfo.Hardware),
+                                AuthorizationType = AuthorizationType.Admin,
+                                SerialNumber = deviceAttributes.Value(DeviceInfo.ScmdIdSerial),
+                                Firmware = deviceAttributes.Value(DeviceInfo.FirmwareVersion),
+                                Hardware = deviceAttributes.Value(DeviceInfo.ScmdIdProdId),
                                 Config = config,
                                 WirelessDevices = wirelessInputs,
                                 RemoteControllers = remoteControllers,
@@ -304,11 +304,11 @@ namespace GaltaLio.Services
         {
             // Versions arrive as hex strings; serial number and fifo version are parsed here and
             // throw on malformed text, which surfaces through the calling callback.
-            uint fwVersion = Converters.HexToUInt(attributes.GetStr(DeviceInfo.ModuleVersion));
-            uint hwVersion = Converters.HexToUInt(attributes.GetStr(DeviceInfo.Hardware));
-            string serialNumber = attributes.GetStr(DeviceInfo.SerialNumber);
+            uint fwVersion = Converters.HexToUInt(attributes.GetStr(DeviceInfo.FirmwareVersion));
+            uint hwVersion = Converters.HexToUInt(attributes.GetStr(DeviceInfo.ScmdIdProdId));
+            string serialNumber = attributes.GetStr(DeviceInfo.ScmdIdSerial);
             // Int32.Parse throws when the fifo version is missing or not a decimal number.
-            int fifoVersion = Int32.Parse(attributes.GetStr(DeviceInfo.MultiFifoVersion)); //FifoNumber from the connected device is needed
+            int fifoVersion = Int32.Parse(attributes.GetStr(DeviceInfo.ScmdIdEfifoVersion)); //FifoNumber from the connected device is needed
 
             return new DeviceBasicInfo()
             {
@@ -346,7 +346,7 @@ namespace GaltaLio.Services
                     // recommended version.
                     if (!string.IsNullOrEmpty(device.Properties.MinimumRecommendedFirmwareVersion))
                     {
-                        string firmwareVersion = attributes.GetStr(DeviceInfo.ModuleVersion);
+                        string firmwareVersion = attributes.GetStr(DeviceInfo.FirmwareVersion);
                         // Blocks the client thread on the operator's answer; declining throws from
                         // inside the callback, aborting the write.
                         bool isFirmwareVersionSupported = inputModel.ConnectionFeedback.CheckFirmwareVersion(firmwareVersion, device).Result;
@@ -742,10 +742,10 @@ namespace GaltaLio.Services
         /// <returns></returns>
         private IDevice GetDevice(DeviceAttributesSet attributes)
         {
-            var vendor = attributes.GetStr(DeviceInfo.Vendor);
-            var product = attributes.GetStr(DeviceInfo.Product);
-            var boardVersion = attributes.GetStr(DeviceInfo.BoardVersion);
-            var applicationVersion = attributes.GetStr(DeviceInfo.ApplicationVersion);
+            var vendor = attributes.GetStr(DeviceInfo.ScmdIdProdId);
+            var product = attributes.GetStr(DeviceInfo.ScmdIdProdVer);
+            var boardVersion = attributes.GetStr(DeviceInfo.ScmdIdSnapSoftModules);
+            var applicationVersion = attributes.GetStr(DeviceInfo.ScmdIdFlashSize);
 
             return _deviceService.GetDeviceUsingBasicInfo(vendor, product, boardVersion, applicationVersion, true);
         }

@@ -111,12 +111,12 @@ namespace GaltaLio.Services
                 // Missing sections fall back to defaults: serial, maker, product and type 0, an
                 // empty name, class 'U' and rule 0.
                 var serial = SectionValue.GetValueOfType<int>(sections, SectionType.Ninetyone, 0);
-                var manufacturer = SectionValue.GetValueOfType<int>(sections, SectionType.ThirdyThree, 0);
-                var productType = SectionValue.GetValueOfType<int>(sections, SectionType.ThirdyTwo, 0);
-                var deviceType = SectionValue.GetValueOfType<int>(sections, SectionType.ThirdyOne, 0);
-                var name = SectionValue.GetValueIfAny(sections, SectionType.Four, string.Empty);
-                var dClass = SectionValue.GetValueIfAny(sections, SectionType.ThirdyFive, 'U');
-                var rule = SectionValue.GetValueIfAny(sections, SectionType.ThirdyFour, 0);
+                var manufacturer = SectionValue.GetValueOfType<int>(sections, SectionType.Z_Wave_Data_Manufacturer, 0);
+                var productType = SectionValue.GetValueOfType<int>(sections, SectionType.Z_Wave_Data_Id, 0);
+                var deviceType = SectionValue.GetValueOfType<int>(sections, SectionType.Z_Wave_Data_Type, 0);
+                var name = SectionValue.GetValueIfAny(sections, SectionType.Name, string.Empty);
+                var dClass = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_Class, 'U');
+                var rule = SectionValue.GetValueIfAny(sections, SectionType.Z_Wave_Data_Rule, 0);
 
                 var smartDevice = CreateInstanceFromClass(dClass.CharAsSmartDeviceClass(), serial);
                 smartDevice.ProductId = productType;
@@ -134,13 +134,13 @@ namespace GaltaLio.Services
                         // caught below and turns into an empty SmartDevice.
                         var device = smartDevice as SmartDeviceThermostat;
 
-                        var temperatureCurrent = SectionValue.GetValueIfAny(sections, SectionType.ThirdyNine, -1.0);
+                        var temperatureCurrent = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_TemperatureCurrent, -1.0);
                         device.TemperatureCurrent = temperatureCurrent;
 
-                        var temperatureSet = SectionValue.GetValueIfAny(sections, SectionType.Forty, 0.0);
+                        var temperatureSet = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_TemperatureSet, 0.0);
                         device.TemperatureSet = temperatureSet;
 
-                        var powerLevel = SectionValue.GetValueIfAny(sections, SectionType.FortyTwo, 0);
+                        var powerLevel = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_PowerLevel, 0);
                         device.PowerLevel = powerLevel;
 
                         smartDevice = device;
@@ -153,14 +153,14 @@ namespace GaltaLio.Services
                     case SmartDeviceClass.Dimmer:
                         var deviceD = smartDevice as SmartDeviceDimmer;
 
-                        var dLevel = SectionValue.GetValueIfAny(sections, SectionType.ThirdySeven, 0);
+                        var dLevel = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_DimmerLevel, 0);
                         deviceD.DimmerLevel = dLevel;
                         // The panel sends no separate on/off state for dimmers, so any level above
                         // 0 counts as on (255) and level 0 as off.
                         deviceD.BasicState = dLevel > 0 ? 255 : 0;
 
                         // Time is the second value of the same section that holds the level.
-                        var dTime = SectionValue.GetValueIfAny(sections, SectionType.ThirdySeven, 0, 1);
+                        var dTime = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_DimmerLevel, 0, 1);
                         deviceD.DimmerTime = dTime;
                          
                         smartDevice = deviceD;
@@ -179,13 +179,13 @@ namespace GaltaLio.Services
                 // level above and must not be overwritten.
                 if (smartDevice is ISmartDeviceBasic basic && !(smartDevice is SmartDeviceDimmer))
                 {
-                    var basicState = SectionValue.GetValueIfAny(sections, SectionType.ThirdySix, 0);
+                    var basicState = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_BasicState, 0);
                     basic.BasicState = basicState;
                 }
 
                 if (smartDevice is ISmartDeviceAlarm alarm)
                 {
-                    var alarmState = SectionValue.GetValueIfAny(sections, SectionType.ThirdyEight, 0);
+                    var alarmState = SectionValue.GetValueIfAny(sections, SectionType.Z_WAVE_AlarmState, 0);
                     alarm.AlarmState = alarmState;
                 }
 
@@ -206,8 +206,8 @@ namespace GaltaLio.Services
             var sectionValues = new List<SectionValue>
             {
                 new SectionValue(SectionType.Ninetyone, smartDevice.SerialNumber),
-                new SectionValue(SectionType.Four, smartDevice.Name),
-                new SectionValue(SectionType.ThirdyFour, smartDevice.Rule)
+                new SectionValue(SectionType.Name, smartDevice.Name),
+                new SectionValue(SectionType.Z_Wave_Data_Rule, smartDevice.Rule)
             };
 
             // Add basic state for all except dimmers, since dimmers take a level, which represents the basic state. 
@@ -216,7 +216,7 @@ namespace GaltaLio.Services
                 // Written for all basic devices except dimmers, whose state travels as the level
                 // section instead.
                 var basicState = basic.BasicState;
-                sectionValues.Add(new SectionValue(SectionType.ThirdySix, basicState));
+                sectionValues.Add(new SectionValue(SectionType.Z_WAVE_BasicState, basicState));
             }
 
             switch (smartDevice.Class)
@@ -225,7 +225,7 @@ namespace GaltaLio.Services
                     var device = smartDevice as SmartDeviceThermostat;
                     sectionValues.AddRange(new[]
                     {
-                        new SectionValue(SectionType.Forty, device.TemperatureSet),
+                        new SectionValue(SectionType.Z_WAVE_TemperatureSet, device.TemperatureSet),
                     });
                     break;
 
@@ -241,13 +241,13 @@ namespace GaltaLio.Services
                         sectionValues.AddRange(new[]
                         {
                             device1.IsDimmerTimeAvailable
-                                ? new SectionValue(SectionType.ThirdySeven, device1.DimmerLevel, device1.DimmerTime)
-                                : new SectionValue(SectionType.ThirdySeven, device1.DimmerLevel)
+                                ? new SectionValue(SectionType.Z_WAVE_DimmerLevel, device1.DimmerLevel, device1.DimmerTime)
+                                : new SectionValue(SectionType.Z_WAVE_DimmerLevel, device1.DimmerLevel)
                         });
                     }
                     else
                     {
-                        sectionValues.Add(new SectionValue(SectionType.ThirdySeven, 0));
+                        sectionValues.Add(new SectionValue(SectionType.Z_WAVE_DimmerLevel, 0));
                     }
                     break;
 
@@ -371,7 +371,7 @@ namespace GaltaLio.Services
         public SmartDeviceAdvancedParameter SectionValueToAdvancedParameter(SectionValue sectionValue, SmartDevice device)
         {
             // Check vs Section parameters.
-            if (sectionValue == null || sectionValue.Values.Count < 3 || sectionValue.Type != SectionType.FortyOne) return null;
+            if (sectionValue == null || sectionValue.Values.Count < 3 || sectionValue.Type != SectionType.Z_WAVE_AdvancedParameter) return null;
 
             // Check Supported Device Type.
             var deviceType = new SmartDeviceKnownDevice

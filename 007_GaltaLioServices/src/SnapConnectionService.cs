@@ -87,7 +87,7 @@ namespace GaltaLio.Services
         /// </summary>
         public IDevice GetConnectedDevice()
         {
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             IDevice resultDevice = null;
             ConnectionFeedbackModel feedback = new ConnectionFeedbackModel(){ ReceivedMessageFromDevice = () => { } };
             TryDoingAction(() => 
@@ -217,7 +217,7 @@ namespace GaltaLio.Services
         public void WriteConfiguration(WriteMemoryInputModel inputModel, DateTime? dateTime = null)
         {
             _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             _feedbackModel = inputModel.ConnectionFeedback;
 
             _updateConnectionStep(ConnectionStep.Connecting);
@@ -226,8 +226,8 @@ namespace GaltaLio.Services
             {
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var device = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
-                var productIdBits = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ProductID));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
+                var productIdBits = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdProdId));
                 // The code is requested before the type check, so the user may be prompted even
                 // when the panel type turns out to be wrong.
                 var code = GetCode(serialNumber, device, inputModel.ConnectionFeedback.GetSnapCode).Result;
@@ -259,7 +259,7 @@ namespace GaltaLio.Services
                 }
                 
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 if (support.SnapL)
                 {
@@ -281,17 +281,17 @@ namespace GaltaLio.Services
         /// </summary>
         public T SendAnyPacket<T>(ConnectionInputModel inputModel, T packet) where T : SnapPacketBase
         {
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             _feedbackModel = inputModel.ConnectionFeedback;
             
             if (!_serialPortAdapter.IsOpen)
             {
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var device = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, device, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer, AuthorizationType.Monteur });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer, AuthorizationType.Installer });
             }
 
             return _snapService.SendAndRecievePacket(packet);
@@ -305,7 +305,7 @@ namespace GaltaLio.Services
         public IDevice ReadConfiguration(ReadMemoryInputModel inputModel)
         {
             IDevice? resultDevice = null;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             TryDoingAction(() =>
             {
                 _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
@@ -323,15 +323,15 @@ namespace GaltaLio.Services
                 // as the type is known.
                 _updateDeviceSteps(newDevice);
 
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, deviceType, inputModel.ConnectionFeedback.GetSnapCode).Result;
 
                 var authorizationType = _snapService.CheckCode(code);
                 
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 var firmwareVer = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.FirmwareVersion));
-                var hardwareVer = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.HardwareVersion));
+                var hardwareVer = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdProdId));
 
                 _updateConnectionStep(ConnectionStep.ReadingConfiguration);
 
@@ -410,7 +410,7 @@ namespace GaltaLio.Services
         public void UpdateFirmware(FirmwareUpdateInputModel inputModel)
         {
             _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
 
             if (!TryDoingAction(() =>
             {
@@ -425,7 +425,7 @@ namespace GaltaLio.Services
                 if(inputModel.FirmwarePack == null)
                 {
                     var deviceType = _snapService.GetDeviceType();
-                    if (deviceType != DeviceType.Unknown)
+                    if (deviceType != DeviceType.None)
                     {
                         var device = _deviceService.CreateNewDevice(deviceType);
                         var support = device.Properties.Support;
@@ -479,13 +479,13 @@ namespace GaltaLio.Services
         public void RestoreDefaults(WriteMemoryInputModel inputModel)
         {
             _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
 
             TryDoingAction(() =>
             {
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg, true);
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var device = _snapService.GetDeviceType();
 
                 if (device != inputModel.Device.Type)
@@ -515,7 +515,7 @@ namespace GaltaLio.Services
                         return;
                     }
                     var authorizationType = _snapService.CheckCode(code);
-                    CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                    CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
                     RestoreDefaults(inputModel);
                 }
             }, !isMiniProg, isMiniProg);
@@ -527,25 +527,25 @@ namespace GaltaLio.Services
         /// </summary>
         public void ReadEventsHistory(ReadHistoryInputModel inputModel)
         {
-            DeviceType devType = DeviceType.Unknown;
+            DeviceType devType = DeviceType.None;
             var historyLogicalSectors = new List<HistoryLogicalSector>();
             _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
 
             TryDoingAction(() =>
         {
             _updateConnectionStep(ConnectionStep.Connecting);
             StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
             var type = _snapService.GetDeviceType();
-            var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+            var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
             var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
             var authorizationType = _snapService.CheckCode(code);
             
-            CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+            CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
             // CheckAutorizationType already throws on Denied, so this condition holds whenever
             // execution reaches it.
-            if (authorizationType != AuthorizationType.Denied)
+            if (authorizationType != AuthorizationType.None)
             {
                 inputModel.OnDeviceBasicInfoReceived(_snapService.GetDeviceBasicInfo());
                 _updateConnectionStep(ConnectionStep.ReadingEventHistory);
@@ -794,7 +794,7 @@ namespace GaltaLio.Services
                 _snapService.OpenConnection(_serialPortAdapter, token, feedback, closePortBeforeOpen);
                 // A mini-prog link must put the panel into programming mode before any other
                 // request. EndConnection later reverts this with the diagnostic-mode request.
-                if (_appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg)
+                if (_appConfiguration.GetConnectionType() == ConnectionType.MiniProg)
                 {
                     _snapService.SetProgrammingModeRequest();
                 }
@@ -836,7 +836,7 @@ namespace GaltaLio.Services
         /// </summary>
         public void EndConnection(bool isSetDiagnosticModeRequest = true)
         {
-            if ( isSetDiagnosticModeRequest && _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg)
+            if ( isSetDiagnosticModeRequest && _appConfiguration.GetConnectionType() == ConnectionType.MiniProg)
             {
                 try
                 {
@@ -863,9 +863,9 @@ namespace GaltaLio.Services
         {
             switch (authorizationType)
             {
-                case AuthorizationType.Denied:
+                case AuthorizationType.None:
                     throw new WrongCodeException { SerialNumber = serialNumber };
-                case AuthorizationType.TemporarilyBlocked:
+                case AuthorizationType.DeviceTemporarilyBlocked:
                     throw new DeviceTemporarilyBlockedException { SerialNumber = serialNumber };
                 default:
                     if(!correctAuthorizaitonTypes.Contains(authorizationType))
@@ -883,7 +883,7 @@ namespace GaltaLio.Services
         /// </summary>
         private async Task<bool> CheckDualSimAsync(WriteMemoryInputModel inputModel, DeviceType device, uint productID)
         {
-            if(device != DeviceType.LUX20)
+            if(device != DeviceType.LX20)
             {
                 return true;
             }
@@ -958,7 +958,7 @@ namespace GaltaLio.Services
 
             if (inputModel.WriteConfig)
             {                
-                _snapService.UpdateConfigPart(config, ParamGroup.Config, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.Settings, inputModel.Device.Config);
             }
 
             inputModel.ConnectionFeedback.IsWritingConfiguration(true);
@@ -987,7 +987,7 @@ namespace GaltaLio.Services
                     WriteSirens(wiredOutputs);
                 }
 
-                _snapService.UpdateConfigPart(config, ParamGroup.Devices, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.DevicesWithZone, inputModel.Device.Config);
             }
 
             if (cpxDevice != null && inputModel.WriteUserRelated)
@@ -1022,7 +1022,7 @@ namespace GaltaLio.Services
                     WriteSmartTags(sts);
                 }
 
-                _snapService.UpdateConfigPart(config, ParamGroup.User, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.Users, inputModel.Device.Config);
             }
 
             if (inputModel.WriteConfig || inputModel.WriteDevices || inputModel.WriteUserRelated)
@@ -1191,7 +1191,7 @@ namespace GaltaLio.Services
 
             if (inputModel.WriteConfig)
             {
-                _snapService.UpdateConfigPart(config, ParamGroup.Config, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.Settings, inputModel.Device.Config);
             }
 
             inputModel.ConnectionFeedback.IsWritingConfiguration(true);
@@ -1201,7 +1201,7 @@ namespace GaltaLio.Services
             // stops the later per-group removals from running again.
             if (inputModel.WriteDevices && inputModel.WriteUserRelated)
             {
-                _snapService.RemoveDevices(SnapL_DeviceType.All);
+                _snapService.RemoveDevices(SnapL_DeviceType.DEVICE_A);
                 overwriteDevices = true;
             }
 
@@ -1219,7 +1219,7 @@ namespace GaltaLio.Services
                 ChangePercentProgress(snapProgress, snapProgressMax);
                 if(!overwriteDevices)
                 {
-                    _snapService.RemoveDevices(SnapL_DeviceType.AR);
+                    _snapService.RemoveDevices(SnapL_DeviceType.DEVICE_R);
                 }
                 foreach (var input in cpxDevice.WirelessInputs)
                 {
@@ -1249,7 +1249,7 @@ namespace GaltaLio.Services
                     ChangePercentProgress(++snapProgress, snapProgressMax);
                 }
 
-                _snapService.UpdateConfigPart(config, ParamGroup.Devices, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.DevicesWithZone, inputModel.Device.Config);
             }
 
             if (cpxDevice != null && inputModel.WriteUserRelated)
@@ -1263,7 +1263,7 @@ namespace GaltaLio.Services
                 ChangePercentProgress(snapProgress, snapProgressMax);
                 if (!overwriteDevices)
                 {
-                    _snapService.RemoveDevices(SnapL_DeviceType.AU);
+                    _snapService.RemoveDevices(SnapL_DeviceType.DEVICE_U);
                 }
                 foreach (var user in cpxDevice.SmartTags)
                 {
@@ -1281,7 +1281,7 @@ namespace GaltaLio.Services
 
                 WriteUsersNewCommands(code, users);
 
-                _snapService.UpdateConfigPart(config, ParamGroup.User, inputModel.Device.Config);
+                _snapService.UpdateConfigPart(config, ParamGroup.Users, inputModel.Device.Config);
             }
 
             if (cpxDevice != null && inputModel.WriteSmartHomeConfiguration)
@@ -1310,13 +1310,13 @@ namespace GaltaLio.Services
         {
             // Odczyt urz¹dzeñ LX LCD
             snapProgress = 0;
-            ICollection<uint> deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.LCD, _snapService.SendAndRecievePacket);
+            ICollection<uint> deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.DEVICE_o, _snapService.SendAndRecievePacket);
             snapProgressMax = deviceIds.Count;
 
             // Odczyt urz¹dzeñ LX Smart (jeœli jest)
-            if (support.SmartDevices && modules.Contains(DeviceModule.SMART))
+            if (support.SmartDevices && modules.Contains(DeviceModule.SMART_HOME))
             {
-                ICollection<uint> smDeviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.SM, _snapService.SendAndRecievePacket);
+                ICollection<uint> smDeviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.DEVICE_Z, _snapService.SendAndRecievePacket);
                 deviceIds = deviceIds.Concat(smDeviceIds).ToList();
                 snapProgressMax += smDeviceIds.Count;
             }
@@ -1341,7 +1341,7 @@ namespace GaltaLio.Services
         /// </summary>
         private ICollection<SmartDevice> GetSmartDevices(bool updateProgressMax=false)
         {
-            ICollection<uint> deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.SM, _snapService.SendAndRecievePacket);
+            ICollection<uint> deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.DEVICE_Z, _snapService.SendAndRecievePacket);
 
             List<SmartDevice> data = new List<SmartDevice>();
 
@@ -1366,7 +1366,7 @@ namespace GaltaLio.Services
         public ICollection<SectionValue> ReadSmartDeviceData(ReadMemoryInputModel inputModel, uint id, ICollection<int> advancedParams)
         {
             List<SectionValue> result = new List<SectionValue>();
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
 
             TryDoingAction(() =>
             {
@@ -1375,10 +1375,10 @@ namespace GaltaLio.Services
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var type = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
                 _updateConnectionStep(ConnectionStep.ReadingSmartDevice);
 
                 snapProgress = 0;
@@ -1394,7 +1394,7 @@ namespace GaltaLio.Services
 
         public void WriteSmartDeviceData(WriteMemoryInputModel inputModel, ICollection<SectionValue> deviceSections)
         {
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             TryDoingAction(() =>
             {
                 _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
@@ -1402,12 +1402,12 @@ namespace GaltaLio.Services
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var type = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 if (code == null) 
                     throw new WrongCodeException() { SerialNumber = serialNumber };
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 _updateConnectionStep(ConnectionStep.WritingSmartDevice);
 
@@ -1445,7 +1445,7 @@ namespace GaltaLio.Services
             SnapPacket_Lr resultPacket = null;
             try
             {
-                SwitchMode(inputModel, newMode, SnapL_DeviceType.SM);
+                SwitchMode(inputModel, newMode, SnapL_DeviceType.DEVICE_Z);
 
                 _updateConnectionStep(ConnectionStep.DetectingDevice);
 
@@ -1520,12 +1520,12 @@ namespace GaltaLio.Services
             _updateConnectionStep(ConnectionStep.Connecting);
             StartConnection(inputModel.Token, inputModel.ConnectionFeedback);
             var type = _snapService.GetDeviceType();
-            var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+            var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
             var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
             if (code == null)
                 throw new WrongCodeException() { SerialNumber = serialNumber };
             var authorizationType = _snapService.CheckCode(code);
-            CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+            CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
             _updateConnectionStep(ConnectionStep.SwitchingPanelMode);
 
@@ -1563,7 +1563,7 @@ namespace GaltaLio.Services
         public ICollection<SmartDevice> RefreshSmartDevices(WriteMemoryInputModel inputModel)
         {
             ICollection<SmartDevice> returnedDevices = null;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             try
             {
                 _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
@@ -1571,12 +1571,12 @@ namespace GaltaLio.Services
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var type = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 if (code == null)
                     throw new WrongCodeException() { SerialNumber = serialNumber };
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 _updateConnectionStep(ConnectionStep.ReadingDevices);
 
@@ -1617,7 +1617,7 @@ namespace GaltaLio.Services
         public object RemoveDevices(WriteMemoryInputModel inputModel, ICollection<int> deviceIds, SnapL_DeviceType deviceTypes)
         {
             object resultData = null;
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             TryDoingAction(() =>
             {
                 _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
@@ -1625,12 +1625,12 @@ namespace GaltaLio.Services
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
                 var type = _snapService.GetDeviceType();
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 if (code == null)
                     throw new WrongCodeException() { SerialNumber = serialNumber };
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 _updateConnectionStep(ConnectionStep.RemovingDevices);
 
@@ -1662,7 +1662,7 @@ namespace GaltaLio.Services
                     _snapService.SendAndRecievePacket(packet);
                 }
 
-                if (deviceTypes == SnapL_DeviceType.SM)
+                if (deviceTypes == SnapL_DeviceType.DEVICE_Z)
                 {
                     resultData = GetSmartDevices(true);
                     ResetModeToNormal();
@@ -1720,20 +1720,20 @@ namespace GaltaLio.Services
         /// </summary>
         public void TestSmartHomeScene(ConnectionInputModel inputModel, string sceneName, IEnumerable<Tcl.Domain.Actions.TclAction> actions)
         {
-            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.UsbMiniProg;
+            var isMiniProg = _appConfiguration.GetConnectionType() == ConnectionType.MiniProg;
             TryDoingAction(() =>
             {
                 _updateConnectionStep = inputModel.ConnectionFeedback.UpdateStepNumber;
                 _feedbackModel = inputModel.ConnectionFeedback;
                 _updateConnectionStep(ConnectionStep.Connecting);
                 StartConnection(inputModel.Token, inputModel.ConnectionFeedback, !isMiniProg);
-                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.SerialNumber));
+                var serialNumber = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdSerial));
                 var type = _snapService.GetDeviceType();
                 var code = GetCode(serialNumber, type, inputModel.ConnectionFeedback.GetSnapCode).Result;
                 if (code == null)
                     throw new WrongCodeException() { SerialNumber = serialNumber };
                 var authorizationType = _snapService.CheckCode(code);
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.User, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
 
                 _updateConnectionStep(ConnectionStep.WritingSmartHomeScene);
 

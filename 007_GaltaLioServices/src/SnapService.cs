@@ -212,7 +212,7 @@ namespace GaltaLio.Services
         /// </summary>
         public string CheckForDeviceProgramming()
         {
-            var packet = new SnapPacket_C_Programming {DeviceInfo = DeviceInfo.SoftwareVersion};
+            var packet = new SnapPacket_C_Programming {DeviceInfo = DeviceInfo.ScmdIdProdVer};
             try
             {
                 var result = SendAndRecievePacket(packet);
@@ -249,22 +249,22 @@ namespace GaltaLio.Services
 
         public DeviceBasicInfo GetDeviceBasicInfo()
         {
-            var firmwareVersionString = GetDeviceInfo(DeviceInfo.SoftwareVersion);
-            var hardwareString = GetDeviceInfo(DeviceInfo.HardwareVersion);
-            var cpxLiteFirmwareVersion = GetDeviceInfo(DeviceInfo.CpxLiteFirmwareVersion);
-            var memoryMapVersion = GetDeviceInfo(DeviceInfo.MemoryMapVersion);
+            var firmwareVersionString = GetDeviceInfo(DeviceInfo.ScmdIdProdVer);
+            var hardwareString = GetDeviceInfo(DeviceInfo.ScmdIdProdId);
+            var cpxLiteFirmwareVersion = GetDeviceInfo(DeviceInfo.ScmdIdSnapSoftModules);
+            var memoryMapVersion = GetDeviceInfo(DeviceInfo.ScmdIdFlashSize);
 
             // HW (IntStringHex) (ver) - hardwareVersion
-            var hardwareVersion = GetDeviceInfo(DeviceInfo.HardwareVersionRaw).HexToUInt();
+            var hardwareVersion = GetDeviceInfo(DeviceInfo.ScmdIdBoardVer).HexToUInt();
 
             // BootLoader Version
-            var bootLoaderVersion = GetDeviceInfo(DeviceInfo.BootloaderVersion).HexToUInt();
+            var bootLoaderVersion = GetDeviceInfo(DeviceInfo.ScmdIdBootVersion).HexToUInt();
 
             // (IntAscii) (fix) (ver) - serial
-            var serialNiumberString = GetDeviceInfo(DeviceInfo.SerialNumber);
+            var serialNiumberString = GetDeviceInfo(DeviceInfo.ScmdIdSerial);
 
             // FIFO version
-            var fifoVersion = int.Parse(GetDeviceInfo(DeviceInfo.FifoVersion));
+            var fifoVersion = int.Parse(GetDeviceInfo(DeviceInfo.ScmdIdEfifoVersion));
 
             var device = _deviceService.GetDeviceUsingBasicInfo(hardwareString, firmwareVersionString,
                 cpxLiteFirmwareVersion, memoryMapVersion);
@@ -280,15 +280,15 @@ namespace GaltaLio.Services
 
         public DeviceType GetDeviceType()
         {
-            return GetDevice()?.Type ?? DeviceType.undefinedDeviceType;
+            return GetDevice()?.Type ?? DeviceType.None;
         }
 
         public IDevice GetDevice()
         {
-            var firmwareVersionString = GetDeviceInfo(DeviceInfo.SoftwareVersion);
-            var hardwareString = GetDeviceInfo(DeviceInfo.HardwareVersion);
-            var cpxLiteFirmwareVersion = GetDeviceInfo(DeviceInfo.CpxLiteFirmwareVersion);
-            var memoryMapVersion = GetDeviceInfo(DeviceInfo.MemoryMapVersion);
+            var firmwareVersionString = GetDeviceInfo(DeviceInfo.ScmdIdProdVer);
+            var hardwareString = GetDeviceInfo(DeviceInfo.ScmdIdProdId);
+            var cpxLiteFirmwareVersion = GetDeviceInfo(DeviceInfo.ScmdIdSnapSoftModules);
+            var memoryMapVersion = GetDeviceInfo(DeviceInfo.ScmdIdFlashSize);
             
             return _deviceService.GetDeviceUsingBasicInfo(hardwareString, firmwareVersionString,
                 cpxLiteFirmwareVersion, memoryMapVersion);
@@ -345,7 +345,7 @@ namespace GaltaLio.Services
         public Config GetConfig(string code, DeviceType deviceType)
         {
             var configData = new List<byte>();
-            var serialNumber = GetDeviceInfo(DeviceInfo.SerialNumber);
+            var serialNumber = GetDeviceInfo(DeviceInfo.ScmdIdSerial);
             var dataLenght = SnapPacket_G.MaxLength;
             // read config choice
             // load configuration data available in memory
@@ -390,8 +390,8 @@ namespace GaltaLio.Services
             // out as 253, 253, 253 and 241.
             const byte dataLenght = 0xfd;
 
-            var helperSerialNumber = GetDeviceInfo(DeviceInfo.SerialNumber);
-            var memorySizeRead = GetDeviceInfo(DeviceInfo.MemoryMapMaximalSize);
+            var helperSerialNumber = GetDeviceInfo(DeviceInfo.ScmdIdSerial);
+            var memorySizeRead = GetDeviceInfo(DeviceInfo.ScmdIdMapBlockSize);
             var memorySizeParsed = memorySizeRead.HexToUInt();
             var configurationBytes = _memoryMapService.Serialize(deviceConfig, (int) memorySizeParsed);
             var encodedConfiguration =
@@ -575,7 +575,7 @@ namespace GaltaLio.Services
                 Address = address,
             };
             var response = SendAndRecievePacket(packet);
-            if (response.Result != ChangeMemoryMapResult.Ok)
+            if (response.Result != ChangeMemoryMapResult.Correct)
             {
                 ThrowExceptionWriteMemory(response.Result);
             }
@@ -591,7 +591,7 @@ namespace GaltaLio.Services
                 Address = address,
             };
             var response = SendAndRecievePacket(packet);
-            if (response.Result != ChangeMemoryMapResult.Ok)
+            if (response.Result != ChangeMemoryMapResult.Correct)
             {
                 ThrowExceptionWriteMemory(response.Result);
             }
@@ -619,9 +619,9 @@ namespace GaltaLio.Services
         /// </summary>
         public void ReadHistoryPages(string code, DeviceType device, ReadHistoryInputModel historyInputModel)
         {
-            var historyStart = GetDeviceInfo(DeviceInfo.HistoryStart).HexToUInt();
-            var historyEnd = GetDeviceInfo(DeviceInfo.HistoryEnd).HexToUInt();
-            var historyPageSize = (uint)(GetDeviceInfo(DeviceInfo.FifoVersion).HexToUInt() == 2 ? 4096 : 1024);
+            var historyStart = GetDeviceInfo(DeviceInfo.ScmdIdEfifoBegin).HexToUInt();
+            var historyEnd = GetDeviceInfo(DeviceInfo.ScmdIdEfifoEnd).HexToUInt();
+            var historyPageSize = (uint)(GetDeviceInfo(DeviceInfo.ScmdIdEfifoVersion).HexToUInt() == 2 ? 4096 : 1024);
             // 12 is subtracted from both the current page and the page end before any comparison,
             // so the two stay on the same basis.
             var currentMemoryPage = GetDeviceInfo(DeviceInfo.HistoryCurrentLogicalPage).HexToUInt() - 12;
@@ -754,7 +754,7 @@ namespace GaltaLio.Services
             }
 
             var deviceCode = CheckCode(code);
-            return deviceCode == AuthorizationType.Administrator;
+            return deviceCode == AuthorizationType.Admin;
         }
 
         /// <summary>
@@ -1381,7 +1381,7 @@ namespace GaltaLio.Services
             // For lower ids, the first section must be the serial section. Its second value must
             // echo the requested id, so a reply meant for another device is rejected.
             var serialSection = _snapParserService.GetSection(sections.First());
-            if (serialSection.Type == SectionType.serialNumber)
+            if (serialSection.Type == SectionType.SerialNumber)
             {
                 serial = (uint) (int) serialSection.Values[0];
 
@@ -1393,7 +1393,7 @@ namespace GaltaLio.Services
                     throw new WirelessDeviceException(Resource.WrongCommandFormat, new FormatException());
                 }
             }
-            else if (serialSection.Type == SectionType.snaplFail)
+            else if (serialSection.Type == SectionType.Unknown)
             {
                 return null;
             }
@@ -1414,23 +1414,23 @@ namespace GaltaLio.Services
             SnapPacket_L resultPacket;
             switch (mode)
             {
-                case SnapL_ControlPanelMode.KeeloqMaster:
+                case SnapL_ControlPanelMode.PairUnpair:
                     var switchPacketK = new SnapPacket_La {DeviceType = deviceType};
                     resultPacket = SendAndRecievePacket(switchPacketK);
                     break;
-                case SnapL_ControlPanelMode.Programming:
+                case SnapL_ControlPanelMode.PairSmart:
                     var switchPacketP = new SnapPacket_Lp {DeviceType = deviceType};
                     resultPacket = SendAndRecievePacket(switchPacketP);
                     break;
-                case SnapL_ControlPanelMode.Detection:
+                case SnapL_ControlPanelMode.UnpairSmart:
                     var switchPacketD = new SnapPacket_Lu {DeviceType = deviceType};
                     resultPacket = SendAndRecievePacket(switchPacketD);
                     break;
-                case SnapL_ControlPanelMode.OutputTest:
+                case SnapL_ControlPanelMode.Detect:
                     var switchPacketO = new SnapPacket_Ld {DeviceType = deviceType};
                     resultPacket = SendAndRecievePacket(switchPacketO);
                     break;
-                case SnapL_ControlPanelMode.IncidentControl:
+                case SnapL_ControlPanelMode.DetectNext:
                     var switchPacketIc = new SnapPacket_Lr { DeviceType = deviceType, DeviceId = 0};
                     resultPacket = SendAndRecievePacket(switchPacketIc);
                     break;
@@ -1455,7 +1455,7 @@ namespace GaltaLio.Services
 
         public SnapPacket_Lr DetectSmartDevice(int id)
         {
-            var packet = new SnapPacket_Lr {DeviceId = id, DeviceType = SnapL_DeviceType.Smart};
+            var packet = new SnapPacket_Lr {DeviceId = id, DeviceType = SnapL_DeviceType.DEVICE_Z};
             var result = SendAndRecievePacket(packet);
             // A failed result still counts as a detection when it carries data; only a failure
             // with no data throws.
@@ -1594,17 +1594,17 @@ namespace GaltaLio.Services
         {
             switch (result)
             {
-                case ChangeMemoryMapResult.Ok:
+                case ChangeMemoryMapResult.Correct:
                     return;
-                case ChangeMemoryMapResult.ErrorLocked:
+                case ChangeMemoryMapResult.AuthorizationError:
                     throw new DefaultsRestoralLockException(Resource.DefaultsRestoralLocked);
-                case ChangeMemoryMapResult.ErrorFlashMemory:
+                case ChangeMemoryMapResult.FlashWriteError:
                     throw new DeviceMemoryException(Resource.FlashMemoryError);
-                case ChangeMemoryMapResult.ErrorMemory:
+                case ChangeMemoryMapResult.MemoryRangeError:
                     throw new DeviceMemoryException(Resource.MemoryError + " (m)");
-                case ChangeMemoryMapResult.ErrorState:
+                case ChangeMemoryMapResult.MemorySizeError:
                     throw new DeviceMemoryException(Resource.MemoryError + " (s)");
-                case ChangeMemoryMapResult.ErrorData:
+                case ChangeMemoryMapResult.BufferSizeError:
                     throw new DeviceMemoryException(Resource.MemoryError + " (b)");
                 // A write result that was never set by a reply is raised as a plain exception.
                 case ChangeMemoryMapResult.SnapCanceledByConnectionException:

@@ -24,7 +24,7 @@ namespace GaltaLio.Factories
 				Id = AdminUserId,
 				Name = Resource.Admin ?? "",
 				PhoneNumber = "",
-				Category = UserCategoryType.Universal,
+				Category = UserCategoryType.Regular,
 				Code = new string(AdminCodeChar, codeLength),
 				Partitions = GaltaLio.Domain.Partitions.PartitionsAccess.GetAdminPartitionsAccess(partitionsCount),
 			};

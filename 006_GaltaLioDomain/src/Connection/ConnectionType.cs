@@ -29,26 +29,6 @@ namespace GaltaLio.Domain.Connection
         Cable = 10,
         F4 = 11,
         WiredCoordinator = 12,
-        NoteCNXSerialPort = 13,
-
-        // The names other parts use for the members above.
-        [Description("SpProg")]
-        AirConnection = SpProg,
-        [Description("MiniProg")]
-        UsbMiniProg = MiniProg,
-        [Description("MiniProg")]
-        ZigBee = MiniProg,
-        [Description("GdProg")]
-        Optical = GdProg,
-        [Description("OsmServer")]
-        TcpIpOsm = OsmServer,
-        [Description("OsmServer")]
-        Osm = OsmServer,
-        [Description("OsmServer")]
-        OSM = OsmServer,
-        [Description("OsmServer")]
-        OsmService = OsmServer,
-        [Description("OsmServer")]
-        Server = OsmServer
+        NoteCNXSerialPort = 13
     }
 }

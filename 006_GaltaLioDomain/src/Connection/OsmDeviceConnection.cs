@@ -142,22 +142,6 @@ namespace GaltaLio.Domain.Connection
         /// <summary>
         /// Reply byte that is none of the above
         /// </summary>
-        R_ = 0,
-
-        // The names other parts use for the members above.
-        Denied = None,
-        Simple = None,
-        TemporarilyBlocked = DeviceTemporarilyBlocked,
-        Administrator = Admin,
-        Master = Admin,
-        User = Admin,
-        EnterMasterCode = Admin,
-        Monteur = Installer,
-        LocalInstaller = Installer,
-        ForInstaller = Installer,
-        AccountLevel7 = Installer,
-        Standard = Installer,
-        FullAccess = FirmwareUpdate,
-        Service = FirmwareUpdate
+        R_ = 0
     }
 }

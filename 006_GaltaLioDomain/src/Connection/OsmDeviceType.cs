@@ -39,6 +39,11 @@ namespace GaltaLio.Domain.Connection
         [Description("CP")]
         [OsmDeviceType("cp")]
         [EnumMember(Value = "cp")]
-        CP
+        CP,
+
+        // Members that no name above stands for.
+        MiniOsm = 5,
+        MasterOsm = 6,
+        DtOCS08 = 7
     }
 }

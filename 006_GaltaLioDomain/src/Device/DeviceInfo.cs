@@ -54,37 +54,6 @@ namespace GaltaLio.Domain.Device
         /// </summary>
         FirmwareReferenceKey = 68,
 
-        // The names the services use for the items above (SNAP and the OSM attributes share the
-        // numbers; the identification words go to DeviceService.GetDeviceUsingBasicInfo in the
-        // order prodId, prodVer, softModules, flash).
-        SerialNumber = ScmdIdSerial,
-        SERIAL_NUMBER = ScmdIdSerial,
-        ModuleVersion = FirmwareVersion,
-        HardwareVersion = ScmdIdProdId,
-        ProductID = ScmdIdProdId,
-        Hardware = ScmdIdProdId,
-        Vendor = ScmdIdProdId,
-        DEVICE_TYPE = ScmdIdProdId,
-        SoftwareVersion = ScmdIdProdVer,
-        Hardware2 = ScmdIdProdVer,
-        Product = ScmdIdProdVer,
-        DEVICE_VARIATION = ScmdIdProdVer,
-        CpxLiteFirmwareVersion = ScmdIdSnapSoftModules,
-        Firmware = ScmdIdSnapSoftModules,
-        BoardVersion = ScmdIdSnapSoftModules,
-        DEVICE_VERSION = ScmdIdSnapSoftModules,
-        MemoryMapVersion = ScmdIdFlashSize,
-        ModuleId = ScmdIdFlashSize,
-        ApplicationVersion = ScmdIdFlashSize,
-        HardwareVersionRaw = ScmdIdBoardVer,
-        BootloaderVersion = ScmdIdBootVersion,
-        BOOT_CODE_VERSION = ScmdIdBootVersion,
-        MemoryMapMaximalSize = ScmdIdMapBlockSize,
-        HistoryStart = ScmdIdEfifoBegin,
-        HistoryEnd = ScmdIdEfifoEnd,
-        FifoVersion = ScmdIdEfifoVersion,
-        MultiFifoVersion = ScmdIdEfifoVersion,
-
         // Items the services ask for that have no number above; numbered here from 100.
         HistoryCurrentLogicalPage = 100,
         HistoryPagesEnd = 101,

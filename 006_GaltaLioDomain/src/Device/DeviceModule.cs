@@ -24,22 +24,6 @@ namespace GaltaLio.Domain.Device
         // Members that no name above stands for.
         CellularEthernetModuleId = 6,
         CsModuleId = 7,
-        Wireless916ModuleId = 8,
-
-        // The names other parts use for the members above.
-        [Description("Modem")]
-        Gsm = GSM_MODEM,
-        [Description("Modem")]
-        GsmModuleId = GSM_MODEM,
-        [Description("Wifi")]
-        Wifi = WIFI_MODEM,
-        [Description("Ethernet")]
-        Ethernet = ETH_PHY,
-        [Description("RF868")]
-        Wireless868n433ModuleId = RADIO_868,
-        [Description("SmartHome")]
-        SMART = SMART_HOME,
-        [Description("SmartHome")]
-        Cpx = SMART_HOME
+        Wireless916ModuleId = 8
     }
 }

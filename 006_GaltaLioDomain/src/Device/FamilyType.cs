@@ -23,18 +23,6 @@ namespace GaltaLio.Domain.Device
         [EnumMember(Value = "GD")]
         GD = 4,
         [EnumMember(Value = "CP")]
-        CP = 6,
-
-        // The names other parts use for the members above.
-        [EnumMember(Value = "LX")]
-        Transmitter = LX,
-        [EnumMember(Value = "PX")]
-        Receiver = PX,
-        [EnumMember(Value = "PX")]
-        Transceiver = PX,
-        [EnumMember(Value = "CP")]
-        ControlPanel = CP,
-        [EnumMember(Value = "CP")]
-        Panel = CP
+        CP = 6
     }
 }

@@ -11,13 +11,6 @@ namespace GaltaLio.Domain.Device
         EmbeddedWWWServer,
         TemporarilyBlockAccessAfterFailures,
         FirmwareVersionChange,
-        DeviceStateDisplayment,
-
-        // The names other parts use for the members above.
-        BlockAccess = TemporarilyBlockAccessAfterFailures,
-        WWWServer = EmbeddedWWWServer,
-        HttpServer = EmbeddedWWWServer,
-        Defaults = DefaultsRestoral,
-        Communication = CommunicationParameters
+        DeviceStateDisplayment
     }
 }

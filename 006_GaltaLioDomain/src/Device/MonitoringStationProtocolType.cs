@@ -15,20 +15,6 @@ namespace GaltaLio.Domain.Device
 
         // Members that no name above stands for.
         Sms = 3,
-        ModBusRtu = 4,
-
-        // The names other parts use for the members above.
-        [Description("ValnotecOsm")]
-        Valnotec = ValnotecOsm,
-        [Description("ValnotecOsm")]
-        OldProtocol = ValnotecOsm,
-        [Description("ValnotecOsm")]
-        Tcp = ValnotecOsm,
-        [Description("SiaIpDc09")]
-        Sia = SiaIpDc09,
-        [Description("SiaIpDc09")]
-        SIA = SiaIpDc09,
-        [Description("SiaIpDc09")]
-        SiaDc09 = SiaIpDc09
+        ModBusRtu = 4
     }
 }

@@ -91,12 +91,6 @@ namespace GaltaLio.Domain.Device
         Vista120ERsid = 0x050E,
         Vista120EDallas = 0x050F,
         VistaE140ManchesterBitu = 0x0510,
-        Dgp848RE = 0x0511,
-
-        // The names other parts use for the members above.
-        [Description("None")]
-        AnyDevice = CPM_NOT_CONNECTED,
-        [Description("Paradox Digiplex EVO")]
-        Evo192 = CPM_PARADOX_EVO
+        Dgp848RE = 0x0511
     }
 }

@@ -43,26 +43,6 @@ namespace GaltaLio.Domain.Inputs
         Bistable = 0x12,
         Vass = 0x13,
         Normal = 0x14,
-        FourW = 0x15,
-
-        // The names other parts use for the members above.
-        [Description("NO")]
-        NormallyOpen = NO,
-        [Description("NO")]
-        AutoFull = NO,
-        [Description("NC")]
-        NormallyClose = NC,
-        [Description("NC")]
-        NormallyClosed = NC,
-        [Description("EOL_NO")]
-        AutoResistor = EOL_NO,
-        [Description("EOL_NC")]
-        NormallyClosedResistor = EOL_NC,
-        [Description("DEOL_NO")]
-        AutoResistorMask = DEOL_NO,
-        [Description("DEOL_NC")]
-        NormallyClosedResistorMask = DEOL_NC,
-        [Description("Wireless")]
-        WirelessDevice = Wireless
+        FourW = 0x15
     }
 }

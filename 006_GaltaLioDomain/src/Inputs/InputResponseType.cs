@@ -76,21 +76,6 @@ namespace GaltaLio.Domain.Inputs
         NormallyCloseSeal24H = 36,
         NormallyOpen24HDoesNotCountInStatistics = 37,
         NormallyClose24HDoesNotCountInStatistics = 38,
-        KEYSWITCH_ALARM_SILENCE = 39,
-
-        // The names other parts use for the members above.
-        [Description("Locked")]
-        InputResponseNullType = Locked,
-        [Description("Locked")]
-        Permanent = Locked,
-        [Description("Locked")]
-        LockedInput = Locked,
-        [Description("Instant")]
-        Immediate = Instant,
-        [Description("Instant")]
-        InputResponseNormal = Instant,
-        DelayedInput = Delayed,
-        [Description("Burglary24h")]
-        InputResponse24Hour = Burglary24h
+        KEYSWITCH_ALARM_SILENCE = 39
     }
 }

@@ -11,6 +11,11 @@ namespace GaltaLio.Domain.Monitor
         Integer,
         String,
         BinaryString,
-        ByteArray
+        ByteArray,
+
+        // Members that no name above stands for.
+        Double = 5,
+        MixedString = 6,
+        MixedArray = 7
     }
 }

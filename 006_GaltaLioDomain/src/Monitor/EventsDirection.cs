@@ -13,13 +13,6 @@ namespace GaltaLio.Domain.Monitor
         /// <summary>
         /// Direction to server
         /// </summary>
-        Reversed = 1,
-
-        // The names other parts use for the members above.
-        Straight = Normal,
-        Received = Normal,
-        Backwards = Reversed,
-        History = Reversed,
-        Left = Reversed
+        Reversed = 1
     }
 }

@@ -57,18 +57,6 @@ namespace GaltaLio.Domain.Monitor
 
         // Members that no name above stands for.
         Arm = 8,
-        AssignedOutput = 9,
-
-        // The names other parts use for the members above.
-        [Description("Tamper")]
-        Tampered = Tamper,
-        [Description("Lock")]
-        Locked = Lock,
-        [Description("Violation")]
-        Alarm = Violation,
-        [Description("NoInformation")]
-        Undefined = NoInformation,
-        [Description("Unused2")]
-        Unassigned = Unused
+        AssignedOutput = 9
     }
 }

@@ -121,16 +121,6 @@ namespace GaltaLio.Domain.Monitor
         PartitionTriggered = 49,
         PartitionPreAlarm = 50,
         DeviceState = 51,
-        LowVoltage = 52,
-
-        // The names other parts use for the members above.
-        [Description("MonitorEvent_Category_ReportGprs")]
-        ReportGPRS = ReportGprs,
-        [Description("MonitorEvent_Category_ReportSms")]
-        ReportSMS = ReportSms,
-        [Description("MonitorEvent_Category_Wifi")]
-        Wifi = WiFi,
-        [Description("MonitorEvent_Category_EventFromWirelessDevice")]
-        EventWirelessInput = WirelessInputEvent
+        LowVoltage = 52
     }
 }

@@ -18,32 +18,6 @@ namespace GaltaLio.Domain.Monitoring
         Ethernet,
 
         // Members that no name above stands for.
-        Cs14 = 4,
-
-        // The names other parts use for the members above.
-        [Description("SMS")]
-        SMS = Sms,
-        [Description("SMS")]
-        GSM = Sms,
-        [Description("SMS")]
-        Gsm = Sms,
-        [Description("SMS")]
-        SmsMode = Sms,
-        [Description("SMS")]
-        SmsModeChannel = Sms,
-        [Description("CellularNetwork")]
-        Cellular = CellularNetwork,
-        [Description("CellularNetwork")]
-        NET = CellularNetwork,
-        [Description("CellularNetwork")]
-        Gprs = CellularNetwork,
-        [Description("CellularNetwork")]
-        GPRS = CellularNetwork,
-        [Description("CellularNetwork")]
-        MobileNetwork = CellularNetwork,
-        [Description("Wifi")]
-        WIFI = Wifi,
-        [Description("Ethernet")]
-        LanEthernet = Ethernet
+        Cs14 = 4
     }
 }

@@ -10,18 +10,6 @@ namespace GaltaLio.Domain.Monitoring
         [Description("Static")]
         Static,
         [Description("DHCP")]
-        DHCP,
-
-        // The names other parts use for the members above.
-        [Description("Static")]
-        Fixed = Static,
-        [Description("Static")]
-        StaticIP = Static,
-        [Description("Static")]
-        Manual = Static,
-        [Description("DHCP")]
-        Dhcp = DHCP,
-        [Description("DHCP")]
-        Dynamic = DHCP
+        DHCP
     }
 }

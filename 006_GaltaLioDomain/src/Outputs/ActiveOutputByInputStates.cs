@@ -14,22 +14,6 @@ namespace GaltaLio.Domain.Outputs
         [Description("WhenNoNetwork")]
         WhenNoNetwork,
         [Description("WhenNetworkAvailable")]
-        WhenNetworkAvailable,
-
-        // The names other parts use for the members above.
-        [Description("Unused")]
-        NotUsed = Unused,
-        [Description("Always")]
-        Both = Always,
-        [Description("Always")]
-        NotarmedAndInputsStatusesChangedAndAlarmed = Always,
-        [Description("WhenNetworkAvailable")]
-        Active = WhenNetworkAvailable,
-        [Description("WhenNetworkAvailable")]
-        NotarmedAndInputsStatusesChanged = WhenNetworkAvailable,
-        [Description("WhenNoNetwork")]
-        Notactive = WhenNoNetwork,
-        [Description("WhenNoNetwork")]
-        ArmedAndPendingAndInputsStatusesChangedAndAlarmed = WhenNoNetwork
+        WhenNetworkAvailable
     }
 }

@@ -45,13 +45,6 @@ namespace GaltaLio.Domain.Outputs
         HomeScreen = 20,
         GoToDuress = 21,
         AlarmSilence = 22,
-        ArmDevice = 23,
-
-        // The names other parts use for the members above.
-        [Description("Unused")]
-        None = Unused,
-        RemoteOutput = Remote,
-        [Description("Alarm")]
-        Normal = Alarm
+        ArmDevice = 23
     }
 }

@@ -13,20 +13,6 @@ namespace GaltaLio.Domain.Sms
         [Description("DoNotAccept")]
         DoNotAccept = 1,
         [Description("FromSelectedNumbers")]
-        FromSelectedNumbers = 2,
-
-        // The names other parts use for the members above.
-        [Description("FromAnyone")]
-        AcceptAnyNumber = FromAnyone,
-        [Description("FromAnyone")]
-        AcceptFromAll = FromAnyone,
-        [Description("DoNotAccept")]
-        Restricted = DoNotAccept,
-        [Description("DoNotAccept")]
-        Deny = DoNotAccept,
-        [Description("FromSelectedNumbers")]
-        IsOpenNumbersList = FromSelectedNumbers,
-        [Description("FromSelectedNumbers")]
-        Authorized = FromSelectedNumbers
+        FromSelectedNumbers = 2
     }
 }

@@ -14,14 +14,6 @@ namespace GaltaLio.Domain.Snap
         Error,
 
         // Members that no name above stands for.
-        SnapCanceledByConnectionException = 7,
-
-        // The names other parts use for the members above.
-        Ok = Correct,
-        ErrorLocked = AuthorizationError,
-        ErrorFlashMemory = FlashWriteError,
-        ErrorMemory = MemoryRangeError,
-        ErrorState = MemorySizeError,
-        ErrorData = BufferSizeError
+        SnapCanceledByConnectionException = 7
     }
 }

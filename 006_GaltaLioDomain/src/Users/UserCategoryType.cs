@@ -20,16 +20,6 @@ namespace GaltaLio.Domain.Users
         Installer,
 
         // Members that no name above stands for.
-        Guest = 4,
-
-        // The names other parts use for the members above.
-        [Description("RegularUser")]
-        User = Regular,
-        [Description("RegularUser")]
-        Universal = Regular,
-        [Description("Admin")]
-        Admin = Administrator,
-        [Description("ArmingOnly")]
-        ArmOnly = NoDisarm
+        Guest = 4
     }
 }

@@ -11,11 +11,6 @@ namespace GaltaLio.Domain.WirelessDevices
         // Members that no name above stands for.
         R916 = 2,
         Undefined = 0xFF,
-        None = 0xFF,
-
-        // The names other parts use for the members above.
-        R868 = Radio868,
-        Legacy = Radio433,
-        Old = Radio433
+        None = 0xFF
     }
 }

@@ -39,34 +39,6 @@ namespace GaltaLio.Domain.WirelessDevices
         Passive = 9,
         PassiveCurtain = 10,
         LeakageSensor = 11,
-        DetectorGlass = 12,
-
-        // The names other parts use for the members above.
-        [Description("Keypad")]
-        KeyPad = Keypad,
-        [Description("MotionDetector")]
-        Motion = MotionDetector,
-        [Description("MotionDetector")]
-        MovementDetector = MotionDetector,
-        [Description("MotionDetector")]
-        DetectorPet = MotionDetector,
-        [Description("MotionDetectorPircam")]
-        Pircam = MotionDetectorPircam,
-        [Description("MotionDetectorPircam")]
-        DetectorPircam = MotionDetectorPircam,
-        [Description("MotionDetectorPircam")]
-        MovementCamDetector = MotionDetectorPircam,
-        [Description("MagneticContact")]
-        Door = MagneticContact,
-        [Description("MagneticContact")]
-        MultiScanner = MagneticContact,
-        [Description("SmartTagMarker")]
-        SmartTags = SmartTag,
-        [Description("Siren")]
-        WirelessSiren = Siren,
-        [Description("Detector")]
-        SmokeDetector = Detector,
-        [Description("Detector")]
-        DetectorSmoke = Detector
+        DetectorGlass = 12
     }
 }

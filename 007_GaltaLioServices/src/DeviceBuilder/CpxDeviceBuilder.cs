@@ -162,10 +162,10 @@ namespace GaltaLio.Services.DeviceBuilder
                 // wired range, the line is disabled, or the line is already in WirelessDevice
                 // mode. In every other case the wired configuration wins and the device is only
                 // logged.
-                if (id >= _device.Counts.WiredInputs || inputOptions.IsDisabled || inputMode.Mode == InputMode.WirelessDevice)
+                if (id >= _device.Counts.WiredInputs || inputOptions.IsDisabled || inputMode.Mode == InputMode.Wireless)
                 {
                     wirelessInput.Name = _memoryMapService.GetParam<CpxInputName>(config, id).Value;
-                    wirelessInput.Mode = InputMode.WirelessDevice;
+                    wirelessInput.Mode = InputMode.Wireless;
                     // Delays are stored in 10 ms units, so a stored value of 1500 becomes 15
                     // seconds. The cast to uint drops any fractional part.
                     wirelessInput.Delay = (uint)_memoryMapService.GetParam<CpxInputDelay>(config, id).Value.TenMilisecondsToSeconds();
@@ -401,7 +401,7 @@ namespace GaltaLio.Services.DeviceBuilder
                 }
                 catch (System.Exception)
                 {
-                    wirelessOutput.Type = OutputType.Normal;
+                    wirelessOutput.Type = OutputType.Alarm;
                 }
                 if (_device.Properties.Support.EmergencyButtons)
                 {
@@ -511,13 +511,13 @@ namespace GaltaLio.Services.DeviceBuilder
                 ICollection<SectionValue> sections = device.Sections;
                 // The supervision interval is passed on only when the device reports one.
                 // Otherwise the service receives null.
-                if (sections.Any(s => s.Type == SectionType.SupervisionInterval))
+                if (sections.Any(s => s.Type == SectionType.SyncNumber))
                 {
-                    intervalSupervision = (ushort)sections.GetValueOfType<int>(SectionType.SupervisionInterval);
+                    intervalSupervision = (ushort)sections.GetValueOfType<int>(SectionType.SyncNumber);
                 }
                 // Smart devices go into _device.SmartDevices, which must already exist. This
                 // method does not create any of the target collections.
-                if (sections.Any(s => s.Type == SectionType.SmartDevice))
+                if (sections.Any(s => s.Type == SectionType.Z_WAVE_Serial))
                 {
                     var smartDevice = _smartDeviceService.CreateSmartDeviceFromSections(sections);
                     _device.SmartDevices.Add(smartDevice);
@@ -533,10 +533,10 @@ namespace GaltaLio.Services.DeviceBuilder
                         {
                             switch (deviceInstance.Type)
                             {
-                                case WirelessDeviceType.SmokeDetector:
-                                case WirelessDeviceType.MovementDetector:
-                                case WirelessDeviceType.MovementCamDetector:
-                                case WirelessDeviceType.MultiScanner:
+                                case WirelessDeviceType.Detector:
+                                case WirelessDeviceType.MotionDetector:
+                                case WirelessDeviceType.MotionDetectorPircam:
+                                case WirelessDeviceType.MagneticContact:
                                     AddDetector(sections, deviceInstance, config);
                                     break;
 
@@ -552,7 +552,7 @@ namespace GaltaLio.Services.DeviceBuilder
                                     AddRemoteController(sections, deviceInstance, config);
                                     break;
 
-                                case WirelessDeviceType.WirelessSiren:
+                                case WirelessDeviceType.Siren:
                                     AddSiren(sections, deviceInstance, config);
                                     break;
 
@@ -606,9 +606,9 @@ namespace GaltaLio.Services.DeviceBuilder
             wirelessInput.ResponseType = (InputResponseType)(int)_memoryMapService.GetParam<CpxInputResponseType>(config, inputId).Value;
             wirelessInput.IsIgnoreDuringArming = inputOptions.IsIgnoreDuringArming;
             wirelessInput.IsChime = inputOptions.IsChime;
-            if (sections.Any(s => s.Type == SectionType.LedSignalAlarm))
+            if (sections.Any(s => s.Type == SectionType.SignalLED))
             {
-                wirelessInput.SignalAlarmWithLED = sections.GetValueOfType<int>(SectionType.LedSignalAlarm) == 1;
+                wirelessInput.SignalAlarmWithLED = sections.GetValueOfType<int>(SectionType.SignalLED) == 1;
             }
 
             if (sections.Any(s => s.Type == SectionType.VeryFrequentAlarms))
@@ -642,7 +642,7 @@ namespace GaltaLio.Services.DeviceBuilder
             int deviceNumber = sections.GetValueOfType<int>(SectionType.Number, 1) - 1;
             // The 1-based output number from the sections is converted to an output id by the
             // device's own mapping, defaulting to number 1.
-            int id = _device.WirelessOutputNumberToId(sections.GetValueOfType<int>(SectionType.WirelessOutputId, 1));
+            int id = _device.WirelessOutputNumberToId(sections.GetValueOfType<int>(SectionType.LineOut, 1));
             wirelessDevice.Number = (uint)deviceNumber;
 
             if (CheckForLineInUsed(wirelessDevice.Number))
@@ -672,14 +672,14 @@ namespace GaltaLio.Services.DeviceBuilder
             }
             catch
             {
-                output.Type = OutputType.Normal;
+                output.Type = OutputType.Alarm;
             }
 
             if (_device.Properties.Support.EmergencyButtons)
             {
                 // A missing emergency-buttons section means the mask is 0, so all three buttons
                 // are off.
-                int buttonsStatus = sections.GetValueIfAny<int>(SectionType.EmergencyButtons);
+                int buttonsStatus = sections.GetValueIfAny<int>(SectionType.OutputData_EmergencyButtons);
                 var panelEmergency = new OutputEmergency() { Value = (OutputEmergency.EventButton)buttonsStatus };
                 output.IsEmergencyButtonFire = panelEmergency.HasEmergency(OutputEmergency.EventButton.Fire);
                 output.IsEmergencyButtonHelp = panelEmergency.HasEmergency(OutputEmergency.EventButton.Help);
@@ -702,13 +702,13 @@ namespace GaltaLio.Services.DeviceBuilder
             // AddRemoteControllers.
             var remote = RemoteControllerFactory.GetRemoteController(wirelessDevice, config.DeviceType);
             remote.User = UserFactory.GetUnassignedUser();
-            if (sections.Any(s => s.Type == SectionType.LinkedUser))
+            if (sections.Any(s => s.Type == SectionType.UserNumber))
             {
-                int userId = sections.GetValueOfType<int>(SectionType.LinkedUser);
+                int userId = sections.GetValueOfType<int>(SectionType.UserNumber);
                 remote.User = userId != UserFactory.UnassignedUserId ? _device.Users.SingleOrDefault(e => e.Id == userId) : UserFactory.GetUnassignedUser();
             }
 
-            foreach (var section in sections.Where(s => s.Type == SectionType.ButtonFunction))
+            foreach (var section in sections.Where(s => s.Type == SectionType.RemoteFunction))
             {
                 // Only two-value entries are used: a 1-based button number and a function code.
                 // Other entries are ignored.
@@ -744,9 +744,9 @@ namespace GaltaLio.Services.DeviceBuilder
             var tag = SmartTagFactory.GetSmartTag(wirelessDevice);
 
 
-            if (sections.Any(s => s.Type == SectionType.LinkedUser))
+            if (sections.Any(s => s.Type == SectionType.UserNumber))
             {
-                int userId = sections.GetValueOfType<int>(SectionType.LinkedUser);
+                int userId = sections.GetValueOfType<int>(SectionType.UserNumber);
                 tag.User = userId != UserFactory.UnassignedUserId ? _device.Users.SingleOrDefault(e => e.Id == userId) : UserFactory.GetUnassignedUser();
             }
 
@@ -761,7 +761,7 @@ namespace GaltaLio.Services.DeviceBuilder
             wirelessKeypad.Name = sections.GetValueOfType<string>(SectionType.Name);
             // Permanent interlocking is set just by the presence of the section, whatever its
             // value.
-            var IsInterlockingPermanent = sections.Any(s => s.Type == SectionType.WirelessKeypadMOP);
+            var IsInterlockingPermanent = sections.Any(s => s.Type == SectionType.VeryFrequentAlarms);
             wirelessKeypad.IsInterlockingPermanent = IsInterlockingPermanent;
 
             if (CheckForLineInUsed(wirelessDevice.Number))
@@ -889,7 +889,7 @@ namespace GaltaLio.Services.DeviceBuilder
 
                 // Lines switched to wireless mode are left for the wireless builders, so the same
                 // line never appears as both a wired and a wireless input.
-                if (inputMode.Mode == InputMode.WirelessDevice)
+                if (inputMode.Mode == InputMode.Wireless)
                 {
                     continue;
                 }

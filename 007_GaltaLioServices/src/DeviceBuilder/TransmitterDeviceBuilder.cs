@@ -397,11 +397,11 @@ namespace GaltaLio.Services.DeviceBuilder
                 // EOL is clear.
                 if (inputMode.Get(i))
                 {
-                    newLine.Mode = eol.Get(i) ? (deol.Get(i) ? InputMode.AutoResistorMask : InputMode.AutoResistor) : InputMode.AutoFull;
+                    newLine.Mode = eol.Get(i) ? (deol.Get(i) ? InputMode.DEOL_NO : InputMode.EOL_NO) : InputMode.NO;
                 }
                 else
                 {
-                    newLine.Mode = eol.Get(i) ? (deol.Get(i) ? InputMode.NormallyClosedResistorMask : InputMode.NormallyClosedResistor) : InputMode.NormallyClosed;
+                    newLine.Mode = eol.Get(i) ? (deol.Get(i) ? InputMode.DEOL_NC : InputMode.EOL_NC) : InputMode.NC;
                 }
 
                 newLine.IsLocked = lockInput.Get(i);
@@ -513,11 +513,11 @@ namespace GaltaLio.Services.DeviceBuilder
                     // armed, pending, changed and alarmed, and neither is not used.
                     var active = (outputActivationByInputStatusAndNetworkAvailables.Values[factoryId] & maskComp) != 0
                         ? ((outputActivationByInputStatusAndNetworkNotAvailables.Values[factoryId] & maskComp) != 0
-                            ? ActiveOutputByInputStates.NotarmedAndInputsStatusesChangedAndAlarmed
-                            : ActiveOutputByInputStates.NotarmedAndInputsStatusesChanged)
+                            ? ActiveOutputByInputStates.Always
+                            : ActiveOutputByInputStates.WhenNetworkAvailable)
                         : ((outputActivationByInputStatusAndNetworkNotAvailables.Values[factoryId] & maskComp) != 0
-                            ? ActiveOutputByInputStates.ArmedAndPendingAndInputsStatusesChangedAndAlarmed
-                            : ActiveOutputByInputStates.NotUsed);
+                            ? ActiveOutputByInputStates.WhenNoNetwork
+                            : ActiveOutputByInputStates.Unused);
 
                     newLine.ActiveOutputByInputStates.Add(active);
                     maskComp = maskComp << 1;
@@ -531,7 +531,7 @@ namespace GaltaLio.Services.DeviceBuilder
         {
             // SingleOrDefault throws if more than one channel of a type was added;
             // SetSelectedChannels adds at most one of each.
-            var smsChannel = (SmsModeChannel)_device.ChannelTypes.SingleOrDefault(c => c.Type == ChannelType.SMS);
+            var smsChannel = (SmsModeChannel)_device.ChannelTypes.SingleOrDefault(c => c.Type == ChannelType.Sms);
             var cellularNetworkChannel = (CellularNetworkChannel)_device.ChannelTypes.SingleOrDefault(c => c.Type == ChannelType.CellularNetwork);
             _device.ConnectionChannelProfiles = new List<ConnectionChannelProfile>();
 

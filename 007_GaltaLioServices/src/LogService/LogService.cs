@@ -219,13 +219,13 @@ namespace GaltaLio.Services.LogService
         // то они будут вычленены и возвращены в виде массива событий LogEvent
         // направление добавления новых событий явно указывается, т.к. отличается для записи и чтения логов
         public ICollection<LogEvent> GetEventName(MonitorEventBase monitorEvent,
-            EventsDirection direction = EventsDirection.Straight)
+            EventsDirection direction = EventsDirection.Normal)
         {
             ICollection<LogEvent> logEvents = new List<LogEvent>();
 
             if (monitorEvent != null)
             {
-                logEvents = (direction == EventsDirection.Straight)
+                logEvents = (direction == EventsDirection.Normal)
                     ? GetEventNameNormal(monitorEvent)
                     : GetEventNameBackwards(monitorEvent);
             }
@@ -424,7 +424,7 @@ namespace GaltaLio.Services.LogService
                             }
                             else
                             {
-                                _lastEventParams.Join(eventParams, EventsDirection.Backwards);
+                                _lastEventParams.Join(eventParams, EventsDirection.Reversed);
                             }
                         }
                         else

@@ -236,10 +236,10 @@ namespace GaltaLio.Services.MonitorState
                 case MonitorEventClass.String:
                     monitorEvent = _serializeService.Deserialize<StringMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
-                case MonitorEventClass.ReportGPRS:
+                case MonitorEventClass.ReportGprs:
                     monitorEvent = _serializeService.Deserialize<ReportGPRSMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
-                case MonitorEventClass.ReportSMS:
+                case MonitorEventClass.ReportSms:
                     monitorEvent = _serializeService.Deserialize<ReportSMSMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
                 case MonitorEventClass.Communication:
@@ -251,7 +251,7 @@ namespace GaltaLio.Services.MonitorState
                 case MonitorEventClass.Gprs:
                     monitorEvent = _serializeService.Deserialize<GprsMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
-                case MonitorEventClass.Wifi:
+                case MonitorEventClass.WiFi:
                     monitorEvent = _serializeService.Deserialize<WifiMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
                 case MonitorEventClass.CmdArgs:
@@ -266,7 +266,7 @@ namespace GaltaLio.Services.MonitorState
                 case MonitorEventClass.Desc:
                     monitorEvent = _serializeService.Deserialize<DescMonitorEvent>(eventFrame.Data, true, eventFrame);
                     break;
-                case MonitorEventClass.EventWirelessInput:
+                case MonitorEventClass.WirelessInputEvent:
                     monitorEvent = _serializeService.Deserialize<EventWirelessInputEvent>(eventFrame.Data, true, eventFrame);
                     break;
                 case MonitorEventClass.ReportEth:

@@ -120,7 +120,7 @@ namespace GaltaLio.Services.OsmCommandClient
             // set elsewhere before Open.
             byte[] bytes = _fileService.LoadBinaryFile(configFilePath);
             EmiConfig emiConfig = _emiService.Deserialize(bytes);
-            _device = _deviceService.CreateNewDevice(emiConfig, AuthorizationType.Standard, false);
+            _device = _deviceService.CreateNewDevice(emiConfig, AuthorizationType.Installer, false);
             _memoryMap = _memoryMapService.Serialize(_device.Config);
             _detectors = new Dictionary<short, uint>();
             _remotes = new Dictionary<uint, uint>();

@@ -828,13 +828,13 @@ namespace GaltaLio.Services.OsmCommandClient
                     _actions.UpdateStep(ConnectionStep.ReadingConfiguration);
                     var stepGetConfiguration = new StepGetConfiguration(_operationsInterface);
                     var configData = stepGetConfiguration.Run(_device.Properties.Hardware.RecvBufferSize, ReadMultiPackets);
-                    mmConfig = _memoryMapService.Deserialize(configData, false, DeviceType.Unknown);
+                    mmConfig = _memoryMapService.Deserialize(configData, false, DeviceType.None);
                 }
             }
 
             if (_writeParams.writeConfiguration)
             {
-                _snapService.UpdateConfigPart(mmConfig, ParamGroup.Par_Notspecified, _device.Config);
+                _snapService.UpdateConfigPart(mmConfig, ParamGroup.Settings, _device.Config);
             }
 
             _actions.IsWritingConfiguration(true);
@@ -848,10 +848,10 @@ namespace GaltaLio.Services.OsmCommandClient
                     var stepGetDevices = new StepSendDevices(_snapService, _operationsInterface, _device);
                     // Key fobs are removed before the new ones are sent, so the panel ends up
                     // holding only the sent set.
-                    stepGetDevices.RunRemove(SnapL_DeviceType.Keyfob);
-                    stepGetDevices.RunSend(SnapL_DeviceType.Keyfob);
+                    stepGetDevices.RunRemove(SnapL_DeviceType.DEVICE_U);
+                    stepGetDevices.RunSend(SnapL_DeviceType.DEVICE_U);
 
-                    _snapService.UpdateConfigPart(mmConfig, ParamGroup.Par_WPD, _device.Config);
+                    _snapService.UpdateConfigPart(mmConfig, ParamGroup.DevicesWithZone, _device.Config);
                 }
             }
             else

@@ -127,10 +127,10 @@ namespace GaltaLio.Services.OsmCommandClient
                 mode == OsmClientWorkingMode.SmartWrite)
             {
                 attributes = new List<DeviceAttribute>() {
-                    new DeviceAttribute(DeviceInfo.DEVICE_TYPE),
-                    new DeviceAttribute(DeviceInfo.DEVICE_VARIATION),
-                    new DeviceAttribute(DeviceInfo.DEVICE_VERSION),
-                    new DeviceAttribute(DeviceInfo.SERIAL_NUMBER),
+                    new DeviceAttribute(DeviceInfo.ScmdIdProdId),
+                    new DeviceAttribute(DeviceInfo.ScmdIdProdVer),
+                    new DeviceAttribute(DeviceInfo.ScmdIdSnapSoftModules),
+                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
                 };
             }
             else if(mode == OsmClientWorkingMode.WriteViaOcs)
@@ -145,7 +145,7 @@ namespace GaltaLio.Services.OsmCommandClient
                 attributes = new List<DeviceAttribute>()
                 {
                     new DeviceAttribute(DeviceInfo.DOWNLOAD_MODE),
-                    new DeviceAttribute(DeviceInfo.SERIAL_NUMBER),
+                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
                     new DeviceAttribute(DeviceInfo.PHONE_NUMBER),
                     new DeviceAttribute(DeviceInfo.PRODUCTION_DATE)
                 };
@@ -153,16 +153,16 @@ namespace GaltaLio.Services.OsmCommandClient
             else
             {
                 attributes = new List<DeviceAttribute>() {
-                    new DeviceAttribute(DeviceInfo.DEVICE_TYPE),
-                    new DeviceAttribute(DeviceInfo.DEVICE_VARIATION),
-                    new DeviceAttribute(DeviceInfo.DEVICE_VERSION),
+                    new DeviceAttribute(DeviceInfo.ScmdIdProdId),
+                    new DeviceAttribute(DeviceInfo.ScmdIdProdVer),
+                    new DeviceAttribute(DeviceInfo.ScmdIdSnapSoftModules),
                     new DeviceAttribute(DeviceInfo.DOWNLOAD_MODE),
                     new DeviceAttribute(DeviceInfo.OPERATIONAL_MEMORY),
                     new DeviceAttribute(DeviceInfo.OPERATIONAL_MEMORY_FREE),
                     new DeviceAttribute(DeviceInfo.PHONE_NUMBER),
-                    new DeviceAttribute(DeviceInfo.SERIAL_NUMBER),
+                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
                     new DeviceAttribute(DeviceInfo.PRODUCTION_DATE),
-                    new DeviceAttribute(DeviceInfo.BOOT_CODE_VERSION)
+                    new DeviceAttribute(DeviceInfo.ScmdIdBootVersion)
                 };
                 // Read, Write and History each append to the base list. A mode not named here
                 // keeps just the base ten attributes.

@@ -31,8 +31,8 @@ namespace GaltaLio.Services.OsmCommandClient
 
             // Smart ids are read when no module filter is given or the filter includes Cpx.
             // Otherwise only gateways can be read.
-            var ids = modules == null || modules != null && modules.Contains(DeviceModule.Cpx) 
-                ? _snapService.GetDevicesIds(SnapL_DeviceType.SNAP_DEVICE_SMART, SendAndRecieveIdsOSM)
+            var ids = modules == null || modules != null && modules.Contains(DeviceModule.SMART_HOME) 
+                ? _snapService.GetDevicesIds(SnapL_DeviceType.DEVICE_Z, SendAndRecieveIdsOSM)
                 : new List<uint>();
             var deviceIds = ids.ToList();
 
@@ -40,7 +40,7 @@ namespace GaltaLio.Services.OsmCommandClient
             {
                 // Gateway ids come first, then smart ids, so progress and requests follow that
                 // order.
-                deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.SNAP_DEVICE_GATEWAY, SendAndRecieveIdsOSM)
+                deviceIds = _snapService.GetDevicesIds(SnapL_DeviceType.DEVICE_h, SendAndRecieveIdsOSM)
                     .Concat(ids)
                     .ToList();
             }

@@ -76,7 +76,7 @@ namespace GaltaLio.Services.OsmCommandClient
 
             switch (deviceType)
             {
-                case SnapL_DeviceType.SNAP_DEVICE_REMOTECONTROLLER:
+                case SnapL_DeviceType.DEVICE_U:
                     // Remote controllers and smart tags share one type, as do wireless inputs and
                     // outputs.
                     addedDevices.AddRange(cpxDevice.RemoteControllers);
@@ -84,14 +84,14 @@ namespace GaltaLio.Services.OsmCommandClient
 
                     break;
 
-                case SnapL_DeviceType.SNAP_DEVICE_INPUT:
+                case SnapL_DeviceType.DEVICE_R:
                     addedDevices.AddRange(cpxDevice.WirelessInputs);
                     addedDevices.AddRange(cpxDevice.WirelessOutputs);
 
                     break;
 
-                case SnapL_DeviceType.SNAP_DEVICE_OUTPUT:
-                case SnapL_DeviceType.SNAP_DEVICE_SMART:
+                case SnapL_DeviceType.DEVICE_o:
+                case SnapL_DeviceType.DEVICE_Z:
                 default:
                     return;
             }

@@ -13,7 +13,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
 	/// </summary>
 	public class Cpx200NBLeftMenuFactory : ILeftMenuFactory
 	{
-		public DeviceType Type => DeviceType.CPX200_NB;
+		public DeviceType Type => DeviceType.CPX200NB;
 
 		/// <summary>
 		/// Every call builds new view models through the IoC container, so the menu should be built

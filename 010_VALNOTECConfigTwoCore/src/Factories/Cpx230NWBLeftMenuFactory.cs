@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// The factory for a device is chosen by this value, so no two factories should return the
         /// same DeviceType.
         /// </summary>
-        public DeviceType Type => DeviceType.Cpx230NoRf;
+        public DeviceType Type => DeviceType.CPX230NWB;
 
         /// <summary>
         /// Every call builds new view models through IoCConstruct, so calling this again gives new

@@ -17,9 +17,9 @@ namespace VALNOTEC.Config.Two.Core.Factories
     {
         /// <summary>
         /// GetLeftMenuItems is tied to this device type. Only this factory should return
-        /// DeviceType.Cpx300.
+        /// DeviceType.CPX300W.
         /// </summary>
-        public DeviceType Type => DeviceType.Cpx300;
+        public DeviceType Type => DeviceType.CPX300W;
 
         /// <summary>
         /// New view models are built on every call. The one exception is Smart Home, which comes

@@ -16,10 +16,10 @@ namespace VALNOTEC.Config.Two.Core.Factories
     public class Epx400A20CULeftMenuFactory : ILeftMenuFactory
     {
         /// <summary>
-        /// Only this factory should return DeviceType.Epx400A20CU, because the factory for a device
+        /// Only this factory should return DeviceType.EPX400A20CU, because the factory for a device
         /// is chosen by this value.
         /// </summary>
-        public DeviceType Type => DeviceType.Epx400A20CU;
+        public DeviceType Type => DeviceType.EPX400A20CU;
 
         /// <summary>
         /// Each call constructs new transmitter view models through IoCConstruct.

@@ -19,7 +19,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// LeftMenuFactory compares this value with the device type and uses the first factory that
         /// matches. Two factories that return the same value would leave the later one unreachable.
         /// </summary>
-        public DeviceType Type => DeviceType.EPX_400;
+        public DeviceType Type => DeviceType.EPX400;
 
         #endregion
 

@@ -20,7 +20,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Each factory must return a different type value here, because LeftMenuFactory returns
         /// the menu from the first factory whose value matches.
         /// </summary>
-        public DeviceType Type => DeviceType.EPX_400_XC;
+        public DeviceType Type => DeviceType.EPX400XC;
 
         #endregion
 

@@ -19,7 +19,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// The value returned here is the only thing that selects this factory in LeftMenuFactory.
         /// It must not be the same as another factory's type.
         /// </summary>
-        public DeviceType Type => DeviceType.LX_20_B;
+        public DeviceType Type => DeviceType.LX20B;
 
         #endregion
 

@@ -22,7 +22,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Key this factory is matched on; it must stay unique among ILeftMenuFactory
         /// implementations, or two factories would claim the same model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx2M;
+        public DeviceType Type => DeviceType.LX2M;
 
         /// <summary>
         /// Every call builds a fresh list and asks the IoC container to construct every screen view

@@ -19,7 +19,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// <summary>
         /// Key this factory is matched on; it must not be shared with another ILeftMenuFactory.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx2NB;
+        public DeviceType Type => DeviceType.LX2NB;
 
         /// <summary>
         /// Builds a new list per call, constructing each screen's view model through the IoC

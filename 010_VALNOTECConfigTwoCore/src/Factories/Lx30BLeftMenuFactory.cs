@@ -20,7 +20,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// <summary>
         /// Key this factory is matched on; it must be unique among the menu factories.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx30B;
+        public DeviceType Type => DeviceType.LX30B;
 
         /// <summary>
         /// Each call returns a new list and constructs every screen's view model immediately

@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// The device type this factory answers for. A factory is presumably picked by matching
         /// this value, so two factories returning the same type would compete for one model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx3_NB;
+        public DeviceType Type => DeviceType.LX3NB;
 
         /// <summary>
         /// Builds a fresh list on every call, so each view model is constructed anew through the

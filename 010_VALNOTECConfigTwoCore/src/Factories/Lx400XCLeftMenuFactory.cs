@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Must stay unique among the factories, since this value ties the menu to the connected
         /// device model.
         /// </summary>
-        public DeviceType Type => DeviceType.Lx4XX_C;
+        public DeviceType Type => DeviceType.LX400XC;
 
         /// <summary>
         /// Each call constructs every view model again through the IoC container, so calling this

@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
         /// Identifies the device model this menu belongs to. A copy of this class reused for a new
         /// model must change this value, or two factories would claim the same type.
         /// </summary>
-        public DeviceType Type => DeviceType.Px200_NB;
+        public DeviceType Type => DeviceType.PX200NB;
 
         /// <summary>
         /// Returns a newly built list with freshly constructed view models on every call. The

@@ -21,7 +21,7 @@ namespace VALNOTEC.Config.Two.Core.Models
         protected AppConfigurationBase()
         {
             OsmConnections = new List<OsmConnection>();
-            ConnectionType = ConnectionType.AirConnection;
+            ConnectionType = ConnectionType.SpProg;
         }
     }
 }

@@ -202,7 +202,7 @@ namespace VALNOTEC.Config.Two.Core.Models
         /// <summary>
         /// Zero or less means no output is mapped, which hides the output number.
         /// </summary>
-        public int OutputNumber => SectionValue.GetValueIfAny(ExtraSections, SectionType.MapOfChanlWiredPAS);
+        public int OutputNumber => SectionValue.GetValueIfAny(ExtraSections, SectionType.LineOut);
         public bool DisplayOutputNumber => OutputNumber > 0;
 
         public MonitorDeviceItem(IWirelessDeviceService wirelessDeviceService, IColorService colorService, IParserService parserService)
@@ -232,7 +232,7 @@ namespace VALNOTEC.Config.Two.Core.Models
         /// Tampered wins over any other state, whether it comes from State or from the package
         /// tamper bit.
         /// </summary>
-        private void UpdateFullState() => FullState = State == MonitorDeviceState.Tampered || _isExtraTampered ? MonitorDeviceState.Tampered : State;
+        private void UpdateFullState() => FullState = State == MonitorDeviceState.Tamper || _isExtraTampered ? MonitorDeviceState.Tamper : State;
 
         private string GetZoneModeInfo()
         {
@@ -286,16 +286,16 @@ namespace VALNOTEC.Config.Two.Core.Models
                     Text = Resource.LowBatteryWarning
                 });
 
-                SetAdditionalState(MonitorDeviceExtraState.LowBattery, true);
+                SetAdditionalState(MonitorDeviceExtraState.BatteryLow, true);
             }
             else
             {
-                SetAdditionalState(MonitorDeviceExtraState.LowBattery, false);
+                SetAdditionalState(MonitorDeviceExtraState.BatteryLow, false);
             }
 
             // The package tamper is shown only when State is not already Tampered, so it is never
             // listed twice.
-            if (zoneByte.Tamper && State != MonitorDeviceState.Tampered)
+            if (zoneByte.Tamper && State != MonitorDeviceState.Tamper)
             {
                 additionalStates.Add(new MonitorDeviceColoredText
                 {
@@ -328,11 +328,11 @@ namespace VALNOTEC.Config.Two.Core.Models
                     Text = Resource.ServiceTime
                 });
 
-                SetAdditionalState(MonitorDeviceExtraState.ServiceTime, true);
+                SetAdditionalState(MonitorDeviceExtraState.Service, true);
             }
             else
             {
-                SetAdditionalState(MonitorDeviceExtraState.ServiceTime, false);
+                SetAdditionalState(MonitorDeviceExtraState.Service, false);
             }
 
             return additionalStates;
@@ -366,14 +366,14 @@ namespace VALNOTEC.Config.Two.Core.Models
         {
             if (locked)
             {
-                State = MonitorDeviceState.Locked;
+                State = MonitorDeviceState.Lock;
             }
             else if (tampered)
             {
                 // A real tamper state replaces the package tamper, so the extra flag and its text
                 // line are dropped.
                 _isExtraTampered = false;
-                State = MonitorDeviceState.Tampered;
+                State = MonitorDeviceState.Tamper;
                 var coloredText = AdditionalStates.FirstOrDefault(s =>s.Text == Resource.Tamper);
                 if (coloredText != null) AdditionalStates.Remove(coloredText);
             }
@@ -391,16 +391,16 @@ namespace VALNOTEC.Config.Two.Core.Models
                     // which works without one.
                     if (!hasAssignedPartition && !is24Detector)
                     {
-                        State = MonitorDeviceState.Unassigned;
+                        State = MonitorDeviceState.Unused;
                     }
                     else
                     {
-                        State = DisplayOutputNumber ? MonitorDeviceState.AssignedOutput : MonitorDeviceState.Undefined;
+                        State = DisplayOutputNumber ? MonitorDeviceState.AssignedOutput : MonitorDeviceState.NoInformation;
                     }
                 }
                 else
                 {
-                    State = DisplayOutputNumber ? MonitorDeviceState.AssignedOutput : MonitorDeviceState.Undefined;
+                    State = DisplayOutputNumber ? MonitorDeviceState.AssignedOutput : MonitorDeviceState.NoInformation;
                 }
             }
         }

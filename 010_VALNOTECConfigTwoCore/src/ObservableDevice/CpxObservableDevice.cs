@@ -178,7 +178,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice
         /// SIA is the protocol when nothing else is set; the constructors do not read it from the
         /// device.
         /// </summary>
-        public MonitoringStationProtocolType ProtocolType { get; set; } = MonitoringStationProtocolType.SIA;
+        public MonitoringStationProtocolType ProtocolType { get; set; } = MonitoringStationProtocolType.SiaIpDc09;
         public bool IsDualSim { get; set; }
         public bool ConfigurationWasChanged { get; set; }
         public int AccessCodeLength { get; set; }

@@ -172,7 +172,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice
         /// <summary>
         /// Starts as TCP; the constructor taking a device does not change it.
         /// </summary>
-        public MonitoringStationProtocolType ProtocolType { get; set; } = MonitoringStationProtocolType.Tcp;
+        public MonitoringStationProtocolType ProtocolType { get; set; } = MonitoringStationProtocolType.ValnotecOsm;
 
         public bool IsDualSim { get; set; }
 

@@ -89,12 +89,12 @@ namespace VALNOTEC.Config.Two.Core.Services
         public void SetServiceOrInstallerCode(uint serialNumber, DeviceType type, string code)
         {
             var family_type = Device.DeviceTypeToFamilyType(type);
-            if (family_type == FamilyType.ControlPanel)
+            if (family_type == FamilyType.CP)
             {
                 _lastControlPanelSerialNumber = serialNumber;
                 _lastControlPanelCode = code;
             }
-            else if (family_type == FamilyType.Transmitter || family_type == FamilyType.Receiver)
+            else if (family_type == FamilyType.LX || family_type == FamilyType.PX)
             {
                 _lastTransmitterSerialNumber = serialNumber;
                 _lastTransmitterCode = code;
@@ -115,13 +115,13 @@ namespace VALNOTEC.Config.Two.Core.Services
         public string GetServiceOrInstallerCode(uint serialNumber, DeviceType type)
         {
             var family_type = Device.DeviceTypeToFamilyType(type);
-            if (family_type == FamilyType.ControlPanel)
+            if (family_type == FamilyType.CP)
             {
                 if (serialNumber != _lastControlPanelSerialNumber)
                     return Device.DefaultServiceCodeForFamily(family_type);
                 return _lastControlPanelCode;
             }
-            else if (family_type == FamilyType.Transmitter || family_type == FamilyType.Receiver)
+            else if (family_type == FamilyType.LX || family_type == FamilyType.PX)
             {
                 if (serialNumber != _lastTransmitterSerialNumber)
                     return Device.DefaultServiceCodeForFamily(family_type);
@@ -204,13 +204,13 @@ namespace VALNOTEC.Config.Two.Core.Services
         {
             switch (_baseConfig.ConnectionType)
             {
-                case ConnectionType.TcpIpOsm:
+                case ConnectionType.OsmServer:
                     Mvx.IoCProvider.LazyConstructAndRegisterSingleton<IConnectionService, OsmConnectionService>();
                     break;
                 default:
                     // Only types from the default value up to one past TcpIpOsm register the other
                     // service; any value outside that range registers nothing.
-                    if (_baseConfig.ConnectionType >= default(ConnectionType) && _baseConfig.ConnectionType <= ConnectionType.TcpIpOsm + 1)
+                    if (_baseConfig.ConnectionType >= default(ConnectionType) && _baseConfig.ConnectionType <= ConnectionType.OsmServer + 1)
                         Mvx.IoCProvider.LazyConstructAndRegisterSingleton<IConnectionService, SnapConnectionService>();
                     break;
             }
@@ -231,7 +231,7 @@ namespace VALNOTEC.Config.Two.Core.Services
         /// </summary>
         public OsmDeviceConnection GetOsmConnectionParams()
         {
-            if (_baseConfig.ConnectionType != ConnectionType.TcpIpOsm)
+            if (_baseConfig.ConnectionType != ConnectionType.OsmServer)
                 return null;
 
             var connectionObj = _baseConfig.OsmConnections.SingleOrDefault(e => e.Id.Equals(_baseConfig.ConnectionId));

@@ -421,7 +421,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         // on a wireless type being chosen before the dialog reaches AddCommand.
                         var type = this.CurrentWirelessDeviceType.Value;
 
-                        if (type == WirelessDeviceType.KeyPad)
+                        if (type == WirelessDeviceType.Keypad)
                         {
                             var device = this._wirelessDeviceService.GetDeviceInstance(this.WirelessSerialNumber);
                             return new NewWirelessKeypad

@@ -312,7 +312,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             #endregion
 
             var watchdog = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config,
-                WatchdogType.GPRSWatchdog);
+                WatchdogType.Gprs);
 
             WatchdogAssistant.SetWatchdogControls(_isGprsWatchdog, _gprsReactAfterInactivityTime,
                 _resetDevice, watchdog);
@@ -675,16 +675,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Watchdog BRAMKI GPRS
 
             var watchdog = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config,
-                (int)WatchdogType.GPRSWatchdog);
+                (int)WatchdogType.Gprs);
 
             var watchdogStructure = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam,
-                TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.GPRSWatchdog,
+                TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Gprs,
                 watchdog, _isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice);
 
             _memoryMapService.SetParam(config, watchdogStructure);
 
             // The SMS channel is told about the change because it uses the same profiles.
-            _messenger.Publish(new ConnectionProfilesChangedMessage(this, ChannelType.SMS));
+            _messenger.Publish(new ConnectionProfilesChangedMessage(this, ChannelType.Sms));
 
             _logger.Info($"{this} updated context");
         }
@@ -752,7 +752,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var viewModel = Mvx.IoCProvider.IoCConstruct<RemoveItemsDialogViewModel>();
 
             // Here -1 is passed as the item count. The other branch passes the real count.
-            if (_context.CurrentContext.ChannelTypes.Any(c => c.Type == ChannelType.SMS))
+            if (_context.CurrentContext.ChannelTypes.Any(c => c.Type == ChannelType.Sms))
             {
                 viewModel.Title = modelsCollection.Count() > 1 ?
                     $"{GaltaLio.Resources.Resource.ProfilesUsedInTheSmsModeChannel}" :

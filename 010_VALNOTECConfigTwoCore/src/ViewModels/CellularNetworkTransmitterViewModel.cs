@@ -651,7 +651,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _backupDisconnectAfter.LoadValueFrom((double)backupDisconnectAfter);
             }
             //  Link Control
-            var watchdogServer = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(map, WatchdogType.Server);
+            var watchdogServer = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(map, WatchdogType.Gprs);
             VALNOTEC.Config.Two.Core.Utils.WatchdogAssistant.SetWatchdogControls(_isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice, watchdogServer);
             // These controls get a wired-only flag and tooltip taken from the device's
             // capabilities. The flag is re-applied on every configuration load because the context
@@ -766,8 +766,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var backupDisconnectAfter = _backupDisconnectAfter.SelectedValueInCustomValueType.Value;
             _memoryMapService.SetParam<TransmitterDisconnectBackupServerAfterTime>(map, (uint)backupDisconnectAfter.SecondsToTenMiliseconds());
             //  Link Control
-            var watchdogServerOptions = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(map, (int)WatchdogType.Server);
-            var watchdogSettingsServerParam = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Server,
+            var watchdogServerOptions = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(map, (int)WatchdogType.Gprs);
+            var watchdogSettingsServerParam = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Gprs,
                 watchdogServerOptions, _isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice);
             _memoryMapService.SetParam(map, watchdogSettingsServerParam);
             _logger.Info($"{this} updated context");

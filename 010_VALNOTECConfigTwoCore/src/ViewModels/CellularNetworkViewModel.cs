@@ -97,7 +97,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public bool IsShown { get; set; } = false;
 
-        public ChannelType ChannelType => ChannelType.Cellular;
+        public ChannelType ChannelType => ChannelType.CellularNetwork;
 
         /// <summary>
         /// The password and port items are built after the plain items because they take
@@ -578,7 +578,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             var watchdogParams = _memoryMapService
-                .GetParam<CpxWatchdogSettingsParam>(config,WatchdogType.GPRS);
+                .GetParam<CpxWatchdogSettingsParam>(config,WatchdogType.Gprs);
 
             WatchdogAssistant.SetWatchdogControls<CpxWatchdogTimeoutParam, CpxWatchdogOptionsParam>
                 (_isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice, watchdogParams);
@@ -663,7 +663,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _channel = _context
                 .ObservableDevice
                 .MonitoringChannels
-                .SingleOrDefault(e => e.Type == ChannelType.Cellular) as CellularNetworkChannel;
+                .SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) as CellularNetworkChannel;
         }
 
         /// <summary>
@@ -692,13 +692,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _channel = _context
                 .ObservableDevice
                 .MonitoringChannels
-                .SingleOrDefault(e => e.Type == ChannelType.Cellular) as CellularNetworkChannel;
+                .SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) as CellularNetworkChannel;
 
             var config = device.Config;
 
             // When the device has no cellular monitoring channel, the primary server address and
             // port are cleared in the map instead of being saved.
-            if (_context.ObservableDevice.MonitoringChannels.Count(e=>e.Type== ChannelType.Cellular) > 0)
+            if (_context.ObservableDevice.MonitoringChannels.Count(e=>e.Type== ChannelType.CellularNetwork) > 0)
             {
                 if (!validates || ValidatorAssistant.AllFieldsValidates(_primaryAddress, _primaryPortNumber))
                 {
@@ -779,7 +779,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             var watchdogParams = WatchdogAssistant
                 .GetWatchdogParams<CpxWatchdogSettingsParam, CpxWatchdogTimeoutParam, CpxWatchdogOptionsParam>
-                (WatchdogType.GPRS, _isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice);
+                (WatchdogType.Gprs, _isGprsWatchdog, _gprsReactAfterInactivityTime, _resetDevice);
 
             _memoryMapService.SetParam(config, watchdogParams);
             _logger.Info($"{this} updated context");

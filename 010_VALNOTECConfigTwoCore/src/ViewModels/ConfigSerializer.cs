@@ -41,7 +41,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var deviceService = new DeviceService(new WirelessDeviceService(null), memoryMapService, new BinarySerializeService(), parserService);
                 var emiData = File.ReadAllBytes(filePathRead);
                 var emiConfig = emiService.Deserialize(emiData);
-                var device = deviceService.CreateNewDevice(emiConfig, AuthorizationType.EnterMasterCode, false);
+                var device = deviceService.CreateNewDevice(emiConfig, AuthorizationType.Admin, false);
 
                 // A mismatched code returns without writing, so no output file is created and the
                 // caller gets no error.

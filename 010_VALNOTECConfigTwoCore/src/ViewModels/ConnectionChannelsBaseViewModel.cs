@@ -186,7 +186,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 
                 if (_noActions) return;
-                ChangeChannelState(ChannelType.SmsMode, _isSms.Checked);
+                ChangeChannelState(ChannelType.Sms, _isSms.Checked);
             };
             _isGprsUmtsLte.ChangeStateAction = () =>
             {
@@ -239,7 +239,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         Priority = priority > 0 ? priority : (byte)(index + 1)
                     };
                     break;
-                case ChannelType.SmsMode:
+                case ChannelType.Sms:
                     _isSms.Checked = true;
 
                     index = _channelsGroup.Items.ToList().IndexOf(_isSms);
@@ -310,7 +310,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             if (listItemModel.Equals(_isSms))
             {
-                var channel = _selectedChannels.FirstOrDefault(e => e.Type == ChannelType.SmsMode);
+                var channel = _selectedChannels.FirstOrDefault(e => e.Type == ChannelType.Sms);
                 priority = channel?.Priority ?? int.MaxValue;
             }
 
@@ -398,7 +398,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         index = _channelsGroup.Items.ToList().IndexOf(_isGprsUmtsLte);
                         selectedChannel.Priority = (byte)(index+1);
                         break;
-                    case ChannelType.SmsMode:
+                    case ChannelType.Sms:
                         index = _channelsGroup.Items.ToList().IndexOf(_isSms);
                         selectedChannel.Priority = (byte)(index+1);
                         break;
@@ -424,7 +424,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 case ChannelType.CellularNetwork:
                     _isGprsUmtsLte.Checked = false;
                     break;
-                case ChannelType.SmsMode:
+                case ChannelType.Sms:
                     _isSms.Checked = false;
                     break;
             }

@@ -39,13 +39,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // stored as the SMS priority. Any type not listed returns null.
             switch (type)
             {
-                case ChannelType.GSM:
+                case ChannelType.Sms:
                     result = _memoryMapService.GetParam<TransmitterSmsPriority>(config);
                     break;
                 case ChannelType.Ethernet:
                     result = _memoryMapService.GetParam<TransmitterEthernetPriority>(config);
                     break;
-                case ChannelType.Cellular:
+                case ChannelType.CellularNetwork:
                     result = _memoryMapService.GetParam<TransmitterCellularNetworkPriority>(config);
                     break;
                 case ChannelType.Wifi:

@@ -50,13 +50,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ByteParam param = null;
             switch (type)
             {
-                case ChannelType.SMS:
+                case ChannelType.Sms:
                     param = _memoryMapService.GetParam<CpxSmsPriority>(config);
                     break;
                 case ChannelType.Ethernet:
                     param = _memoryMapService.GetParam<CpxEthernetPriority>(config);
                     break;
-                case ChannelType.Cellular:
+                case ChannelType.CellularNetwork:
                     param = _memoryMapService.GetParam<CpxCellularNetworkPriority>(config);
                     break;
                 case ChannelType.Wifi:

@@ -95,7 +95,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // A Blank type, or a repeat of the current type, keeps the existing device and support
             // flags. The Blank device is never used as the current one.
-            if (_currentDeviceType != message.Type && message.Type != DeviceType.Blank)
+            if (_currentDeviceType != message.Type && message.Type != DeviceType.None)
             {
                 _currentDeviceType = message.Type;
                 // A fresh blank device of the reported type serves only as the source of counts
@@ -178,7 +178,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var oldBasicInfo = GetOutputBasicInfo(output);
                 // Any output that is not on is shown as Fault. Outputs have no separate idle state
                 // here.
-                output.State = statusMonitorEvent.IsOutputOn(key) ? OutputState.Alarm : OutputState.Fault;
+                output.State = statusMonitorEvent.IsOutputOn(key) ? OutputState.On : OutputState.Off;
                 CheckIfOutputBasicInfoWasChanged(output, key, oldBasicInfo);
             }
         }
@@ -368,7 +368,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     var oldBasicInfo = GetOutputBasicInfo(output);
                     if (key < outputAlarmStatusPackage.OutputsAlarmed.Count())
                     {
-                        output.State = outputAlarmStatusPackage.OutputsAlarmed[key] ? OutputState.Alarm : OutputState.Fault;
+                        output.State = outputAlarmStatusPackage.OutputsAlarmed[key] ? OutputState.On : OutputState.Off;
                         CheckIfOutputBasicInfoWasChanged(output, key, oldBasicInfo);
                     }
                 }
@@ -380,7 +380,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // the zone keeps its current state.
                     if (zone.DisplayOutputNumber)
                     {
-                        zone.State = outputAlarmStatusPackage.OutputsAlarmed[zone.OutputNumber - 1] ? MonitorDeviceState.Alarm : zone.State;
+                        zone.State = outputAlarmStatusPackage.OutputsAlarmed[zone.OutputNumber - 1] ? MonitorDeviceState.Violation : zone.State;
 
                     }
                 }

@@ -207,7 +207,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly ComboBoxListItemModel _networkParameterIP = new ComboBoxListItemModel
         {
             Text = Resource.Ip,
-            ComboBoxItems = new List<object> { IpType.Fixed, IpType.Dhcp },
+            ComboBoxItems = new List<object> { IpType.Static, IpType.DHCP },
             IsVisible = false
         };
         private readonly TextListItemModel _networkParameterAddress = new TextListItemModel(TextListItemModel.ValueMaxLength_15)
@@ -638,7 +638,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _canShowAccessToModifyUsersDialog = false;
             // If the device has no user in the Admin category, this is null and CheckCode reads
             // adminUser.Code.
-            IUser adminCode = _context.ObservableDevice.Users.FirstOrDefault(user => user.Category == UserCategoryType.Admin);
+            IUser adminCode = _context.ObservableDevice.Users.FirstOrDefault(user => user.Category == UserCategoryType.Administrator);
             // A refused or cancelled check restores the previous checkbox state, so the option
             // changes only with a valid admin code.
             if (!await CheckCode(adminCode))
@@ -770,7 +770,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             uint signalDuration = _memoryMapService.GetParam<CpxChirpOptionsSignalDuration>(config).Value.TenMilisecondsToMiliseconds();
             _signalDuration.LoadValueFrom(signalDuration, false);
             var cpxWatchdogSettingsParam = _memoryMapService.GetParam<CpxWatchdogSettingsParam>(
-                    config, WatchdogType.GSM);
+                    config, WatchdogType.Gsm);
             WatchdogAssistant.SetWatchdogControls(_isGsmWatchdog, _gsmReactAfterInactivityTime,
                     _gsmResetDevice, cpxWatchdogSettingsParam);
             double reportPowerFailureLongerThan = _memoryMapService.GetParam<CpxDetectionPowerFailureAfterTime>(config).Value.TenMilisecondsToSeconds();
@@ -800,7 +800,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             _serviceCode.Value = _memoryMapService.GetParam<CpxServiceCode>(config).Value;
             _intallerCode.Value = _memoryMapService.GetParam<CpxInstallerCode>(config).Value;
-            if (Support.Locks.Contains(LockType.HttpServer))
+            if (Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 // The WWW lock checkbox is the inverse of the panel's embedded HTTP server flag.
                 // Checked means the server is disabled, and UpdateContext inverts it the same way.
@@ -891,7 +891,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 LocksGroup.Items.Remove(_isPremisesLock);
             }
-            if (Support.Locks.Contains(LockType.Defaults))
+            if (Support.Locks.Contains(LockType.DefaultsRestoral))
             {
                 _isDefaultsRestoralLock.Checked = systemOptions.IsDefaultsRestoralLock;
             }
@@ -899,7 +899,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 LocksGroup.Items.Remove(_isDefaultsRestoralLock);
             }
-            if (Support.Locks.Contains(LockType.Communication))
+            if (Support.Locks.Contains(LockType.CommunicationParameters))
             {
                 var cpxCommunicationParametersLock = _memoryMapService.GetParam<CpxCommunicationParametersLock>(config);
                 _isCommunicationParametersLock.Checked = cpxCommunicationParametersLock.IsLock;
@@ -1076,7 +1076,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _memoryMapService.SetParam<CpxChirpOptionsSignalDuration>(config, 
                 ((uint)chirpDurationValue.MilisecondsToTenMiliseconds()));
             var cpxWatchdogSettingsParam = WatchdogAssistant.GetWatchdogParams<CpxWatchdogSettingsParam,
-                CpxWatchdogTimeoutParam, CpxWatchdogOptionsParam>(WatchdogType.GSM, 
+                CpxWatchdogTimeoutParam, CpxWatchdogOptionsParam>(WatchdogType.Gsm, 
                 _isGsmWatchdog, _gsmReactAfterInactivityTime, _gsmResetDevice);
             _memoryMapService.SetParam(config, cpxWatchdogSettingsParam);
             var reportPowerFailureLongerThanValue = _reportPowerFailureLongerThan.SelectedValueInCustomValueType.Value;
@@ -1089,7 +1089,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 _memoryMapService.SetParam<CpxInstallerCode>(config, _intallerCode.Value);
             }
-            if (Support.Locks.Contains(LockType.HttpServer))
+            if (Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 var globalOptions = _memoryMapService.GetParam<CpxGlobalOptions>(config);
                 globalOptions.IsEmbeddedHttpServer = !_embeddedWWWServer.Checked;
@@ -1138,7 +1138,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 systemOptions.IsPremisesLock = _isPremisesLock.Checked;
             }
-            if (Support.Locks.Contains(LockType.Defaults))
+            if (Support.Locks.Contains(LockType.DefaultsRestoral))
             {
                 systemOptions.IsDefaultsRestoralLock = _isDefaultsRestoralLock.Checked;
             }
@@ -1146,7 +1146,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // separately below, and only for panels that support it.
             systemOptions.IsAfterDisarmingDisableAlarmHistoryNotification = !((TimeElement)_alarmHistoryNotificationDisablingDelay.SelectedItem == TimeElement.NotUsed);
             _memoryMapService.SetParam(config, systemOptions);
-            if (Support.Locks.Contains(LockType.Communication))
+            if (Support.Locks.Contains(LockType.CommunicationParameters))
             {
                 var cpxCommunicationParametersLock = _memoryMapService.GetParam<CpxCommunicationParametersLock>(config);
                 cpxCommunicationParametersLock.IsLock = _isCommunicationParametersLock.Checked;

@@ -198,7 +198,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// This is false until a description event names a recognized type, and it is also false
         /// while Type still holds its default value.
         /// </summary>
-        public bool IsDeviceDetected => Type != GaltaLio.Domain.Device.DeviceType.NotRecognized;
+        public bool IsDeviceDetected => Type != GaltaLio.Domain.Device.DeviceType.None;
 
         private DeviceSupportedProperties _support;
 
@@ -252,7 +252,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _support = null;
 
-            ServerStatus = ServerStatusType.NotConnected;
+            ServerStatus = ServerStatusType.Disconnected;
             ChannelsState = new ObservableCollection<ChannelStateModel>();
 
             InitializeControls();

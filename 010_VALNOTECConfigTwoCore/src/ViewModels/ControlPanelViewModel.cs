@@ -134,7 +134,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 return;
             }
 
-            if (_appConfigurationService.GetConnectionType() == ConnectionType.Osm)
+            if (_appConfigurationService.GetConnectionType() == ConnectionType.OsmServer)
             {
                 ShowErrorDialog(Resource.MonitorOsmServerConnectionNotSupported);
                 return;

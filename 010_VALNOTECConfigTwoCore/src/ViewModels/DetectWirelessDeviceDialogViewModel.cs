@@ -410,11 +410,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 switch (detectedWirelessDevice.Type)
                 {
-                    case WirelessDeviceType.Motion:
+                    case WirelessDeviceType.MotionDetector:
                     case WirelessDeviceType.Curtain:
                     case WirelessDeviceType.Passive:
                     case WirelessDeviceType.PassiveCurtain:
-                    case WirelessDeviceType.Door:
+                    case WirelessDeviceType.MagneticContact:
                     case WirelessDeviceType.LeakageSensor:
                     {
                         // Each device type takes its slot number from its own service. A full slot
@@ -423,7 +423,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         detectedWirelessDevice.Number = _inputService.GetAvailableWirelessLineId();
                     }
                         break;
-                    case WirelessDeviceType.SmartTags:
+                    case WirelessDeviceType.SmartTag:
                     {
                         detectedWirelessDevice.Number = _smartTagService.GetFirstIndex();
                     }
@@ -431,7 +431,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     case WirelessDeviceType.RemoteController:
                     {
                         // The sync counter is reset only for legacy-radio remotes.
-                        if (detectedWirelessDevice.RadioType == RadioType.Legacy)
+                        if (detectedWirelessDevice.RadioType == RadioType.Radio433)
                             detectedWirelessDevice.KeeloqCounter.Sync = 0;
                         detectedWirelessDevice.Number = _remoteControllerService.GetFirstIndex();
                     }

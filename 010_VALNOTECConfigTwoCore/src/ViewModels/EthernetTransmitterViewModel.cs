@@ -113,7 +113,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 				Text = Resource.Ip,
 				ComboBoxItems = new List<object> {
 					IpType.Static,
-					IpType.Dhcp
+					IpType.DHCP
 				}
 			};
 			_networkParameterAddress = new TextListItemModel(15) {
@@ -503,7 +503,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			} else {
 				_backupDisconnectAfter.LoadValueFrom(disconnectBackupAfter, false);
 			}
-			var watchdog = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.Connection);
+			var watchdog = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.Ethernet);
 			WatchdogAssistant.SetWatchdogControls(_isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice, watchdog);
 
 			// These settings get a wired-only flag and a tooltip, based on whether the device
@@ -603,7 +603,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			// the current controls before being written back.
 			var options2 = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
 			var watchdog = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(
-				WatchdogType.Connection, options2, _isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice);
+				WatchdogType.Ethernet, options2, _isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice);
 			_memoryMapService.SetParam(config, watchdog);
 			// Options are written last, so the primary-first flag changed above is stored along
 			// with the rest.

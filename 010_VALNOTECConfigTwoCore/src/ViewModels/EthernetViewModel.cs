@@ -44,7 +44,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly TextListItemModel _backupServerAddress = new TextListItemModel(31) { Text = Resources.Resource.Address, IsVisible = false, ValueRegexAction = Functions.IsValidBasicText, Hint = Resources.Resource.ServerAddressHint };
         private readonly TextNumericPortListItemModel _backupServerPortNumber;
 
-        private readonly ComboBoxListItemModel _networkParameterIP = new ComboBoxListItemModel { Text = Resources.Resource.Ip, ComboBoxItems = new List<object> { IpType.Dhcp, IpType.Manual } };
+        private readonly ComboBoxListItemModel _networkParameterIP = new ComboBoxListItemModel { Text = Resources.Resource.Ip, ComboBoxItems = new List<object> { IpType.DHCP, IpType.Static } };
         private readonly TextListItemModel _networkParameterAddress = new TextListItemModel(15) { Text = Resources.Resource.AddressIP, IsVisible = false, ValueRegexAction = Functions.IsValidBasicText, Hint = Resources.Resource.AddressIPHint };
         private readonly TextListItemModel _networkParameterMask = new TextListItemModel(15) { Text = Resources.Resource.Mask, IsVisible = false, Hint = Resources.Resource.MaskHint };
         private readonly TextListItemModel _networkParameterGate = new TextListItemModel(15) { Text = Resources.Resource.Gate, IsVisible = false, Hint = Resources.Resource.GateHint };

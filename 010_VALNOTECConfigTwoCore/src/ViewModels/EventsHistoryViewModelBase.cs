@@ -1056,7 +1056,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     List<LogEvent> eventsInserted = new List<LogEvent>();
                     foreach (var baseEvent in baseEvents)
                     {
-                        var t = _logService.GetEventName(baseEvent, EventsDirection.History);
+                        var t = _logService.GetEventName(baseEvent, EventsDirection.Reversed);
                         if (t == null || !t.Any())
                         {
                             continue;
@@ -1104,7 +1104,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     result = false;
 
                     var eventsInserted = 0;
-                    var leftEvents = _logService.GetEventName(null, EventsDirection.Left);
+                    var leftEvents = _logService.GetEventName(null, EventsDirection.Reversed);
                     if (leftEvents != null && leftEvents.Any())
                     {
                         WindowHelper.ExecuteOnGuiThread(() =>
@@ -1231,7 +1231,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _logService.LoadEventsListForDevice(type);
             foreach (var baseEvent in baseEvents)
             {
-                var t = _logService.GetEventName(baseEvent, EventsDirection.Left);
+                var t = _logService.GetEventName(baseEvent, EventsDirection.Reversed);
 
                 if (t != null)
                 {

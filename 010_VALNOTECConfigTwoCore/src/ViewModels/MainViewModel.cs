@@ -297,7 +297,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
 			WindowHelper.ExecuteOnGuiThread(() => {
 				switch(message.ProtocolType) {
-				case MonitoringStationProtocolType.Valnotec:
+				case MonitoringStationProtocolType.ValnotecOsm:
 					foreach (var valnotecTab in _valnotecProtocolTabs) {
 						if(LeftMenuTabs.Contains(valnotecTab))
 							continue;
@@ -329,7 +329,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 						LeftMenuTabs.Remove(siaDc09Tab);
 					}
 					break;
-				case MonitoringStationProtocolType.SiaDc09:
+				case MonitoringStationProtocolType.SiaIpDc09:
 					foreach (var siaDc09Tab in _siaDc09ProtocolTabs)
 					{
 						if(LeftMenuTabs.Contains(siaDc09Tab))
@@ -948,7 +948,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     var channel = _selectedChannels.FirstOrDefault(e => e.Type == connectionChannelViewModel.ChannelType);
                     // Under SIA DC-09, a channel tab that is also in the valnotec protocol list
                     // stays hidden even when its channel is selected.
-                    var skipChannel = _context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.SiaDc09 &&
+                    var skipChannel = _context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.SiaIpDc09 &&
 					                  _valnotecProtocolTabs.Contains(connectionChannel);
                     if (channel != null && !skipChannel)
                     {

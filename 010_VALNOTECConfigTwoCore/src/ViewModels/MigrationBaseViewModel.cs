@@ -152,7 +152,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
           var emi = EmiService.Deserialize(file);
           memoryMap = emi.Config;
-          newDevice = DeviceService.CreateNewDevice(emi, AuthorizationType.FullAccess, true);
+          newDevice = DeviceService.CreateNewDevice(emi, AuthorizationType.FirmwareUpdate, true);
           FromEmiConfig = emi;
         }
         else

@@ -196,7 +196,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private ComboBoxListItemModel _firstProtocol = new ComboBoxListItemModel
         {
             Text = Resource.Protocol,
-            ComboBoxItems = new List<object> { ProtocolType.Contact_ID, ProtocolType.SIA },
+            ComboBoxItems = new List<object> { ProtocolType.ContactID, ProtocolType.SIA },
         };
         private CheckableListItemModel _isFirstCrcChecking = new CheckableListItemModel
         {
@@ -242,7 +242,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private ComboBoxListItemModel _secondProtocol = new ComboBoxListItemModel
         {
             Text = Resource.Protocol,
-            ComboBoxItems = new List<object> { ProtocolType.Contact_ID, ProtocolType.SIA },
+            ComboBoxItems = new List<object> { ProtocolType.ContactID, ProtocolType.SIA },
         };
         private CheckableListItemModel _isSecondCrcChecking = new CheckableListItemModel
         {
@@ -293,11 +293,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
               {
                   // The direct cast requires SelectedItem to be a ProtocolType. A null selection
                   // would throw here.
-                  _isFirstCrcChecking.IsVisible = _isFirstDtmfPhoneNumber.Checked && (ProtocolType)_firstProtocol.SelectedItem == ProtocolType.Contact_ID;
+                  _isFirstCrcChecking.IsVisible = _isFirstDtmfPhoneNumber.Checked && (ProtocolType)_firstProtocol.SelectedItem == ProtocolType.ContactID;
               };
             _secondProtocol.ChangeStateAction = () =>
             {
-                _isSecondCrcChecking.IsVisible = _isSecondDtmfPhoneNumber.Checked && (ProtocolType)_secondProtocol.SelectedItem == ProtocolType.Contact_ID;
+                _isSecondCrcChecking.IsVisible = _isSecondDtmfPhoneNumber.Checked && (ProtocolType)_secondProtocol.SelectedItem == ProtocolType.ContactID;
             };
         }
 

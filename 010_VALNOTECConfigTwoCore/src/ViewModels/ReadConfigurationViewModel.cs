@@ -558,15 +558,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// </summary>
         private void AddConnectionChannelsBasingOnModules(IDevice originalDevice, IObservableDevice observableDevice)
         {
-            if (originalDevice.Modules.Contains(DeviceModule.Ethernet) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Ethernet)))
+            if (originalDevice.Modules.Contains(DeviceModule.ETH_PHY) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Ethernet)))
             {
                 observableDevice.MonitoringChannels.Add(new EthernetChannel() { Priority = 1 });
             }
-            if (originalDevice.Modules.Contains(DeviceModule.Gsm) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Gsm)))
+            if (originalDevice.Modules.Contains(DeviceModule.GSM_MODEM) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Sms)))
             {
                 observableDevice.MonitoringChannels.Add(new CellularNetworkChannel() { Priority = 2 });
             }
-            if (originalDevice.Modules.Contains(DeviceModule.Wifi) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Wifi)))
+            if (originalDevice.Modules.Contains(DeviceModule.WIFI_MODEM) && observableDevice.MonitoringChannels.All(c => !(c.Type == ChannelType.Wifi)))
             {
                 observableDevice.MonitoringChannels.Add(new WifiChannel() { Priority = 1 });
             }

@@ -283,7 +283,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The user index section is written only for an assigned user.
             if (RemoteController.User.Id != UserFactory.UnassignedUserId)
             {
-                RemoteController.AddOrUpdateSection(new SectionValue(SectionType.UserIndex, RemoteController.User.Id));
+                RemoteController.AddOrUpdateSection(new SectionValue(SectionType.UserNumber, RemoteController.User.Id));
             }
 
             CpxRemoteControllerUserNumber param =
@@ -312,13 +312,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _memoryMapService.SetParam(device.Config, param2);
 
-            RemoteController.AddOrUpdateSection(new SectionValue(SectionType.RemoteControllerButtons, param2.Value));
+            RemoteController.AddOrUpdateSection(new SectionValue(SectionType.RemoteFunctionsMasked, param2.Value));
 
             // Button function sections are numbered from 1 and are appended, so they are not
             // merged with existing entries.
             for (var i = 0; i < RemoteController.ButtonFunctions.Length; i++)
             {
-                RemoteController.SnapLSections.Add(new SectionValue(SectionType.RemoteControllerButtonFunction, i + 1,
+                RemoteController.SnapLSections.Add(new SectionValue(SectionType.RemoteFunction, i + 1,
                     RemoteController.ButtonFunctions[i].Value));
             }
 
@@ -326,7 +326,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (RemoteController.WirelessDevice.KeeloqCounter.Sync != 0 &&
                 RemoteController.WirelessDevice.RadioType != RadioType.None)
             {
-                RemoteController.AddOrUpdateSection(new SectionValue(SectionType.KeeloqCounter,
+                RemoteController.AddOrUpdateSection(new SectionValue(SectionType.SyncNumber,
                     RemoteController.WirelessDevice.KeeloqCounter.Sync));
             }
 

@@ -267,10 +267,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _connectionService = Mvx.IoCProvider.Resolve<IConnectionService>();
             switch (ControlMode)
             {
-                case SnapL_ControlPanelMode.PairWirelessDevice:
+                case SnapL_ControlPanelMode.PairSmart:
                     Title = Resource.PairingDevices;
                     break;
-                case SnapL_ControlPanelMode.UnpairWirelessDevice:
+                case SnapL_ControlPanelMode.UnpairSmart:
                     Title = Resource.UnpairingDevices;
                     break;
                 // Pair and unpair take their title from ControlMode; every other mode takes it
@@ -493,7 +493,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Runs synchronously on the worker thread that Task.Run started.
             SmartDevicesDetectModel result = connectionService.WritePairUnpairSmart(model, ControlMode);
 
-            if (ControlMode == SnapL_ControlPanelMode.PairWirelessDevice) {
+            if (ControlMode == SnapL_ControlPanelMode.PairSmart) {
                 // Assumes result and PacketData are set for pairing; the serial of the new device
                 // becomes ChangedDeviceId.
                 SmartDevice newSmartDevice = _smartDeviceService.CreateSmartDeviceFromSections(result.PacketData);
@@ -515,7 +515,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void WriteRemoveDevices() {
             IConnectionService connectionService = Mvx.IoCProvider.Resolve<IConnectionService>();
             WriteMemoryInputModel model = GetBasicWriteMemoryInputModel();
-            var data = connectionService.RemoveDevices(model, DevicesToRemove, SnapL_DeviceType.BaseModule);
+            var data = connectionService.RemoveDevices(model, DevicesToRemove, SnapL_DeviceType.DEVICE_Z);
             // If the result is not an ICollection<SmartDevice>, NewSmartDevices becomes null and
             // no device list is passed on close.
             NewSmartDevices = data as ICollection<SmartDevice>;

@@ -408,7 +408,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // An empty reply, or one whose first section is an error, ends the read silently, with
             // no snackbar and no model change.
-            if (!packets.Any() || packets.First().Type == SectionType.Error) return;
+            if (!packets.Any() || packets.First().Type == SectionType.Unknown) return;
 
             _messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.CorrectMessage(Resource.DeviceParametersWereReadSuccessfully)));
 
@@ -429,7 +429,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 case SmartDeviceClass.DoorWindow:
                     SmartDevice = new SmartDeviceDoorWindowObservable(smartDevice as SmartDeviceDoorWindow);
                     break;
-                case SmartDeviceClass.Pir:
+                case SmartDeviceClass.PIR:
                     SmartDevice = new SmartDevicePIRObservable(smartDevice as SmartDevicePIR);
                     break;
                 default:
@@ -450,8 +450,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var ids = SmartDevice.AdvancedParameters.Select(p => p.Id).ToArray();
             // Only the ids of the known advanced parameters are requested.
             var packets = await Mvx.IoCProvider.IoCConstruct<ReadConfigurationViewModel>().StartReadSmartDevice((uint)SmartDevice.SerialNumber, ids);
-            if (!packets.Any() || packets.First().Type == SectionType.Error) return;
-            foreach (var sectionValue in packets.Where(s => s.Type == SectionType.AdvancedParameter))
+            if (!packets.Any() || packets.First().Type == SectionType.Unknown) return;
+            foreach (var sectionValue in packets.Where(s => s.Type == SectionType.Z_WAVE_AdvancedParameter))
             {
                 var readParamFromPacket = _smartDeviceService.SectionValueToAdvancedParameter(sectionValue, SmartDevice.BaseDevice);
                 // A read value is applied only when it matches a known parameter and that
@@ -501,7 +501,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// </summary>
         private bool CheckForOSMConnection()
         {
-            if (_appConfigurationService.GetConnectionType() == ConnectionType.Server)
+            if (_appConfigurationService.GetConnectionType() == ConnectionType.OsmServer)
             {
                 ShowErrorDialog(Resource.SmartActionOsmServerConnectionNotSupported);
                 return true;

@@ -286,7 +286,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     case SmartDeviceClass.Thermostat:
                         deviceViewModel = Mvx.IoCProvider.IoCConstruct<SmartDeviceThermostatViewModel>();
                         break;
-                    case SmartDeviceClass.WallPlug:
+                    case SmartDeviceClass.Wallplug:
                         deviceViewModel = Mvx.IoCProvider.IoCConstruct<SmartDeviceWallplugViewModel>();
                         break;
                     case SmartDeviceClass.Dimmer:
@@ -298,7 +298,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     case SmartDeviceClass.PIR:
                         deviceViewModel = Mvx.IoCProvider.IoCConstruct<SmartDevicePIRViewModel>();
                         break;
-                    case SmartDeviceClass.None:
+                    case SmartDeviceClass.Unknown:
                     default:
                         deviceViewModel = Mvx.IoCProvider.IoCConstruct<SmartDeviceViewModel>();
                         break;
@@ -528,12 +528,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public async void UnpairDeviceCommand()
         {
-            await StartPairUnpair(SnapL_ControlPanelMode.UnPair);
+            await StartPairUnpair(SnapL_ControlPanelMode.UnpairSmart);
         }
 
         public async void PairDeviceCommand()
         {
-            await StartPairUnpair(SnapL_ControlPanelMode.Pair);
+            await StartPairUnpair(SnapL_ControlPanelMode.PairSmart);
         }
         private async Task<bool> StartPairUnpair(SnapL_ControlPanelMode mode)
         {
@@ -560,7 +560,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (viewModelDialog.ChangedDeviceId != 0 ||
                 newSmartDevices != null && newSmartDevices.Count == 0)
             {
-                string correctMessage = mode == SnapL_ControlPanelMode.Pair ? Resource.CorrectlyPairedDevice : Resource.CorretlyUnpairedDevice;
+                string correctMessage = mode == SnapL_ControlPanelMode.PairSmart ? Resource.CorrectlyPairedDevice : Resource.CorretlyUnpairedDevice;
                 _messenger.Publish(new SnackBarMessage(this,
                                              GaltaLio.Factories.SnackBarMessageFactory.CorrectMessage(correctMessage)));
                 // The changed device is looked up by serial number once the list is rebuilt; if

@@ -128,7 +128,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The user index section is written only for an assigned user.
             if (SmartTag.User.Id != UserFactory.UnassignedUserId)
             {
-                SmartTag.AddOrUpdateSection(new SectionValue(SectionType.UserIndex, SmartTag.User.Id));
+                SmartTag.AddOrUpdateSection(new SectionValue(SectionType.UserNumber, SmartTag.User.Id));
             }
 
             var smartTag = SmartTagFactory.GetSmartTag(SmartTag);

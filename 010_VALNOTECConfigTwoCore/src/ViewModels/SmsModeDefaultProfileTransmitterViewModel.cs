@@ -63,7 +63,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The phone number is kept only while an SMS-mode channel exists on the device;
             // otherwise an empty number is written, so a removed channel leaves no stale number in
             // the map.
-            var smsPriority = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.SmsModeChannel)
+            var smsPriority = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.Sms)
                 ? _primaryServerPhoneNumber.Value
                 : string.Empty;
 

@@ -114,7 +114,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
         }
 
-        public new ChannelType ChannelType => ChannelType.SMS;
+        public new ChannelType ChannelType => ChannelType.Sms;
 
         public override string Title => Resource.SmsMode;
 
@@ -244,7 +244,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 (SelectedItem as MvxViewModel)?.ViewAppearing();
             }
 
-            var isActiveChannel = _context.ObservableDevice.MonitoringChannels.Any(e=> e.Type == ChannelType.NET);
+            var isActiveChannel = _context.ObservableDevice.MonitoringChannels.Any(e=> e.Type == ChannelType.CellularNetwork);
 
             _smsModeAfterFailedConnectionAttempts.IsVisible = _context.CurrentContext.Properties.Support.SmsModeAfterFailedConnectionAttempts && isActiveChannel;
         }
@@ -403,7 +403,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _memoryMapService.SetParam<TransmitterSmsModeAfterFailedConnectionAttempts>(config, _smsModeAfterFailedConnectionAttempts.Value);
             }
 
-            _messenger.Publish(new ConnectionProfilesChangedMessage(this, ChannelType.NET));
+            _messenger.Publish(new ConnectionProfilesChangedMessage(this, ChannelType.CellularNetwork));
             _logger.Info($"{this} updated context");
         }
 
@@ -468,7 +468,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             var removeDialog = Mvx.IoCProvider.IoCConstruct<RemoveItemsDialogViewModel>();
 
-            var cellularNetworkChannelIsActive = _context.CurrentContext.ChannelTypes.Any(c => c.Type == ChannelType.NET);
+            var cellularNetworkChannelIsActive = _context.CurrentContext.ChannelTypes.Any(c => c.Type == ChannelType.CellularNetwork);
 
             if (cellularNetworkChannelIsActive)
             {

@@ -53,7 +53,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
     public bool IsShown { get; set; }
 
-    public ChannelType ChannelType => ChannelType.SMS;
+    public ChannelType ChannelType => ChannelType.Sms;
 
     #endregion Properties
 
@@ -185,14 +185,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
     {
       // The channel is fetched again each time the view appears, since monitoring channels may be
       // added or removed elsewhere between visits.
-      _channel = (ConnectionChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.SMS);
+      _channel = (ConnectionChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.Sms);
 
       // Fast event mode is offered only when at least one non-SMS channel exists.
-      var haveOneChannelEthernetOrGprs = _context.ObservableDevice.MonitoringChannels.Any(ch => ch.Type != ChannelType.SMS);
+      var haveOneChannelEthernetOrGprs = _context.ObservableDevice.MonitoringChannels.Any(ch => ch.Type != ChannelType.Sms);
       _isFastEventMode.IsVisible = haveOneChannelEthernetOrGprs;
 
       var isDualSim = _context.ObservableDevice.IsDualSim;
-      var haveGprsChannel = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.GPRS);
+      var haveGprsChannel = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.CellularNetwork);
       // The backup server section needs both a second SIM and a GPRS channel.
       _backupServerGroup.IsVisible = isDualSim && haveGprsChannel;
       if (isDualSim)
@@ -283,7 +283,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
       // SingleOrDefault gives null when no SMS channel exists, and throws if more than one does;
       // the writes to _channel.PrimaryServer and BackupServer below assume it is not null.
-      _channel = (ConnectionChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.SMS);
+      _channel = (ConnectionChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.Sms);
 
       GaltaLio.Domain.MemoryMap.Config config = device.Config;
       // Same strict-then-emptyable swap as in Validate, so FieldValidates below rejects empty
@@ -293,7 +293,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
       // When the SMS channel is absent both numbers are written to the map as empty strings
       // instead of the field values.
-      bool channelIsShown = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.SMS);
+      bool channelIsShown = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.Sms);
 
       string primaryServerPhoneNumber = channelIsShown ?
          _primaryServerPhoneNumber.Value : string.Empty;
@@ -316,7 +316,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
           // The variable is true only when no GPRS channel exists; on a dual-SIM device without
           // GPRS the backup number is overwritten with the primary one, so the primary's
           // validation result and hidden-channel blanking carry over to the backup.
-          bool gprsChannelIsShown = _context.ObservableDevice.MonitoringChannels.All(e => e.Type != ChannelType.GPRS);
+          bool gprsChannelIsShown = _context.ObservableDevice.MonitoringChannels.All(e => e.Type != ChannelType.CellularNetwork);
           if (gprsChannelIsShown)
           {
             backupServerPhoneNumber = primaryServerPhoneNumber;

@@ -187,7 +187,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _isFastEventMode.IsVisible = isAnyMonitoringChannel;
 
             var isDualSim = _context.ObservableDevice.IsDualSim;
-            var contains = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type.Equals(ChannelType.Gprs));
+            var contains = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type.Equals(ChannelType.CellularNetwork));
 
             // The backup number is shown only on dual-SIM devices that also have a GPRS channel;
             // UpdateContext copies the primary number when there is no GPRS channel.
@@ -325,7 +325,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // On a dual-SIM device with no GPRS channel, the backup number field is hidden and
                 // the backup number written to the map is the primary one.
                 if (_context.ObservableDevice.IsDualSim &&
-                    _context.ObservableDevice.MonitoringChannels.All(e => !e.Type.Equals(ChannelType.Gprs)))
+                    _context.ObservableDevice.MonitoringChannels.All(e => !e.Type.Equals(ChannelType.CellularNetwork)))
                 {
                     backupServer = primaryServer;
                 }

@@ -448,10 +448,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// NaN lets the list size itself; 0 hides it unless the mode is Authorized.
         /// </summary>
         public double AuthorizedListHeight =>
-            (RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.Authorized ? double.NaN : 0;
+            (RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.FromSelectedNumbers ? double.NaN : 0;
 
         public bool IsAuthorizedPhoneNumbers => (RestrictionKind) _restrictionKind.SelectedItem ==
-                                                RestrictionKind.Authorized;
+                                                RestrictionKind.FromSelectedNumbers;
 
         public string AuthorizedPhoneNumbersHeaderText =>
             $"{Resource.AcceptSMSCommandsFromNumbersBelow}  {AuthorizedPhoneNumbers.Count}/{_context.ObservableDevice.Counts.AuthorizedSmsPhoneNumbers}";
@@ -1054,7 +1054,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void Initialize(NewConfigurationMessage message)
         {
             _monitoringHelper = new MonitoringHelper(_context.ObservableDevice);
-            IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.ForInstaller;
+            IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.Installer;
             InitializeValidityPeriodGroup(message);
             InitializeLimitsGroup(message);
             InitializeAuthorizedNumbers(message);
@@ -1133,14 +1133,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _memoryMapService.GetDtaParam<TransmitterSmsAuthorizedNumbers>(config);
 
             _restrictionKind.SelectedItem = authorizedNumbers.Messages.Count > 0
-                ? RestrictionKind.Authorized
-                : RestrictionKind.AcceptFromAll;
+                ? RestrictionKind.FromSelectedNumbers
+                : RestrictionKind.FromAnyone;
 
             foreach (var number in authorizedNumbers.Messages)
             {
                 if (number == TransmitterSmsAuthorizedNumbers.DoNotAcceptValue)
                 {
-                    _restrictionKind.SelectedItem = RestrictionKind.Deny;
+                    _restrictionKind.SelectedItem = RestrictionKind.DoNotAccept;
                     return;
                 }
 
@@ -1731,7 +1731,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Deny is stored as the single DoNotAcceptValue marker and any listed numbers are
             // dropped. With AcceptFromAll the list is written as it stands; it is empty only if
             // the user removed all numbers.
-            if ((RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.Deny)
+            if ((RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.DoNotAccept)
             {
                 authorizedNumbers.Messages.Add(TransmitterSmsAuthorizedNumbers.DoNotAcceptValue);
             }

@@ -213,8 +213,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		/// <summary>
 		/// NaN lets the list size itself; 0 hides it unless the open-numbers mode is chosen.
 		/// </summary>
-		public double AuthorizedListHeight => _restrictionKind.SelectedItem is RestrictionKind.IsOpenNumbersList ? Double.NaN : 0;
-		public bool IsAuthorizedPhoneNumbers => _restrictionKind.SelectedItem is RestrictionKind.IsOpenNumbersList;
+		public double AuthorizedListHeight => _restrictionKind.SelectedItem is RestrictionKind.FromSelectedNumbers ? Double.NaN : 0;
+		public bool IsAuthorizedPhoneNumbers => _restrictionKind.SelectedItem is RestrictionKind.FromSelectedNumbers;
 		#endregion
 
 		#region Public Properties
@@ -782,7 +782,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		private void Initialize(NewConfigurationMessage message)
 		{
 			var config = _context.CurrentContext.Config;
-			IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.LocalInstaller;
+			IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.Installer;
 
 			var commonPodam = _memoryMapService.GetParam<CpxSmsLimitsMaxQuantity>(config);
 			// A stored 0 is treated as unset and shown as the default maximum.
@@ -864,7 +864,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			AuthorizedPhoneNumbers.Clear();
 
 			// Defaults to accepting any number. This holds when every slot is empty or "B".
-			_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.AcceptAnyNumber);
+			_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.FromAnyone);
 
 			for (var i = 0; i < _context.ObservableDevice.Counts.AuthorizedSmsPhoneNumbers; i++)
 			{
@@ -878,12 +878,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 					case "A":
 						// Slot value "A" selects the restricted mode, and scanning stops there;
 						// later slots are not read.
-						_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.Restricted);
+						_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.DoNotAccept);
 						return;
 					default:
 						// Any other value is a phone number and switches the mode to the open
 						// list.
-						_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.IsOpenNumbersList);
+						_restrictionKind.SelectedItem = _restrictionKind.ComboBoxItems.Cast<RestrictionKind>().Single(e => e is RestrictionKind.FromSelectedNumbers);
 						AuthorizedPhoneNumbers.Add(new AuthorizedPhoneNumberModel
 						{
 							PhoneNumber = value
@@ -1055,7 +1055,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			{
 				switch ((RestrictionKind) restrictionKind)
 				{
-					case RestrictionKind.AcceptAnyNumber:
+					case RestrictionKind.FromAnyone:
 						// Any-number mode clears every slot. On load, all-empty slots map back to
 						// AcceptAnyNumber.
 						for (var i = 0; i < _context.CurrentContext.Counts.AuthorizedSmsPhoneNumbers; i++)
@@ -1064,7 +1064,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 						}
 
 						break;
-					case RestrictionKind.IsOpenNumbersList:
+					case RestrictionKind.FromSelectedNumbers:
 						var i1 = 0;
 						for (; i1 < AuthorizedPhoneNumbers.Count; i1++)
 						{
@@ -1080,7 +1080,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 						}
 
 						break;
-					case RestrictionKind.Restricted:
+					case RestrictionKind.DoNotAccept:
 						// Restricted mode is stored as "A" in slot 0 with "B" in every other slot.
 						// This is the form InitializePhoneNumbers reads back.
 						_memoryMapService.SetParam<CpxAuthorizedSmsPhoneNumbers>(config, "A", 0);

@@ -421,7 +421,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             ConnectionChannelTypes.SmsModeChannel smsModeChannel =
                 (ConnectionChannelTypes.SmsModeChannel)_context.ObservableDevice.MonitoringChannels
-                    .SingleOrDefault(e => e.Type == ChannelType.SMS);
+                    .SingleOrDefault(e => e.Type == ChannelType.Sms);
 
             if (smsModeChannel != null)
             {

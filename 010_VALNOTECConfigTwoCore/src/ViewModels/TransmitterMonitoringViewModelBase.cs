@@ -339,7 +339,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // Account level 7 means installer mode; installers without AdvancedInstaller support
             // get a read-only screen and never see the key settings.
-            IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.AccountLevel7;
+            IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.Installer;
             IsReadOnly = IsInstallerMode && !_context.CurrentContext.Properties.Support.AdvancedInstaller;
             SecurityGroup.IsVisible = !IsInstallerMode;
 

@@ -258,7 +258,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.SmartConnectPanelModel,
                 ComboBoxItems = new List<object>
                 {
-                    SmartConnectDeviceType.AnyDevice,
+                    SmartConnectDeviceType.CPM_NOT_CONNECTED,
                     SmartConnectDeviceType.UnipdN34,
                     SmartConnectDeviceType.UnisatMod,
                     SmartConnectDeviceType.Modulo,
@@ -276,7 +276,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     SmartConnectDeviceType.Vista120EDallas,
                     SmartConnectDeviceType.VistaE140ManchesterBitu,
                     SmartConnectDeviceType.Dgp848RE,
-                    SmartConnectDeviceType.Evo192
+                    SmartConnectDeviceType.CPM_PARADOX_EVO
                 }
             };
             _communicationWithMonitoringStationGroup = new GroupListItemModel
@@ -288,8 +288,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.Protocol,
                 ComboBoxItems = new List<object>()
                 {
-                    MonitoringStationProtocolType.OldProtocol,
-                    MonitoringStationProtocolType.Sia
+                    MonitoringStationProtocolType.ValnotecOsm,
+                    MonitoringStationProtocolType.SiaIpDc09
                 },
             };
             _reportingFormatModel = new LabelListItemModel
@@ -403,7 +403,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 ValidatorAssistant.AddIfWrong(message, _monitorCode, $"{Resource.CommunicatorSettings} -> {Resource.AccessAndAuthorization}", this);
             }
             ValidatorAssistant.AddIfWrong(message, _simCard1Pin, $"{Resource.CommunicatorSettings} -> {Resource.AccessAndAuthorization}", this);
-            if (Support.SiaIpDc09 && _context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.Sia)
+            if (Support.SiaIpDc09 && _context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.SiaIpDc09)
             {
                 ValidatorAssistant.AddIfWrong(message, _cidAccountNumber, $"{Resource.CommunicatorSettings} -> {Resource.CommunicationWithAMonitoringStation}", this);
             }
@@ -445,11 +445,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 _isDefaultsRestoralLock.Items.Remove(_isCommunicationParametersLock);
             }
-            if (!_context.CurrentContext.Properties.Support.Locks.Contains(LockType.WWWServer))
+            if (!_context.CurrentContext.Properties.Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 _isDefaultsRestoralLock.Items.Remove(_embeddedWWWServer);
             }
-            if (!_context.CurrentContext.Properties.Support.Locks.Contains(LockType.BlockAccess))
+            if (!_context.CurrentContext.Properties.Support.Locks.Contains(LockType.TemporarilyBlockAccessAfterFailures))
             {
                 LocksGroup.Items.Remove(_temporarilyBlockAccess);
             }
@@ -549,7 +549,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         : string.Empty;
                 };
             }
-            if (_context.CurrentContext.Properties.Support.Locks.Contains(LockType.WWWServer))
+            if (_context.CurrentContext.Properties.Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 _embeddedWWWServer.ChangeStateAction = () =>
                 {
@@ -587,16 +587,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     return;
                 }
-                _reportingFormatModel.IsVisible = selectedProtocolType == MonitoringStationProtocolType.Sia;
-                _siaDcEncryptionKey.IsVisible = selectedProtocolType == MonitoringStationProtocolType.Sia;
-                _cidAccountNumber.IsVisible = selectedProtocolType == MonitoringStationProtocolType.Sia;
+                _reportingFormatModel.IsVisible = selectedProtocolType == MonitoringStationProtocolType.SiaIpDc09;
+                _siaDcEncryptionKey.IsVisible = selectedProtocolType == MonitoringStationProtocolType.SiaIpDc09;
+                _cidAccountNumber.IsVisible = selectedProtocolType == MonitoringStationProtocolType.SiaIpDc09;
                 _context.TransmitterObservableDevice.ProtocolType = selectedProtocolType;
                 // Only a user switch of protocol resets the stored TCP encryption key to that
                 // protocol's default. During loading the key read from the device has to stay as
                 // it is.
                 if (!_initializing)
                 {
-                    var defaultKey = selectedProtocolType == MonitoringStationProtocolType.Sia
+                    var defaultKey = selectedProtocolType == MonitoringStationProtocolType.SiaIpDc09
                         ? DefaultSiaDc09Key
                         : DefaultOsmKey;
                     _memoryMapService.SetParam<TransmitterTcpEncryptionKey>(_context.CurrentContext.Config, defaultKey);
@@ -771,7 +771,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             if (!Support.NoGsm)
             {
-                TransmitterWatchdogSettingsParam settings = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(memoryMap, WatchdogType.Transmitter);
+                TransmitterWatchdogSettingsParam settings = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(memoryMap, WatchdogType.Gsm);
                 WatchdogAssistant.SetWatchdogControls<TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(_isGsmWatchdog, _gsmReactAfterInactivityTime, _gsmResetDevice, settings);
             }
             if (Support.SleepWhenBatteryVoltageLessThan)
@@ -793,7 +793,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     ? sleepWhenLowDcVoltage / 1000.0
                     : _sleepWhenLowDcVoltage.Max;
             }
-            if (Support.Locks.Contains(LockType.BlockAccess))
+            if (Support.Locks.Contains(LockType.TemporarilyBlockAccessAfterFailures))
             {
                 // Any non-zero attempt count shows as checked, so on save a count other than 3 is
                 // normalised to 3.
@@ -808,7 +808,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _smartConnectModel.SelectedItem =
                     Enum.IsDefined(typeof(SmartConnectDeviceType), panelModel)
                         ? (SmartConnectDeviceType) panelModel
-                        : SmartConnectDeviceType.AnyDevice;
+                        : SmartConnectDeviceType.CPM_NOT_CONNECTED;
             }
             if (Support.SiaIpDc09)
             {
@@ -820,12 +820,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // support, falls back to OldProtocol.
                 _protocolType.SelectedItem =
                     _protocolType.ComboBoxItems.SingleOrDefault(e => (MonitoringStationProtocolType)e == selectedProtocolType)
-                    ?? MonitoringStationProtocolType.OldProtocol;
+                    ?? MonitoringStationProtocolType.ValnotecOsm;
 
                 // This reads the protocol kept on the observable device, which the protocol
                 // ChangeStateAction updates. It is not read from the combo. The key and account
                 // number are loaded only for SIA.
-                if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.Sia)
+                if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.SiaIpDc09)
                 {
                     var encryptionKeySia = _memoryMapService.GetParam<TransmitterTcpEncryptionKey>(memoryMap).Value;
                     // A stored key equal to the default SIA key is shown as None with an empty
@@ -840,7 +840,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             else
             {
                 // Without SIA IP DC-09 support the combo offers only the old protocol.
-                _protocolType.ComboBoxItems.Remove(MonitoringStationProtocolType.Sia);
+                _protocolType.ComboBoxItems.Remove(MonitoringStationProtocolType.SiaIpDc09);
             }
             
             _initializing = false;
@@ -874,7 +874,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // When the device has no access-blocking lock, this condition counts as met, so it
             // does not prevent long codes.
-            var checkForDeviceState = _context.CurrentContext.Properties.Support.Locks.Contains(LockType.BlockAccess)
+            var checkForDeviceState = _context.CurrentContext.Properties.Support.Locks.Contains(LockType.TemporarilyBlockAccessAfterFailures)
                 ? _temporarilyBlockAccess.Checked
                 : true;
             var longCode = Support.Grade3 && _useFirmwareCode.Checked && _useMonitorCode.Checked &&
@@ -969,7 +969,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _memoryMapService.SetParam<TransmitterCommunicationParametersLock>(memoryMap,
                     _isCommunicationParametersLock.Checked ? 1 : 0);
             }
-            if (Support.Locks.Contains(LockType.WWWServer))
+            if (Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 TransmitterGlobalOptions options = _memoryMapService.GetParam<TransmitterGlobalOptions>(memoryMap);
                 // Inverted on save: a checked lock writes the HTTP server as disabled.
@@ -1006,7 +1006,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (!Support.NoGsm)
             {
                 TransmitterWatchdogOptionsParam currentParam = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(memoryMap, 0);
-                WatchdogSettingsParam<TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam> newParam = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Transmitter, currentParam, _isGsmWatchdog, _gsmReactAfterInactivityTime, _gsmResetDevice);
+                WatchdogSettingsParam<TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam> newParam = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Gsm, currentParam, _isGsmWatchdog, _gsmReactAfterInactivityTime, _gsmResetDevice);
                 _memoryMapService.SetParam(memoryMap, newParam);
             }
             if (Support.SleepWhenBatteryVoltageLessThan)
@@ -1025,7 +1025,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var sleepWhenLowDcVoltage = (long)(_sleepWhenLowDcVoltage.Value * 1000);
                 _memoryMapService.SetParam<TransmitterSleepWhenLowDcVoltage>(memoryMap, sleepWhenLowDcVoltage);
             }
-            if (_context.CurrentContext.Properties.Support.Locks.Contains(LockType.BlockAccess))
+            if (_context.CurrentContext.Properties.Support.Locks.Contains(LockType.TemporarilyBlockAccessAfterFailures))
             {
                 // Three attempts when enabled and zero when disabled. The loader treats any value
                 // above zero as enabled.
@@ -1044,11 +1044,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // The key written follows the protocol held on the observable device. SIA writes
                 // the custom key, or the default when it is blank or whitespace. The old protocol
                 // always writes the fixed default key. Any other value writes an empty string.
-                if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.Sia)
+                if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.SiaIpDc09)
                 {
                     text = string.IsNullOrWhiteSpace(EncryptionKeyValueSiaDc09) ? DefaultSiaDc09Key : EncryptionKeyValueSiaDc09;
                 }
-                else if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.OldProtocol)
+                else if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
                 {
                     text = DefaultOsmKey;
                 }

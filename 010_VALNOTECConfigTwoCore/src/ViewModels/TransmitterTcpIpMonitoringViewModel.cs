@@ -32,7 +32,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
         }
 
-        public bool IsSecurityVisible => !IsInstallerMode && ((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.Tcp;
+        public bool IsSecurityVisible => !IsInstallerMode && ((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm;
         public bool SupportsDualPath => _context.CurrentContext.Properties.Support.DualPath;
 
         bool _isDualPathVisible;
@@ -77,7 +77,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var config = _context.CurrentContext.Config;
             var transmitterGlobalOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
 
-            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.Tcp)
+            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
             {
                 string value = _memoryMapService.GetParam<TransmitterTcpEncryptionKey>(config).Value;
                 // An empty field stands for the factory key; a stored value equal to DefaultKey is
@@ -101,7 +101,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var channelTypes = _context.ObservableDevice.MonitoringChannels.Select(c => c.Type);
                 // Dual path is offered only when both an Ethernet and a GSM monitoring channel
                 // exist.
-                IsDualPathVisible = Functions.ContainsAll(channelTypes, new[] { ChannelType.Ethernet, ChannelType.GSM });
+                IsDualPathVisible = Functions.ContainsAll(channelTypes, new[] { ChannelType.Ethernet, ChannelType.Sms });
                 MantainConnectionUsingTwoCommunicationChannel.CheckedObservable = transmitterGlobalOptions.IsDualPath;
                 uint value = _memoryMapService.GetParam<TransmitterDualPathConnectivityTestPeriod>(config).Value;
                 // A stored period of zero is treated as unset and replaced by the default before
@@ -123,7 +123,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (SupportsDualPath)
             {
                 var channelTypes = _context.ObservableDevice.MonitoringChannels.Select(c => c.Type);
-                IsDualPathVisible = Functions.ContainsAll(channelTypes, new[] { ChannelType.Ethernet, ChannelType.GSM });
+                IsDualPathVisible = Functions.ContainsAll(channelTypes, new[] { ChannelType.Ethernet, ChannelType.Sms });
             }
 
             // If a channel change leaves dual path unavailable, a checked option is cleared so it
@@ -147,7 +147,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var types = new List<ChannelType>();
             if (support.Ethernet) types.Add(ChannelType.Ethernet);
             if (support.Wifi) types.Add(ChannelType.Wifi);
-            if (support.CellularNetwork) types.Add(ChannelType.GSM);
+            if (support.CellularNetwork) types.Add(ChannelType.Sms);
 
             var names = types.Select(c => Functions.EnumDescriptionToString(c));
             // The resource text holds a "{1}" placeholder that is filled with the names of the
@@ -155,7 +155,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             NoChannelsInfo = Resource.NoConnectionChannelsUsingTcpIp.Replace("{1}", string.Join(", ", names));
 
             // The page is hidden when no Ethernet, GSM or Wi-Fi monitoring channel is configured.
-            IsVisible = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.Ethernet || e.Type == ChannelType.GSM || e.Type == ChannelType.Wifi);
+            IsVisible = _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.Ethernet || e.Type == ChannelType.Sms || e.Type == ChannelType.Wifi);
 
             if (SupportsDualPath)
             {
@@ -179,7 +179,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // their other fields keep their stored values.
             var transmitterGlobalOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
 
-            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.Tcp)
+            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
             {
                 var key = (EncryptionKeyValue == string.Empty) ? DefaultKey : EncryptionKeyValue;
                 _memoryMapService.SetParam<TransmitterTcpEncryptionKey>(device.Config, key);

@@ -31,7 +31,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.Category,
                 ComboBoxItems = new List<object>
                {
-                   UserCategoryType.User,
+                   UserCategoryType.Regular,
                    UserCategoryType.Guest
                }
             };
@@ -87,7 +87,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _category.ChangeStateAction = () =>
             {
                 // A cleared selection falls back to the ordinary User category.
-                User.Category = _category.SelectedItem is UserCategoryType userCategory ? userCategory : UserCategoryType.User;
+                User.Category = _category.SelectedItem is UserCategoryType userCategory ? userCategory : UserCategoryType.Regular;
             };
             _code.ChangeStateAction = () =>
             {

@@ -135,7 +135,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public bool IsShown { get; set; }
 
-        public ChannelType ChannelType => ChannelType.WIFI;
+        public ChannelType ChannelType => ChannelType.Wifi;
 
         public WifiTransmitterViewModel(IMemoryMapService memoryMapService, IDataContext context)
         {
@@ -195,7 +195,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.Ip,
                 ComboBoxItems = new List<Sys.Object>()
                 {
-                    IpType.StaticIP, IpType.DHCP
+                    IpType.Static, IpType.DHCP
                 }
             };
             _networkParameterIP = networkParameterIp;
@@ -404,7 +404,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // Binds the channel from the observed device each time the screen appears, so the
             // change actions edit the current channel's server entries.
-            _channel = (WifiChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.WIFI);
+            _channel = (WifiChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.Wifi);
         }
 
         #region MessageReceivers
@@ -613,9 +613,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _backupDisconnectAfter.SelectedItem = TimeElement.Time_13m_20s;
             else
                 _backupDisconnectAfter.LoadValueFrom(disconnectAfter);
-            // The watchdog parameter is read with WatchdogType.WIFI, so this screen reads and
+            // The watchdog parameter is read with WatchdogType.Wifi, so this screen reads and
             // writes only the WiFi slot of the watchdog settings.
-            var watchdogParam = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.WIFI);
+            var watchdogParam = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.Wifi);
             WatchdogAssistant.SetWatchdogControls(_isWatchdog, _resetAfterTime, _resetDevice, watchdogParam);
             // Runs the backup toggle once after loading, because setting Checked above is not
             // assumed to fire the action. It brings the backup rows' visibility and
@@ -642,7 +642,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // change. SingleOrDefault throws if there is more than one WiFi channel, and a missing
             // channel leaves _channel null, so the dereferences below would throw.
             _channel = (WifiChannel)_context.ObservableDevice.MonitoringChannels
-                       .SingleOrDefault(e => e.Type == ChannelType.WIFI);
+                       .SingleOrDefault(e => e.Type == ChannelType.Wifi);
             var config = device.Config;
             var global = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
             if (!validates || _primaryServerAddress.FieldValidates())
@@ -710,7 +710,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // loaded through TransmitterDisconnectBackupServerAfterTime. Both must refer to the
             // same memory location for the value to round-trip.
             _memoryMapService.SetParam<CpxWiFiBackupServerDisconnectAfterTime>(config, (uint)Converters.SecondsToTenMiliseconds(disconnectAfter));
-            var watchDog = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.WIFI);
+            var watchDog = _memoryMapService.GetParam<TransmitterWatchdogSettingsParam>(config, WatchdogType.Wifi);
             var watchDogTimeout = _resetAfterTime.SelectedValueInCustomValueType.Value;
             // A disabled watchdog is stored as a zero timeout, with no separate flag. A timeout is
             // stored in 10 ms units from minutes, so 5 min becomes 30000.

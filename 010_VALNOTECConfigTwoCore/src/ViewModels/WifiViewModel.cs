@@ -158,7 +158,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resources.Resource.Ip,
 
-                ComboBoxItems = new List<object> { IpType.Static, IpType.Dynamic }
+                ComboBoxItems = new List<object> { IpType.Static, IpType.DHCP }
             };
 
         private readonly TextListItemModel _networkParameterAddress = new TextListItemModel(15)

@@ -58,13 +58,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// Lists of response types containing LockedInput definition.
         /// </summary>
         private static readonly List<object> _armedResponseTypes = new List<object>()
-        { InputResponseType.LockedInput, InputResponseType.RandomInput };
+        { InputResponseType.Locked, InputResponseType.RandomInput };
 
         /// <summary>
         /// Same as the armed list, with DelayedInput added.
         /// </summary>
         private static readonly List<object> _unarmedResponseTypes = new List<object>()
-        { InputResponseType.LockedInput, InputResponseType.RandomInput, InputResponseType.DelayedInput };
+        { InputResponseType.Locked, InputResponseType.RandomInput, InputResponseType.Delayed };
 
         private readonly IMemoryMapService _memoryMapService;
 
@@ -216,7 +216,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // kept on the input, so unlocking can restore it.
             if (isLocked)
             {
-                _responseType.SelectedItem = InputResponseType.LockedInput;
+                _responseType.SelectedItem = InputResponseType.Locked;
             }
 
             RefreshPartitions();
@@ -237,7 +237,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var responseType = (InputResponseType) _responseType.SelectedItemObservable;
                 // Choosing Locked hides the other settings and shows only the lock checkbox.
                 // Input.ResponseType is left as it was so it can be restored.
-                if (responseType == InputResponseType.LockedInput)
+                if (responseType == InputResponseType.Locked)
                 {
                     _isLocked.IsVisible = true;
                     _isLocked.Checked = true;
@@ -374,7 +374,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // If nothing is selected, the nullable comparison is false and the delayed flag is
             // cleared.
             inputDelayedParam.Set(id,
-                ((InputResponseType?) _responseType.SelectedItem == InputResponseType.DelayedInput));
+                ((InputResponseType?) _responseType.SelectedItem == InputResponseType.Delayed));
 
             // The lock bit comes from the input model, not from the combo box, because a locked
             // input keeps its underlying response type.

@@ -85,15 +85,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private static List<object> ResponseTypesNonWireless => new List<object>
         {
-            InputResponseType.InputResponseNullType,
-            InputResponseType.InputResponseNormal,
+            InputResponseType.Locked,
+            InputResponseType.Instant,
             InputResponseType.InputResponseExitDelay,
             InputResponseType.InputResponseEntryDelay1,
             InputResponseType.InputResponseEntryDelay2,
             InputResponseType.InputResponseEntryDelay1_SilentExit,
             InputResponseType.InputResponseEntryDelay2_SilentExit,
             InputResponseType.InputResponseInstantOn,
-            InputResponseType.InputResponse24Hour,
+            InputResponseType.Burglary24h,
             InputResponseType.InputResponseCold24Hour,
             InputResponseType.InputResponseWaterValve,
             InputResponseType.InputResponseTotalDuress
@@ -225,14 +225,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (_responseType.ComboBoxItems.SingleOrDefault(e => (InputResponseType)e == input.ResponseType) == null)
             {
                 // Fall back to an available response type when the stored one is not in the list.
-                input.ResponseType = InputResponseType.InputResponseNormal;
+                input.ResponseType = InputResponseType.Instant;
             }
 
             Input.ResponseType = input.ResponseType;
             // A permanently interlocked input is shown with the null response type, which hides
             // the other rows through the response type handler.
             _responseType.SelectedItem = input.IsInterlockingPermanent
-                    ? InputResponseType.InputResponseNullType
+                    ? InputResponseType.Locked
                     : _responseType.ComboBoxItems.SingleOrDefault(e => (InputResponseType)e == input.ResponseType);
 
             _isInterlockingAfterTimeForExit.Checked = input.IsInterlockingAfterTimeForExit;
@@ -360,18 +360,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     || obj == InputResponseType.InputResponseEntryDelay2_SilentExit;
 
                 _isIgnoreDuringArming.IsVisible =
-                    obj != InputResponseType.InputResponse24Hour
+                    obj != InputResponseType.Burglary24h
                     && obj != InputResponseType.InputResponseCold24Hour
                     && obj != InputResponseType.InputResponseTotalDuress
-                    && obj != InputResponseType.InputResponseNullType;
+                    && obj != InputResponseType.Locked;
 
                 _isAlarmAfterTimeForExit.IsVisible =
-                    obj != InputResponseType.InputResponse24Hour
+                    obj != InputResponseType.Burglary24h
                     && obj != InputResponseType.InputResponseCold24Hour;
 
                 // The null response type means permanent interlocking: the locked row is shown and
                 // checked, and the rows that do not apply to a locked input are hidden.
-                if (obj == InputResponseType.InputResponseNullType)
+                if (obj == InputResponseType.Locked)
                 {
                     Input.IsInterlockingPermanent = true;
 
@@ -582,12 +582,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The section list is cleared first so every save rebuilds the protocol sections from
             // scratch; AddOrUpdateSection then keeps one value per section type, e.g. id 3 gives a
             // structures start of 1003 and an amount entry of 1 for line 4.
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputsStructuresStart, 1000 + id));
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputsAmount, 1, id + 1));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputWired_Serial, 1000 + id));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.LineIn, 1, id + 1));
 
             if (Input.IsInterlockingPermanent)
             {
-                Input.AddOrUpdateSection(new SectionValue(SectionType.Locked));
+                Input.AddOrUpdateSection(new SectionValue(SectionType.VeryFrequentAlarms));
             }
 
             // The delay is written as zero whenever the delay row is hidden, so only entry-delay
@@ -601,7 +601,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             inputDelayParam.Value = (uint)Converters.SecondsToTenMiliseconds(delay);
             _memoryMapService.SetParam(device.Config, inputDelayParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Delay, inputDelayParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Delay, inputDelayParam.Value));
 
             CpxInputOptions inputOptionsParam = _memoryMapService.GetParam<CpxInputOptions>(device.Config, id);
             inputOptionsParam.IsInterlockingAfterTimeForExit = _isInterlockingAfterTimeForExit.Checked;
@@ -613,7 +613,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // CpxInputOptions is written here and again in UpdatePartitionContext; the partition
             // bits are set on a freshly read param there, so this options write must come first or
             // the partition write would read stale flags.
-            Input.AddOrUpdateSection(new SectionValue(SectionType.A2Level, inputOptionsParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Options, inputOptionsParam.Value));
 
             UpdatePartitionContext(device, id);
 
@@ -627,7 +627,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 double sensitivity = _sensitivity.SelectedValueInCustomValueType.Value;
                 inputSensitivityParam.Value = (uint)Converters.MilisecondsToTenMiliseconds(sensitivity);
                 _memoryMapService.SetParam(device.Config, inputSensitivityParam);
-                Input.AddOrUpdateSection(new SectionValue(SectionType.Sensitivity, inputSensitivityParam.Value));
+                Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Sensitivity, inputSensitivityParam.Value));
             }
 
             CpxInputMode inputModeParam = _memoryMapService.GetParam<CpxInputMode>(device.Config, id);
@@ -636,33 +636,33 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Input, so the null response type selection alone decides the locked state written to
             // the device.
             inputModeParam.IsInterlockingPermanent = (InputResponseType)_responseType.SelectedItemObservable ==
-                                                     InputResponseType.InputResponseNullType;
+                                                     InputResponseType.Locked;
             _memoryMapService.SetParam(device.Config, inputModeParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.A2InputFuncExt, inputModeParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Mode, inputModeParam.Value));
 
 
             CpxInputResponseType inputResponseTypeParam =
                 _memoryMapService.GetParam<CpxInputResponseType>(device.Config, id);
             inputResponseTypeParam.Value = (byte)Input.ResponseType;
             _memoryMapService.SetParam(device.Config, inputResponseTypeParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputFunc, inputResponseTypeParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_ResponseType, inputResponseTypeParam.Value));
             // The delay section is added a second time after the response type; AddOrUpdateSection
             // replaces the earlier entry, so the value stays the same and only its position in the
             // list may change.
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Delay, inputDelayParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Delay, inputDelayParam.Value));
 
 
             CpxInputInterlockingDisruptions cpxInputInterlockingDisruptionsParam =
                 _memoryMapService.GetParam<CpxInputInterlockingDisruptions>(device.Config, id);
             cpxInputInterlockingDisruptionsParam.Value = (byte)_interlockingDisruptionsSlider.Value;
             _memoryMapService.SetParam(device.Config, cpxInputInterlockingDisruptionsParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.BlockInterlock, cpxInputInterlockingDisruptionsParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_InterlockingDisruptions, cpxInputInterlockingDisruptionsParam.Value));
 
             CpxInputName inputNameParam =
                 _memoryMapService.GetParam<CpxInputName>(device.Config, id);
             inputNameParam.Value = _name.Value;
             _memoryMapService.SetParam(device.Config, inputNameParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.LineName, inputNameParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.Name, inputNameParam.Value));
 
 
             // The device receives a new input built from Input, sharing the same section list that
@@ -685,8 +685,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 inputPartitionsParam.SetPartition(i, isSet);
             }
             _memoryMapService.SetParam(device.Config, inputPartitionsParam);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.A2Level, inputPartitionsParam.Value));
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Partition, Functions.GetPartitionsMask(Input.Partitions)));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Options, inputPartitionsParam.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.Partitions, Functions.GetPartitionsMask(Input.Partitions)));
         }
         #endregion
     }

@@ -384,12 +384,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // Active and Both set the input's bit in the "network available" mask, and any
                 // other state clears it, so each pass only changes this input's bit and keeps the
                 // rest of the stored value.
-                var active = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Active || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Both
+                var active = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.WhenNetworkAvailable || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Always
                     ? activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] | bitField << position
                     : activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] & ~(bitField << position);
                 // Notactive and Both set the bit in the "network not available" mask. Both
                 // therefore sets the same bit in both masks, and 0 clears it in both.
-                var notActive = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Notactive || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Both
+                var notActive = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.WhenNoNetwork || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Always
                     ? activationOutputByInputAndNetworkNotAvailable.Values[(int)Output.Id] | bitField << position
                     : activationOutputByInputAndNetworkNotAvailable.Values[(int)Output.Id] & ~(bitField << position);
                 activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] = (uint)active;
@@ -619,7 +619,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // NoAction is used when the event is not in the device list, has no control
                     // entry, or that entry has no slot for this output.
                     var monitoringEnum = deviceEvent == null || index >= outputsAdvancedControl.Count || (int)Output.Id >= outputsAdvancedControl[index].Outputs.Count
-                        ? AdvancedOutputControlAction.NoAction
+                        ? AdvancedOutputControlAction.DoNothing
                         : (AdvancedOutputControlAction)outputsAdvancedControl[index].Outputs[(int)Output.Id];
                     var eventName = _monitoringHelper.GetMonitoringEventControlName(monitoringEvent, false, out var visible);
                     var comboBox = new ComboBoxListItemModel
@@ -634,7 +634,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     };
                     comboBox.ChangeStateActionWithCaller += UpdateParentExtraInfo;
                     groupExpander.Items.Add(comboBox);
-                    if (monitoringEnum != AdvancedOutputControlAction.NoAction)
+                    if (monitoringEnum != AdvancedOutputControlAction.DoNothing)
                     {
                         _comboBoxesWithActions.Add(comboBox);
                     }
@@ -655,7 +655,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void UpdateParentExtraInfo(ListItemModel sender)
         {
             // A parent expander's summary counts its children whose action is not NoAction.
-            WindowHelper.Expander.UpdateParentExtraInfo(sender, comboBox => (AdvancedOutputControlAction)comboBox.SelectedItemObservable != AdvancedOutputControlAction.NoAction);
+            WindowHelper.Expander.UpdateParentExtraInfo(sender, comboBox => (AdvancedOutputControlAction)comboBox.SelectedItemObservable != AdvancedOutputControlAction.DoNothing);
         }
 
         public void ContextDispose()

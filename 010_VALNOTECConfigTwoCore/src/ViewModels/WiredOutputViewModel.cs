@@ -129,7 +129,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public IOutput Connector => Output;
 
-        private bool IsRemote => (OutputType)_type.SelectedItemObservable == OutputType.RemoteOutput;
+        private bool IsRemote => (OutputType)_type.SelectedItemObservable == OutputType.Remote;
 
         /// <summary>
         /// Negative type values are treated as unused as well.
@@ -387,7 +387,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // output is already in that state. The stored duration is zeroed, both combo boxes
                 // are reset, and the output becomes bistable unless it is remote.
                 if ((beforeType != OutputType.Unused && IsUnused) ||
-                    (beforeType != OutputType.RemoteOutput && IsRemote))
+                    (beforeType != OutputType.Remote && IsRemote))
                 {
                     var device = _context.CurrentContext;
                     // The partition mask is rewritten at once, because entering Unused or Remote
@@ -512,8 +512,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Output.SnapLSections.Clear();
             // The section value is 2000 plus the zero-based id, so output Id 4 gives 2004. The
             // page information uses the one-based number.
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputNumber, 2000 + id));
-            Output.AddOrUpdateSection(new SectionValue(SectionType.PageInformation, 1, id+1));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputWired_Serial, 2000 + id));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.LineOut, 1, id+1));
 
             // The disabled flag is cleared before the partition bits are written into the same
             // CpxOutputOptions param by UpdatePartitionContext.
@@ -521,14 +521,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             outputOptions.IsDisabled = false;
             _memoryMapService.SetParam(device.Config, outputOptions);
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputOption, outputOptions.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Options, outputOptions.Value));
 
             UpdatePartitionContext(device, id);
 
             var outputName = _memoryMapService.GetParam<CpxOutputName>(device.Config, id);
             outputName.Value = _name.Value;
             _memoryMapService.SetParam(device.Config, outputName);
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputName, outputName.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.NameOutputWired, outputName.Value));
 
             var outputDurationParam = _memoryMapService.GetParam<CpxOutputDuration>(device.Config, id);
             var durationValue =IsRemote ? _remoteReactionTime.SelectedValueInCustomValueType.Value : _reactionTime.SelectedValueInCustomValueType.Value;
@@ -544,13 +544,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The duration is stored in 10 ms units, so 5 seconds becomes 500.
             outputDurationParam.Value = (uint)durationValue.SecondsToTenMiliseconds();
             _memoryMapService.SetParam(device.Config, outputDurationParam);
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputDuration, outputDurationParam.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Duration, outputDurationParam.Value));
 
             var outputType = _memoryMapService.GetParam<CpxOutputType>(device.Config, id);
             // A negative type value is written as 0 so that it fits in the byte.
             outputType.Value = (byte)((int)_type.SelectedItemObservable < 0 ? 0 : (int)_type.SelectedItemObservable);
             _memoryMapService.SetParam(device.Config, outputType);
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputType, outputType.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Type, outputType.Value));
 
             if (Support.EmergencyButtons)
             {
@@ -603,7 +603,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     }
                 }
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputEmergency, (int)emergencyButtonMemoryMapService.Value));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_EmergencyButtons, (int)emergencyButtonMemoryMapService.Value));
             }
 
             var outputToAdd = OutputFactory.GetCpxWiredOutput(Output);
@@ -639,8 +639,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 partitionMask.SetPartition(i, containsPartition);
             }
             _memoryMapService.SetParam(device.Config, partitionMask);
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputOption, partitionMask.Value));
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WiredOutputPartition, Functions.GetPartitionsMask(Output.Partitions)));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Options, partitionMask.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.Partitions, Functions.GetPartitionsMask(Output.Partitions)));
         }
     }
 }

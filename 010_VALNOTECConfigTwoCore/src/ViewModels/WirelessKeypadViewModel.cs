@@ -118,7 +118,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Input.ResponseType = input.ResponseType;
             if (input.IsInterlockingPermanent)
             {
-                _responseType.SelectedItem = InputResponseType.Permanent;
+                _responseType.SelectedItem = InputResponseType.Locked;
             }
             else
             {
@@ -258,7 +258,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // Permanent interlocking hides the response and partition combos and shows the
                 // locked checkbox. Input.ResponseType is left unchanged so it can be restored on
                 // unlock.
-                if (value == InputResponseType.Permanent)
+                if (value == InputResponseType.Locked)
                 {
                     Input.IsInterlockingPermanent = true;
                     _isLocked.IsVisible = true;
@@ -419,7 +419,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             _memoryMapService.SetParam(device.Config, inputOptions);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Options, inputOptions.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Options, inputOptions.Value));
             Input.AddOrUpdateSection(new SectionValue(SectionType.Partitions, Functions.GetPartitionsMask(Input.Partitions)));
         }
 
@@ -437,16 +437,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             Input.AddOrUpdateSection(new SectionValue(SectionType.SerialNumber, Functions.WirelessDeviceSerialNumberToString(Input.WirelessDevice.SerialNumber, true)));
             // The upload section carries the 1-based zone number.
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Input, 1, Input.Id + 1));
-            Input.AddOrUpdateSection(new SectionValue(SectionType.SignalAlarmWithLED, Input.SignalAlarmWithLED ? 1 : 0));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.LineIn, 1, Input.Id + 1));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.SignalLED, Input.SignalAlarmWithLED ? 1 : 0));
             if (Input.IsInterlockingPermanent)
             {
-                Input.AddOrUpdateSection(new SectionValue(SectionType.InputDisableResponseInterlockingPermanent));
+                Input.AddOrUpdateSection(new SectionValue(SectionType.VeryFrequentAlarms));
             }
             // The KeeLoq sync section is emitted only when a nonzero sync counter exists.
             if (Input.WirelessDevice.KeeloqCounter.Sync != 0)
             {
-                Input.AddOrUpdateSection(new SectionValue(SectionType.KeeloqSync, Input.WirelessDevice.KeeloqCounter.Sync));
+                Input.AddOrUpdateSection(new SectionValue(SectionType.SyncNumber, Input.WirelessDevice.KeeloqCounter.Sync));
             }
 
             // InputOptions
@@ -455,7 +455,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             options.IsDisabled = false;
 
             _memoryMapService.SetParam(device.Config, options);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.Options, options.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Options, options.Value));
 
             // InputPartitions
             UpdatePartitionContext(device, id);
@@ -465,10 +465,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             inputMode.Mode = InputMode.Normal;
             // This casts the current combo selection directly and assumes it holds an
             // InputResponseType.
-            inputMode.IsInterlockingPermanent = (InputResponseType)_responseType.SelectedItemObservable == InputResponseType.Permanent;
+            inputMode.IsInterlockingPermanent = (InputResponseType)_responseType.SelectedItemObservable == InputResponseType.Locked;
 
             _memoryMapService.SetParam(device.Config, inputMode);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputMode, inputMode.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_Mode, inputMode.Value));
 
             // InputResponseType
             CpxInputResponseType responseType = _memoryMapService.GetParam<CpxInputResponseType>(device.Config, id);
@@ -477,14 +477,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             responseType.Value = (byte)Input.ResponseType;
 
             _memoryMapService.SetParam(device.Config, responseType);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputResponseType, 0));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_ResponseType, 0));
 
             // InputName
             CpxInputName inputName = _memoryMapService.GetParam<CpxInputName>(device.Config, id);
             inputName.Value = _name.Value;
 
             _memoryMapService.SetParam(device.Config, inputName);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputName, inputName.Value));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.Name, inputName.Value));
 
             // Built after all sections are added, so the wireless input shares the completed
             // section collection.

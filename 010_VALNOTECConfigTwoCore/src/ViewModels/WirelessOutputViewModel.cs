@@ -319,8 +319,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 var type = (OutputType)_type.SelectedItemObservable;
 
-                PartitionGroupIsVisible = type != OutputType.None;
-                EmergencyButtonsGroupIsVisible = Support.EmergencyButtons && type != OutputType.None;
+                PartitionGroupIsVisible = type != OutputType.Unused;
+                EmergencyButtonsGroupIsVisible = Support.EmergencyButtons && type != OutputType.Unused;
 
                 Output.Type = type;
                 RefreshOutputParams();
@@ -357,7 +357,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var type = (OutputType)_type.SelectedItemObservable;
 
                 // Fire outputs and outputs of type None hide the duration.
-                _duration.IsVisible = type != OutputType.None && type != OutputType.Fire;
+                _duration.IsVisible = type != OutputType.Unused && type != OutputType.Fire;
 
                 Output.Duration = (uint)_duration.SelectedValueObservableInCustomValueType.Value;
 
@@ -553,15 +553,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // stale section behind.
             Output.SnapLSections.Clear();
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessSerialId, 
+            Output.AddOrUpdateSection(new SectionValue(SectionType.SerialNumber, 
                 WirelessDeviceSerialNumberToString(Output.WirelessDevice.SerialNumber, true)));
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessOutputId, 1, context.WirelessOutputIdToNumber((int)Output.Id)));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.LineOut, 1, context.WirelessOutputIdToNumber((int)Output.Id)));
 
             // A supervision section is written only when a sync counter is set.
             if (Output.WirelessDevice.KeeloqCounter.Sync != 0)
             {
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessSupervision, 
+                Output.AddOrUpdateSection(new SectionValue(SectionType.SyncNumber, 
                     Output.WirelessDevice.KeeloqCounter.Sync));
             }
 
@@ -571,7 +571,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             pName.Value = _name.Value;
             _memoryMapService.SetParam(device.Config, pName);
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessOutputName, pName.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.NameOutputWireless, pName.Value));
 
             var pDuration = _memoryMapService.GetParam<CpxWirelessOutputDuration>(device.Config, outputId);
             // The panel stores duration in tens of milliseconds, e.g. 8 seconds becomes 800.
@@ -583,7 +583,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             pType.Value = (byte)(OutputType)_type.SelectedItemObservable;
             _memoryMapService.SetParam(device.Config, pType);
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessOutputProperties, pType.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Type, pType.Value));
 
             // Sirens with zones also take a zone slot: the zone is set to siren mode and given the
             // same name, and the section carries the zone number plus one.
@@ -591,19 +591,19 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var num = (int)Output.WirelessDevice.Number;
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessDeviceId, 1, num + 1));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.LineIn, 1, num + 1));
 
                 var pMode = _memoryMapService.GetParam<CpxInputMode>(device.Config, num);
                 pMode.Mode = InputMode.Siren;
                 _memoryMapService.SetParam(device.Config, pMode);
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessDeviceProperties, pMode.Value));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.InputData_Mode, pMode.Value));
 
                 var pNameZ = _memoryMapService.GetParam<CpxInputName>(device.Config, num);
                 pNameZ.Value = _name.Value;
                 _memoryMapService.SetParam(device.Config, pNameZ);
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessDeviceName, pNameZ.Value));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.Name, pNameZ.Value));
 
                 Output.WirelessDevice.KeeloqCounter.Resync = Output.Id;
                 Output.WirelessDevice.Number = (uint)num;
@@ -655,7 +655,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     d.EmergencyButtons = (int)emergency.Value;
                 }
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessDeviceConfiguration, (int)emergency.Value));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_EmergencyButtons, (int)emergency.Value));
             }
 
             var cOutput = OutputFactory.GetWirelessOutput(Output);
@@ -683,7 +683,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _memoryMapService.SetParam(device.Config, pPartition);
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessOutputPartitions, pPartition.Value));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.OutputData_Options, pPartition.Value));
 
             // set zone
 
@@ -705,8 +705,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 _memoryMapService.SetParam(device.Config, pPartitionZ);
 
-                Output.AddOrUpdateSection(new SectionValue(SectionType.WirelessDevicePartitions, pPartitionZ.Value));
-                Output.AddOrUpdateSection(new SectionValue(SectionType.PartitionMask, Output.Partitions.GetPartitionsMask()));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.InputData_Options, pPartitionZ.Value));
+                Output.AddOrUpdateSection(new SectionValue(SectionType.Partitions, Output.Partitions.GetPartitionsMask()));
             }
 
         }

@@ -143,7 +143,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _serialNumber = _context.CurrentContext.SerialNumber.GetValueOrDefault();
             }
 
-            bool isOsmServerConnection = _appConfiguration.GetConnectionType() == ConnectionType.OsmService;
+            bool isOsmServerConnection = _appConfiguration.GetConnectionType() == ConnectionType.OsmServer;
 
             InitIsUserWrittenListItem(isOsmServerConnection);
 
@@ -446,7 +446,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Writing stops here unless the dialog returns exactly No; a Yes or any other result
             // ends the write before the steps are built.
             if (_context.CurrentContext.Properties.Support.SettingsSavedByWiredConnectionOnly &&
-                _appConfiguration.GetConnectionType() == ConnectionType.OsmService &&
+                _appConfiguration.GetConnectionType() == ConnectionType.OsmServer &&
                 _settingsNotChangedByWirelessDifferent)
             {
                 SavingWirelessSettingsDialogViewModel vm = Mvx.IoCProvider.IoCConstruct<SavingWirelessSettingsDialogViewModel>();

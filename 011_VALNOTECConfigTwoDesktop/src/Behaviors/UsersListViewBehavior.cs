@@ -158,7 +158,7 @@ namespace VALNOTEC.Config.Two.Desktop.Behaviors {
                 return true;
             }
             
-            if( context is UserAssignableDeviceObservable assignables && assignables.User.Category != UserCategoryType.Admin ) {
+            if( context is UserAssignableDeviceObservable assignables && assignables.User.Category != UserCategoryType.Administrator ) {
                 return true;
             }
 
@@ -174,7 +174,7 @@ namespace VALNOTEC.Config.Two.Desktop.Behaviors {
                 return true;
             }
 
-            if( context is UserAssignableDeviceObservable assignables && assignables.User.Category == UserCategoryType.Admin ) {
+            if( context is UserAssignableDeviceObservable assignables && assignables.User.Category == UserCategoryType.Administrator ) {
                 return true;
             }
 

@@ -63,13 +63,13 @@ namespace VALNOTEC.Config.Two.Desktop.Services
             ConnectionWithPortBase connection = null;
             switch (_baseConfig.ConnectionType)
             {
-                case ConnectionType.Optical:
+                case ConnectionType.GdProg:
                     connection = _appConfigurationDesktopInstance.GdProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
                     break;
                 case ConnectionType.Modem:
                     connection = _appConfigurationDesktopInstance.SpProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
                     break;
-                case ConnectionType.ZigBee:
+                case ConnectionType.MiniProg:
                     connection = _appConfigurationDesktopInstance.MiniProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
                     break;
             }

@@ -7,16 +7,6 @@ namespace GaltaLio.Domain.MemoryMap.Params
     {
         Settings,
         Users,
-        DevicesWithZone,
-
-        // The names other parts use for the members above.
-        Config = Settings,
-        Cpx_SystemConfiguration = Settings,
-        Par_Notspecified = Settings,
-        User = Users,
-        Cpx_Users = Users,
-        Devices = DevicesWithZone,
-        Cpx_Detectors = DevicesWithZone,
-        Par_WPD = DevicesWithZone
+        DevicesWithZone
     }
 }

@@ -10,17 +10,6 @@ namespace GaltaLio.Domain.Snap.Packets
         PairSmart = 2,
         UnpairSmart = 3,
         Detect = 4,
-        DetectNext = 5,
-
-        // The names other parts use for the members above.
-        KeeloqMaster = PairUnpair,
-        Programming = PairSmart,
-        Pair = PairSmart,
-        PairWirelessDevice = PairSmart,
-        Detection = UnpairSmart,
-        UnPair = UnpairSmart,
-        UnpairWirelessDevice = UnpairSmart,
-        OutputTest = Detect,
-        IncidentControl = DetectNext
+        DetectNext = 5
     }
 }

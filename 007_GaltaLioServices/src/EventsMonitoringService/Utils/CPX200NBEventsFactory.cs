@@ -103,39 +103,39 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_LOST.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralsCommunicationLost, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadCommunicationLost, 0),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_RETURN.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralsCommunicationRestore, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadCommunicationRestore, 0),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_TAMPER.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralTamperBegin, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadTamper, 0),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_TAMPER_RESTORE.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralTamperRestore, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadTamperRestore, 0),
                 IsSmsNotificationEvent = false
             });
 
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_POWER_FAILURE.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralPowerFailure, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadPowerFailure, 0),
                 IsSmsNotificationEvent = false
             });
 
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_PERIPHERAL_POWER_RESTORE.StripMarks(),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PeripheralPowerRestore, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadPowerRestore, 0),
                 IsSmsNotificationEvent = false
             });
             return models;
@@ -153,12 +153,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE_KEYPAD,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerFailure, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 0)
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE_KEYPAD,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerRestore, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 0)
             });
 
             // The "{1}" placeholder is replaced as plain text rather than through string.Format,
@@ -167,24 +167,24 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "1"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerFailure, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 1)
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "1"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerRestore, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 1)
             });
 
 
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "2"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerFailure, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 2)
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "2"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputPowerRestore, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 2)
             });
             return models;
         }
@@ -198,25 +198,25 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 3),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_FAILURE ,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 9),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_OVERFLOW,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 10),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 10),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_LOST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 18),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 18),
                 IsSmsNotificationEvent = false
             });
             // Service mode start and end use number 9 of the ServiceBegin/ServiceEnd types, the
@@ -268,7 +268,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_ACCESS_CODE_DURESS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TwoAccessCode, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AccessCode, 1)
             });
             return models;
         }
@@ -340,14 +340,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 1),
                 IsSmsNotificationEvent = false
             });
 
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 4),
                 IsSmsNotificationEvent = false
             });
 
@@ -357,13 +357,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 6),
                 IsSmsNotificationEvent = false
             });
             models.Add(new CpxMonitoringEventModel()
             {
                 Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 7),
                 IsSmsNotificationEvent = false
             });
             // Jamming start and end reuse the ServiceBegin and ServiceEnd types with number 8.

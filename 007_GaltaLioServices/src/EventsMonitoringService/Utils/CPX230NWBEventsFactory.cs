@@ -42,7 +42,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         {
             get
             {
-                return DeviceType.CPX230NW;
+                return DeviceType.CPX230NWB;
             }
         }
 
@@ -118,14 +118,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 
             // Notification codes are the device's own numbers for each event; the gaps between
             // them are codes this panel model does not report.
-            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 3), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_FAILURE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 9), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_OVERFLOW, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 10), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_LOST, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 18), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 3), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_FAILURE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 9), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIFO_OVERFLOW, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 10), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_LOST, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 18), IsSmsNotificationEvent = false });
             // Service mode is reported as a state with code 9 that begins and ends, so the begin
             // and end entries must share the same number.
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_SERVICE_BEGIN, DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_BEGIN, 9), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_SERVICE_END, DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_END, 9), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_SERVICE_BEGIN, DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 9), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_SERVICE_END, DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 9), IsSmsNotificationEvent = false });
 
             return result;
         }
@@ -138,16 +138,16 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             // Number 0 is the keypad supply output; numbers 1 and 2 are the numbered auxiliary
             // outputs, whose names fill the "{1}" placeholder with the same digit as the event
             // number.
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE_KEYPAD, DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_FAILURE_KPDS, 0) });
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE_KEYPAD, DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_RESTORE_KPDS, 0) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE_KEYPAD, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 0) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE_KEYPAD, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 0) });
 
             // Replace is used instead of string.Format so that only the "{1}" placeholder is
             // filled and any other braces in the resource text are left as they are.
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "1"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_FAILURE_KPDS, 1) });
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "1"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_RESTORE_KPDS, 1) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "1"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 1) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "1"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 1) });
 
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "2"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_FAILURE_KPDS, 2) });
-            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "2"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_RESTORE_KPDS, 2) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "2"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 2) });
+            events.Add(new CpxMonitoringEventModel { Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "2"), DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 2) });
 
             return events;
         }
@@ -211,12 +211,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         {
             // Failure and restore pass the controller and siren texts, so both kinds of peripheral
             // are listed; the last argument is false here and true for battery events.
-            return EventsPheripherals(device, MonitoringEventType.POWER_OUT_FAILURE_230NW, null, Resource.MonitorEventEvent_CONTROLLER_POWER_FAILURE, Resource.MonitorEventEvent_SIREN_POWER_FAILURE, false);
+            return EventsPheripherals(device, MonitoringEventType.KeypadPowerFailure, null, Resource.MonitorEventEvent_CONTROLLER_POWER_FAILURE, Resource.MonitorEventEvent_SIREN_POWER_FAILURE, false);
         }
 
         List<MonitoringEventModelBase> EventsPeripheralPowerRestore(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.POWER_OUT_RESTORE_230NW, null, Resource.MonitorEventEvent_CONTROLLER_POWER_RESTORE, Resource.MonitorEventEvent_SIREN_POWER_RESTORE, false);
+            return EventsPheripherals(device, MonitoringEventType.KeypadPowerRestore, null, Resource.MonitorEventEvent_CONTROLLER_POWER_RESTORE, Resource.MonitorEventEvent_SIREN_POWER_RESTORE, false);
         }
 
 
@@ -224,12 +224,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         {
             // Battery events pass null for the controller text, so only sirens get battery-low and
             // battery-restore entries.
-            return EventsPheripherals(device, MonitoringEventType.SIREN_BATTERY_LOW, null, null, Resource.MonitorEventEvent_SIREN_LOW_POWER_BEGIN, true);
+            return EventsPheripherals(device, MonitoringEventType.SirenLowBatteryBegin, null, null, Resource.MonitorEventEvent_SIREN_LOW_POWER_BEGIN, true);
         }
 
         List<MonitoringEventModelBase> EventsPeripheralLowPowerEnd(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.SIREN_BATTERY_NORMAL, null, null, Resource.MonitorEventEvent_SIREN_LOW_POWER_END, true);
+            return EventsPheripherals(device, MonitoringEventType.SirenLowBatteryRestore, null, null, Resource.MonitorEventEvent_SIREN_LOW_POWER_END, true);
         }
 
         /// <inheritdoc />
@@ -239,14 +239,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 
             // Every entry here uses number 0, and the names match the subgroup titles above, so
             // each kind of peripheral event has one code-0 entry.
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralCommunicationLost, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PERIPHERAL_FAULT, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralCommunicationReturn, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PERIPHERAL_FAULT_RETURN, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralTamperBegin, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PERIPHERAL_TAMPER, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralTamperRestore, DeviceEvent = new MonitoringEventBase(MonitoringEventType.PERIPHERAL_TAMPER_RETURN, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralPowerFailure, DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_FAILURE_230NW, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralPowerRestore, DeviceEvent = new MonitoringEventBase(MonitoringEventType.POWER_OUT_RESTORE_230NW, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.WirelessOutputsBatteryLowGroupDescription, DeviceEvent = new MonitoringEventBase(MonitoringEventType.SIREN_BATTERY_LOW, 0), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.WirelessOutputsBatteryRestoreGroupDescription, DeviceEvent = new MonitoringEventBase(MonitoringEventType.SIREN_BATTERY_NORMAL, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralCommunicationLost, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadCommunicationLost, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralCommunicationReturn, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadCommunicationRestore, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralTamperBegin, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadTamper, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralTamperRestore, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadTamperRestore, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralPowerFailure, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadPowerFailure, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitoringEventPeripheralPowerRestore, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadPowerRestore, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.WirelessOutputsBatteryLowGroupDescription, DeviceEvent = new MonitoringEventBase(MonitoringEventType.SirenLowBatteryBegin, 0), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.WirelessOutputsBatteryRestoreGroupDescription, DeviceEvent = new MonitoringEventBase(MonitoringEventType.SirenLowBatteryRestore, 0), IsSmsNotificationEvent = false });
 
 
             return result;
@@ -269,7 +269,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 {
                     Name = Resource.MonitorEventEvent_SIREN_ON,
                     DeviceEvent = new MonitoringEventBase(
-                        MonitoringEventType.OUTPUT_ON,
+                        MonitoringEventType.OutputOn,
                         (byte)virtualNumber)
                 });
             }
@@ -292,7 +292,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 {
                     Name = Resource.MonitorEventEvent_SIREN_OFF,
                     DeviceEvent = new MonitoringEventBase(
-                        MonitoringEventType.OUTPUT_OFF,
+                        MonitoringEventType.OutputOff,
                         (byte)virtualNumber)
                 });
             }
@@ -307,13 +307,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 
             // Keypad alarm codes tell the kind apart: 30 burglary, 10 fire, 40 fire end, 20 help;
             // duress is reported separately as an access-identifier event.
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_BURGLARY, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KEYPAD_ALARM, 30) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_BURGLARY, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 30) });
 
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KEYPAD_ALARM, 10) });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE_END, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KEYPAD_ALARM, 40) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 10) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE_END, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 40) });
 
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_HELP, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KEYPAD_ALARM, 20) });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_ACCESS_CODE_DURESS, DeviceEvent = new MonitoringEventBase(MonitoringEventType.ACCESS_IDENTIFIER_DURESS, 1) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_KEYPAD_ALARM_HELP, DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 20) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_ACCESS_CODE_DURESS, DeviceEvent = new MonitoringEventBase(MonitoringEventType.AccessCode, 1) });
 
             return result;
         }
@@ -329,7 +329,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 result.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM_FULL,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ARM, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partitions
                 });
             }
@@ -346,7 +346,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventModel = new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM_STAY,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ARM, (byte)(device.Counts.Partitions + i)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)(device.Counts.Partitions + i)),
                     MonitoringGroupType = MonitoringGroupType.Partitions
                 };
                 // The virtual number keeps the real partition index, because the event number is
@@ -368,7 +368,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventModel = new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM_NIGHT,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ARM, (byte)(device.Counts.Partitions * 2 + i)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)(device.Counts.Partitions * 2 + i)),
                     MonitoringGroupType = MonitoringGroupType.Partitions
                 };
                 eventModel.SetVirtualNumber((byte)i);
@@ -388,7 +388,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 result.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.DISARM, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partitions
                 });
             }
@@ -399,14 +399,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         protected override List<MonitoringEventModelBase> EventsCommunicationWithMonitoringCenter(ICpxDevice device)
         {
             var result = new List<MonitoringEventModelBase>();
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 1), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 4), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 6), IsSmsNotificationEvent = false });
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG, DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION__Notifications, 7), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 1), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 4), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 6), IsSmsNotificationEvent = false });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG, DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 7), IsSmsNotificationEvent = false });
             // Jamming is state 8, reported as begin and end; unlike the notifications above, these
             // entries leave IsSmsNotificationEvent at its default.
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_STATE_BEGIN__States__JAMMING, DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_BEGIN, 8)});
-            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_STATE_END__States__JAMMING, DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_END, 8) });
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_STATE_BEGIN__States__JAMMING, DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 8)});
+            result.Add(new CpxMonitoringEventModel() { Name = Resource.MonitorEventEvent_STATE_END__States__JAMMING, DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 8) });
 
             return result;
         }

@@ -30,7 +30,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 
 		public override DeviceType Type
 		{
-			get { return DeviceType.CpxCe300W; }
+			get { return DeviceType.CPX300W; }
 		}
 
 		public override MonitoringEventGroupsModel GetEvents(IDevice device)
@@ -129,7 +129,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__STARTUP,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 00),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 00),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -139,7 +139,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CLIP,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 05),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 05),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -163,7 +163,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 			var zone = new CpxMonitoringEventModel
 			{
 				Name = Resource.MonitorEventEvent_INPUT_POWER_FAILURE,
-				DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneBatteryTroubleEvent, 1),
+				DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerFailure, 1),
 				MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 				IsMonitoringEvent = false
 			};
@@ -177,7 +177,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				var partitionModel = new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_INPUT_POWER_FAILURE,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneBatteryTroubleEvent, (byte)(i + 1)),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerFailure, (byte)(i + 1)),
 					MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 					IsMonitoringEvent = false,
 					IsSmsNotificationEvent = false,
@@ -210,7 +210,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-					DeviceEvent =  new MonitoringEventBase(MonitoringEventType.Notify, 1),
+					DeviceEvent =  new MonitoringEventBase(MonitoringEventType.Notification, 1),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -220,7 +220,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 04),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 04),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -230,12 +230,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 06),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 06),
 				},
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 07),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 07),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -245,7 +245,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventState__StateGeneral__ETH_WATCHDOG,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 26),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 26),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -255,7 +255,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventState__StateGeneral__WIFI_WATCHDOG,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notify, 27),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 27),
 					SmartHomeCpxEvent = new CpxEvent
 					{
 						Name = "NOTIFICATION",
@@ -298,7 +298,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 			var zone = new CpxMonitoringEventModel
 			{
 				Name = Resource.MonitorEventEvent_INPUT_POWER_RESTORE,
-				DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneBatteryTroubleRestore, 1),
+				DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerRestore, 1),
 				MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 				IsMonitoringEvent = false
 			};
@@ -310,7 +310,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				var partitionModel = new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_INPUT_POWER_RESTORE,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneBatteryTroubleRestore, (byte)(i + 1)),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerRestore, (byte)(i + 1)),
 					MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 					IsMonitoringEvent = false,
 					IsSmsNotificationEvent = false,
@@ -344,7 +344,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 			var zone = new CpxMonitoringEventModel
 			{
 				Name = Resource.MonitorEventEvent_INPUT_LOST,
-				DeviceEvent = new MonitoringEventBase(MonitoringEventType.WirelessZoneCommunicationLoss, 1),
+				DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLost, 1),
 				MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 				IsMonitoringEvent = false
 			};
@@ -356,7 +356,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				var partitionModel = new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_INPUT_LOST,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.WirelessZoneCommunicationLoss, (byte)(i + 1)),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLost, (byte)(i + 1)),
 					MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 					IsMonitoringEvent = false,
 					IsSmsNotificationEvent = false,
@@ -389,7 +389,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 			var zone = new CpxMonitoringEventModel
 			{
 				Name = Resource.MonitorEventEvent_INPUT_RESTORE,
-				DeviceEvent = new MonitoringEventBase(MonitoringEventType.WirelessZoneCommunicationRestore, 1),
+				DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputRestore, 1),
 				MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 				IsMonitoringEvent = false
 			};
@@ -401,7 +401,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				var partitionModel = new CpxMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_INPUT_RESTORE,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.WirelessZoneCommunicationRestore, (byte)(i + 1)),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputRestore, (byte)(i + 1)),
 					MonitoringGroupType = MonitoringGroupType.ZoneEvent,
 					IsMonitoringEvent = false,
 					IsSmsNotificationEvent = false,

@@ -175,7 +175,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArmed, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -201,7 +201,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarmed, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -230,7 +230,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputBypassed, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -254,7 +254,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputRestored, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -275,7 +275,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperBegin, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -301,7 +301,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperEnd, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -327,7 +327,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputAlarmed, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -366,7 +366,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputAlarmed, (byte)(device.Counts.WiredOutputs + index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, (byte)(device.Counts.WiredOutputs + index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -387,7 +387,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputRestored, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -408,7 +408,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputRestored, (byte)(device.Counts.WiredOutputs + index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, (byte)(device.Counts.WiredOutputs + index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -433,7 +433,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputTamperBegin, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputFailure, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -454,7 +454,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputTamperEnd, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputRestore, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Output,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -477,7 +477,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 0),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "FAILURE",
@@ -497,7 +497,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__BATTERY,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 1),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "FAILURE",
@@ -525,7 +525,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_SERVICE_BEGIN,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputServiceBegin, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimeToService, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -577,7 +577,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_MALFUNCTION_BEGIN,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputMalfunctionBegin, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.MalfunctionOfZone, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -603,7 +603,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_MALFUNCTION_END,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputMalfunctionEnd, (byte)(index + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.MalfunctionEndInZone, (byte)(index + 1)),
                     MonitoringGroupType = MonitoringGroupType.Alarm,
                     SmartHomeZoneEvent = new ZoneEvent
                     {
@@ -756,7 +756,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM_FULL,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionAlarm, (byte)index),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArm, (byte)index),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -796,7 +796,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM_NIGHT,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmSleep, (byte)index),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmNight, (byte)index),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -816,7 +816,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 events.Add(new CpxMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionRestored, (byte)index),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte)index),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     SmartHomeCpxEvent = new CpxEvent
                     {
@@ -895,22 +895,22 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 
         protected List<MonitoringEventModelBase> EventsPheripheralCommunicationLost(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.CommunicationLost, Resource.MonitorEventEvent_PERIPHERAL_LOST, Resource.MonitorEventEvent_CONTROLLER_LOST, Resource.MonitorEventEvent_SIREN_LOST);
+            return EventsPheripherals(device, MonitoringEventType.KeypadCommunicationLost, Resource.MonitorEventEvent_PERIPHERAL_LOST, Resource.MonitorEventEvent_CONTROLLER_LOST, Resource.MonitorEventEvent_SIREN_LOST);
         }
 
         protected List<MonitoringEventModelBase> EventsPheripheralCommunicationRestore(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.CommunicationRestore, Resource.MonitorEventEvent_PERIPHERAL_RETURN, Resource.MonitorEventEvent_CONTROLLER_RETURN, Resource.MonitorEventEvent_SIREN_RETURN);
+            return EventsPheripherals(device, MonitoringEventType.KeypadCommunicationRestore, Resource.MonitorEventEvent_PERIPHERAL_RETURN, Resource.MonitorEventEvent_CONTROLLER_RETURN, Resource.MonitorEventEvent_SIREN_RETURN);
         }
 
         protected List<MonitoringEventModelBase> EventsPeripheralTamperBegin(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.PeripheralTamperBegin, Resource.MonitorEventEvent_PERIPHERAL_TAMPER, Resource.MonitorEventEvent_CONTROLLER_TAMPER, Resource.MonitorEventEvent_SIREN_TAMPER);
+            return EventsPheripherals(device, MonitoringEventType.KeypadTamper, Resource.MonitorEventEvent_PERIPHERAL_TAMPER, Resource.MonitorEventEvent_CONTROLLER_TAMPER, Resource.MonitorEventEvent_SIREN_TAMPER);
         }
 
         protected List<MonitoringEventModelBase> EventsPeripheralTamperRestore(ICpxDevice device)
         {
-            return EventsPheripherals(device, MonitoringEventType.PeripheralTamperEnd, Resource.MonitorEventEvent_PERIPHERAL_TAMPER_RESTORE, Resource.MonitorEventEvent_CONTROLLER_TAMPER_RESTORE, Resource.MonitorEventEvent_SIREN_TAMPER_RESTORE);
+            return EventsPheripherals(device, MonitoringEventType.KeypadTamperRestore, Resource.MonitorEventEvent_PERIPHERAL_TAMPER_RESTORE, Resource.MonitorEventEvent_CONTROLLER_TAMPER_RESTORE, Resource.MonitorEventEvent_SIREN_TAMPER_RESTORE);
         }
 
         /// <summary>
@@ -923,7 +923,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYPAD_ALARM_BURGLARY,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadEmergency, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 0),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYPAD_ALARM",
@@ -933,7 +933,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadEmergency, 10),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 10),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYPAD_ALARM",
@@ -943,7 +943,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE_END,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadEmergency, 40),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 40),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYPAD_ALARM",
@@ -953,7 +953,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYPAD_ALARM_HELP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadEmergency, 20),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 20),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYPAD_ALARM",
@@ -963,7 +963,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYPAD_ALARM_SILENT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadEmergency, 30),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeypadAlarm, 30),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYPAD_ALARM",
@@ -973,7 +973,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_ACCESS_CODE_DURESS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.UserCodeDuress, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AccessCode, 1),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "ACCESS_CODE",
@@ -993,7 +993,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE_DP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxFailure, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 0),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_FAILURE",
@@ -1003,7 +1003,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE_DP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxRestore, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 0),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_RESTORE",
@@ -1013,7 +1013,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "1"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxFailure, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 1),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_FAILURE",
@@ -1023,7 +1023,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "1"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxRestore, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 1),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_RESTORE",
@@ -1033,7 +1033,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_FAILURE.Replace("{1}", "2"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxFailure, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutFailure, 2),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_FAILURE",
@@ -1043,7 +1043,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_POWER_OUT_RESTORE.Replace("{1}", "2"),
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AuxRestore, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PowerOutRestore, 2),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "POWER_OUT_RESTORE",
@@ -1062,7 +1062,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYSWITCH_ALARM,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchEmergency, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchAlarm, 0),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYSWITCH",
@@ -1072,7 +1072,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYSWITCH_ALARM_SILENT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchEmergency, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchAlarm, 1),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYSWITCH",
@@ -1082,7 +1082,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_KEYSWITCH_ALARM_HELP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchEmergency, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.KeyswitchAlarm, 2),
                 SmartHomeCpxEvent = new CpxEvent
                 {
                     Name = "KEYSWITCH",
@@ -1102,7 +1102,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             var sim2FailureBegin = new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__SIM_2,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, 5),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 5),
                 MonitoringGroupType = MonitoringGroupType.SmartHomeBackup,
                 SmartHomeCpxEvent = new CpxEvent
                 {
@@ -1201,7 +1201,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__SIM_1,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 4),
                 MonitoringGroupType = MonitoringGroupType.SmartHomeMain,
                 NameGrouped = Resource.MonitorEventEvent_SIM_FAILURE,
                 SmartHomeCpxEvent = new CpxEvent
@@ -1339,7 +1339,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             events.Add(new CpxMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_ACCESS_CODE_INVALID,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.UserCodeDuress, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.AccessCode, 0),
                 IsSmsNotificationEvent = false,
                 SmartHomeCpxEvent = new CpxEvent
                 {

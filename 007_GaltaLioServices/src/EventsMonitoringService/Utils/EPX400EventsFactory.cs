@@ -41,7 +41,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         /// The device type this factory is registered for; a derived factory overrides it so the
         /// two are not both picked for the same model.
         /// </summary>
-        public virtual DeviceType Type => DeviceType.EPS_EPX400;
+        public virtual DeviceType Type => DeviceType.EPX400;
 
         public MonitoringEventGroupsModel GetEvents(IDevice device)
         {
@@ -86,32 +86,32 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__PHONE_LINE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_END, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 2)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__PHONE_LINE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_BEGIN, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 2)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_TIMEOUT, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 1)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_UPDATE, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 1)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK_IDLE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_TIMEOUT, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 2)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK_IDLE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_UPDATE, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 2)
             });
             return list;
         }
@@ -141,7 +141,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 1),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -149,7 +149,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 15),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 15),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -157,7 +157,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 4),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -165,7 +165,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_UPGRADE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 16),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 16),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -173,7 +173,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 17),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 17),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -183,7 +183,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 6),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -191,7 +191,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 7),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -199,7 +199,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventState__StateGeneral__ETH_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 26),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 26),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -209,19 +209,19 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_STATE_BEGIN__States__JAMMING,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_BEGIN, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 8),
                 IsStatusEvent = false
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_STATE_END__States__JAMMING,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_END, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 8),
                 IsStatusEvent = false
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FACILITY_LOCK__Locks__SMSLIMIT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FACILITY_LOCK, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityLock, 0),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -229,7 +229,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FACILITY_UNLOCK__Locks__SMSLIMIT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FACILITY_UNLOCK, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityUnlock, 0),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -237,17 +237,17 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_UPDATE, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 0)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_TIMEOUT, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_STATE_BEGIN__States__IN_DATA_CALL,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_BEGIN, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 2),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -255,7 +255,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_STATE_END__States__IN_DATA_CALL,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_END, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 2),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -265,7 +265,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__CELLULAR_NETWORK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 0),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -273,7 +273,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__CELLULAR_NETWORK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 0),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -281,7 +281,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__GPRS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 1),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -289,7 +289,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__GPRS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 1),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -297,7 +297,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__SERVER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 2),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -305,7 +305,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__SERVER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 2),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -313,7 +313,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__SMS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 3),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -321,7 +321,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__SMS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 3),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -329,7 +329,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__ETHERNET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 6),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -337,7 +337,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__ETHERNET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 6),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -345,7 +345,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__2G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 7),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -353,7 +353,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__2G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 7),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -361,7 +361,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__3G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 8),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -369,7 +369,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__3G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 8),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -377,7 +377,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__4G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -385,7 +385,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__4G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -410,7 +410,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__STARTUP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 0),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -418,7 +418,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CLIP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, 5),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 5),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -452,7 +452,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_ON, (byte) (zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte) (zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsSkipInitialStateEvent = true
                 };
@@ -469,7 +469,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_OFF, (byte) (zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte) (zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsSkipInitialStateEvent = true
                 };
@@ -486,7 +486,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_LOCK, (byte) (zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte) (zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -505,7 +505,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_UNLOCK, (byte) (zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte) (zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -524,7 +524,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TransmitterTamperBegin, (byte)(zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte)(zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -543,7 +543,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TransmitterTamperRestore, (byte)(zone + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte)(zone + 1)),
                     MonitoringGroupType = MonitoringGroupType.ZoneSensor,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -573,7 +573,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OUTPUT_ON, (byte) (wireOutput + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, (byte) (wireOutput + 1)),
                     MonitoringGroupType = MonitoringGroupType.WireOutput,
                     IsOutputControlEvent = false
                 };
@@ -590,7 +590,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OUTPUT_OFF, (byte) (wireOutput + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, (byte) (wireOutput + 1)),
                     MonitoringGroupType = MonitoringGroupType.WireOutput,
                     IsOutputControlEvent = false
                 };
@@ -622,7 +622,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PARTITION_ARM, (byte) partition),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte) partition),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     IsSkipInitialStateEvent = true
                 };
@@ -639,7 +639,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var monitoringEventModelBase = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PARTITION_DISARM, (byte) partition),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte) partition),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     IsSkipInitialStateEvent = true
                 };
@@ -667,25 +667,25 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_BEGIN, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 0),
                 IsSkipInitialStateEvent = true
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_END, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 0),
                 IsSkipInitialStateEvent = true
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__BATTERY,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_BEGIN, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 1),
                 IsSkipInitialStateEvent = true
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__BATTERY,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_END, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 1),
                 IsSkipInitialStateEvent = true
             });
             return list;
@@ -712,7 +712,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_BEGIN, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -720,7 +720,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_END,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.STATE_END, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false

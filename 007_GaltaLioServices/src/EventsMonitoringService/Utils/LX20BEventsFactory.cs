@@ -91,7 +91,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__PHONE_LINE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestoreFailure, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 2)
             });
 
             result.Add(new TransmitterMonitoringEventModel
@@ -103,7 +103,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Timer, 1)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 1)
             });
 
             result.Add(new TransmitterMonitoringEventModel
@@ -115,7 +115,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK_IDLE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Timer, 2)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 2)
             });
 
             result.Add(new TransmitterMonitoringEventModel
@@ -149,7 +149,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 1),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -157,7 +157,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 15),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 15),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -165,7 +165,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 4),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -173,7 +173,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_UPGRADE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 16),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 16),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -181,7 +181,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 17),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 17),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -189,7 +189,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 6),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -197,7 +197,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 7),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -207,14 +207,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_STATE_BEGIN__States__JAMMING,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BeginState, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 8),
                 IsStatusEvent = false
             });
 
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_STATE_END__States__JAMMING,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndState, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 8),
                 IsStatusEvent = false
             });
 
@@ -240,7 +240,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Timer, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0),
             });
 
             // Bearers come in lost/restore pairs that share a number: 0, 1, 2, 3, 7, 8 and 9.
@@ -378,7 +378,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__STARTUP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 0),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -386,7 +386,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CLIP,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 5),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 5),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false
             });
@@ -424,7 +424,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneArm, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsSkipInitialStateEvent = true
                 };
@@ -446,7 +446,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneDisarm, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsSkipInitialStateEvent = true
                 };
@@ -467,7 +467,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneLock, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsStatusEvent = false,
                     IsSmsNotificationEvent = false
@@ -486,7 +486,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneUnlock, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -510,7 +510,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperOn, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsStatusEvent = false
                 };
@@ -528,7 +528,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperOff, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Input,
                     IsStatusEvent = false
                 };
@@ -612,7 +612,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Arm, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     IsSkipInitialStateEvent = true
                 };
@@ -630,7 +630,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var eventZoneArm = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Disarm, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partition,
                     IsSkipInitialStateEvent = true
                 };
@@ -668,7 +668,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestoreFailure, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 0),
                 IsSkipInitialStateEvent = true
             });
 
@@ -682,7 +682,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__BATTERY,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestoreFailure, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 1),
                 IsSkipInitialStateEvent = true
             });
 
@@ -711,7 +711,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BeginState, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -719,7 +719,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel 
             { 
                 Name = Resource.MonitorEventEvent_SERVICE_END, 
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndState, 9), 
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, 9), 
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -744,7 +744,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel 
             { 
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__SIM_1, 
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestoreFailure, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 4),
                 MonitoringGroupType = MonitoringGroupType.Sim1,
                 NameGrouped = Resource.MonitorEventEvent_SIM_FAILURE_END,
                 IsStatusEvent = false,
@@ -763,7 +763,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__SIM_2,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestoreFailure, 5),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 5),
                 MonitoringGroupType = MonitoringGroupType.ControlPanel,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -775,7 +775,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 3),
                 MonitoringGroupType = MonitoringGroupType.ControlPanel,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -785,7 +785,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__DUALSIM_SWITCH_TO_SIM2,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 23),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 23),
                 MonitoringGroupType = MonitoringGroupType.ControlPanel,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -797,7 +797,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__DUALSIM_SWITCH_TO_SIM1,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.PingMonitoringStation, 22),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 22),
                 MonitoringGroupType = MonitoringGroupType.Sim1,
                 NameGrouped = Resource.MonitorEventEvent_DUALSIM_SWITCH,
                 IsStatusEvent = false,

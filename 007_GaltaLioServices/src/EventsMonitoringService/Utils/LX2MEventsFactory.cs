@@ -116,12 +116,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
 				new TransmitterMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_FACILITY_LOCK__Locks__SMSLIMIT,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.LockFacility, (byte) LockFacilityType.SMSLimit),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityLock, (byte) LockFacilityType.SMSLimit),
 				},
 				new TransmitterMonitoringEventModel
 				{
 					Name = Resource.MonitorEventEvent_FACILITY_UNLOCK__Locks__SMSLIMIT,
-					DeviceEvent = new MonitoringEventBase(MonitoringEventType.UnLockFacility, (byte) LockFacilityType.SMSLimit),
+					DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityUnlock, (byte) LockFacilityType.SMSLimit),
 				},
 				new TransmitterMonitoringEventModel
 				{

@@ -84,22 +84,22 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // The timer index is passed as the event's byte argument, so the enum value
                     // must fit in a byte.
                     Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_TIMER_TIMEOUT, (byte)DeviceTimerIndex.OffHook)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte)DeviceTimerIndex.OffHook)
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_TIMER_UPDATE, (byte)DeviceTimerIndex.OffHook)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte)DeviceTimerIndex.OffHook)
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK_IDLE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_TIMER_TIMEOUT, (byte)DeviceTimerIndex.OffHookWhileIdle)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte)DeviceTimerIndex.OffHookWhileIdle)
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK_IDLE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_TIMER_UPDATE, (byte)DeviceTimerIndex.OffHookWhileIdle)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte)DeviceTimerIndex.OffHookWhileIdle)
                 }
             };
         }
@@ -129,7 +129,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // Notification events are listed with every flag explicitly false, so they are
                     // neither status events nor SMS notifications.
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.TimeUpdate),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.TimeUpdate),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -137,7 +137,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGE_START,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.ConfigurationChangeStart),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.ConfigurationChangeStart),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -145,7 +145,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.ConfigurationChanged),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.ConfigurationChanged),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -153,7 +153,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_UPGRADE_START,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.FirmwareUpgradeStart),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.FirmwareUpgradeStart),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -161,7 +161,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_CHANGED,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.FirmwareChanged),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.FirmwareChanged),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -169,7 +169,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.GsmWatchdogMessage),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.GsmWatchdogMessage),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -177,7 +177,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.GprsWatchdogMessage),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.GprsWatchdogMessage),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -185,24 +185,24 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_STATE_BEGIN__States__JAMMING,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_STATE_BEGIN, (byte)DeviceState.Jamming),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, (byte)DeviceState.Jamming),
                     IsStatusEvent = false
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_STATE_END__States__JAMMING,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_STATE_END, (byte)DeviceState.Jamming),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, (byte)DeviceState.Jamming),
                     IsStatusEvent = false
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FACILITY_LOCK__Locks__SMSLIMIT,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_FACILITY_LOCK, (byte)DeviceFacility.Sms)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityLock, (byte)DeviceFacility.Sms)
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FACILITY_UNLOCK__Locks__SMSLIMIT,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_FACILITY_UNLOCK, (byte)DeviceFacility.Sms)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityUnlock, (byte)DeviceFacility.Sms)
                 }
             };
         }
@@ -228,7 +228,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // The notification kind goes in the byte argument under the shared
                     // EVENT_NOTIFICATION type, so the enum value is what tells these events apart.
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__STARTUP,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.Startup),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.Startup),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -236,7 +236,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CLIP,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_NOTIFICATION, (byte)DeviceNotification.CLIP),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)DeviceNotification.CLIP),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -274,7 +274,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_ARM, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = true
                 });
@@ -288,7 +288,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON_EXTERNAL,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_ARM, (byte)(device.Counts.Zones + i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(device.Counts.Zones + i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = false,
                     IsStatusEvent = false,
@@ -310,7 +310,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_DISARM, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = true
                 });
@@ -330,7 +330,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_BYPASS, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -350,7 +350,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_UNBYPASS, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -372,7 +372,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_TAMPER, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -392,7 +392,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ZONE_TAMPER_RESTORE, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -431,7 +431,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_OUTPUT_ON, i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, i),
                     MonitoringGroupType = MonitoringGroupType.Outputs,
                     IsOutputControlEvent = false,
                 });
@@ -449,7 +449,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_OUTPUT_OFF, i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, i),
                     MonitoringGroupType = MonitoringGroupType.Outputs,
                     IsOutputControlEvent = false,
                 });
@@ -480,7 +480,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_ARM, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partitions,
                     IsSkipInitialStateEvent = true
                 });
@@ -498,7 +498,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 list.Add(new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_DISARM, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.Partitions,
                     IsSkipInitialStateEvent = true
                 });
@@ -529,13 +529,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 {
                     // Both power entries skip the initial state event.
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_FAILURE_BEGIN, (byte)DeviceFailingItem.PowerSupply),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)DeviceFailingItem.PowerSupply),
                     IsSkipInitialStateEvent = true
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_FAILURE_END, (byte)DeviceFailingItem.PowerSupply),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, (byte)DeviceFailingItem.PowerSupply),
                     IsSkipInitialStateEvent = true
                 }
             };
@@ -562,7 +562,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // Service begin and end use the state begin and end types with the InService
                     // state in the byte argument.
                     Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_STATE_BEGIN, (byte)DeviceState.InService),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateBegin, (byte)DeviceState.InService),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false
@@ -570,7 +570,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_SERVICE_END,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EVENT_STATE_END, (byte)DeviceState.InService),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.StateEnd, (byte)DeviceState.InService),
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
                     IsSmsNotificationEvent = false

@@ -55,7 +55,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EventServiceBegin, (byte)9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceBegin, (byte)9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -65,7 +65,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_END,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EventServiceEnd, (byte)9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceEnd, (byte)9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -75,7 +75,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EventModemReset, (byte)3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)3),
                 MonitoringGroupType = MonitoringGroupType.Information,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -94,7 +94,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             powerEvents.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ControlPanelFailureDetected, (byte)ControlPanelPowerFailureKind.MainPower),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)ControlPanelPowerFailureKind.MainPower),
                 IsSkipInitialStateEvent = true
             });
             // This must carry the same MainPower code as the failure start so that the two can be
@@ -102,7 +102,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             powerEvents.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ControlPanelFailureEnded, (byte)ControlPanelPowerFailureKind.MainPower),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, (byte)ControlPanelPowerFailureKind.MainPower),
                 IsSkipInitialStateEvent = true
             });
 

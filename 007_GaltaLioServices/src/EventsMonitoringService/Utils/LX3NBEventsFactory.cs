@@ -15,7 +15,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
     public class LX3NBEventsFactory : LX30BEventsFactory
     {
 
-        public override DeviceType Type => DeviceType.LX3_NB;
+        public override DeviceType Type => DeviceType.LX3NB;
 
         protected override string PhoneLineEventsGroupDescription =>
             Resource.PhoneLineWithoutPstnEventsGroupDescription;
@@ -38,35 +38,35 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 1),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 15),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 15),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 4),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 4),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_UPGRADE_START,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 16),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 16),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_CHANGED,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 17),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 17),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -76,14 +76,14 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 6),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 6),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notifications, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 7),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -108,7 +108,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FACILITY_LOCK__Locks__SMSLIMIT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Lock, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityLock, 0),
             });
             // The lock entries leave IsStatusEvent and IsSmsNotificationEvent unset, so they keep
             // the model's defaults. Those defaults may differ from the explicit false used by the
@@ -116,7 +116,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FACILITY_UNLOCK__Locks__SMSLIMIT,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Unlock, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FacilityUnlock, 0),
             });
 
             //Bearer
@@ -130,7 +130,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__CELLULAR_NETWORK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 0),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -147,7 +147,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__GPRS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 1),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 1),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -161,7 +161,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__SERVER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 2),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 2),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -175,7 +175,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__SMS,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 3),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -191,7 +191,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__2G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 7),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 7),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -205,7 +205,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__3G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 8),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 8),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });
@@ -219,7 +219,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__4G,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestored, 9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, 9),
                 IsStatusEvent = false,
                 IsSmsNotificationEvent = false,
             });

@@ -10,7 +10,7 @@ using System.Collections.Generic;
 namespace GaltaLio.Services.EventsMonitoringService.Utils
 {
     /// <summary>
-    /// Event catalogue for DeviceType.PX200_NB. Group descriptions are virtual properties and
+    /// Event catalogue for DeviceType.PX200NB. Group descriptions are virtual properties and
     /// several event lists are virtual methods, so a derived factory can replace texts or lists.
     /// The phone-line and power lists are private and cannot be replaced.
     /// </summary>
@@ -29,7 +29,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         /// <summary>
         /// Device type this factory describes. It matches the model whose counts GetEvents expects.
         /// </summary>
-        public DeviceType Type => DeviceType.PX200_NB;
+        public DeviceType Type => DeviceType.PX200NB;
 
         /// <summary>
         /// Returns null, not an empty model, when the device is not an ITransmitterDevice. Callers
@@ -87,7 +87,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__PHONE_LINE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, (byte)TransmitterFailureItem.PhoneLine)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)TransmitterFailureItem.PhoneLine)
                 },
                 new TransmitterMonitoringEventModel
                 {
@@ -377,7 +377,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneArm, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsSkipInitialStateEvent = true,
                 };
@@ -389,7 +389,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneArm = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_ON,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneArm, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsSkipInitialStateEvent = true,
             };
@@ -409,7 +409,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON_EXTERNAL,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneArm, (byte)(device.Counts.Zones + i)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(device.Counts.Zones + i)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsSkipInitialStateEvent = false,
                     IsStatusEvent = false,
@@ -439,7 +439,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneDisarm, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsSkipInitialStateEvent = true,
                 };
@@ -449,7 +449,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneDisarm = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_OFF,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneDisarm, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsSkipInitialStateEvent = true,
             };
@@ -475,7 +475,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneLock, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -487,7 +487,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneLock = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneLock, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -515,7 +515,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneUnlock, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsStatusEvent = false,
                     IsSkipInitialStateEvent = false,
@@ -527,7 +527,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneUnlock = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneUnlock, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
@@ -555,7 +555,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperBegin, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsStatusEvent = true,
                     IsSkipInitialStateEvent = false,
@@ -567,7 +567,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneTemperBegin = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperBegin, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsStatusEvent = true,
                 IsSkipInitialStateEvent = false,
@@ -595,7 +595,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperEnd, (byte)(i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte)(i + 1)),
                     MonitoringGroupType = MonitoringGroupType.InputsGroup,
                     IsStatusEvent = true,
                     IsSkipInitialStateEvent = false,
@@ -607,7 +607,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             MonitoringEventModelBase eventModelVirtualZoneTemperRestore = new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TamperEnd, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, 0),
                 MonitoringGroupType = MonitoringGroupType.InputsGroup,
                 IsStatusEvent = true,
                 IsSkipInitialStateEvent = false,
@@ -649,7 +649,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FlagTrue, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.OutputsGroup,
                     IsOutputControlEvent = false
                 };
@@ -673,7 +673,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FlagFalse, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.OutputsGroup,
                     IsOutputControlEvent = false
                 };
@@ -712,7 +712,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionFullArm, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte)i),
                     MonitoringGroupType = MonitoringGroupType.PartitionsGroup,
                     IsSkipInitialStateEvent = true,
                 };
@@ -764,7 +764,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, (byte)TransmitterFailureItem.Power),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)TransmitterFailureItem.Power),
                     IsSkipInitialStateEvent = true
                 },
                 new TransmitterMonitoringEventModel
@@ -776,7 +776,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__BATTERY,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, (byte)TransmitterFailureItem.Battery),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)TransmitterFailureItem.Battery),
                     IsSkipInitialStateEvent = true
                 },
                 new TransmitterMonitoringEventModel
@@ -788,7 +788,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__VERY_LOW_BATTERY,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureBegin, (byte)TransmitterFailureItem.VeryLowBattery),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte)TransmitterFailureItem.VeryLowBattery),
                     IsSkipInitialStateEvent = true,
                     IsStatusEvent = false
                 },

@@ -82,23 +82,23 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_TIMEOUT, (byte) TimerType.OFF_HOOK),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte) TimerType.OFF_HOOK),
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_UPDATE, (byte) TimerType.OFF_HOOK),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte) TimerType.OFF_HOOK),
                 },
 
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__OFFHOOK_IDLE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_TIMEOUT, (byte) TimerType.OFF_HOOK_IDLE),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte) TimerType.OFF_HOOK_IDLE),
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__OFFHOOK_IDLE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TIMER_UPDATE, (byte) TimerType.OFF_HOOK_IDLE),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte) TimerType.OFF_HOOK_IDLE),
                 }
             };
 
@@ -126,54 +126,54 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // The WIFI_WATCHDOG entry below is sent as a NOTIFICATION event, even though
                     // its display name comes from a state resource.
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__TIME_UPDATE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.TIME_UPDATE),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.TIME_UPDATE),
                     IsStatusEvent = false
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGE_START,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.CONFIGURATION_CHANGE_START),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.CONFIGURATION_CHANGE_START),
                     IsStatusEvent = false
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__CONFIGURATION_CHANGED,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.CONFIGURATION_CHANGED),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.CONFIGURATION_CHANGED),
                     IsStatusEvent = false
                 },
                             
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_UPGRADE_START,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.FIRMWARE_UPGRADE_START),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.FIRMWARE_UPGRADE_START),
                     IsStatusEvent = false
                 },
                            
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__FIRMWARE_CHANGED,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.FIRMWARE_CHANGED),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.FIRMWARE_CHANGED),
                     IsStatusEvent = false
                 },
                                         
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventState__StateGeneral__WIFI_WATCHDOG,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.WIFI_WATCHDOG),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.WIFI_WATCHDOG),
                     IsStatusEvent = false
                 },
                     
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_BEARER_LOST__Bearers__SERVER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_LOST, (byte)BearerType.SERVER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerLost, (byte)BearerType.SERVER),
                     IsStatusEvent = false
                 },
             
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_BEARER_RESTORE__Bearers__SERVER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.BEARER_RESTORE, (byte)BearerType.SERVER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.BearerRestore, (byte)BearerType.SERVER),
                     IsStatusEvent = false
                 },
             };
@@ -200,7 +200,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__STARTUP,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.NOTIFICATION, (byte)NotificationEventNumber.STARTUP),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)NotificationEventNumber.STARTUP),
                     IsStatusEvent = false
                 }
             };
@@ -235,7 +235,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_ON, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = true,
                 };
@@ -249,7 +249,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var externalInput = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_ON_EXTERNAL,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_ON, (byte)(device.Counts.Zones + i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputArm, (byte)(device.Counts.Zones + i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = true,
                     IsStatusEvent = false
@@ -271,7 +271,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_OFF, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputDisarm, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsSkipInitialStateEvent = true,
                 };
@@ -293,7 +293,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_LOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_LOCK, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLock, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false
                 };
@@ -311,7 +311,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_UNLOCK,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_UNLOCK, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.EndOfInputLock, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false
                 };
@@ -333,7 +333,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_TAMPER, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamper, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false
                 };
@@ -351,7 +351,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_INPUT_TAMPER_RESTORE,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.INPUT_TAMPER_RESTORE, (byte) (i + 1)),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ZoneTamperRestore, (byte) (i + 1)),
                     MonitoringGroupType = MonitoringGroupType.Inputs,
                     IsStatusEvent = false
                 };
@@ -385,7 +385,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OUTPUT_ON, i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, i),
                     MonitoringGroupType = MonitoringGroupType.Outputs,
                     IsOutputControlEvent = false
                 };
@@ -403,7 +403,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var zone = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OUTPUT_OFF, i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, i),
                     MonitoringGroupType = MonitoringGroupType.Outputs,
                     IsOutputControlEvent = false
                 };
@@ -436,7 +436,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var partition = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_ARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PARTITION_ARM, (byte) i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionArmOld, (byte) i),
                     MonitoringGroupType = MonitoringGroupType.Partitions,
                     IsSkipInitialStateEvent = true,
                 };
@@ -454,7 +454,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 var partition = new TransmitterMonitoringEventModel()
                 {
                     Name = Resource.MonitorEventEvent_PARTITION_DISARM,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PARTITION_DISARM, (byte) i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.PartitionDisarm, (byte) i),
                     MonitoringGroupType = MonitoringGroupType.Partitions,
                     IsSkipInitialStateEvent = true,
                 };
@@ -483,13 +483,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_BEGIN, (byte) FailItems.POWER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, (byte) FailItems.POWER),
                     IsSkipInitialStateEvent = true,
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FAILURE_END, (byte) FailItems.POWER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, (byte) FailItems.POWER),
                     IsSkipInitialStateEvent = true,
                 },
             };
@@ -517,13 +517,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                     // Both the begin and the end event carry ServiceStateEventNumber.SERVICE_ENTER
                     // as their number. Only the event type tells them apart.
                     Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.SERVICE_ENTER, (byte) ServiceStateEventNumber.SERVICE_ENTER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceBegin, (byte) ServiceStateEventNumber.SERVICE_ENTER),
                     IsStatusEvent = false
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_SERVICE_END,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.SERVICE_END, (byte) ServiceStateEventNumber.SERVICE_ENTER),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceEnd, (byte) ServiceStateEventNumber.SERVICE_ENTER),
                     IsStatusEvent = false
                 },
             };

@@ -41,22 +41,6 @@ namespace GaltaLio.Tcl.Domain.Events.Types
         Saturday,
         
         [Description("SundayDescription")]
-        Sunday,
-
-        // The names other parts use for the members above.
-        [Description("MondayDescription")]
-        FirstDayInWeek = Monday,
-        [Description("TuesdayDescription")]
-        SecondDayInWeek = Tuesday,
-        [Description("WednesdayDescription")]
-        ThirdDayInWeek = Wednesday,
-        [Description("ThursdayDescription")]
-        FourthDayInWeek = Thursday,
-        [Description("FridayDescription")]
-        FifthDayInWeek = Friday,
-        [Description("SaturdayDescription")]
-        SixthDayInWeek = Saturday,
-        [Description("SundayDescription")]
-        SeventhDayInWeek = Sunday
+        Sunday
     }
 }

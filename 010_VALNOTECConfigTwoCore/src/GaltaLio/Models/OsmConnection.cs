@@ -14,7 +14,7 @@ namespace GaltaLio.Models
 
         public OsmConnection()
         {
-            Type = ConnectionType.Osm;
+            Type = ConnectionType.OsmServer;
             // The group id is the numeric value of the connection type, so all OSM connections
             // share one group and compare by Id within it.
             Group = new ModelGroup

@@ -414,8 +414,8 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
     /// <summary>
     /// These read the wireless device without a null check, so they need one to be set first.
     /// </summary>
-    public bool IsPircamDetector => _wirelessDevice.Type == WirelessDeviceType.Pircam;
-    public bool IsOldTypeDetector => WirelessDevice.RadioType == RadioType.Old;
+    public bool IsPircamDetector => _wirelessDevice.Type == WirelessDeviceType.MotionDetectorPircam;
+    public bool IsOldTypeDetector => WirelessDevice.RadioType == RadioType.Radio433;
 
     #endregion
 

@@ -176,7 +176,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
   {
    // ArmOnly users never report disarm rights, whatever bit is stored.
    return (_partitions[number] & PartitionsAccess.Disarm) > 0
-          && this._category != UserCategoryType.ArmOnly;
+          && this._category != UserCategoryType.NoDisarm;
   }
 
   public void SetPartitionArmAccess(int number, bool value)
@@ -207,7 +207,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
    }
 
    // ArmOnly users always have the disarm bit cleared, even when true is requested.
-   if (value && this._category != UserCategoryType.ArmOnly)
+   if (value && this._category != UserCategoryType.NoDisarm)
    {
     _partitions[number] |= PartitionsAccess.Disarm;
    }

@@ -652,7 +652,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
 
             // The parameter group is checked last, after the device lists, so list changes are
             // reported first and the parameter comparison runs only when they match.
-            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.Cpx_Detectors))
+            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.DevicesWithZone))
             {
                 return true;
             }
@@ -698,7 +698,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                 return true;
             }
 
-            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.Cpx_Users))
+            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.Users))
             {
                 return true;
             }
@@ -722,7 +722,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
             }
 
 
-            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.Cpx_SystemConfiguration))
+            if(!firstDevice.Config.ParamsGroupMatches(secondDevice.Config, ParamGroup.Settings))
             {
                 return true;
             }
@@ -741,8 +741,8 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
 
             try
             {
-                var firstParams = firstDevice.Config.GetParams(ParamGroup.Cpx_SystemConfiguration);
-                var secondParams = secondDevice.Config.GetParams(ParamGroup.Cpx_SystemConfiguration);
+                var firstParams = firstDevice.Config.GetParams(ParamGroup.Settings);
+                var secondParams = secondDevice.Config.GetParams(ParamGroup.Settings);
                 var difference = firstParams.DifferenceWith(secondParams);
                 var paramArray = difference.ToArray();
                 var firstGlobalOptions = this.memoryMapService.GetParam<TransmitterGlobalOptions>(firstDevice.Config);
@@ -799,7 +799,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                 if(validServiceCode)
                 {
                     return new AccessToEmiFileResult()
-                    { AuthorizationType = AuthorizationType.Service, IsCorrectCode = true };
+                    { AuthorizationType = AuthorizationType.FirmwareUpdate, IsCorrectCode = true };
                 }
             }
             else if(device is ITransmitterDevice)
@@ -809,7 +809,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                 if(validServiceCode)
                 {
                     return new AccessToEmiFileResult()
-                    { AuthorizationType = AuthorizationType.Service, IsCorrectCode = true };
+                    { AuthorizationType = AuthorizationType.FirmwareUpdate, IsCorrectCode = true };
                 }
             }
 
@@ -856,7 +856,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                 accessToEmiFileResult = new AccessToEmiFileResult
                 {
                     IsCorrectCode = true,
-                    AuthorizationType = AuthorizationType.Service
+                    AuthorizationType = AuthorizationType.FirmwareUpdate
                 };
             }
             else
@@ -866,7 +866,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                 accessToEmiFileResult = new AccessToEmiFileResult
                 {
                     IsCorrectCode = false,
-                    AuthorizationType = AuthorizationType.Simple
+                    AuthorizationType = AuthorizationType.None
                 };
             }
 

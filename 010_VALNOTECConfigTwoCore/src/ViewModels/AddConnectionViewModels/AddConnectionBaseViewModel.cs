@@ -167,11 +167,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels.AddConnectionViewModels
             Ports.IsVisible = !isOsm;
             if (Ports.IsVisible)
             {
-                Ports.Text = connectionType == ConnectionType.AirConnection ? GaltaLio.Resources.Resource.ConfigurationPort : GaltaLio.Resources.Resource.Port;
+                Ports.Text = connectionType == ConnectionType.SpProg ? GaltaLio.Resources.Resource.ConfigurationPort : GaltaLio.Resources.Resource.Port;
                 SetPortComboBoxCollection(Ports);
             }
 
-            InformationPorts.IsVisible = connectionType == ConnectionType.AirConnection;
+            InformationPorts.IsVisible = connectionType == ConnectionType.SpProg;
             if (InformationPorts.IsVisible)
             {
                 SetPortComboBoxCollection(InformationPorts);

@@ -31,13 +31,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils.Transmitter
             events.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failures, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 0),
                 IsSkipInitialStateEvent = true
             });
             events.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestorationsFromFailure, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 0),
                 IsSkipInitialStateEvent = true
             });
             return events;

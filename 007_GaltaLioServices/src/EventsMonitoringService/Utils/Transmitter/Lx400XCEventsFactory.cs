@@ -30,13 +30,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils.Transmitter
             events.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_BEGIN__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failures, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Failure, 0),
                 IsSkipInitialStateEvent = true
             });
             events.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_FAILURE_END__FailItems__POWER,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.RestorationsFromFailure, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.FailureEnd, 0),
                 IsSkipInitialStateEvent = true
             });
             return events;
@@ -51,8 +51,8 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils.Transmitter
             {
                 // Drops service failure and service restoration number 6 and alarm restoration
                 // number 26; the same numbers under other event types are kept.
-                bool condition = ((e.DeviceEvent.EventType == MonitoringEventType.ServiceFailures || e.DeviceEvent.EventType == MonitoringEventType.ServiceRestorationsFromFailure) && e.DeviceEvent.EventNumber == 6)
-                || (e.DeviceEvent.EventType == MonitoringEventType.AlarmsRestorations && e.DeviceEvent.EventNumber == 26);
+                bool condition = ((e.DeviceEvent.EventType == MonitoringEventType.BearerLost || e.DeviceEvent.EventType == MonitoringEventType.BearerRestore) && e.DeviceEvent.EventNumber == 6)
+                || (e.DeviceEvent.EventType == MonitoringEventType.Notification && e.DeviceEvent.EventNumber == 26);
                 return condition;
             });
             return events;

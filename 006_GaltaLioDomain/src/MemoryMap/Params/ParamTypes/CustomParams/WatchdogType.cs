@@ -13,15 +13,6 @@ namespace GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams
         /// <summary>
         /// 0xff is kept apart from the real channels.
         /// </summary>
-        Unknown = 0xff,
-
-        // The names other parts use for the members above.
-        GSM = Gsm,
-        Transmitter = Gsm,
-        GPRS = Gprs,
-        GPRSWatchdog = Gprs,
-        Server = Gprs,
-        Connection = Ethernet,
-        WIFI = Wifi
+        Unknown = 0xff
     }
 }

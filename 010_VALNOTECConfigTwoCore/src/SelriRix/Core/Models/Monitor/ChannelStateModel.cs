@@ -72,12 +72,12 @@ namespace SelriRix.Core.Models.Monitor
             string icon;
             switch (_channelState.Type)
             {
-                case ChannelType.Cellular:
+                case ChannelType.CellularNetwork:
                 {
                     icon = "RadioTower";
                     break;
                 }
-                case ChannelType.LanEthernet:
+                case ChannelType.Ethernet:
                 {
                     icon = "EthernetCable";
                     break;
