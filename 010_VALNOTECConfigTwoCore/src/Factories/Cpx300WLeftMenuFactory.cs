@@ -85,7 +85,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                     Content = (BaseViewModel)Mvx.IoCProvider.Resolve<ISmartHomeViewModel>(),
                     IconName = "HomeAutomation",
                     IsEnabled = true,
-                    Type = MenuItemType.SmartHome
+                    Type = MenuItemType.SmartDevices
                 },
                 new MenuSeparatorModel(),
                 new MenuNodeModel
@@ -134,7 +134,7 @@ namespace VALNOTEC.Config.Two.Core.Factories
                 {
                     Content = Mvx.IoCProvider.IoCConstruct<WifiViewModel>(),
                     IconName = "Wifi",
-                    Type = MenuItemType.Wifi,
+                    Type = MenuItemType.WiFi,
                     HiddenForInstaller = true
                 },
                 new MenuItemModel
