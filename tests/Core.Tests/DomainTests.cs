@@ -78,5 +78,38 @@ namespace Core.Tests
             reply.DeserializeFromString("LW:1");
             Assert.True(reply.Result);
         }
+
+        [Fact]
+        public void TclRuleConvertsToASectorWithScriptAndOffsets()
+        {
+            var rule = new TclRule
+            {
+                Name = "Light",
+                Events = new List<TclEvent> { new ZoneEvent { Name = "ALARM", Detail = "1" } },
+                Actions = new List<TclAction> { new ZWaveActionSwitch { Node = 5, TurnOn = true } }
+            };
+            var input = new SmartHomeConfigurationInputModel
+            {
+                Configuration = new SmartHomeConfiguration { Rules = new List<ITclRule> { rule } },
+                HashFunction = (data, offset, count) => (uint)data.Length
+            };
+
+            var sector = new TclService().Convert(input).Single();
+
+            Assert.Equal(1, sector.Header.SectorIndex);
+            Assert.Contains("[in $EVENT {ZONE-ALARM-1}]", sector.Tcl);
+            Assert.Contains("zw_switch set 5 ON", sector.Tcl);
+            // Header 12 + 3 descriptors of 4; options 52 + one 12-byte event.
+            var parts = sector.Header.PartsDesc.ToList();
+            Assert.Equal(24, parts[0].FlashOffset);
+            Assert.Equal(24 + 64, parts[1].FlashOffset);
+
+            using (var stream = new MemoryStream())
+            {
+                using (var writer = new BinaryWriter(stream))
+                    sector.Serialize(writer);
+                Assert.Equal(parts[2].FlashOffset + parts[2].Length, stream.ToArray().Length);
+            }
+        }
     }
 }
