@@ -5,7 +5,7 @@ namespace GaltaLio.Domain
     /// </summary>
     public interface IListGroupItem
     {
-        long GroupId { get; set; }
+        long GroupId { get; }
 
         string GroupTitle { get; }
     }
