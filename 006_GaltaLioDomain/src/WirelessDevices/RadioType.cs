@@ -6,6 +6,11 @@ namespace GaltaLio.Domain.WirelessDevices
     public enum RadioType
     {
         Radio433,
-        Radio868
+        Radio868,
+
+        // Members that no name above stands for.
+        R916 = 2,
+        Undefined = 0xFF,
+        None = 0xFF
     }
 }
