@@ -7,3 +7,15 @@ namespace GaltaLio.Services.ServicesImplementations { internal static class Name
 namespace GaltaLio.Services.Snap.DeviceBuilder { internal static class NamespaceMarker { } }
 namespace GaltaLio.Services.OsmCommandClient.RemoteCommands { internal static class NamespaceMarker { } }
 namespace GaltaLio.Services.OsmCommandClient.Step { internal static class NamespaceMarker { } }
+namespace GaltaLio.Core.Network { internal static class NamespaceMarker { } }
+namespace GaltaLio.Core.Utils { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.BaseModel { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Consts { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Device.Hardware { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Firmware { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Modules { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Predefined { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Snap.Variables { internal static class NamespaceMarker { } }
+namespace GaltaLio.Domain.Tcl { internal static class NamespaceMarker { } }
+namespace GaltaLio.Enum { internal static class NamespaceMarker { } }
+namespace GaltaLio.Models.Interfaces { internal static class NamespaceMarker { } }
