@@ -202,7 +202,7 @@ namespace GaltaLio.Services
 
         // Numeric strings also parse through Enum.Parse, even when the number is not a defined
         // member.
-        return (DeviceType) Enum.Parse(typeof(DeviceType), device, true);
+        return (DeviceType) System.Enum.Parse(typeof(DeviceType), device, true);
       }
       catch
       {

@@ -199,7 +199,7 @@ namespace GaltaLio.Services
             var nParams = ranges.Count();
             // The header must hold exactly one range per ParamType value, and a range is looked up
             // by the enum's integer value.
-            var nRanges = Enum.GetValues(typeof(ParamType)).Length;
+            var nRanges = System.Enum.GetValues(typeof(ParamType)).Length;
 
             if (nParams != nRanges)
             {
@@ -651,9 +651,9 @@ namespace GaltaLio.Services
         {
             var result = new List<SectionRange>();
             var rangeBegin = ConfigHeader.ConstLength;
-            foreach (ParamType paramType in Enum.GetValues(typeof(ParamType)))
+            foreach (ParamType paramType in System.Enum.GetValues(typeof(ParamType)))
             {
-                var tempParam = Param.GetEmpty(paramType);
+                var tempParam = Param.GetEmpty(paramType, 0);
                 var paramCollection = config.GetParams(paramType);
                 result.Add(new SectionRange()
                 {
@@ -677,7 +677,7 @@ namespace GaltaLio.Services
         private byte[] SerializeParams(Config config)
         {
             List<byte> serialized = new List<byte>();
-            foreach (ParamType paramType in Enum.GetValues(typeof(ParamType)))
+            foreach (ParamType paramType in System.Enum.GetValues(typeof(ParamType)))
             {
                 int lastSerialized = -1;
                 // Writes empty entries into gaps in the indexes, so that each entry sits at begin

@@ -17,5 +17,6 @@ namespace GaltaLio.Domain.Modules { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Predefined { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Snap.Variables { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Tcl { internal static class NamespaceMarker { } }
+// GaltaLio.Enum hides System.Enum from code in GaltaLio.*: such code writes System.Enum.
 namespace GaltaLio.Enum { internal static class NamespaceMarker { } }
 namespace GaltaLio.Models.Interfaces { internal static class NamespaceMarker { } }

@@ -176,7 +176,7 @@ namespace GaltaLio.Services.LogService
                         //то мы никогда не выведем в лог событие 102 [3,1] "Входы 1 группы: Нет связи" (это событие ВТС)
                         if (currentTypeEvents.Count > 1)
                         {
-                            var currentDevice = Enum.GetName(typeof(DeviceType), _currentDeviceType);
+                            var currentDevice = System.Enum.GetName(typeof(DeviceType), _currentDeviceType);
                             // In groups where several entries share a number, picks those with no
                             // device or a device list that leaves out the current one; these are
                             // removed only if something else remains.
