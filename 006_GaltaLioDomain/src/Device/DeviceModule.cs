@@ -20,5 +20,10 @@ namespace GaltaLio.Domain.Device
         RADIO_868 = 4,
         [Description("SmartHome")]
         SMART_HOME = 5,
+
+        // Members that no name above stands for.
+        CellularEthernetModuleId = 6,
+        CsModuleId = 7,
+        Wireless916ModuleId = 8
     }
 }

@@ -53,6 +53,10 @@ namespace GaltaLio.Domain.Monitor
         /// Sensor is in ON state
         /// </summary>
         [Description("On2")]
-        On
+        On,
+
+        // Members that no name above stands for.
+        Arm = 8,
+        AssignedOutput = 9
     }
 }

@@ -105,6 +105,22 @@ namespace GaltaLio.Domain.Monitor
         ReportWifi,
 
         [Description("MonitorEvent_Category_Wifi")]
-        WiFi
+        WiFi,
+
+        // Members that no name above stands for.
+        Feedback = 39,
+        EnrollAck = 40,
+        Unenroll = 41,
+        InputStatus = 42,
+        ZoneBypass = 43,
+        InputBypass = 44,
+        OutputStatus = 45,
+        SequenceActivity = 46,
+        ElectricalShock = 47,
+        PartitionArmedState = 48,
+        PartitionTriggered = 49,
+        PartitionPreAlarm = 50,
+        DeviceState = 51,
+        LowVoltage = 52
     }
 }

@@ -13,6 +13,6 @@ namespace GaltaLio.Domain.Sms
         [Description("DoNotAccept")]
         DoNotAccept = 1,
         [Description("FromSelectedNumbers")]
-        FromSelectedNumbers = 2,
+        FromSelectedNumbers = 2
     }
 }

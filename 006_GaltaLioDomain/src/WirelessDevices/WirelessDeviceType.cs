@@ -32,6 +32,13 @@ namespace GaltaLio.Domain.WirelessDevices
         RemoteController = 6,
 
         [Description("Siren")]
-        Siren = 7
+        Siren = 7,
+
+        // Members that no name above stands for.
+        Curtain = 8,
+        Passive = 9,
+        PassiveCurtain = 10,
+        LeakageSensor = 11,
+        DetectorGlass = 12
     }
 }
