@@ -11,7 +11,7 @@ namespace GaltaLio.Services
     /// </summary>
     public class BinarySerializeService : IBinarySerializeService
     {
-        public T Deserialize<T>(byte[] data, bool isLittleEndian = false, params object[] paramList) where T : ISerializable
+        public T Deserialize<T>(byte[] data, bool isLittleEndian = true, params object[] paramList) where T : ISerializable
         {
             // paramList must match a constructor of T, since the instance is created before any
             // data is read.
@@ -43,7 +43,7 @@ namespace GaltaLio.Services
         /// stringWithZero is passed to the writer and controls whether strings are written with a
         /// trailing zero.
         /// </summary>
-        public byte[] Serialize(ISerializable obj, bool isLittleEndian = false, bool stringWithZero = true)
+        public byte[] Serialize(ISerializable obj, bool isLittleEndian = true, bool stringWithZero = true)
         {
             using (MemoryStream stream = new MemoryStream())
             {

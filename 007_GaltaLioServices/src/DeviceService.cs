@@ -162,7 +162,7 @@ namespace GaltaLio.Services
       return device?.Type ?? DeviceType.None;
     }
 
-    public DeviceType GetDeviceTypeUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash)
+    public DeviceType GetDeviceTypeUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash = 0)
     {
       var device = GetDeviceUsingBasicInfo(strProdId, strProdVer, strSoftModules, strFlash);
 
@@ -582,7 +582,7 @@ namespace GaltaLio.Services
     private Config GetConfigClone(Config backupConfig)
     {
       byte[] serializedBackupConfig = _memoryMapService.Serialize(backupConfig, 0);
-      return _memoryMapService.Deserialize(serializedBackupConfig);
+      return _memoryMapService.Deserialize(serializedBackupConfig, false);
     }
     #region Required Extension(Wireless) Modules
 

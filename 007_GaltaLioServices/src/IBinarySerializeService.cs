@@ -7,11 +7,11 @@ namespace GaltaLio.Services
     /// </summary>
     public interface IBinarySerializeService
     {
-        T Deserialize<T>(byte[] data, bool isLittleEndian = false, params object[] paramList) where T : ISerializable;
+        T Deserialize<T>(byte[] data, bool isLittleEndian = true, params object[] paramList) where T : ISerializable;
 
         /// <summary>
         /// stringWithZero defaults to writing strings with a terminating zero.
         /// </summary>
-        byte[] Serialize(ISerializable obj, bool isLittleEndian = false, bool stringWithZero = true);
+        byte[] Serialize(ISerializable obj, bool isLittleEndian = true, bool stringWithZero = true);
     }
 }

@@ -36,7 +36,7 @@ namespace GaltaLio.Services
         /// Passing literals that fit both int and uint still resolves to this uint overload. That
         /// works because no int overload exists.
         /// </summary>
-        DeviceType GetDeviceTypeUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash);
+        DeviceType GetDeviceTypeUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash = 0);
         DeviceType GetDeviceType(Config config);
         IDevice GetDeviceUsingBasicInfo(string strProdId, string strProdVer, string strSoftModules, string strFlash, bool alsoUnsupported = false);
         IDevice GetDeviceUsingBasicInfo(uint strProdId, uint strProdVer, uint strSoftModules, uint strFlash, bool alsoUnsupported = false);

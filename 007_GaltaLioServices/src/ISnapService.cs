@@ -402,7 +402,7 @@ namespace GaltaLio.Services
         /// id is int here, while GetSectionsFromReadPacket and GetDeviceData take id as uint. Cast
         /// when sending back sections that were read earlier.
         /// </summary>
-        SnapPacket_LW GetWritePacketFromSections(ICollection<SectionValue> sections, int id);
+        SnapPacket_LW GetWritePacketFromSections(ICollection<SectionValue> sections, int readIndex);
 
         /// <summary>
         /// The result has the same packet type as the argument, inferred from it. T must derive
@@ -439,7 +439,7 @@ namespace GaltaLio.Services
         /// Tries to detect a smart device
         /// </summary>
         /// <param name="id">Device ID</param>
-        SnapPacket_Lr DetectSmartDevice(int id);
+        SnapPacket_Lr DetectSmartDevice(int id = 0);
 
         /// <summary>
         /// Resetuje globalny token bazowy

@@ -10,7 +10,7 @@ namespace GaltaLio.Services
         /// <summary>
         /// radioId is nullable, so null is a distinct valid argument. attitionalOption is required.
         /// </summary>
-        WirelessDevice GetDeviceInstance(uint serialNumber, ushort? radioId, ushort attitionalOption);
+        WirelessDevice GetDeviceInstance(uint serialNumber, ushort? radioId = null, ushort attitionalOption = 0);
 
         /// <summary>
         /// serial and serialLength are out parameters, so both are assigned on every normal return,

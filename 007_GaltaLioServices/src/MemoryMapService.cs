@@ -73,7 +73,7 @@ namespace GaltaLio.Services
         /// </summary>
         public Config Deserialize(byte[] configByteArray, bool checkCrc, DeviceType forceDeviceType = DeviceType.None)
         {
-            var configHeader = _serializeService.Deserialize<ConfigHeader>(configByteArray);
+            var configHeader = _serializeService.Deserialize<ConfigHeader>(configByteArray, false);
             var memoryMap = new Config()
             {
                 ConfigHeader = configHeader,
@@ -193,7 +193,7 @@ namespace GaltaLio.Services
             var res = true;
             message = "";
 
-            var memoryMap = _serializeService.Deserialize<ConfigHeader>(configByteArray);
+            var memoryMap = _serializeService.Deserialize<ConfigHeader>(configByteArray, false);
 
             var ranges = memoryMap.SectionRanges as List<SectionRange>;
             var nParams = ranges.Count();
@@ -667,7 +667,7 @@ namespace GaltaLio.Services
 
         private byte[] SerializeConfigHeader(Config config)
         {
-            var serialized = new List<byte>(_serializeService.Serialize(config.ConfigHeader));
+            var serialized = new List<byte>(_serializeService.Serialize(config.ConfigHeader, false));
             // Pads the header with the empty-memory value up to its fixed length, so that sections
             // start at ConstLength.
             serialized.AddRange(Enumerable.Repeat(MemoryMap.MemoryEmptyValue, ConfigHeader.ConstLength - serialized.Count));

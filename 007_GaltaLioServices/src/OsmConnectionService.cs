@@ -561,7 +561,7 @@ namespace GaltaLio.Services
                         var firmwareFileDataObtained = inputModel.FirmwarePack.FirmwareFileDataByReferenceKey(updateCodeHex);
                         // A missing pack entry for the panel's update code ends the update with a
                         // FirmwareUpdateException.
-                        dataFileData = firmwareFileDataObtained ?? throw new FirmwareUpdateException(isCodeNotFound: false, isCodeDeleted: true);
+                        dataFileData = firmwareFileDataObtained ?? throw new FirmwareUpdateException(false, true);
                     }
 
                     return device;

@@ -20,7 +20,7 @@ namespace GaltaLio.Services
         public short GetFirstIndex()
         {
             var avialableIndexes = Enumerable.Range(0, _context.ObservableDevice.Counts.Partitions)
-                .Except(_context.ObservableDevice.Partitions.Select(e => e.Id));
+                .Except(_context.ObservableDevice.Partitions.Select(e => (int)e.Id));
             if (avialableIndexes.Any())
             {
                 return (short)avialableIndexes.First();

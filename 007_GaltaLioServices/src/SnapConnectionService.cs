@@ -954,7 +954,7 @@ namespace GaltaLio.Services
 
             // Devices and users are written only for devices that implement ICpxDevice. For any
             // other device these two blocks are skipped without notice.
-            var cpxDevice = inputModel.Device as CpxDevice.ICpxDevice;
+            var cpxDevice = inputModel.Device as Domain.Device.CpxDevice.ICpxDevice;
 
             if (inputModel.WriteConfig)
             {                
@@ -1209,7 +1209,7 @@ namespace GaltaLio.Services
             // inputs and 1 output, the smart tags start at index 4.
             var readIndex = 1;
 
-            var cpxDevice = inputModel.Device as CpxDevice.ICpxDevice;
+            var cpxDevice = inputModel.Device as Domain.Device.CpxDevice.ICpxDevice;
 
             if (cpxDevice != null && inputModel.WriteDevices)
             {
@@ -1532,7 +1532,7 @@ namespace GaltaLio.Services
             snapProgress = 0;
             snapProgressMax = 1;
 
-            var packet = _snapService.SwitchMode(newMode, deviceType);
+            _snapService.SwitchMode(newMode, deviceType);
 
             ChangePercentProgress(++snapProgress, snapProgressMax);
         }

@@ -323,7 +323,7 @@ namespace GaltaLio.Services
         public KeeloqFrameSBase ListenWirelessDevice()
         {
             var packet = new SnapPacket_Kg();
-            var keeloqFrame = SendAndRecievePacket(packet).KeeloqFrameS433;
+            KeeloqFrameSBase keeloqFrame = SendAndRecievePacket(packet).KeeloqFrameS433;
 
             if (keeloqFrame == null)
             {
@@ -374,9 +374,9 @@ namespace GaltaLio.Services
                 var mapWithoutConfig = configData.Take(4).ToList();
                 mapWithoutConfig.AddRange(_cryptographyService.DecodeMemoryMap(configData.Skip(4).ToArray(),
                     serialNumber.HexToUInt(), 4));
-                return _memoryMapService.Deserialize(mapWithoutConfig.ToArray(), isSwap: false, deviceType: deviceType);
+                return _memoryMapService.Deserialize(mapWithoutConfig.ToArray(), checkCrc: false, forceDeviceType: deviceType);
             }
-            return _memoryMapService.Deserialize(configData.ToArray(), isSwap: false, deviceType: deviceType);
+            return _memoryMapService.Deserialize(configData.ToArray(), checkCrc: false, forceDeviceType: deviceType);
         }
 
         /// <summary>
@@ -1733,7 +1733,7 @@ namespace GaltaLio.Services
         {
             var header = ReadSectorHeader(index);
             // A missing header or a NotExisting stage means an empty sector, returned as null.
-            if (header == null || header.Stage == MultiDataHeader.NotExisting)
+            if (header == null || header.Stage == MultiDataHeader.StageMark.Clear)
             {
                 // Queried sector is empty
                 return null;

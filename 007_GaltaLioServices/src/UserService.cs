@@ -40,7 +40,7 @@ namespace GaltaLio.Services
         /// </summary>
         public byte GetFirstIndex()
         {
-            var ids = Enumerable.Range(0, _context.ObservableDevice.Counts.Users).Except(_context.ObservableDevice.Users.Select(e => e.Id));
+            var ids = Enumerable.Range(0, _context.ObservableDevice.Counts.Users).Except(_context.ObservableDevice.Users.Select(e => (int)e.Id));
 
             if (ids.Any())
             {

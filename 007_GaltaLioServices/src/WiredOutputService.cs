@@ -26,7 +26,7 @@ namespace GaltaLio.Services
         public ushort GetFirstIndex()
         {
             var idsOut = Enumerable.Range(0, _context.ObservableDevice.Counts.WiredOutputs)
-                      .Except(_context.ObservableDevice.WiredOutputs.Select(e => e.Id))
+                      .Except(_context.ObservableDevice.WiredOutputs.Select(e => (int)e.Id))
                       .Except(_context.ObservableDevice.SmartDevices.OfType<ISmartDeviceOutput>().Select(el => el.LineOut));
 
             if (idsOut.Any())

@@ -81,7 +81,7 @@ namespace GaltaLio.Services
         /// Creates an instance of each candidate type and returns the first whose serial range
         /// contains the serial, or null if none does. A null radioId gets the next free id.
         /// </summary>
-        public WirelessDevice GetDeviceInstance(UInt32 serialNumber, ushort? radioId, ushort attitionalOption)
+        public WirelessDevice GetDeviceInstance(UInt32 serialNumber, ushort? radioId = null, ushort attitionalOption = 0)
         {
             foreach (var objType in WirelessDeviceTypes)
             {
@@ -305,7 +305,7 @@ namespace GaltaLio.Services
         public ushort GetOutputFirstEmptyLineNumber()
         {
             var ids = Enumerable.Range(0, _context.ObservableDevice.Counts.WirelessOutputs)
-                 .Except(_context.ObservableDevice.WirelessOutputs.Select(e => e.Id));
+                 .Except(_context.ObservableDevice.WirelessOutputs.Select(e => (int)e.Id));
             if (ids.Any())
             {
                 return (ushort)ids.First();
@@ -346,7 +346,7 @@ namespace GaltaLio.Services
 
         public bool IsRemoteController(WirelessDevice wirelessDevice)
         {
-            return wirelessDevice is RemoteController;
+            return wirelessDevice is GaltaLio.Domain.WirelessDevices.RemoteControllers.RemoteController;
         }
 
         public bool IsSmartTag(WirelessDevice wirelessDevice)

@@ -28,7 +28,7 @@ namespace GaltaLio.Services.OsmCommandClient
         /// Layout: "0x00", the type byte, an 8-digit start, an 8-digit end, then the data bytes.
         /// For example, type 0x08 with start 0 and end 255 gives the type, 00000000 and 000000FF.
         /// </summary>
-        public static string PrepareHexQuery(byte byteDtaTypeMask, int iBegin, int iEnd, byte[] data, int iStartDataIdx, int iLengthDataIdx)
+        public static string PrepareHexQuery(byte byteDtaTypeMask, int iBegin, int iEnd, byte[] data = null, int iStartDataIdx = 0, int iLengthDataIdx = 0)
         {
             return "0x00"
                 + Converters.ToHexString(byteDtaTypeMask)

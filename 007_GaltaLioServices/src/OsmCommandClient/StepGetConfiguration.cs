@@ -19,13 +19,14 @@ namespace GaltaLio.Services.OsmCommandClient
             _osmClient = client;
         }
 
-        public byte[] Run(int recvBufferSize, int readMultiPackets)
+        public byte[] Run(uint recvBufferSize, int readMultiPackets)
         {
+            var frameSize = (int)recvBufferSize;
             _osmClient.Actions.ChangeProgressValue(0);
 
-            var first = RunSingleCommand(_osmClient, _osmClient.CommandBuilder.GetDataConfiguration(0, recvBufferSize), "Get memory frame 1");
+            var first = RunSingleCommand(_osmClient, _osmClient.CommandBuilder.GetDataConfiguration(0, frameSize), "Get memory frame 1");
             OsmHexCommand firstFrame = OsmMessage.GetAnyCommand(first);
-            if (firstFrame.bytes.Length < recvBufferSize)
+            if (firstFrame.bytes.Length < frameSize)
             {
                 _osmClient.Log.Error("Received frame too short or empty");
                 _osmClient.SetTerminate();
@@ -38,7 +39,7 @@ namespace GaltaLio.Services.OsmCommandClient
             Array.Copy(firstFrame.bytes, memory, Math.Min(memory.Length, firstFrame.bytes.Length));
             _osmClient.Log.Info($"Memory size: 0x{memory.Length:X}");
 
-            ReadRange(_osmClient.CommandBuilder.GetDataConfiguration, memory, 0, recvBufferSize, memory.Length, recvBufferSize, readMultiPackets);
+            ReadRange(_osmClient.CommandBuilder.GetDataConfiguration, memory, 0, frameSize, memory.Length, frameSize, readMultiPackets);
 
             _osmClient.Log.Info("Got configuration");
             return memory;

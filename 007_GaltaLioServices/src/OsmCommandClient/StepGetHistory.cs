@@ -30,7 +30,7 @@ namespace GaltaLio.Services.OsmCommandClient
             {
                 var address = (int)(begin + (uint)((writeIndex + pagesCount - i) % pagesCount) * pageSize);
                 var data = new byte[pageSize];
-                reader.ReadRange(OsmClient.CommandBuilder.GetHistoryData, data, address, address, address + (int)pageSize, device.Properties.Hardware.RecvBufferSize, multiPackets);
+                reader.ReadRange(OsmClient.CommandBuilder.GetHistoryData, data, address, address, address + (int)pageSize, (int)device.Properties.Hardware.RecvBufferSize, multiPackets);
 
                 var sector = new HistoryLogicalSector { Device = device.Type, RawData = data };
                 using (var binaryReader = new BinaryReader(new MemoryStream(data)))

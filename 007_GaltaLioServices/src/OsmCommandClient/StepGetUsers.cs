@@ -8,7 +8,7 @@ namespace GaltaLio.Services.OsmCommandClient
     /// </summary>
     public class StepGetUsers : OsmCommandClientOperation
     {
-        public byte[] Run(OsmCommandClientOperationInterface OsmClient, uint accessCode, int recvBufferSize, int readMultiPackets)
+        public byte[] Run(OsmCommandClientOperationInterface OsmClient, uint accessCode, uint recvBufferSize, int readMultiPackets)
         {
             var answer = RemoteCommand_CpGetItems.GetAnswer(RunSingleCommand(OsmClient, OsmClient.CommandBuilder.GetUsers(accessCode.ToString()), "Get users"));
             if (answer == "" || answer == "NOTALLOWED")
@@ -26,7 +26,7 @@ namespace GaltaLio.Services.OsmCommandClient
             }
 
             var users = new byte[end - begin];
-            reader.ReadRange(OsmClient.CommandBuilder.GetUsersData, users, begin, begin, end, recvBufferSize, readMultiPackets);
+            reader.ReadRange(OsmClient.CommandBuilder.GetUsersData, users, begin, begin, end, (int)recvBufferSize, readMultiPackets);
             OsmClient.Log.Info("Got users");
             return users;
         }

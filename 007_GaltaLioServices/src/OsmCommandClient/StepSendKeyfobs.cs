@@ -43,7 +43,7 @@ namespace GaltaLio.Services.OsmCommandClient
 			};
 			// Blocking, so the delete finishes before any add is queued; an error here sets
 			// terminate and the loop below sends nothing.
-			OsmClient.SendCommandBlocking(msg, respActs);
+			OsmClient.SendCommandBlocking(msg, respActs, true);
 
 			//
 			// Add all remotes next

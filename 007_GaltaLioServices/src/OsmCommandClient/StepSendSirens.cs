@@ -43,7 +43,7 @@ namespace GaltaLio.Services.OsmCommandClient
 			};
 			// Blocking, so the delete completes before any add; a failure terminates and skips all
 			// adds.
-			OsmClient.SendCommandBlocking(msg, respActs);
+			OsmClient.SendCommandBlocking(msg, respActs, true);
 
 			//
 			// Next add all sirens

@@ -52,7 +52,7 @@ namespace GaltaLio.Services.ConnectionService.OcsConnectionService.Steps
             int msgLen = encryptedMemory.Length;
 
             var crc32 = System.BitConverter.GetBytes(_crcService.GetCrc32(encryptedMemory, 4)).Reverse().ToArray();
-            Functions.ReplaceArrayContent(encryptedMemory, crc32);
+            Functions.ReplaceArrayContent(encryptedMemory, crc32, 0);
 
             int addrBegin = 0;
             int addrEnd = deviceBufferSize;

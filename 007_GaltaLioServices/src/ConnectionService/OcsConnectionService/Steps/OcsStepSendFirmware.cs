@@ -1,5 +1,6 @@
 using System;
 using System.Net.Http;
+using GaltaLio.Domain;
 using GaltaLio.Exceptions;
 using GaltaLio.Models;
 using GaltaLio.Services.ConnectionService.OcsConnectionService.Models;

@@ -1,5 +1,6 @@
 using System.Net.Http;
 using GaltaLio.DataContext;
+using GaltaLio.Domain;
 using GaltaLio.Exceptions;
 using GaltaLio.Services.OsmCommandClient;
 using Newtonsoft.Json;
