@@ -17,7 +17,7 @@ namespace BrabeTia.MvvmApp.ViewModels
         /// </summary>
         public async void CloseConnection()
         {
-            if (Mvx.IoCProvider.Resolve<IAppConfigurationService>().GetConnectionType() == ConnectionType.OSM)
+            if (Mvx.IoCProvider.Resolve<IAppConfigurationService>().GetConnectionType() == ConnectionType.OsmServer)
             {
                 var connectionService = Mvx.IoCProvider.Resolve<IConnectionService>();
 

@@ -37,7 +37,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 // SelectedValueObservable ignores visibility.
                 if (!IsVisible)
                 {
-                    return new TimeValue(TimeType.Seconds, 0);
+                    return new TimeValue(TimeType.SEC, 0);
                 }
 
                 // A custom time takes precedence over the selected list element.
@@ -86,7 +86,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             {
                 var timeElement = TimeElementFactory.GetTimeElement(SelectedValueObservable);
                 // Falls back to the custom value when the observed time matches no known element.
-                return timeElement != TimeElementFactory.TimeElementNotFound
+                return timeElement != TimeElement.UNKNOWN
                     ? timeElement
                     : CustomValue;
             }
@@ -95,9 +95,9 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         /// <summary>
         /// Selecting an item equal to this opens the custom value dialog instead of storing it.
         /// </summary>
-        public object CustomListItem { get; set; } = TimeElement.Custom;
+        public object CustomListItem { get; set; } = TimeElement.CUSTOM;
 
-        public TimeType CustomValueType { get; set; } = TimeType.Minutes;
+        public TimeType CustomValueType { get; set; } = TimeType.MIN;
 
         public IList<object> ComboBoxItems
         {
@@ -145,7 +145,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             get => _customValue;
             set
             {
-                var timeElement = TimeElementFactory.TimeElementNotFound;
+                var timeElement = TimeElement.UNKNOWN;
                 if (value is TimeValue timeValue)
                 {
                     timeElement = TimeElementFactory.GetTimeElement(timeValue);

@@ -35,10 +35,10 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             DaysOfWeek = new List<DayOfWeekModel>
             {
-                TclDayOfWeek.FirstDayInWeek.ToItemModel(), TclDayOfWeek.SecondDayInWeek.ToItemModel(),
-                TclDayOfWeek.ThirdDayInWeek.ToItemModel(), TclDayOfWeek.FourthDayInWeek.ToItemModel(),
-                TclDayOfWeek.FifthDayInWeek.ToItemModel(), TclDayOfWeek.SixthDayInWeek.ToItemModel(),
-                TclDayOfWeek.SeventhDayInWeek.ToItemModel()
+                TclDayOfWeek.Monday.ToItemModel(), TclDayOfWeek.Tuesday.ToItemModel(),
+                TclDayOfWeek.Wednesday.ToItemModel(), TclDayOfWeek.Thursday.ToItemModel(),
+                TclDayOfWeek.Friday.ToItemModel(), TclDayOfWeek.Saturday.ToItemModel(),
+                TclDayOfWeek.Sunday.ToItemModel()
             };
         }
     }
