@@ -1,0 +1,82 @@
+using System.Globalization;
+using System.Linq;
+using System.Threading.Tasks;
+using BrabeTia.MvvmApp.Converters;
+using BrabeTia.MvvmApp.Extensions;
+using BrabeTia.MvvmApp.Messages;
+using BrabeTia.MvvmApp.Models;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Utils;
+using BrabeTia.MvvmApp.ViewModels;
+using MvvmCross;
+using MvvmCross.Navigation;
+using MvvmCross.Plugin.Messenger;
+using Xunit;
+
+namespace Core.Tests
+{
+    public class MvvmAppTests
+    {
+        private class SettingsPage : BaseViewModel
+        {
+        }
+
+        [Fact]
+        public async Task ConfirmationDialogReturnsTheChosenActionToTheAwaitingCaller()
+        {
+            var navigation = Mvx.IoCProvider.Resolve<IMvxNavigationService>();
+            var dialog = DialogAssistant.AskUser(DialogType.RemoveItems, 3);
+
+            var result = navigation.Navigate<DialogResult>(dialog);
+            // The middle slot is None for removals: its button is hidden and its command ignored.
+            dialog.Action2Command();
+            Assert.False(result.IsCompleted);
+
+            dialog.Action1Command();
+            Assert.Equal(DialogResult.Ok, await result);
+        }
+
+        [Fact]
+        public void SearchViewModelShowsTheMatchingVisibleItemsOfThePagesGroups()
+        {
+            var page = new SettingsPage();
+            var group = new GroupListItemModel { Text = "Connection" };
+            var port = new ListItemModel { Text = "Port number" };
+            port.Items.Add(new ListItemModel { Text = "Port speed" });
+            group.Items.Add(port);
+            group.Items.Add(new ListItemModel { Text = "Timeout" });
+            group.Items.Add(new ListItemModel { Text = "Backup port", IsVisible = false });
+
+            var messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
+            using (messenger.Subscribe<SearchMessage>(message =>
+            {
+                var found = new SearchedElementsGroup { Header = "Page" };
+                page.AddGroup(group, found, message.SearchText);
+                message.SearchElementsGroups.Add(found);
+                message.SearchElementsGroups.Add(new SearchedElementsGroup { Header = "Empty" });
+            }, MvxReference.Strong))
+            {
+                var search = new SearchViewModel(Mvx.IoCProvider.Resolve<IMvxNavigationService>());
+                search.FilterText = "PORT";
+
+                var shown = Assert.Single(search.SearchedElementsGroups);
+                Assert.Equal(new[] { "Connection -> Port number", "Connection -> Port speed" },
+                    shown.SearchedElements.Select(e => e.Message));
+                Assert.All(shown.SearchedElements, e => Assert.Same(page, e.ViewModel));
+                Assert.All(shown.SearchedElements, e => Assert.Equal("PORT", e.SearchPattern));
+
+                search.ClearFilterTextCommand();
+                Assert.Null(search.SearchedElementsGroups);
+            }
+        }
+
+        [Fact]
+        public void HexFieldShowsZeroAsEmptyAndReadsBadTextAsZero()
+        {
+            var converter = new UIntToHexStringEmptyIfZeroConverter();
+            Assert.Equal("", converter.Convert(0u, typeof(string), null, CultureInfo.InvariantCulture));
+            Assert.Equal(0xABu, converter.ConvertBack("ab", typeof(uint), null, CultureInfo.InvariantCulture));
+            Assert.Equal(0u, converter.ConvertBack("0x1G", typeof(uint), null, CultureInfo.InvariantCulture));
+        }
+    }
+}
