@@ -63,9 +63,9 @@ namespace BrabeTia.MvvmApp.ViewModels
         {
             switch (enterParams.DialogType)
             {
-                case PasswordDialogType.EnterServiceOrInstallerCode:
-                case PasswordDialogType.ServiceTemporaryBlocked:
-                case PasswordDialogType.EnterServiceCode:
+                case PasswordDialogType.ServiceOrInstallerCode:
+                case PasswordDialogType.DeviceTemporarilyBlocked:
+                case PasswordDialogType.ServiceCode:
                     // A serial that does not parse leaves 0, so the code is stored under serial 0
                     // for that device type.
                     uint tempSerial = 0;
@@ -76,12 +76,12 @@ namespace BrabeTia.MvvmApp.ViewModels
                     exitParams.DeviceCode = _appConfigurationService.GetServiceOrInstallerCode(tempSerial, enterParams.DeviceType);
                     await CloseCommand(exitParams);
                     break;
-                case PasswordDialogType.EnterOsm:
+                case PasswordDialogType.OsmPassword:
                     _appConfigurationService.SetOsmPassword(_passwordBoxOSM.Value);
                     exitParams.Password = _appConfigurationService.GetOsmPassword();
                     await CloseCommand(exitParams);
                     break;
-                case PasswordDialogType.EnterAccessCodeAndSerialOsm:
+                case PasswordDialogType.OsmData:
                     _appConfigurationService.SetOsmDeviceCode(_passwordBoxService.Value);
                     _appConfigurationService.SetOsmSerial(_serialNumberOSM.Value);
                     // SelectedItem must hold an OsmDeviceType; Prepare always sets one for this
@@ -94,7 +94,7 @@ namespace BrabeTia.MvvmApp.ViewModels
                     break;
                 // Firmware and monitor codes go straight to the result and are never stored in
                 // configuration.
-                case PasswordDialogType.EnterFirmware:
+                case PasswordDialogType.FirmwareCode:
                     exitParams.DeviceCode = _passwordBoxFirmware.Value;
                     await CloseCommand(exitParams);
                     break;
@@ -125,31 +125,31 @@ namespace BrabeTia.MvvmApp.ViewModels
 
             switch (enterParams.DialogType)
             {
-                case PasswordDialogType.EnterServiceCode:
+                case PasswordDialogType.ServiceCode:
                     Title = (dialogParams.IsFirstTry ? Resource.ServiceCodeRequired : Resource.WrongServiceCode);
                     _passwordBoxService.Text = Resource.ServiceCode;
                     // Null becomes empty so the field never binds to null.
                     _passwordBoxService.Value = (String.IsNullOrEmpty(enterParams.DeviceCode) ? string.Empty : enterParams.DeviceCode);
                     GeneralGroup = new List<ListItemModel>() { _passwordBoxService };
                     break;
-                case PasswordDialogType.EnterServiceOrInstallerCode:
+                case PasswordDialogType.ServiceOrInstallerCode:
                     Title = (dialogParams.IsFirstTry ? Resource.ServiceOrInstallerCodeRequired : Resource.WrongServiceOrInstallerCode);
                     _passwordBoxService.Text = Resource.ServiceOrInstallerCode;
                     _passwordBoxService.Value = (String.IsNullOrEmpty(enterParams.DeviceCode) ? string.Empty : enterParams.DeviceCode);
                     GeneralGroup = new List<ListItemModel>() { _passwordBoxService };
                     break;
-                case PasswordDialogType.ServiceTemporaryBlocked:
+                case PasswordDialogType.DeviceTemporarilyBlocked:
                     Title = Resource.DeviceIsTemporarilyBlocked;
                     _passwordBoxService.Text = Resource.ServiceOrInstallerCode;
                     _passwordBoxService.Value = (String.IsNullOrEmpty(enterParams.DeviceCode) ? string.Empty : enterParams.DeviceCode);
                     GeneralGroup = new List<ListItemModel>() { _passwordBoxService };
                     break;
-                case PasswordDialogType.EnterOsm:
+                case PasswordDialogType.OsmPassword:
                     Title = (dialogParams.IsFirstTry ? Resource.OsmPasswordRequred : Resource.WrongOsmPassword);
                     _passwordBoxOSM.Value = (String.IsNullOrEmpty(enterParams.Password) ? string.Empty : enterParams.Password);
                     GeneralGroup = new List<ListItemModel>() { _passwordBoxOSM };
                     break;
-                case PasswordDialogType.EnterAccessCodeAndSerialOsm:
+                case PasswordDialogType.OsmData:
                     Title = (dialogParams.IsFirstTry ? Resource.OsmDataRequired : Resource.WrongOsmData);
                     _passwordBoxService.Text = Resource.DeviceAccessCode;
                     _passwordBoxService.Value = (String.IsNullOrEmpty(enterParams.DeviceCode) ? string.Empty : enterParams.DeviceCode);
@@ -158,7 +158,7 @@ namespace BrabeTia.MvvmApp.ViewModels
                     _deviceType.SelectedItem = (enterParams.OsmDeviceType == OsmDeviceType.None ? OsmDeviceType.MiniOsm : enterParams.OsmDeviceType);
                     GeneralGroup = new List<ListItemModel>() { _serialNumberOSM, _passwordBoxService, _deviceType };
                     break;
-                case PasswordDialogType.EnterFirmware:
+                case PasswordDialogType.FirmwareCode:
                     Title = (dialogParams.IsFirstTry ? Resource.FirmwareUpdateCodeRequired : Resource.WrongFirmwareChangeCode);
                     _passwordBoxFirmware.Text = Resource.FirmwareChangeCode;
                     // The firmware code is always blanked, even on retry, and never prefilled from
