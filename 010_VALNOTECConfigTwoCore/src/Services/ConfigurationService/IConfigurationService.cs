@@ -21,7 +21,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
 
         byte[] GetFileContent(bool isEmiFile);
         void PublishNewConfiguration(ConfigurationLoadedMessage loadedMessage);
-        void UpdateTitle(string configFilePath, DeviceType deviceType, bool fromFile);
+        void UpdateTitle(string configFilePath, DeviceType deviceType, bool saved = true);
         ConfigurationTitle GetConfigurationTitle();
         Task<bool> LoadConfiguration(byte[] fileContent, bool isEmiFile, string code, bool displayLoadMessage);
         Task<IDialogWindow> MigrateConfiguration(IDevice deviceToImportFrom, EmiConfig emiConfigToImport, IDevice targetDevice);
