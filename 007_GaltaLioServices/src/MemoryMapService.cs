@@ -73,7 +73,7 @@ namespace GaltaLio.Services
         /// </summary>
         public Config Deserialize(byte[] configByteArray, bool checkCrc, DeviceType forceDeviceType = DeviceType.None)
         {
-            var configHeader = _serializeService.Deserialize<ConfigHeader>(configByteArray);
+            var configHeader = _serializeService.Deserialize<ConfigHeader>(configByteArray, false);
             var memoryMap = new Config()
             {
                 ConfigHeader = configHeader,
@@ -193,13 +193,13 @@ namespace GaltaLio.Services
             var res = true;
             message = "";
 
-            var memoryMap = _serializeService.Deserialize<ConfigHeader>(configByteArray);
+            var memoryMap = _serializeService.Deserialize<ConfigHeader>(configByteArray, false);
 
             var ranges = memoryMap.SectionRanges as List<SectionRange>;
             var nParams = ranges.Count();
             // The header must hold exactly one range per ParamType value, and a range is looked up
             // by the enum's integer value.
-            var nRanges = Enum.GetValues(typeof(ParamType)).Length;
+            var nRanges = System.Enum.GetValues(typeof(ParamType)).Length;
 
             if (nParams != nRanges)
             {
@@ -651,9 +651,9 @@ namespace GaltaLio.Services
         {
             var result = new List<SectionRange>();
             var rangeBegin = ConfigHeader.ConstLength;
-            foreach (ParamType paramType in Enum.GetValues(typeof(ParamType)))
+            foreach (ParamType paramType in System.Enum.GetValues(typeof(ParamType)))
             {
-                var tempParam = Param.GetEmpty(paramType);
+                var tempParam = Param.GetEmpty(paramType, 0);
                 var paramCollection = config.GetParams(paramType);
                 result.Add(new SectionRange()
                 {
@@ -667,7 +667,7 @@ namespace GaltaLio.Services
 
         private byte[] SerializeConfigHeader(Config config)
         {
-            var serialized = new List<byte>(_serializeService.Serialize(config.ConfigHeader));
+            var serialized = new List<byte>(_serializeService.Serialize(config.ConfigHeader, false));
             // Pads the header with the empty-memory value up to its fixed length, so that sections
             // start at ConstLength.
             serialized.AddRange(Enumerable.Repeat(MemoryMap.MemoryEmptyValue, ConfigHeader.ConstLength - serialized.Count));
@@ -677,7 +677,7 @@ namespace GaltaLio.Services
         private byte[] SerializeParams(Config config)
         {
             List<byte> serialized = new List<byte>();
-            foreach (ParamType paramType in Enum.GetValues(typeof(ParamType)))
+            foreach (ParamType paramType in System.Enum.GetValues(typeof(ParamType)))
             {
                 int lastSerialized = -1;
                 // Writes empty entries into gaps in the indexes, so that each entry sits at begin
