@@ -46,7 +46,7 @@ namespace VALNOTEC.Config.Two.Desktop.Behaviors
                 {
                     // Reads the row model from the nearest ListItemContentControl; for connections
                     // and partitions it is read from the nearest Grid instead.
-                    var listView = button.VisualParentSearch<ListView>(isNotAssignedByCodeOnly: false);
+                    var listView = button.VisualParentSearch<ListView>(exactClass: false);
                     var parentView = listView?.DataContext;
 
                     var itemContainerGridUnderButton = button.VisualParentSearch<BrabeTia.Desktop.Controls.ListItemContentControl>();

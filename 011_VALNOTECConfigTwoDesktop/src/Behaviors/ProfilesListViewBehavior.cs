@@ -92,8 +92,8 @@ namespace VALNOTEC.Config.Two.Desktop.Behaviors
                                 mainModel.SelectedItem = profilesList.FirstOrDefault();
 
                                 ItemsControl itemsControl = !isFocusingFromProfilesContext
-                                    ? stopScreens.VisualDownwardSearch<ExtendedListView>(isNotAssignedByCodeOnly: false)
-                                    : stopScreens.VisualDownwardSearch<ListView>(returnFirstElementIfNotFound: true);
+                                    ? stopScreens.VisualDownwardSearch<ExtendedListView>(exactClass: false)
+                                    : stopScreens.VisualDownwardSearch<ListView>(exactClass: true);
 
                                 var listItem = itemsControl.ItemContainerGenerator.ContainerFromIndex(0) as ListViewItem;
 

@@ -15,8 +15,8 @@ namespace VALNOTEC.Config.Two.Desktop.Services
         public ColorDesktopService()
         {
             // Picks the one merged dictionary whose source points to the theme in the
-            // AppCore.Desktop assembly.
-            string pattern = @"(\/AppCore.Desktop;component\/Themes\/)((Theme))";
+            // BrabeTia.Desktop assembly.
+            string pattern = @"(\/BrabeTia.Desktop;component\/Themes\/)((Theme))";
             themes = Application.Current.Resources.MergedDictionaries
                 .Where(rd => rd.Source != null).Where(rd => Regex.Match(rd.Source.OriginalString, pattern).Success).SingleOrDefault();
         }

@@ -301,7 +301,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels
 			// Picks the one merged dictionary whose source path matches the theme pattern.
 			// SingleOrDefault throws if two dictionaries match; when none match, the method
 			// returns early and the brush list keeps its previous value.
-			themesResource = Application.Current.Resources.MergedDictionaries.Where(rd => rd.Source != null).SingleOrDefault(rd => Regex.Match(rd.Source.OriginalString, @"(\/AppCore.Desktop;component\/Themes\/)((Theme))").Success);
+			themesResource = Application.Current.Resources.MergedDictionaries.Where(rd => rd.Source != null).SingleOrDefault(rd => Regex.Match(rd.Source.OriginalString, @"(\/BrabeTia.Desktop;component\/Themes\/)((Theme))").Success);
 
 			if (themesResource == null)
 				return;

@@ -41,7 +41,7 @@ namespace BrabeTia.Desktop.Services.ThemeService
             // assembly; it is null if none matches and throws if several do.
             themesResource = Application.Current.Resources.MergedDictionaries
                 .Where(rd => rd.Source != null)
-                .SingleOrDefault(rd => Regex.Match(rd.Source.OriginalString, @"(\/AppCore.Desktop;component\/Themes\/)((Theme))").Success);
+                .SingleOrDefault(rd => Regex.Match(rd.Source.OriginalString, @"(\/BrabeTia.Desktop;component\/Themes\/)((Theme))").Success);
         }
 
         public bool LoadThemeFile(string themeName)

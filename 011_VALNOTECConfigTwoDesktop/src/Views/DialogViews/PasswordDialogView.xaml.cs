@@ -1,0 +1,10 @@
+namespace VALNOTEC.Config.Two.Desktop.Views
+{
+    public partial class PasswordDialogView
+    {
+        public PasswordDialogView()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,14 @@
+using MvvmCross.Platforms.Wpf.Views;
+using VALNOTEC.Config.Two.Core.Attributes;
+
+namespace VALNOTEC.Config.Two.Views
+{
+    [Dialog]
+    public partial class ReportIssueDesktopView : MvxWpfView
+    {
+        public ReportIssueDesktopView()
+        {
+            InitializeComponent();
+        }
+    }
+}
