@@ -137,6 +137,27 @@ namespace GaltaLio.Domain.Connection
         /// Nobody is authorized, device is temporarily blocked for some seconds
         /// Compare to unexpected response
         /// </summary>
-        DeviceTemporarilyBlocked = 'l' // 108
+        DeviceTemporarilyBlocked = 'l', // 108
+
+        /// <summary>
+        /// Reply byte that is none of the above
+        /// </summary>
+        R_ = 0,
+
+        // The names other parts use for the members above.
+        Denied = None,
+        Simple = None,
+        TemporarilyBlocked = DeviceTemporarilyBlocked,
+        Administrator = Admin,
+        Master = Admin,
+        User = Admin,
+        EnterMasterCode = Admin,
+        Monteur = Installer,
+        LocalInstaller = Installer,
+        ForInstaller = Installer,
+        AccountLevel7 = Installer,
+        Standard = Installer,
+        FullAccess = FirmwareUpdate,
+        Service = FirmwareUpdate
     }
 }
