@@ -23,6 +23,6 @@ namespace GaltaLio.Domain.Device
         [EnumMember(Value = "GD")]
         GD = 4,
         [EnumMember(Value = "CP")]
-        CP = 6,
+        CP = 6
     }
 }

@@ -18,5 +18,8 @@ namespace GaltaLio.Domain.Users
 
         [Description("Installer")]
         Installer,
+
+        // Members that no name above stands for.
+        Guest = 4
     }
 }
