@@ -87,11 +87,11 @@ namespace BrabeTia.Desktop.Services
         public FileExtension GetExtensionFromPath(string path)
         {
             // Lower-cased so ".XML" and ".xml" map to the same type; unknown or empty extensions
-            // give FileExtension.NA.
+            // give FileExtension.Unknown.
             var fileExt = Path.GetExtension(path).ToLower();
 
             return !FileExtensions.StringToType.ContainsKey(fileExt)
-                ? FileExtension.NA
+                ? FileExtension.Unknown
                 : FileExtensions.StringToType[fileExt];
         }
 
