@@ -7,6 +7,7 @@ using GaltaLio.Services.HttpService;
 using GaltaLio.Utils.Logger;
 using GaltaLio.Utils.Logger.Logger;
 using GaltaLio.Utils.Logger.LogMessages;
+using GaltaLio.DataContext;
 using MvvmCross;
 using System.Windows;
 
@@ -25,9 +26,10 @@ namespace VALNOTEC.Config.Two.Desktop.Views
             ILoggerService loggerService = Mvx.IoCProvider.Resolve<ILoggerService>();
             IDeviceService deviceService = Mvx.IoCProvider.Resolve<IDeviceService>();
 
-            // The two nulls are dependencies this window leaves unsupplied, and the final argument
-            // hands the window's own Close to the view model so it can end the dialog.
-            ReportIssueDesktopViewModel reportIssueViewModel = new ReportIssueDesktopViewModel(null, fileService, httpService, loggerService, null, deviceService, windowsDialogService, true, Close)
+            // The null is the EMI service, which this window leaves unsupplied (an error report
+            // offers no configuration), and the final argument hands the window's own Close to the
+            // view model so it can end the dialog.
+            ReportIssueDesktopViewModel reportIssueViewModel = new ReportIssueDesktopViewModel(null, fileService, httpService, loggerService, Mvx.IoCProvider.Resolve<IDataContext>(), deviceService, windowsDialogService, true, Close)
             {
                 Title = Resource.ApplicationError
             };
