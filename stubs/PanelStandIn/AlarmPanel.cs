@@ -8,6 +8,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
 using System.Text;
+using System.Text.RegularExpressions;
 using GaltaLio.Interfaces;
 
 namespace PanelStandIn
@@ -97,7 +98,11 @@ namespace PanelStandIn
 
         public void OpenPort() => IsOpen = true;
 
-        public void Close() => IsOpen = false;
+        public void Close()
+        {
+            IsOpen = false;
+            Clear();
+        }
 
         public void Clear()
         {
@@ -297,6 +302,14 @@ namespace PanelStandIn
                     _authorization = '0';
                     _firmwareAccepted = _firmwareSwapped;
                     _firmwareSwapped = false;
+                    // The image names its version as "v":"1.2.3" (or "1.2RC3") in the text at offset 288; the panel
+                    // reports it packed: major, minor, build (+128 for a release).
+                    var version = Regex.Match(Text(Firmware, 288), "\"v\":\"(\\d+)\\.(\\d+)(\\.|RC)(\\d+)\"");
+                    if (_firmwareAccepted && version.Success)
+                    {
+                        var part = version.Groups.Cast<Group>().Select(g => int.TryParse(g.Value, out var n) ? n & 0xFF : 0).ToArray();
+                        Info[FirmwareInfo] = (part[1] << 16 | part[2] << 8 | (part[4] + (version.Groups[3].Value == "." ? 128 : 0)) & 0xFF).ToString("X8");
+                    }
                     break;
                 default:
                     if (name[0] == 'j')
@@ -349,8 +362,8 @@ namespace PanelStandIn
                     Send(true, name, hexId, Ascii(valid ? "1" : "a"));
                     break;
                 case "jw":
-                    // The table is kept up to its last written record; padding zeros after it are not users.
-                    var table = p.Skip(2).ToList();
+                    // The table is kept up to its last written 16-byte record; padding zeros after it are not users.
+                    var table = p.Skip(2).Take((p.Length - 2) / 16 * 16).ToList();
                     while (table.Count >= 16 && table.Skip(table.Count - 16).All(b => b == 0))
                     {
                         table.RemoveRange(table.Count - 16, 16);
