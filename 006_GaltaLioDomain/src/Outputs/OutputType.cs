@@ -29,5 +29,22 @@ namespace GaltaLio.Domain.Outputs
         /// </summary>
         [Description("RemotelyControlled")]
         Remote,
+
+        // Members that no name above stands for.
+        DoorbellOutput = 9,
+        Fire = 10,
+        GoToAlarmOnCentralStation = 11,
+        GoToAlarmOnEmergency = 12,
+        Bell = 13,
+        Siren = 14,
+        Flash = 15,
+        Disarm = 16,
+        Strobe = 17,
+        SimpleOutput = 18,
+        MenuSelect = 19,
+        HomeScreen = 20,
+        GoToDuress = 21,
+        AlarmSilence = 22,
+        ArmDevice = 23
     }
 }

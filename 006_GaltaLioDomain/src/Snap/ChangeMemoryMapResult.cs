@@ -11,6 +11,9 @@ namespace GaltaLio.Domain.Snap
         FlashWriteError,
         MemorySizeError,
         BufferSizeError,
-        Error
+        Error,
+
+        // Members that no name above stands for.
+        SnapCanceledByConnectionException = 7
     }
 }

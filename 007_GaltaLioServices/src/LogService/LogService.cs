@@ -176,7 +176,7 @@ namespace GaltaLio.Services.LogService
                         //то мы никогда не выведем в лог событие 102 [3,1] "Входы 1 группы: Нет связи" (это событие ВТС)
                         if (currentTypeEvents.Count > 1)
                         {
-                            var currentDevice = Enum.GetName(typeof(DeviceType), _currentDeviceType);
+                            var currentDevice = System.Enum.GetName(typeof(DeviceType), _currentDeviceType);
                             // In groups where several entries share a number, picks those with no
                             // device or a device list that leaves out the current one; these are
                             // removed only if something else remains.
@@ -219,13 +219,13 @@ namespace GaltaLio.Services.LogService
         // то они будут вычленены и возвращены в виде массива событий LogEvent
         // направление добавления новых событий явно указывается, т.к. отличается для записи и чтения логов
         public ICollection<LogEvent> GetEventName(MonitorEventBase monitorEvent,
-            EventsDirection direction = EventsDirection.Straight)
+            EventsDirection direction = EventsDirection.Normal)
         {
             ICollection<LogEvent> logEvents = new List<LogEvent>();
 
             if (monitorEvent != null)
             {
-                logEvents = (direction == EventsDirection.Straight)
+                logEvents = (direction == EventsDirection.Normal)
                     ? GetEventNameNormal(monitorEvent)
                     : GetEventNameBackwards(monitorEvent);
             }
@@ -424,7 +424,7 @@ namespace GaltaLio.Services.LogService
                             }
                             else
                             {
-                                _lastEventParams.Join(eventParams, EventsDirection.Backwards);
+                                _lastEventParams.Join(eventParams, EventsDirection.Reversed);
                             }
                         }
                         else
