@@ -1,3 +1,5 @@
+' Stand-in for the user32 window functions the program calls through WIN32AP2 (EnumWindows,
+' IsWindowVisible, GetWindowTextLength, GetWindowText, SetWindowPos); Windows DLLs are not used.
 ''' <summary>
 ''' Window helpers over the program's own open windows (Application.OpenForms): enumerate them,
 ''' read their titles and visibility, and move them. SWP_NOSIZE (1) and SWP_NOMOVE (2) are kept.
