@@ -2,7 +2,7 @@
 // It sits behind the serial-port seam ISerialPortAdapter, takes SNAP frames as SnapPacketMediator writes them
 // (SYNC 0x54, HDB2 0x50, HDB1 0x30 + length code, DAB, SAB, zero-padded payload, CRC8 over all but SYNC),
 // drops frames whose header or CRC is wrong, and answers in the same framing from its own state: identification
-// words, memory image, users, wireless device lists, time, codes and firmware.
+// words, memory image, users, wireless device lists and database lines, time, codes and firmware.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -49,6 +49,8 @@ namespace PanelStandIn
         public byte[] UserTable { get; private set; } = new byte[0];
         /// <summary>Wireless lists by kind: 'd' detectors, 'k' remote controllers, 's' sirens, 't' smart tags; 12-byte records by number.</summary>
         public Dictionary<char, SortedDictionary<uint, byte[]>> Radio { get; } = "dkst".ToDictionary(c => c, c => new SortedDictionary<uint, byte[]>());
+        /// <summary>SnapL device database lines (sections as text) by line id.</summary>
+        public SortedDictionary<uint, string> Lines { get; } = new SortedDictionary<uint, string>();
         public byte[] Firmware { get; private set; } = new byte[0];
         public string ReferenceKey { get; set; } = string.Empty;
         public bool ProgrammingMode { get; private set; }
@@ -320,6 +322,10 @@ namespace PanelStandIn
                     {
                         AnswerRadio(name, p);
                     }
+                    else if (name[0] == 'L')
+                    {
+                        AnswerDatabase(name, Text(p, 2));
+                    }
                     else
                     {
                         // Unknown or malformed request.
@@ -438,6 +444,70 @@ namespace PanelStandIn
                     break;
             }
         }
+
+        /// <summary>
+        /// SnapL device database: LW writes a line ("id:sections"), LL lists line ids of a group after a given id
+        /// (ending with 0), LR reads a line back with its serial section first ("id:N<serial>"), LG erases a
+        /// group, LF returns to the main mode. Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
+        /// section (wireless inputs and outputs), 'Z' and 'h' lines with a Z-Wave section, 'U' the others.
+        /// </summary>
+        private void AnswerDatabase(string name, string text)
+        {
+            var type = text.Length > 0 ? text[0] : 'A';
+            switch (name)
+            {
+                case "LW":
+                    var colon = text.IndexOf(':');
+                    var written = colon > 0 && uint.TryParse(text.Substring(0, colon), out var line) && line > 0;
+                    if (written)
+                    {
+                        Lines[uint.Parse(text.Substring(0, colon))] = text.Substring(colon + 1).TrimEnd(';');
+                    }
+                    Send(true, name, Ascii(written ? ":1" : ":0C"));
+                    break;
+                case "LL":
+                    uint.TryParse(text.Substring(1), out var after);
+                    var ids = Lines.Keys.Where(i => i > after && InGroup(Lines[i], type)).Take(30).Select(i => i.ToString()).Concat(new[] { "0" });
+                    Send(true, name, Ascii(type + "1:" + string.Join(",", ids)));
+                    break;
+                case "LR":
+                    uint.TryParse(text.Split(',', ':')[0], out var id);
+                    if (!Lines.TryGetValue(id, out var data))
+                    {
+                        Send(true, name, Ascii(":0N"));
+                        break;
+                    }
+                    var sections = Sections(data);
+                    var serial = sections.FirstOrDefault(x => x.StartsWith("N"));
+                    var rest = sections.Where(x => x != serial);
+                    Send(true, name, Ascii(":1:" + string.Join(",", new[] { id + ":" + (serial ?? "N0") }.Concat(rest)) + ";"));
+                    break;
+                case "LG":
+                    foreach (var key in Lines.Keys.Where(k => InGroup(Lines[k], type)).ToList())
+                    {
+                        Lines.Remove(key);
+                    }
+                    Send(true, name, Ascii(type + "1"));
+                    break;
+                case "LF":
+                    Send(true, name, Ascii(":1"));
+                    break;
+                default:
+                    Send(true, "Z");
+                    break;
+            }
+        }
+
+        private static bool InGroup(string line, char type)
+        {
+            var kinds = Sections(line).Select(x => x.TrimStart('0', '1', '2', '3', '4', '5', '6', '7', '8', '9', ':')).Where(x => x.Length > 0).Select(x => x[0]).ToList();
+            var smart = kinds.Contains('h');
+            var radio = !smart && (kinds.Contains('i') || kinds.Contains('o'));
+            return type == 'A' || type == 'o' || ((type == 'Z' || type == 'h') && smart) || (type == 'R' && radio) || (type == 'U' && !smart && !radio);
+        }
+
+        /// <summary>Splits a line at the commas outside quoted names.</summary>
+        private static string[] Sections(string line) => Regex.Split(line, ",(?=(?:[^\"]*\"[^\"]*\")*[^\"]*$)");
 
         #endregion
 
