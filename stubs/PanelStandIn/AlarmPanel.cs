@@ -49,6 +49,10 @@ namespace PanelStandIn
         public byte[] UserTable { get; private set; } = new byte[0];
         /// <summary>Wireless lists by kind: 'd' detectors, 'k' remote controllers, 's' sirens, 't' smart tags; 12-byte records by number.</summary>
         public Dictionary<char, SortedDictionary<uint, byte[]>> Radio { get; } = "dkst".ToDictionary(c => c, c => new SortedDictionary<uint, byte[]>());
+        /// <summary>Smart-home sectors by index (1 to SectorCount), SectorSize bytes at most.</summary>
+        public SortedDictionary<byte, Sector> Sectors { get; } = new SortedDictionary<byte, Sector>();
+        public ushort SectorSize { get; set; } = 0x1000;
+        public byte SectorCount { get; set; } = 31;
         /// <summary>SnapL device database lines (sections as text) by line id.</summary>
         public SortedDictionary<uint, string> Lines { get; } = new SortedDictionary<uint, string>();
         public byte[] Firmware { get; private set; } = new byte[0];
@@ -322,6 +326,10 @@ namespace PanelStandIn
                     {
                         AnswerRadio(name, p);
                     }
+                    else if (name == "w")
+                    {
+                        AnswerSectors(p);
+                    }
                     else if (name[0] == 'L')
                     {
                         AnswerDatabase(name, Text(p, 2));
@@ -443,6 +451,62 @@ namespace PanelStandIn
                     Send(true, "Z");
                     break;
             }
+        }
+
+        /// <summary>
+        /// Smart-home sectors ("w" and a sub-command): i info, r read, w write, s save (marks the sector valid),
+        /// f clear one sector or all (0xFF), x run a scene (known when a valid sector names it). A reply repeats the
+        /// sub-command, as the request layouts describe; a refusal has '0' in its place, where the reader looks.
+        /// </summary>
+        private void AnswerSectors(byte[] p)
+        {
+            var index = p.Length > 2 ? p[2] : (byte)0;
+            Sectors.TryGetValue(index, out var sector);
+            var result = "1";
+            var data = new byte[0];
+            switch ((char)p[1])
+            {
+                case 'i':
+                    var valid = Sectors.Where(x => x.Value.Valid).Aggregate(0u, (bits, x) => bits | 1u << x.Key);
+                    result = SectorSize.ToString("X4") + SectorSize.ToString("X4") + SectorCount.ToString("X2") + valid.ToString("X8");
+                    break;
+                case 'r':
+                    var offset = p[3] | p[4] << 8;
+                    var part = sector?.Data.Skip(offset).Take(p[5]).ToArray();
+                    result = part != null && part.Length == p[5] ? "" : "0";
+                    data = result == "" ? new[] { index, p[3], p[4], p[5] }.Concat(part).ToArray() : data;
+                    break;
+                case 'w':
+                    sector = sector ?? (Sectors[index] = new Sector());
+                    sector.Valid = false;
+                    var at = p[3] | p[4] << 8;
+                    sector.Data.AddRange(new byte[Math.Max(0, at + p[5] - sector.Data.Count)]);
+                    sector.Data.RemoveRange(at, p[5]);
+                    sector.Data.InsertRange(at, p.Skip(6).Take(p[5]));
+                    break;
+                case 's':
+                    result = sector != null ? "1" : "0";
+                    if (sector != null)
+                    {
+                        sector.Valid = true;
+                    }
+                    break;
+                case 'f':
+                    if (index == 0xFF)
+                    {
+                        Sectors.Clear();
+                    }
+                    Sectors.Remove(index);
+                    break;
+                case 'x':
+                    var scene = Text(p, 2);
+                    result = Sectors.Values.Any(x => x.Valid && Encoding.UTF8.GetString(x.Data.ToArray()).Contains(scene)) ? "1" : "0";
+                    break;
+                default:
+                    Send(true, "Z");
+                    return;
+            }
+            Send(true, "w", result == "0" ? new byte[0] : new[] { p[1] }, Ascii(result), data);
         }
 
         /// <summary>
@@ -591,6 +655,12 @@ namespace PanelStandIn
         }
 
         #endregion
+    }
+
+    public class Sector
+    {
+        public List<byte> Data { get; } = new List<byte>();
+        public bool Valid { get; set; }
     }
 
     /// <summary>
