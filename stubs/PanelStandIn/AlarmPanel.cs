@@ -55,6 +55,7 @@ namespace PanelStandIn
         public byte SectorCount { get; set; } = 31;
         /// <summary>SnapL device database lines (sections as text) by line id.</summary>
         public SortedDictionary<uint, string> Lines { get; } = new SortedDictionary<uint, string>();
+        public char DatabaseMode { get; private set; } = 'n';
         public byte[] Firmware { get; private set; } = new byte[0];
         public string ReferenceKey { get; set; } = string.Empty;
         public bool ProgrammingMode { get; private set; }
@@ -512,7 +513,7 @@ namespace PanelStandIn
         /// <summary>
         /// SnapL device database: LW writes a line ("id:sections"), LL lists line ids of a group after a given id
         /// (ending with 0), LR reads a line back with its serial section first ("id:N<serial>"), LG erases a
-        /// group, LF returns to the main mode. Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
+        /// group, LD erases the listed lines, La/Lp/Lu/Ld/Ln/LF switch the mode. Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
         /// section (wireless inputs and outputs), 'Z' and 'h' lines with a Z-Wave section, 'U' the others.
         /// </summary>
         private void AnswerDatabase(string name, string text)
@@ -553,8 +554,22 @@ namespace PanelStandIn
                     }
                     Send(true, name, Ascii(type + "1"));
                     break;
-                case "LF":
+                case "LD":
+                    foreach (var item in text.Split(','))
+                    {
+                        Lines.Remove(uint.TryParse(item, out var number) ? number : 0);
+                    }
                     Send(true, name, Ascii(":1"));
+                    break;
+                case "La":
+                case "Lp":
+                case "Lu":
+                case "Ld":
+                case "Ln":
+                case "LF":
+                    // Mode switches: a (keeloq master), p (programming), u (detection), d (output test), n and F (main).
+                    DatabaseMode = name == "LF" ? 'n' : name[1];
+                    Send(true, name, Ascii(type + "1"));
                     break;
                 default:
                     Send(true, "Z");
