@@ -9,7 +9,9 @@ using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using GaltaLio.Cryptography;
 using GaltaLio.Interfaces;
+using GaltaLio.Utils;
 
 namespace PanelStandIn
 {
@@ -94,6 +96,21 @@ namespace PanelStandIn
             {
                 (band868 ? _frames868 : _frames433).Enqueue(new[] { U32Le(encrypted), U32Le(decrypted), U32Le(fixedPart), new[] { status } }.SelectMany(b => b).ToArray());
             }
+        }
+
+        /// <summary>
+        /// Sends a monitor event frame on the information port: CRC8 of the bytes after it, length, seconds since
+        /// 2000-01-02 and hundredths by the panel's clock, signal, BER, event class, data; after the 0x5A 0xA5 mark.
+        /// </summary>
+        public void Report(byte eventClass, byte[] data, byte signal = 0, byte ber = 0)
+        {
+            var time = Time - new DateTime(2000, 1, 2);
+            var frame = new List<byte> { 0, (byte)(10 + data.Length) };
+            frame.AddRange(BitConverter.GetBytes((uint)time.TotalSeconds));
+            frame.AddRange(new[] { (byte)(time.Milliseconds / 10), signal, ber, eventClass });
+            frame.AddRange(data);
+            frame[0] = Crc8(frame.Skip(1));
+            InformationPort.Send(new byte[] { 0x5A, 0xA5 }.Concat(frame).ToArray());
         }
 
         #region ISerialPortAdapter
@@ -679,18 +696,28 @@ namespace PanelStandIn
     }
 
     /// <summary>
-    /// The panel's information port (monitoring), a second serial port: it carries what the panel sends there.
+    /// The panel's information port (monitoring), a second serial port. While it is open, what the panel sends
+    /// there goes out as one stream TEA-encrypted (CFB, from the port's opening) with the monitor code, each
+    /// byte's bits mirrored; bytes sent while it is closed are lost.
     /// </summary>
     public class InformationPortAdapter : IInformationSerialPortAdapter
     {
         private readonly Queue<byte> _output = new Queue<byte>();
+        private TEA _cipher = new TEA();
+
+        /// <summary>The user's code the monitor stream is encrypted with; none leaves it plain.</summary>
+        public string MonitorCode { get; set; }
 
         public int WriteTimeout { get; set; }
         public int ReadTimeout { get; set; }
         public bool IsOpen { get; private set; }
         public bool IsOpening => false;
 
-        public void OpenPort() => IsOpen = true;
+        public void OpenPort()
+        {
+            _cipher = new TEA { Key = MonitorCode };
+            IsOpen = true;
+        }
 
         public void Close() => IsOpen = false;
 
@@ -707,7 +734,10 @@ namespace PanelStandIn
         {
             lock (_output)
             {
-                Array.ForEach(data, _output.Enqueue);
+                if (IsOpen)
+                {
+                    Array.ForEach(_cipher.Encrypt(data), b => _output.Enqueue(b.Reverse()));
+                }
             }
         }
 
