@@ -39,7 +39,6 @@ namespace PanelStandIn
         public Dictionary<int, string> Info { get; } = new Dictionary<int, string>();
         public byte[] Memory { get; }
         public uint SerialNumber { get; }
-        public uint MapSize { get; }
         public string ServiceCode { get; set; }
         public string InstallerCode { get; set; }
         public HashSet<byte> Modules { get; } = new HashSet<byte>();
@@ -74,10 +73,9 @@ namespace PanelStandIn
         public AlarmPanel(uint prodId, uint prodVer, uint softModules, uint flash, uint serialNumber, string serviceCode, string installerCode, uint mapSize = 0x8000, uint memorySize = 0)
         {
             SerialNumber = serialNumber;
-            MapSize = mapSize;
             ServiceCode = serviceCode;
             InstallerCode = installerCode;
-            Info[FirmwareInfo] = "00010000";
+            Info[FirmwareInfo] = "00010080";
             Info[FlashInfo] = flash.ToString("X8");
             Info[SerialInfo] = serialNumber.ToString("X8");
             Info[ProdIdInfo] = prodId.ToString("X8");
@@ -191,12 +189,12 @@ namespace PanelStandIn
             return valid || TakeFrame(out frame);
         }
 
-        private void Send(bool ack, string name, params byte[][] parts)
+        private void Send(string name, params byte[][] parts)
         {
             var payload = Encoding.ASCII.GetBytes(name).Concat(parts.SelectMany(p => p)).ToList();
             var index = Array.FindIndex(SizeTable, s => s >= payload.Count);
             payload.AddRange(new byte[SizeTable[index] - payload.Count]);
-            var frame = new List<byte> { Sync, (byte)(Hdb2 | (ack ? 0x02 : 0)), (byte)(Hdb1 | index), ProgrammerAddress, PanelAddress };
+            var frame = new List<byte> { Sync, Hdb2 | 0x02, (byte)(Hdb1 | index), ProgrammerAddress, PanelAddress };
             frame.AddRange(payload);
             frame.Add(Crc8(frame.Skip(1)));
             frame.ForEach(_output.Enqueue);
@@ -237,9 +235,12 @@ namespace PanelStandIn
 
         private void Answer(byte[] frame)
         {
-            var ack = (frame[1] & 0x03) == 0x01;
             var p = frame.Skip(5).Take(frame.Length - 6).ToArray();
-            if (!ack)
+            if (p.Length == 0)
+            {
+                return;
+            }
+            if ((frame[1] & 0x03) != 0x01)
             {
                 // Raw mode requests without a name: 12 enters programming mode, 3 returns to diagnostic mode.
                 ProgrammingMode = p[0] == ProgrammingCode || (ProgrammingMode && p[0] != DiagnosticCode);
@@ -252,24 +253,24 @@ namespace PanelStandIn
                 case "C":
                     var info = int.Parse(Encoding.ASCII.GetString(p, 1, 2), NumberStyles.HexNumber);
                     Info.TryGetValue(info, out var value);
-                    Send(ack, "C", Ascii(info.ToString("X2") + ":" + (value ?? "").PadLeft(8, '0').Substring(0, 8)));
+                    Send("C", Ascii(info.ToString("X2") + ":" + (value ?? "").PadLeft(8, '0').Substring(0, 8)));
                     break;
                 case "P":
                     _authorization = code == ServiceCode ? '1' : code == InstallerCode ? '2' : '0';
-                    Send(ack, "P", Ascii(_authorization.ToString()));
+                    Send("P", Ascii(_authorization.ToString()));
                     break;
                 case "G":
                     var address = U32Be(p, 1);
                     var length = address + p[5] <= Memory.Length && CodeValid(Text(p, 6)) ? p[5] : 0;
-                    Send(ack, "G", p.Skip(1).Take(4).ToArray(), new[] { (byte)length }, Memory.Skip((int)address).Take(length).ToArray());
+                    Send("G", p.Skip(1).Take(4).ToArray(), new[] { (byte)length }, Memory.Skip((int)address).Take(length).ToArray());
                     break;
                 case "B":
                     Array.Copy(p, 3, _buffer, p[1], Math.Min(p[2], _buffer.Length - p[1]));
-                    Send(ack, "B", new[] { p[1], p[2] });
+                    Send("B", new[] { p[1], p[2] });
                     break;
                 case "c":
                 case "W":
-                    Send(ack, name, Ascii(WriteMemory(name == "c", U32Be(p, 1), p[5], p[6] << 8 | p[7]).ToString()));
+                    Send(name, Ascii(WriteMemory(name == "c", U32Be(p, 1), p[5], p[6] << 8 | p[7]).ToString()));
                     break;
                 case "s":
                     var choice = ReadChoice();
@@ -278,21 +279,21 @@ namespace PanelStandIn
                     {
                         WriteChoice(choice[1], choice[0], choice[2]);
                     }
-                    Send(ack, "s", new[] { (byte)(swapped ? 1 : 0) });
+                    Send("s", new[] { (byte)(swapped ? 1 : 0) });
                     break;
                 case "d":
                     if (DateTime.TryParseExact(code, "yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, out var time))
                     {
                         _clockOffset = time - DateTime.Now;
                     }
-                    Send(ack, "d", Ascii(Time.ToString("yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture)));
+                    Send("d", Ascii(Time.ToString("yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture)));
                     break;
                 case "N":
                     // One pair (module type, active) for each module type asked about.
-                    Send(ack, "N", Ascii("1"), p.Skip(1).Reverse().SkipWhile(b => b == 0).Reverse().SelectMany(m => new[] { m, (byte)(Modules.Contains(m) ? 1 : 0) }).ToArray());
+                    Send("N", Ascii("1"), p.Skip(1).Reverse().SkipWhile(b => b == 0).Reverse().SelectMany(m => new[] { m, (byte)(Modules.Contains(m) ? 1 : 0) }).ToArray());
                     break;
                 case "E":
-                    Send(ack, "E", new[] { p[1], p[2] }, Ascii(new string(ReferenceKey.Skip(p[1]).Take(p[2]).ToArray()).PadRight(p[2], '\0')));
+                    Send("E", new[] { p[1], p[2] }, Ascii(new string(ReferenceKey.Skip(p[1]).Take(p[2]).ToArray()).PadRight(p[2], '\0')));
                     break;
                 case "b":
                     var ok = _authorization == '1' && U32Be(p, 1) <= 0x1000000;
@@ -304,7 +305,7 @@ namespace PanelStandIn
                         _pendingFirmware.RemoveRange(at, data.Length);
                         _pendingFirmware.InsertRange(at, data);
                     }
-                    Send(ack, "b", Ascii(ok ? "1" : "0"));
+                    Send("b", Ascii(ok ? "1" : "0"));
                     break;
                 case "u":
                     // Without the service code the update is refused ('a'); with it a received image is swapped in.
@@ -314,10 +315,10 @@ namespace PanelStandIn
                         _pendingFirmware.Clear();
                         _firmwareSwapped = true;
                     }
-                    Send(ack, "u", Ascii(_authorization == '1' ? "1" : "a"));
+                    Send("u", Ascii(_authorization == '1' ? "1" : "a"));
                     break;
                 case "y":
-                    Send(ack, "y", Ascii(_firmwareAccepted ? "1" : "0"));
+                    Send("y", Ascii(_firmwareAccepted ? "1" : "0"));
                     break;
                 case "Z":
                     // Reset: no reply; the panel starts again outside programming mode, without authorization,
@@ -355,7 +356,7 @@ namespace PanelStandIn
                     else
                     {
                         // Unknown or malformed request.
-                        Send(ack, "Z");
+                        Send("Z");
                     }
                     break;
             }
@@ -368,12 +369,12 @@ namespace PanelStandIn
             switch (name)
             {
                 case "jv":
-                    Send(true, name, new[] { (byte)(UserCapacity / 8) }, Bitmask(Users.Keys.Select(k => (uint)k), UserCapacity));
+                    Send(name, new[] { (byte)(UserCapacity / 8) }, Bitmask(Users.Keys.Select(k => (uint)k), UserCapacity));
                     break;
                 case "jg":
                     var found = Users.TryGetValue(id, out var record);
                     var result = !CodeValid(Text(p, 4)) ? "a" : found ? "1" : "0";
-                    Send(true, name, hexId, Ascii(result), result == "1" ? record : new byte[0]);
+                    Send(name, hexId, Ascii(result), result == "1" ? record : new byte[0]);
                     break;
                 case "js":
                 case "jd":
@@ -391,7 +392,7 @@ namespace PanelStandIn
                     {
                         Users.Remove(id);
                     }
-                    Send(true, name, hexId, Ascii(valid ? "1" : "a"));
+                    Send(name, hexId, Ascii(valid ? "1" : "a"));
                     break;
                 case "jw":
                     // The table is kept up to its last written 16-byte record; padding zeros after it are not users.
@@ -401,13 +402,13 @@ namespace PanelStandIn
                         table.RemoveRange(table.Count - 16, 16);
                     }
                     UserTable = table.ToArray();
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     break;
                 case "jr":
-                    Send(true, name, new[] { (byte)Math.Min(UserTable.Length, 250) }, UserTable.Take(250).ToArray());
+                    Send(name, new[] { (byte)Math.Min(UserTable.Length, 250) }, UserTable.Take(250).ToArray());
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     break;
             }
         }
@@ -419,18 +420,18 @@ namespace PanelStandIn
                 case "Ks":
                 case "Kp":
                     Listening = name == "Ks";
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     return;
                 case "Kg":
                 case "KG":
                     var frames = name == "Kg" ? _frames433 : _frames868;
                     var heard = Listening && frames.Count > 0;
-                    Send(true, name, Ascii(heard ? "1" : "0"), heard ? frames.Dequeue() : new byte[0]);
+                    Send(name, Ascii(heard ? "1" : "0"), heard ? frames.Dequeue() : new byte[0]);
                     return;
             }
             if (name.Length != 3 || !Radio.TryGetValue(name[2], out var list))
             {
-                Send(true, "Z");
+                Send("Z");
                 return;
             }
             switch (name[1])
@@ -444,29 +445,29 @@ namespace PanelStandIn
                     {
                         list[number] = record;
                     }
-                    Send(true, name, Ascii(error == null ? "1" : "0" + error));
+                    Send(name, Ascii(error == null ? "1" : "0" + error));
                     break;
                 case 'i':
                     var id = uint.Parse(Text(p, 3), NumberStyles.HexNumber);
                     var found = list.TryGetValue(id, out var device);
-                    Send(true, name, Ascii(id.ToString("X2").Substring(0, 2) + (found ? "1" : "u")), found ? device : new byte[0]);
+                    Send(name, Ascii(id.ToString("X2").Substring(0, 2) + (found ? "1" : "u")), found ? device : new byte[0]);
                     break;
                 case 'd':
                     var removed = list.Remove(p[3]);
-                    Send(true, name, Ascii(removed ? "1" : "0u"));
+                    Send(name, Ascii(removed ? "1" : "0u"));
                     break;
                 case 'e':
                     list.Clear();
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     break;
                 case 'v':
-                    Send(true, name, new[] { (byte)(RadioCapacity / 8) }, Bitmask(list.Keys, RadioCapacity));
+                    Send(name, new[] { (byte)(RadioCapacity / 8) }, Bitmask(list.Keys, RadioCapacity));
                     break;
                 case 'l':
-                    Send(true, name, new[] { (byte)list.Count }, list.Values.SelectMany(r => r).ToArray());
+                    Send(name, new[] { (byte)list.Count }, list.Values.SelectMany(r => r).ToArray());
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     break;
             }
         }
@@ -521,10 +522,10 @@ namespace PanelStandIn
                     result = Sectors.Values.Any(x => x.Valid && Encoding.UTF8.GetString(x.Data.ToArray()).Contains(scene)) ? "1" : "0";
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     return;
             }
-            Send(true, "w", result == "0" ? new byte[0] : new[] { p[1] }, Ascii(result), data);
+            Send("w", result == "0" ? new byte[0] : new[] { p[1] }, Ascii(result), data);
         }
 
         /// <summary>
@@ -545,38 +546,38 @@ namespace PanelStandIn
                     {
                         Lines[uint.Parse(text.Substring(0, colon))] = text.Substring(colon + 1).TrimEnd(';');
                     }
-                    Send(true, name, Ascii(written ? ":1" : ":0C"));
+                    Send(name, Ascii(written ? ":1" : ":0C"));
                     break;
                 case "LL":
                     uint.TryParse(text.Substring(1), out var after);
                     var ids = Lines.Keys.Where(i => i > after && InGroup(Lines[i], type)).Take(30).Select(i => i.ToString()).Concat(new[] { "0" });
-                    Send(true, name, Ascii(type + "1:" + string.Join(",", ids)));
+                    Send(name, Ascii(type + "1:" + string.Join(",", ids)));
                     break;
                 case "LR":
                     uint.TryParse(text.Split(',', ':')[0], out var id);
                     if (!Lines.TryGetValue(id, out var data))
                     {
-                        Send(true, name, Ascii(":0N"));
+                        Send(name, Ascii(":0N"));
                         break;
                     }
                     var sections = Sections(data);
                     var serial = sections.FirstOrDefault(x => x.StartsWith("N"));
                     var rest = sections.Where(x => x != serial);
-                    Send(true, name, Ascii(":1:" + string.Join(",", new[] { id + ":" + (serial ?? "N0") }.Concat(rest)) + ";"));
+                    Send(name, Ascii(":1:" + string.Join(",", new[] { id + ":" + (serial ?? "N0") }.Concat(rest)) + ";"));
                     break;
                 case "LG":
                     foreach (var key in Lines.Keys.Where(k => InGroup(Lines[k], type)).ToList())
                     {
                         Lines.Remove(key);
                     }
-                    Send(true, name, Ascii(type + "1"));
+                    Send(name, Ascii(type + "1"));
                     break;
                 case "LD":
                     foreach (var item in text.Split(','))
                     {
                         Lines.Remove(uint.TryParse(item, out var number) ? number : 0);
                     }
-                    Send(true, name, Ascii(":1"));
+                    Send(name, Ascii(":1"));
                     break;
                 case "La":
                 case "Lp":
@@ -586,10 +587,10 @@ namespace PanelStandIn
                 case "LF":
                     // Mode switches: a (keeloq master), p (programming), u (detection), d (output test), n and F (main).
                     DatabaseMode = name == "LF" ? 'n' : name[1];
-                    Send(true, name, Ascii(type + "1"));
+                    Send(name, Ascii(type + "1"));
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     break;
             }
         }
