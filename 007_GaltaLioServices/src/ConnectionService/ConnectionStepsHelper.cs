@@ -32,7 +32,7 @@ namespace GaltaLio.Services.ConnectionService
 
             switch (taskType)
             {
-                case ConnectionTaskType.DownloadSetup:
+                case ConnectionTaskType.ReadConfig:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.ReadingConfiguration, true, null);
                     // Only this task filters by device support, so its steps depend on the device
@@ -42,7 +42,7 @@ namespace GaltaLio.Services.ConnectionService
                     AddStep(ConnectionStep.ReadingSmartHomeConfiguration, channel == ConnectionChannel.Snap, d => d.Properties.Support.SmartHomeConfiguration);
                     break;
                 
-                case ConnectionTaskType.UploadSetup:
+                case ConnectionTaskType.WriteConfig:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.WritingDateTime, channel == ConnectionChannel.Snap, null);
                     AddStep(ConnectionStep.ReadingConfiguration, true, null);
@@ -54,45 +54,45 @@ namespace GaltaLio.Services.ConnectionService
                     AddStep(ConnectionStep.WritingConfiguration, true, null);
                     break;
 
-                case ConnectionTaskType.Firmware:
+                case ConnectionTaskType.UpdateFirmware:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.SendingFirmware, true, null);
                     AddStep(ConnectionStep.SwappingFirmware, channel == ConnectionChannel.Snap, null);
                     break;
 
-                case ConnectionTaskType.DownloadEvents:
+                case ConnectionTaskType.EventHistory:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.ReadingEventHistory, true, null);
                     break;
 
-                case ConnectionTaskType.ReadingFirmwareVersion:
-                    // Over OSM this task and Unlock get no steps at all.
+                case ConnectionTaskType.DetectDevice:
+                    // Over OSM this task and RestoreDefault get no steps at all.
                     AddStep(ConnectionStep.Connecting, channel == ConnectionChannel.Snap, null);
                     AddStep(ConnectionStep.DetectingDevice, channel == ConnectionChannel.Snap, null);
                     break;
 
-                case ConnectionTaskType.Unlock:
+                case ConnectionTaskType.RestoreDefault:
                     AddStep(ConnectionStep.Connecting, channel == ConnectionChannel.Snap, null);
                     AddStep(ConnectionStep.WritingConfiguration, channel == ConnectionChannel.Snap, null);
                     break;
 
-                case ConnectionTaskType.ReadSmartDevice:
+                case ConnectionTaskType.ReadSingleSmart:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.ReadingSmartDevice, true, null);
                     break;
 
-                case ConnectionTaskType.WriteSmartDevice:
+                case ConnectionTaskType.WriteSingleSmart:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.WritingSmartDevice, true, null);
                     break;
 
-                case ConnectionTaskType.RunSmartHomeScene:
+                case ConnectionTaskType.RunSmartDeviceScene:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.WritingSmartHomeScene, true, null);
                     AddStep(ConnectionStep.RunningSmartHomeScene, true, null);
                     break;
                 
-                case ConnectionTaskType.SwitchPanelMode:
+                case ConnectionTaskType.PairUnpairSmart:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.SwitchingPanelMode, true, null);
                     // Detection follows the mode switch, so the device is identified again in its
@@ -101,12 +101,12 @@ namespace GaltaLio.Services.ConnectionService
                     AddStep(ConnectionStep.SynchronizingData, true, null);
                     break;
                 
-                case ConnectionTaskType.RemoveSensors:
+                case ConnectionTaskType.RemoveDevices:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.RemovingDevices, true, null);
                     break;
 
-                case ConnectionTaskType.SyncData:
+                case ConnectionTaskType.RefreshSmart:
                     AddStep(ConnectionStep.Connecting, true, null);
                     AddStep(ConnectionStep.ReadingDevices, true, null);
                     break;
