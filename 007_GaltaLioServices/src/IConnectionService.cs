@@ -37,7 +37,7 @@ namespace GaltaLio.Services
         /// <summary>
         /// device may be null, in which case the steps depend only on the task type.
         /// </summary>
-        ConnectionSteps GetConnectionSteps(ConnectionTaskType configurationType, IDevice device = null);
+        ConnectionSteps GetConnectionSteps(ConnectionTaskType configurationType = ConnectionTaskType.ReadConfig, IDevice device = null);
 
         #region SmartHome 
         ICollection<SectionValue> ReadSmartDeviceData(ReadMemoryInputModel inputModel, uint id, ICollection<int> advancedParams);

@@ -119,6 +119,18 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
         }
 
         /// <summary>
+        ///     Adds a new sub group without a description; its events come as events or subEvents,
+        /// less those named in excludedEventsNames
+        /// </summary>
+        public EventsGroupsBuilder AddSubGroup(string groupName, List<MonitoringEventModelBase> events = null, List<MonitoringEventModelBase> subEvents = null, ICollection<string> excludedEventsNames = null)
+        {
+            var monitoringEvents = (events ?? subEvents ?? new List<MonitoringEventModelBase>())
+                .Where(e => excludedEventsNames == null || !excludedEventsNames.Contains(e.Name))
+                .ToList();
+            return AddSubGroup(groupName, null, monitoringEvents);
+        }
+
+        /// <summary>
         ///     Adds a new group of events
         /// Note: Attach it to the existing Monitoring event's group
         /// </summary>
