@@ -10,7 +10,13 @@ namespace GaltaLio.Services.OsmCommandClient
     {
         public byte[] Run(OsmCommandClientOperationInterface OsmClient, uint accessCode, uint recvBufferSize, int readMultiPackets)
         {
-            var answer = RemoteCommand_CpGetItems.GetAnswer(RunSingleCommand(OsmClient, OsmClient.CommandBuilder.GetUsers(accessCode.ToString()), "Get users"));
+            // The answer names the command without the code ("CPGETUSERS:..."), so it is read as it comes.
+            var answer = "";
+            OsmClient.SendCommandBlocking(OsmClient.CommandBuilder.GetUsers(accessCode.ToString()), new OsmResponseActions
+            {
+                OnSuccess = (msg, data) => answer = RemoteCommand_CpGetItems.GetAnswer(msg.SendAnyCommandResult ?? ""),
+                OnError = (msg, data) => OsmClient.Log.Error("Error getting users: " + msg.ErrorMessage)
+            }, false);
             if (answer == "" || answer == "NOTALLOWED")
             {
                 OsmClient.Log.Error("Users not read: " + answer);
