@@ -8,9 +8,12 @@ using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
+using GaltaLio.Domain.Monitor;
+using GaltaLio.Models;
 using MvvmCross;
 using MvvmCross.Navigation;
 using MvvmCross.Plugin.Messenger;
+using MvvmCross.UI;
 using Xunit;
 
 namespace Core.Tests
@@ -71,12 +74,16 @@ namespace Core.Tests
         }
 
         [Fact]
-        public void HexFieldShowsZeroAsEmptyAndReadsBadTextAsZero()
+        public void GroupHeaderIsHiddenForTheFirstGroupItCanJoin()
         {
-            var converter = new UIntToHexStringEmptyIfZeroConverter();
-            Assert.Equal("", converter.Convert(0u, typeof(string), null, CultureInfo.InvariantCulture));
-            Assert.Equal(0xABu, converter.ConvertBack("ab", typeof(uint), null, CultureInfo.InvariantCulture));
-            Assert.Equal(0u, converter.ConvertBack("0x1G", typeof(uint), null, CultureInfo.InvariantCulture));
+            var converter = new GroupItemToVisibilityConverter();
+            var joinable = new ModelGroup(3, "Outputs", new long[] { 3, 5 });
+            var other = new ModelGroup(5, "Remotes", new long[] { 3, 5 });
+            var logDay = new LogEventGroup(System.DateTime.Today, 0);
+
+            Assert.Equal(MvxVisibility.Collapsed, converter.Convert(joinable, null, null, CultureInfo.InvariantCulture));
+            Assert.Equal(MvxVisibility.Visible, converter.Convert(other, null, null, CultureInfo.InvariantCulture));
+            Assert.Equal(MvxVisibility.Collapsed, converter.Convert(logDay, null, null, CultureInfo.InvariantCulture));
         }
     }
 }
