@@ -28,15 +28,16 @@ namespace Core.Tests
         public async Task ConfirmationDialogReturnsTheChosenActionToTheAwaitingCaller()
         {
             var navigation = Mvx.IoCProvider.Resolve<IMvxNavigationService>();
-            var dialog = DialogAssistant.AskUser(DialogType.RemoveItems, 3);
+            var dialog = DialogAssistant.AskUser(DialogType.BadFirmwareVersion, new[] { "CPX", "1.2", "1.4" });
 
             var result = navigation.Navigate<DialogResult>(dialog);
-            // The middle slot is None for removals: its button is hidden and its command ignored.
+            // The middle slot is None here: its button is hidden and its command ignored.
             dialog.Action2Command();
             Assert.False(result.IsCompleted);
 
+            // "Continue anyway" answers Yes, the answer the firmware check goes on with.
             dialog.Action1Command();
-            Assert.Equal(DialogResult.Ok, await result);
+            Assert.Equal(DialogResult.Yes, await result);
         }
 
         [Fact]

@@ -18,11 +18,11 @@ namespace BrabeTia.MvvmApp.Utils
         /// <summary>
         /// Returns a configured dialog without showing it; the caller navigates to it.
         /// </summary>
-        public static ConfirmationDialogViewModel AskUser(DialogType dialogType, object parameter = null, MvxViewModel hostModel = null)
+        public static ConfirmationDialogViewModel AskUser(DialogType dialogType, object parameter = null, MvxViewModel viewModel = null)
         {
             var vm = Mvx.IoCProvider.IoCConstruct<ConfirmationDialogViewModel>();
             // Keeps the hosting model set by construction when none is passed.
-            vm.HostingModel = hostModel ?? vm.HostingModel;
+            vm.HostingModel = viewModel ?? vm.HostingModel;
 
             switch (dialogType)
             {
@@ -52,7 +52,7 @@ namespace BrabeTia.MvvmApp.Utils
                     break;
 
                 case DialogType.DiscardCurrentConfiguration:
-                    vm.Actions = new []{ DialogResult.DontSave, DialogResult.None, DialogResult.Cancel };
+                    vm.Actions = new []{ DialogResult.No, DialogResult.None, DialogResult.Cancel };
                     vm.DefaultAction1 = true;
 
                     vm.Title = Resource.SaveCurrentConfigurationHeader;
@@ -93,7 +93,7 @@ namespace BrabeTia.MvvmApp.Utils
                     // array throws.
                     strings = parameter as string[];
 
-                    vm.Actions = new []{ DialogResult.Ok, DialogResult.None, DialogResult.Cancel };
+                    vm.Actions = new []{ DialogResult.Yes, DialogResult.None, DialogResult.Cancel };
                     vm.DefaultCancel = true;
 
                     vm.Title = Resource.FirmwareOutdated;
@@ -107,7 +107,7 @@ namespace BrabeTia.MvvmApp.Utils
                 case DialogType.FirmwareUpdateIncompatible:
                     strings = parameter as string[];
 
-                    vm.Actions = new []{ DialogResult.Ok, DialogResult.None, DialogResult.Cancel };
+                    vm.Actions = new []{ DialogResult.Yes, DialogResult.None, DialogResult.Cancel };
                     vm.DefaultCancel = true;
 
                     vm.Title = Resource.OperationNotRecommended;
@@ -134,7 +134,7 @@ namespace BrabeTia.MvvmApp.Utils
                     break;
 
                 case DialogType.DualSimIncompatible:
-                    vm.Actions = new []{ DialogResult.Ok, DialogResult.None, DialogResult.Cancel };
+                    vm.Actions = new []{ DialogResult.Yes, DialogResult.None, DialogResult.Cancel };
                     vm.DefaultCancel = true;
 
                     vm.Title = Resource.OperationNotRecommended;
@@ -158,7 +158,14 @@ namespace BrabeTia.MvvmApp.Utils
                     vm.StaysOnTop = true;
 
                     break;
+                case DialogType.Ok:
+                    vm.Actions = new []{ DialogResult.Custom, DialogResult.None, DialogResult.Cancel };
+                    vm.DefaultAction1 = true;
 
+                    vm.LabelAction1 = Resource.Ok;
+                    vm.LabelCancel = Resource.Cancel2;
+
+                    break;
             }
 
             // A type with no case comes back with default settings.

@@ -13,6 +13,12 @@ namespace BrabeTia.MvvmApp.Utils
         Yes,
         No,
         Close,
-        Stop
+        Stop,
+        // The confirming button of a dialog whose caller sets its own text (DialogType.Ok).
+        Custom,
+
+        // Names the callers use for the members above.
+        OK = Ok,
+        Negative = Cancel
     }
 }

@@ -14,6 +14,23 @@ namespace BrabeTia.MvvmApp.Utils
         FirmwareUpdateIncompatible,
         RemoveConnectedSmartRules,
         DualSimIncompatible,
-        LineRoleChanging
+        LineRoleChanging,
+        // Ok and Cancel around a title and message the caller sets; Ok answers Custom.
+        Ok,
+
+        // Names the callers use for the members above.
+        BTNoYes = YesNo,
+        Confirmation = DiscardCurrentConfiguration,
+        ConfirmationUnsaved = DiscardCurrentConfiguration,
+        RemoveManyItems = RemoveItems,
+        RemoveObjects = RemoveItems,
+        ZoneOrDeviceRemove = RemoveItems,
+        WarningMigration = ImportedConfiguration,
+        BadFirmwareVersion = FirmwareIncompatibleConfiguration,
+        Legacy = FirmwareUpdateIncompatible,
+        ConfirmNotCloseSmartRules = RemoveConnectedSmartRules,
+        SmartRulesDevicesRemove = RemoveConnectedSmartRules,
+        MaybeWrongSimTypeToWrite = DualSimIncompatible,
+        ConfirmChangeRoll = LineRoleChanging
     }
 }

@@ -67,14 +67,14 @@ namespace BrabeTia.MvvmApp.Utils
             }
         }
 
-        public static bool FieldValidates(PasswordTextListItemModel model)
+        public static bool FieldValidates(this PasswordTextListItemModel model)
         {
             if (!model.IsVisible) return true;
 
             return model.Validates;
         }
 
-        public static bool FieldValidates(TextListItemModel model)
+        public static bool FieldValidates(this TextListItemModel model)
         {
             if (!model.IsVisible) return true;
 
