@@ -37,5 +37,19 @@ namespace BrabeTia.MvvmApp.Models.MenuModels
         MonitoringAdvanced,
         Protocol,
         DescriptionOfEvents,
+        Global,
+        ProtocolAndDelays,
+        SiaDc09Protocol,
+
+        // Names the callers use for the members above.
+        Mark = Header,
+        ConnectionChannelEthernet = Ethernet,
+        ConnectionChannelWifi = WiFi,
+        ConnectionChannelGprs = CellularNetwork,
+        ConnectionChannelRtc = SmsMode,
+        Device = ZonesAndDevices,
+        RemoteControllers = ZonesAndDevices,
+        Partition = Partitions,
+        WiredInput = InputsOutputs,
     }
 }
