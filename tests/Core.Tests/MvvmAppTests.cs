@@ -8,9 +8,12 @@ using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
+using GaltaLio.Domain.Monitor;
+using GaltaLio.Models;
 using MvvmCross;
 using MvvmCross.Navigation;
 using MvvmCross.Plugin.Messenger;
+using MvvmCross.UI;
 using Xunit;
 
 namespace Core.Tests
@@ -25,15 +28,16 @@ namespace Core.Tests
         public async Task ConfirmationDialogReturnsTheChosenActionToTheAwaitingCaller()
         {
             var navigation = Mvx.IoCProvider.Resolve<IMvxNavigationService>();
-            var dialog = DialogAssistant.AskUser(DialogType.RemoveItems, 3);
+            var dialog = DialogAssistant.AskUser(DialogType.BadFirmwareVersion, new[] { "CPX", "1.2", "1.4" });
 
             var result = navigation.Navigate<DialogResult>(dialog);
-            // The middle slot is None for removals: its button is hidden and its command ignored.
+            // The middle slot is None here: its button is hidden and its command ignored.
             dialog.Action2Command();
             Assert.False(result.IsCompleted);
 
+            // "Continue anyway" answers Yes, the answer the firmware check goes on with.
             dialog.Action1Command();
-            Assert.Equal(DialogResult.Ok, await result);
+            Assert.Equal(DialogResult.Yes, await result);
         }
 
         [Fact]
@@ -71,12 +75,16 @@ namespace Core.Tests
         }
 
         [Fact]
-        public void HexFieldShowsZeroAsEmptyAndReadsBadTextAsZero()
+        public void GroupHeaderIsHiddenForTheFirstGroupItCanJoin()
         {
-            var converter = new UIntToHexStringEmptyIfZeroConverter();
-            Assert.Equal("", converter.Convert(0u, typeof(string), null, CultureInfo.InvariantCulture));
-            Assert.Equal(0xABu, converter.ConvertBack("ab", typeof(uint), null, CultureInfo.InvariantCulture));
-            Assert.Equal(0u, converter.ConvertBack("0x1G", typeof(uint), null, CultureInfo.InvariantCulture));
+            var converter = new GroupItemToVisibilityConverter();
+            var joinable = new ModelGroup(3, "Outputs", new long[] { 3, 5 });
+            var other = new ModelGroup(5, "Remotes", new long[] { 3, 5 });
+            var logDay = new LogEventGroup(System.DateTime.Today, 0);
+
+            Assert.Equal(MvxVisibility.Collapsed, converter.Convert(joinable, null, null, CultureInfo.InvariantCulture));
+            Assert.Equal(MvxVisibility.Visible, converter.Convert(other, null, null, CultureInfo.InvariantCulture));
+            Assert.Equal(MvxVisibility.Collapsed, converter.Convert(logDay, null, null, CultureInfo.InvariantCulture));
         }
     }
 }
