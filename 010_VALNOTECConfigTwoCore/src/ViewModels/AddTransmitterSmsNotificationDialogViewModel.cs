@@ -7,7 +7,7 @@ using GaltaLio.DataContext;
 using Domain = GaltaLio.Domain;
 using VALNOTEC.Config.Two.Core.Models;
 using Models = GaltaLio.Models;
-using GaltaLio.Models.TimeValue;
+using static GaltaLio.Models.TimeValue;
 using Observable = VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels;
 using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.Utils;
@@ -60,7 +60,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			// dropped before the tree is rebuilt.
 			_comboBoxesWithActions.Clear();
 			EventsGroup = new List<ListItemModel>();
-			foreach (Models.MonitoringEventGroupModel monitoringEventGroup in _context.ObservableDevice.MonitoringEventGroups)
+			foreach (GaltaLio.Models.MonitoringEventGroupModel monitoringEventGroup in _context.ObservableDevice.MonitoringEventGroups)
 			{
 				GroupExpanderListItemModel groupModel = new GroupExpanderListItemModel
 				{
@@ -194,9 +194,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		/// Builds the expander tree recursively: subgroups first, then the group's own SMS events,
 		/// each box linked to its parent.
 		/// </summary>
-		private void AddSubGroupsAndEvents(ListItemModel mainGroup, Models.MonitoringEventGroupModel monitoringEventGroup, IList<SmsCustomMessageModel> messages)
+		private void AddSubGroupsAndEvents(ListItemModel mainGroup, GaltaLio.Models.MonitoringEventGroupModel monitoringEventGroup, IList<SmsCustomMessageModel> messages)
 		{
-			foreach (Models.MonitoringEventGroupModel subGroup in monitoringEventGroup.SubGroups)
+			foreach (GaltaLio.Models.MonitoringEventGroupModel subGroup in monitoringEventGroup.SubGroups)
 			{
 				GroupExpanderListItemModel groupModel = new GroupExpanderListItemModel
 				{

@@ -43,7 +43,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// <param name="config">The config.</param>
         /// <param name="type">The type.</param>
         /// <returns><see cref="ByteParam"/> that needs to be updated in the memory map.</returns>
-        protected override ByteParam GetChannelParam(Config config, ChannelType type)
+        protected override ByteParam GetChannelParam(GaltaLio.Domain.MemoryMap.Config config, ChannelType type)
         {
             // Stays null for any channel type not named below, so callers that set Value on the
             // result must only pass these four types.

@@ -14,6 +14,7 @@ using VALNOTEC.Config.Two.Core.Messages;
 using MvvmCross.Base;
 using MvvmCross.Plugin.Messenger;
 using Resource = GaltaLio.Resources.Resource;
+using Timer = System.Threading.Timer;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

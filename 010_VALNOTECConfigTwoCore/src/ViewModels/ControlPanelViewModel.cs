@@ -16,6 +16,7 @@ using MvvmCross.Base;
 using MvvmCross.Commands;
 using GaltaLio.Resources;
 using GaltaLio.Domain.Monitor;
+using GaltaLio.Domain.Monitor.MonitorEvents;
 using MvvmCross.ViewModels;
 using BrabeTia.MvvmApp.Clients;
 using BrabeTia.MvvmApp.ViewModels;

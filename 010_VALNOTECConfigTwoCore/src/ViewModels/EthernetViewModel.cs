@@ -15,7 +15,7 @@ using GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams;
 using GaltaLio.Domain.Monitoring;
 using GaltaLio.Factories;
 using GaltaLio.Models;
-using GaltaLio.Models.TimeValue;
+using static GaltaLio.Models.TimeValue;
 using GaltaLio.Services;
 using GaltaLio.Utils;
 using VALNOTEC.Config.Two.Core.Messages;

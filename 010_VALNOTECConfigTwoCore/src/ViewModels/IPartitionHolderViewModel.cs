@@ -10,5 +10,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
     public interface IPartitionHolderViewModel
     {
         IList<ListItemPartitionModel> PartitionsInfo { get; set; }
+
+        void NavigateConnectedPartitionCommand(object element);
     }
 }

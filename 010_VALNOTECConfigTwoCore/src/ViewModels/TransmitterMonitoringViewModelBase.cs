@@ -13,7 +13,7 @@ using GaltaLio.Factories;
 using GaltaLio.Factories.Validators;
 using GaltaLio.Models;
 using GaltaLio.Models.MonitoringEvent;
-using GaltaLio.Models.TimeValue;
+using static GaltaLio.Models.TimeValue;
 using GaltaLio.Resources;
 using GaltaLio.Utils;
 using MvvmCross;

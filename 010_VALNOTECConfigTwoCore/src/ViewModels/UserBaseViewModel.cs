@@ -346,6 +346,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     _maxCodeLength = newCodeLength;
             }
         }
+        public IList<Models.ListModels.ListItemPartitionModel> PartitionsInfo
+        {
+            get => User.PartitionInfo;
+            set => User.PartitionInfo = value;
+        }
+
         protected void UpdatePartitionDisplay()
         {
             User.PartitionInfo =

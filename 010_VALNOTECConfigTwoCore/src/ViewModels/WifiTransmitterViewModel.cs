@@ -15,7 +15,7 @@ using GaltaLio.Domain.MemoryMap.Parameters.Transmitter.CustomParams;
 using GaltaLio.Domain.Monitoring;
 using GaltaLio.Factories;
 using GaltaLio.Models;
-using GaltaLio.Models.TimeValue;
+using static GaltaLio.Models.TimeValue;
 using GaltaLio.Resources;
 using GaltaLio.Services;
 using GaltaLio.Utils;

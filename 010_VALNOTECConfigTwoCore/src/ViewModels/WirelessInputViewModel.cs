@@ -25,7 +25,7 @@ using System.Linq;
 using GaltaLio.Domain.MemoryMap.Params;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Models;
-using GaltaLio.Models.TimeValue;
+using static GaltaLio.Models.TimeValue;
 using BrabeTia.MvvmApp.Messages;
 using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.ViewModels;
