@@ -143,7 +143,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (element == null)
                 return;
 
-            _messenger.Publish(new LeftMenuSelectMessage(this, BrabeTia.MvvmApp.Models.MenuModels.MenuItemType.Partition, element));
+            _messenger.Publish(new LeftMenuSelectMessage(this, BrabeTia.MvvmApp.Models.MenuModels.MenuItemType.Partitions, element));
         }
 
     }

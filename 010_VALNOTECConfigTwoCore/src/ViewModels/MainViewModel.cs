@@ -313,7 +313,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 									continue;
 								LeftMenuTabs.Add(valnotecTab);
 								break;
-							case MenuItemType.ProtocolAndDelays:
+							case MenuItemType.Protocol:
 								// SingleOrDefault throws if there is more than one Global tab. If
 								// there is none, IndexOf(null) gives -1 and the tab is inserted at
 								// position 0.
@@ -693,7 +693,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void RefreshProtocolTabs()
         {
 	        _valnotecProtocolTabs = new List<MenuItemModel>();
-	        var valnotecProtocolAutoSynchronization = _leftMenuItemModels.SingleOrDefault(e => e.Type == MenuItemType.ProtocolAndDelays);
+	        var valnotecProtocolAutoSynchronization = _leftMenuItemModels.SingleOrDefault(e => e.Type == MenuItemType.Protocol);
 	        _valnotecProtocolTabs.Add(valnotecProtocolAutoSynchronization);
 	        var valnotecProtocolChannels = _leftMenuItemModels.SingleOrDefault(e => e.Type == MenuItemType.ConnectionChannelRtc);
 	        _valnotecProtocolTabs.Add(valnotecProtocolChannels);
@@ -721,9 +721,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void RefreshConnectionChannelsTabs()
         {
 	        _connectionChannelsTabs = new List<MenuItemModel>();
-            AddConnectionChannel(MenuItemType.ConnectionChannelEthernet);
-            AddConnectionChannel(MenuItemType.ConnectionChannelWifi);
-            AddConnectionChannel(MenuItemType.ConnectionChannelGprs);
+            AddConnectionChannel(MenuItemType.Ethernet);
+            AddConnectionChannel(MenuItemType.WiFi);
+            AddConnectionChannel(MenuItemType.CellularNetwork);
             AddConnectionChannel(MenuItemType.ConnectionChannelRtc);
         }
 
@@ -1033,7 +1033,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			    viewModelType = (LeftMenuSelectedItem as MenuItemBaseModel)?.Type ?? MenuItemType.Global;
 		    switch(viewModelType)
 		    {
-			    case MenuItemType.ConnectionChannelEthernet:
+			    case MenuItemType.Ethernet:
 			    case MenuItemType.ConnectionChannelRtc:
 				    return true;
 			    default:

@@ -458,7 +458,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 return;
             }
-            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.WiredInput, wiredInput));
+            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.InputsOutputs, wiredInput));
         }
     }
 }

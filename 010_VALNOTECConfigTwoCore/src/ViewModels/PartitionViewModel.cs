@@ -511,7 +511,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 return;
             }
-            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.Device, element));
+            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.ZonesAndDevices, element));
         }
 
         public event Action PartitionNumberUpdated;

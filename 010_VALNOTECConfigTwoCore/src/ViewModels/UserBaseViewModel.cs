@@ -466,7 +466,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             if(element==null)
                 return;
-            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.RemoteControllers, element));
+            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.ZonesAndDevices, element));
         }
         public void NavigateConnectedPartitionCommand(object element)
         {

@@ -37,5 +37,10 @@ namespace BrabeTia.MvvmApp.Models.MenuModels
         MonitoringAdvanced,
         Protocol,
         DescriptionOfEvents,
+
+        // Protocol pages the main view places after the Global tab
+        Global,
+        ConnectionChannelRtc,
+        SiaDc09Protocol,
     }
 }
