@@ -311,7 +311,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private async Task<string> GetFirmwareUpdateCode()
         {
             var passwordDialog = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
-            passwordDialog.Prepare(new PasswordDialogParams() { DialogType = PasswordDialogType.Decryption });
+            passwordDialog.Prepare(new PasswordDialogParams() { DialogType = PasswordDialogType.MonitorDeviceCode });
             passwordDialog.HostingModel = this;
             return (await _navigationService.Navigate(
                     passwordDialog))?.MonitorDeviceCode;

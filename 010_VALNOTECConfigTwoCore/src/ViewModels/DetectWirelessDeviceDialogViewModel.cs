@@ -229,7 +229,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             IsDetected = false;
             IsCorrectDeviceType = false;
             IsAwaitingCancel = false;
-            Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.WirelesDiscover, null).ToProgressSteps();
+            Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.DetectDevice, null).ToProgressSteps();
             foreach (var step in Steps)
             {
                 step.IsCurrent = false;

@@ -841,8 +841,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                     SerialNumber = serialNumber.ToString(),
                                     IsFirstTry = _isFirstTry,
                                     DialogType = _deviceTemporarilyBlocked
-                                        ? PasswordDialogType.TemporarilyLockedEventsReading
-                                        : PasswordDialogType.SnapNxtEventsReading,
+                                        ? PasswordDialogType.DeviceTemporarilyBlocked
+                                        : PasswordDialogType.ServiceOrInstallerCode,
                                     DeviceType = deviceType
                                 };
 
@@ -899,7 +899,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             var passwordParams = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.OsmEventsReading,
+                                DialogType = PasswordDialogType.OsmData,
                                 IsFirstTry = _isFirstTry,
                                 SerialNumber = _appConfigurationService.GetOsmSerial(),
                                 DeviceCode = _appConfigurationService.GetOsmDeviceCode(),

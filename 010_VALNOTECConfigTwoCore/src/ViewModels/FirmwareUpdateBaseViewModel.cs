@@ -233,7 +233,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Resolved again on every call, so the step list always reflects the currently
             // configured connection type.
             _connectionService = Mvx.IoCProvider.Resolve<IConnectionService>();
-            Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.FirmwareUpdate).ToProgressSteps();
+            Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.UpdateFirmware).ToProgressSteps();
         }
 
         public override void Prepare()
@@ -464,7 +464,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             PasswordDialogParams arg = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.Osm,
+                                DialogType = PasswordDialogType.OsmData,
                                 IsFirstTry = _isFirstTry,
                                 SerialNumber = _appConfigurationService.GetOsmSerial(),
                                 DeviceCode = _appConfigurationService.GetOsmDeviceCode(),
@@ -620,7 +620,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 PasswordDialogParams arg = new PasswordDialogParams
                 {
-                    DialogType = PasswordDialogType.Code,
+                    DialogType = PasswordDialogType.FirmwareCode,
                     IsFirstTry = _isFirstTry
                 };
                 PasswordDialogViewModel viewModel = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();

@@ -149,7 +149,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             _progressDialog.Title = Resource.ReadDevice;
-            _progressDialog.Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.Smart).ToProgressSteps();
+            _progressDialog.Steps = _connectionService.GetConnectionSteps(ConnectionTaskType.ReadSingleSmart).ToProgressSteps();
             _progressDialog.Steps.First().IsCurrent = true;
             _progressDialog.Mode = mode;
             _smartDeviceReadId = id;
@@ -362,7 +362,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             await AsyncDispatcher.ExecuteOnMainThreadAsync(async () => {
                 var parameters = new PasswordDialogParams
                 {
-                    DialogType = PasswordDialogType.DeviceStatus,
+                    DialogType = PasswordDialogType.ServiceCode,
                     IsFirstTry = _isFirstServiceCodeTry
                 };
                 var confirmation = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
@@ -411,7 +411,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                 {
                                     SerialNumber = serialNumber.ToString(),
                                     IsFirstTry = _isFirstTry,
-                                    DialogType = _deviceTemporarilyBlocked ? PasswordDialogType.DeviceIsTemporallyBlocked : PasswordDialogType.Snap,
+                                    DialogType = _deviceTemporarilyBlocked ? PasswordDialogType.DeviceTemporarilyBlocked : PasswordDialogType.ServiceOrInstallerCode,
                                     DeviceType = deviceType
                                 };
                                 var result = await _navigationService.Navigate(confirmation, parameters, null, token);
@@ -453,7 +453,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             var confirmation = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
                             var parameters = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.OsmSnap,
+                                DialogType = PasswordDialogType.OsmData,
                                 IsFirstTry = _isFirstTry,
                                 SerialNumber = _appConfigurationService.GetOsmSerial(),
                                 DeviceCode = _appConfigurationService.GetOsmDeviceCode(),

@@ -281,7 +281,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         case ConnectionTaskType.RemoveDevices:
                             Title = Resource.RemoveDevices;
                             break;
-                        case ConnectionTaskType.RefreshDevices:
+                        case ConnectionTaskType.RefreshSmart:
                             Title = Resource.ConnectionStepReadingDevices;
                             break;
                     }
@@ -366,7 +366,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                 {
                                     SerialNumber = serialNumber.ToString(),
                                     IsFirstTry = _isFirstTry,
-                                    DialogType = _deviceTemporarilyBlocked ? PasswordDialogType.SerialNumberBlocked : PasswordDialogType.SerialNumber,
+                                    DialogType = _deviceTemporarilyBlocked ? PasswordDialogType.DeviceTemporarilyBlocked : PasswordDialogType.ServiceOrInstallerCode,
                                     DeviceType = deviceType
                                 };
                                 var viewModel = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
@@ -424,7 +424,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             var passwordDialogParams = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.Osm,
+                                DialogType = PasswordDialogType.OsmData,
                                 IsFirstTry = _isFirstTry,
                                 SerialNumber = _appConfigurationService.GetOsmSerial(),
                                 DeviceCode = _appConfigurationService.GetOsmDeviceCode(),

@@ -380,7 +380,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             SmartDeviceChangeDialogViewModel viewModelDialog = Mvx.IoCProvider.IoCConstruct<SmartDeviceChangeDialogViewModel>();
-            viewModelDialog.Prepare(ConnectionTaskType.RemoveMultipleSmartDevices);
+            viewModelDialog.Prepare(ConnectionTaskType.RemoveDevices);
             viewModelDialog.DevicesToRemove = devicesToRemove;
 
             // The dialog may return null, in which case UpdateSmartDevices leaves the list as it
@@ -466,7 +466,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             SmartDeviceChangeDialogViewModel viewModelDialog = Mvx.IoCProvider.IoCConstruct<SmartDeviceChangeDialogViewModel>();
 
-            viewModelDialog.Prepare(ConnectionTaskType.RemoveMultipleSmartDevices);
+            viewModelDialog.Prepare(ConnectionTaskType.RemoveDevices);
             // A null removal list, unlike the list built in RemoveElementsCommand, is what this
             // reset passes to the removal task.
             viewModelDialog.DevicesToRemove = null;
@@ -500,7 +500,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             List<ISmartDevice> removedDevices = _context.ObservableDevice.SmartDevices.ToList();
             SmartDeviceChangeDialogViewModel viewModelDialog = Mvx.IoCProvider.IoCConstruct<SmartDeviceChangeDialogViewModel>();
 
-            viewModelDialog.Prepare(ConnectionTaskType.RefreshDevice);
+            viewModelDialog.Prepare(ConnectionTaskType.RefreshSmart);
             viewModelDialog.ControlMode = SnapL_ControlPanelMode.Normal;
 
             ICollection<SmartDevice> newSmartDevices = await _navigationService.Navigate<ICollection<SmartDevice>>(viewModelDialog);
@@ -544,7 +544,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             SmartDeviceChangeDialogViewModel viewModelDialog = Mvx.IoCProvider.IoCConstruct<SmartDeviceChangeDialogViewModel>();
 
-            viewModelDialog.Prepare(ConnectionTaskType.PairUnpairSmartDevice);
+            viewModelDialog.Prepare(ConnectionTaskType.PairUnpairSmart);
             viewModelDialog.ControlMode = mode;
 
             ICollection<SmartDevice> newSmartDevices = await _navigationService.Navigate<ICollection<SmartDevice>>(viewModelDialog);

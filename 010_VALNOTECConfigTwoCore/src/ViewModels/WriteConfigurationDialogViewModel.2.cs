@@ -65,10 +65,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _warnings.Clear();
                 switch (taskType)
                 {
-                    case ConnectionTaskType.WriteSmartDeviceData:
+                    case ConnectionTaskType.WriteSingleSmart:
                         WriteSmartDevice(viewModel, viewModel.TokenSource);
                         break;
-                    case ConnectionTaskType.WriteSmartSceneData:
+                    case ConnectionTaskType.RunSmartDeviceScene:
                         WriteSmartScene(viewModel, viewModel.TokenSource);
                         break;
                     default:
@@ -82,7 +82,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // A connection error forces a fresh code; the smart writes send no service code.
                 _codeError = true;
                 return await TryWriteCommand(viewModel, taskType,
-                    taskType == ConnectionTaskType.Write ? await AskForServiceCode() : null);
+                    taskType == ConnectionTaskType.WriteConfig ? await AskForServiceCode() : null);
             }
             catch (WrongCodeException ex)
             {

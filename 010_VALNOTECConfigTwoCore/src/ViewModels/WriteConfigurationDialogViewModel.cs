@@ -299,7 +299,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _progressDialog.Title = Resource.RunningSmartHomeScene;
 
-            var steps = _connectionService.GetConnectionSteps(ConnectionTaskType.WriteSmartSceneData, null);
+            var steps = _connectionService.GetConnectionSteps(ConnectionTaskType.RunSmartDeviceScene, null);
             _progressDialog.Steps = steps.ToProgressSteps();
             // The first step is marked current, so that a failure before any step update still has
             // a step to mark as failed.
@@ -324,7 +324,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 await Task.Run(async () =>
                     {
-                        result = await TryWriteCommand(_progressDialog, ConnectionTaskType.WriteSmartSceneData);
+                        result = await TryWriteCommand(_progressDialog, ConnectionTaskType.RunSmartDeviceScene);
                     }, token)
                     .ContinueWith(async t =>
                     {
@@ -378,7 +378,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _progressDialog.Title = Resource.WriteDevice;
 
-            var steps = _connectionService.GetConnectionSteps(ConnectionTaskType.WriteSmartDeviceData, null);
+            var steps = _connectionService.GetConnectionSteps(ConnectionTaskType.WriteSingleSmart, null);
             _progressDialog.Steps = steps.ToProgressSteps();
             _progressDialog.Steps.First().IsCurrent = true;
             if (!_progressDialog.ShowRetry)
@@ -398,7 +398,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 await Task.Run(async () =>
                     {
-                        result = await TryWriteCommand(_progressDialog, ConnectionTaskType.WriteSmartDeviceData);
+                        result = await TryWriteCommand(_progressDialog, ConnectionTaskType.WriteSingleSmart);
                     }, token)
                     .ContinueWith(async t =>
                     {
@@ -463,7 +463,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _connectionService = Mvx.IoCProvider.Resolve<IConnectionService>();
 
-            ConnectionSteps steps = _connectionService.GetConnectionSteps(ConnectionTaskType.Write, _context.CurrentContext);
+            ConnectionSteps steps = _connectionService.GetConnectionSteps(ConnectionTaskType.WriteConfig, _context.CurrentContext);
 
             // The step list comes back full and is trimmed to match the checked groups.
             if (!_configurationService.ConfigurationReRead)
@@ -533,7 +533,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 await Task.Run(async () =>
                 {
-                    result = await TryWriteCommand(_progressDialog, ConnectionTaskType.Write);
+                    result = await TryWriteCommand(_progressDialog, ConnectionTaskType.WriteConfig);
                 }, token)
                     .ContinueWith(async t =>
                     {
@@ -615,7 +615,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     var input = new PasswordDialogParams
                     {
-                        DialogType = PasswordDialogType.InitialServiceCode,
+                        DialogType = PasswordDialogType.ServiceCode,
                         IsFirstTry = _isFirstServiceCodeTry
                     };
                     var vm = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
@@ -755,7 +755,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             var input = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.OsmLogin,
+                                DialogType = PasswordDialogType.OsmData,
                                 IsFirstTry = _isFirstTry,
                                 SerialNumber = _appConfigurationService.GetOsmSerial(),
                                 DeviceCode = _appConfigurationService.GetOsmDeviceCode(),
@@ -790,7 +790,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             var input = new PasswordDialogParams
                             {
-                                DialogType = PasswordDialogType.Password,
+                                DialogType = PasswordDialogType.OsmPassword,
                                 IsFirstTry = _isFirstTryOsmPassword,
                                 Password = _appConfigurationService.GetOsmPassword()
                             };
