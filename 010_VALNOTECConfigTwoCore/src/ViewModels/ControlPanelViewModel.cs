@@ -16,6 +16,7 @@ using MvvmCross.Base;
 using MvvmCross.Commands;
 using GaltaLio.Resources;
 using GaltaLio.Domain.Monitor;
+using GaltaLio.Domain.Monitor.MonitorEvents;
 using MvvmCross.ViewModels;
 using BrabeTia.MvvmApp.Clients;
 using BrabeTia.MvvmApp.ViewModels;
@@ -310,7 +311,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private async Task<string> GetFirmwareUpdateCode()
         {
             var passwordDialog = Mvx.IoCProvider.IoCConstruct<PasswordDialogViewModel>();
-            passwordDialog.Prepare(new PasswordDialogParams() { DialogType = PasswordDialogType.Decryption });
+            passwordDialog.Prepare(new PasswordDialogParams() { DialogType = PasswordDialogType.MonitorDeviceCode });
             passwordDialog.HostingModel = this;
             return (await _navigationService.Navigate(
                     passwordDialog))?.MonitorDeviceCode;
