@@ -59,22 +59,22 @@ namespace VALNOTEC.Config.Two.Desktop
 
                     switch (fileExtension)
                     {
-                        // Db files are accepted but trigger no action.
-                        case FileExtension.DbFile:
+                        // Log files are accepted but trigger no action.
+                        case FileExtension.Log:
                             break;
 
-                        case FileExtension.DecFile:
-                        case FileExtension.ExportCbaFile:
-                        case FileExtension.StExportCbaFile:
+                        case FileExtension.Emi:
+                        case FileExtension.Cmi:
+                        case FileExtension.Tmp:
                             // Configuration files are handed on by message, so whichever
                             // subscriber is listening performs the load.
                             Mvx.IoCProvider.Resolve<IMvxMessenger>()
                                 .Publish(new LoadConfigFromArgsMessage(this, args, fileExtension));
                             break;
 
-                        case FileExtension.Bin:
-                        case FileExtension.BinDir:
-                        case FileExtension.BinFile:
+                        case FileExtension.Efi:
+                        case FileExtension.Efi2:
+                        case FileExtension.Efiz:
                             // The file path is set only when the resolved view model is the
                             // desktop type; otherwise nothing is opened.
                             if (Mvx.IoCProvider.Resolve<IFirmwareUpdateViewModel>() is
@@ -86,8 +86,8 @@ namespace VALNOTEC.Config.Two.Desktop
 
                             break;
 
-                        case FileExtension.JsonFile:
-                        case FileExtension.JsonHistoryFile:
+                        case FileExtension.Csv:
+                        case FileExtension.Elg:
                             if (Mvx.IoCProvider.Resolve<IEventsHistoryViewModel>() is EventsHistoryDesktopViewModel
                                 historyWindow)
                             {

@@ -103,7 +103,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels
                         content = _fileService.LoadBinaryFile(FilePath);
                         pack = null;
                         break;
-                    case FileExtension.FirmwarePack:
+                    case FileExtension.Efiz:
                         content = null;
                         pack = LoadFirmwarePack(FilePath);
                         break;

@@ -143,7 +143,7 @@ namespace VALNOTEC.Config.Two.Desktop.Views
                 {
                     // A temp file is JSON wrapping the serialized file. InitializeTempFileMessage
                     // is published only after that file loaded.
-                    if (message.FileExtension == GaltaLio.Models.FileExtension.temp)
+                    if (message.FileExtension == GaltaLio.Models.FileExtension.Tmp)
                     {
                         var json = fileService.LoadTextFile(pathToFile);
 

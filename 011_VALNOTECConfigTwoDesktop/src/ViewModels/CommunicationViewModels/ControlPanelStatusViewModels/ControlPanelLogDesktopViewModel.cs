@@ -77,7 +77,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.Control
             _messenger.SubscribeOnMainThread<ReceivedSingleEventMessage>(ReceivedLogEvent, MvxReference.Strong);
             // Default used until a save or log file is picked; its extension later decides CSV or
             // plain text output.
-            _selectedFileExtension = FileExtensions.TypeToString[FileExtension.CSV];
+            _selectedFileExtension = FileExtensions.TypeToString[FileExtension.Csv];
         }
 
         public void SaveToFileCommand()
@@ -252,7 +252,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.Control
         {
             // Only an extension mapped to CSV gets CSV output; any unknown extension falls back to
             // ToString.
-            if (FileExtensions.StringToType.ContainsKey(extension) && FileExtensions.StringToType[extension] == FileExtension.CSV)
+            if (FileExtensions.StringToType.ContainsKey(extension) && FileExtensions.StringToType[extension] == FileExtension.Csv)
             {
                 return logEvent.ToStringCSV();
             }

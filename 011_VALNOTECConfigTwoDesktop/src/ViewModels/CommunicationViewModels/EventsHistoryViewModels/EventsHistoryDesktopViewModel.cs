@@ -87,7 +87,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.EventsH
 
 				// Extensions not listed here leave the list empty after the clear and still count
 				// as a successful import.
-				if (extension == FileExtensions.TypeToString[FileExtension.CSV])
+				if (extension == FileExtensions.TypeToString[FileExtension.Csv])
 				{
 					// Splitting on "\n" keeps any "\r", and empty lines are skipped. A row that
 					// fails to parse is logged and skipped, while a null result is skipped without
@@ -109,7 +109,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.EventsH
 						}
 					}
 				}
-				else if (extension == FileExtensions.TypeToString[FileExtension.ELG])
+				else if (extension == FileExtensions.TypeToString[FileExtension.Elg])
 				{
 					var tmpBytes = _fileService.LoadBinaryFile(filePath);
 					var decryptedBytes = _cryptographyService.AES256Decode(tmpBytes);
@@ -154,7 +154,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.EventsH
 				var extension = fileInfo.Extension.ToLower();
 				// Any extension other than ELG or CSV, including LOG, is written as plain ToString
 				// lines.
-				if (extension == FileExtensions.TypeToString[FileExtension.ELG])
+				if (extension == FileExtensions.TypeToString[FileExtension.Elg])
 				{
 					var dataBytes = GetLogBytesForEncryption();
 					var cryptedBytes = _cryptographyService.AES256Encode(dataBytes);
@@ -165,7 +165,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.EventsH
 					var eventsToSave = LogEvents.ToArray();
 
 					var sb = new StringBuilder();
-					var isSaveToCsv = extension == FileExtensions.TypeToString[FileExtension.CSV];
+					var isSaveToCsv = extension == FileExtensions.TypeToString[FileExtension.Csv];
 					foreach (var logEvent in eventsToSave)
 					{
 						sb.AppendLine(isSaveToCsv ? logEvent.ToStringCSV() : logEvent.ToString());
