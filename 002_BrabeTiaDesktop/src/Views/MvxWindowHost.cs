@@ -7,14 +7,17 @@ using MvvmCross.Platforms.Wpf.Views;
 using MvvmCross.Plugin.Messenger;
 using MvvmCross.ViewModels;
 using MvvmCross.Views;
+using VALNOTEC.Config.Two.Core.Attributes;
 
 namespace BrabeTia.Desktop.Views
 {
     /// <summary>
     /// Window of a view model of type T. Dialogs whose hosting model is this window's view model
     /// are shown in its DialogHost, one at a time: the newest on top, the one below comes back when
-    /// it closes. The main view leaves those dialogs to the window.
+    /// it closes. The main view leaves those dialogs to the window. The presenter shows it as a
+    /// window of its own.
     /// </summary>
+    [Window]
     public class MvxWindowHost<T> : MvxWindow where T : MvxViewModel
     {
         protected readonly IMvxMessenger _messenger;
