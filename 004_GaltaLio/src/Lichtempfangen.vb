@@ -562,7 +562,7 @@ Public Class Lichtempfangen
         ' which disposes sACNSender.
         sACNSender = New ListView
         Try
-            sACNsocket = New UdpClient(New System.Net.IPEndPoint(System.Net.IPAddress.Any, 5568))
+            sACNsocket = Lichtsenden.Open_sACN()
         Catch ex As System.Net.Sockets.SocketException
             MsgBox(ex.Message.ToString + vbNewLine + My.Resources.Strings.Str_Moeglicherweise_ist_ein, MsgBoxStyle.Critical, My.Resources.Strings.Str_Netzwerkfehler)
             ' Dispose runs here with sACNsocket still Nothing; the resulting

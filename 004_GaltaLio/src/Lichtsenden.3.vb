@@ -18,7 +18,7 @@ Partial Public Class Lichtsenden
             ' Binds the sACN port 5568 on all local addresses. If that fails, for example because
             ' the port is taken, each Catch shows the error, tears the window down and returns
             ' before CID, levels and faders are set up.
-            sACNsocket = New UdpClient(New IPEndPoint(IPAddress.Any, 5568))
+            sACNsocket = Open_sACN()
         Catch ex As SocketException
             MsgBox(ex.Message.ToString & vbNewLine & My.Resources.Strings.Str_Moeglicherweise_ist_ein, MsgBoxStyle.Critical, My.Resources.Strings.Str_Netzwerkfehler)
             Dispose()
@@ -398,8 +398,8 @@ Partial Public Class Lichtsenden
             Try
                 ' Only "2" and "10" send anything. Any other typ leaves the frame unsent with no
                 ' log entry.
-                If typ.Equals("2") Then Socket_Send_BCast(Data, len, "2.255.255.255")
-                If typ.Equals("10") Then Socket_Send_BCast(Data, len, "10.255.255.255")
+                If typ.Equals("2") Then Socket_Send_BCast(Data, len, If(Mainform.Programmeinstellungen.LightIP, "2.255.255.255"))
+                If typ.Equals("10") Then Socket_Send_BCast(Data, len, If(Mainform.Programmeinstellungen.LightIP, "10.255.255.255"))
             Catch ex As SocketException
                 DebugPrint("SocketException 0x9006F: " & ex.ToString)
             Catch ex As NullReferenceException

@@ -63,7 +63,7 @@ Partial Public Class Lichtsenden
                     ' 5568 is the UDP port for streaming ACN. This inner handler logs send
                     ' failures under their own codes, apart from failures while building the
                     ' packet.
-                    Dim sendep As New IPEndPoint(IPAddress.Parse(acn_ip), 5568)
+                    Dim sendep As New IPEndPoint(IPAddress.Parse(If(Mainform.Programmeinstellungen.LightIP, acn_ip)), 5568)
                     sendeerror = sACNsocket.Send(sendpaket, ii_p_l, sendep)
                     sendep = Nothing
                 Catch socketEx As Net.Sockets.SocketException
@@ -135,7 +135,7 @@ Partial Public Class Lichtsenden
 
                 'Kanal
                 Try
-                    Dim sendep As New IPEndPoint(IPAddress.Parse(acn_ip), 5568)
+                    Dim sendep As New IPEndPoint(IPAddress.Parse(If(Mainform.Programmeinstellungen.LightIP, acn_ip)), 5568)
                     sendeerror = sACNsocket.Send(sendpaket, ii_p_l, sendep)
                     sendep = Nothing
                 Catch socketEx As Net.Sockets.SocketException
@@ -214,7 +214,7 @@ Partial Public Class Lichtsenden
 
             'Kanal
             Try
-                Dim sendep As New IPEndPoint(IPAddress.Parse(acn_ip), 5568)
+                Dim sendep As New IPEndPoint(IPAddress.Parse(If(Mainform.Programmeinstellungen.LightIP, acn_ip)), 5568)
                 sendeerror = sACNsocket.Send(sendpaket, ii_p_l, sendep)
                 sendep = Nothing
             Catch socketEx As Net.Sockets.SocketException

@@ -282,6 +282,19 @@ Partial Public Class Lichtsenden
     End Function
 
     ''' <summary>
+    ''' A UDP socket on the sACN port 5568 of all local addresses (this window sends on it,
+    ''' Lichtempfangen receives on it). Outside Windows it is opened shared (ReuseAddress): there
+    ''' the system refuses any other socket on 5568 of this machine beside it, where Windows lets
+    ''' a socket on one address stand beside it.
+    ''' </summary>
+    Friend Shared Function Open_sACN() As Net.Sockets.UdpClient
+        Dim u As New Net.Sockets.UdpClient()
+        If Not Environment.OSVersion.ToString.StartsWith("Microsoft") Then u.Client.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, True)
+        u.Client.Bind(New Net.IPEndPoint(Net.IPAddress.Any, 5568))
+        Return u
+    End Function
+
+    ''' <summary>
     ''' The first Ethernet adapter's hardware address (six zero bytes if there is none); part of the
     ''' sACN CID.
     ''' </summary>

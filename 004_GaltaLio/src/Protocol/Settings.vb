@@ -228,6 +228,18 @@ Public Class Settings
     End Sub
 
     ''' <summary>
+    ''' Registry entry LightIP, for runs where the gateways sit on this machine (127.x): light
+    ''' frames go to this address instead of the Art-Net broadcasts 2.255.255.255/10.255.255.255
+    ''' and the sACN groups 239.255.x.y. Read on each use and never created: Nothing when absent.
+    ''' </summary>
+    Public ReadOnly Property LightIP() As String
+        Get
+            Dim s As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "LightIP", Nothing)
+            Return If(s = "", Nothing, s)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Writes every loaded setting unconditionally, overwriting what is stored. Value names must
     ''' match those in GetRegEntries exactly, for example "s16bitStepsize" for val16bitStepsize.
     ''' Numbers are passed as numbers and Booleans as "True"/"False" text, so GetRegEntries can
