@@ -151,6 +151,7 @@ Partial Public Class Lichtsenden
         RadioButton3 = New RadioButton With {.Text = "sACN", .Location = New Point(250, 360), .AutoSize = True}
         pn.Controls.AddRange(New Control() {RadioButton1, RadioButton2, RadioButton3})
         Lb_Universe = NewLabel("Universe", 330, 362, 60)
+        Lb_Universe.BringToFront()
         TB_Universe_Art = NewTextBox(Mainform.senden_univ_art, 390)
         TB_Universe_ACN = NewTextBox(Mainform.senden_univ_acn, 390)
         Lb_Subnet = NewLabel("Subnet", 450, 362, 50)
