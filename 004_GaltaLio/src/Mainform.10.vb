@@ -195,7 +195,10 @@ Partial Public Class Mainform
 
         Dim con As Int16 = 0
         For Each prozess As Process In Process.GetProcesses
-            If prozess.ToString.EndsWith("GaltaLio)") Then con = con + 1
+            Try
+                If prozess.ToString.EndsWith("GaltaLio)") Then con = con + 1
+            Catch ex As InvalidOperationException ' a process that ended while listed has no name
+            End Try
             If con > 1 Then Exit For
         Next
         If con > 1 Then con = 0
