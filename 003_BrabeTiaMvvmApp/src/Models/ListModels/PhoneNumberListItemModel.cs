@@ -13,7 +13,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
 
         #region-- construction --
 
-        public PhoneNumberListItemModel(int maxLength) : base(maxLength)
+        public PhoneNumberListItemModel(int maxLength = 15) : base(maxLength)
         {
             ValueRegexAction = Functions.IsPhoneNumberEmptyable;
             Hint = Resource.EnterPhoneNumber.ToLower();
