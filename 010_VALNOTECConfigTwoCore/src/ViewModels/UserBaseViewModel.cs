@@ -346,6 +346,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     _maxCodeLength = newCodeLength;
             }
         }
+        public IList<Models.ListModels.ListItemPartitionModel> PartitionsInfo
+        {
+            get => User.PartitionInfo;
+            set => User.PartitionInfo = value;
+        }
+
         protected void UpdatePartitionDisplay()
         {
             User.PartitionInfo =
@@ -460,7 +466,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             if(element==null)
                 return;
-            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.RemoteControllers, element));
+            _messenger.Publish(new LeftMenuSelectMessage(this, MenuItemType.ZonesAndDevices, element));
         }
         public void NavigateConnectedPartitionCommand(object element)
         {

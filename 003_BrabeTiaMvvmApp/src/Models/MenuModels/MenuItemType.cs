@@ -38,6 +38,7 @@ namespace BrabeTia.MvvmApp.Models.MenuModels
         Protocol,
         DescriptionOfEvents,
         Global,
+        ConnectionChannelRtc,
         ProtocolAndDelays,
         SiaDc09Protocol,
 
@@ -46,7 +47,6 @@ namespace BrabeTia.MvvmApp.Models.MenuModels
         ConnectionChannelEthernet = Ethernet,
         ConnectionChannelWifi = WiFi,
         ConnectionChannelGprs = CellularNetwork,
-        ConnectionChannelRtc = SmsMode,
         Device = ZonesAndDevices,
         RemoteControllers = ZonesAndDevices,
         Partition = Partitions,
