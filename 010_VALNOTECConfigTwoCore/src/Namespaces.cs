@@ -1,11 +1,5 @@
 // Files of this part import these namespaces but use no type from them; each holds one internal
 // type so that the imports resolve.
-namespace BrabeTia.MvvmApp.Clients { internal static class NamespaceMarker { } }
-namespace BrabeTia.MvvmApp.Commands { internal static class NamespaceMarker { } }
-namespace BrabeTia.MvvmApp.Enums { internal static class NamespaceMarker { } }
-namespace BrabeTia.MvvmApp.Events { internal static class NamespaceMarker { } }
-namespace BrabeTia.MvvmApp.Utils.Enums { internal static class NamespaceMarker { } }
-namespace BrabeTia.MvvmApp.Validators { internal static class NamespaceMarker { } }
 namespace GaltaLio.DataContext.PropertyWatcher { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Action.ActionBase.Types { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Builder { internal static class NamespaceMarker { } }
@@ -40,7 +34,6 @@ namespace VALNOTEC.Config.Two.Core.Models.SnapReader { internal static class Nam
 namespace VALNOTEC.Config.Two.Core.ObservableDevice.Monitoring.MonitoringEvent { internal static class NamespaceMarker { } }
 namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableTransmitter { internal static class NamespaceMarker { } }
 namespace VALNOTEC.Config.Two.Core.ObservableDevice.ReadOnlyModels.Spinses { internal static class NamespaceMarker { } }
-namespace VALNOTEC.Config.Two.Core.Resources { internal static class NamespaceMarker { } }
 namespace VALNOTEC.Config.Two.Core.ViewModels.Sections.SectionViewModels.SmartRules { internal static class NamespaceMarker { } }
 namespace AppCore.Tools { internal static class NamespaceMarker { } }
 namespace AppCore.Messenger { internal static class NamespaceMarker { } }

@@ -212,6 +212,142 @@ namespace GaltaLio.Models
 		DAY_6 = 1000056,
 
 		[Description("DAY_7")]
-		DAY_7 = 1000057
+		DAY_7 = 1000057,
+
+		// Durations and output modes the configuration pages offer beyond those above.
+		[Description("ALWAYS_NO")]
+		ALWAYS_NO = -245,
+
+		[Description("ALWAYS_MENU")]
+		ALWAYS_MENU = -244,
+
+		[Description("ALWAYS_HOME")]
+		ALWAYS_HOME = -243,
+
+		[Description("ALWAYS_DURESS")]
+		ALWAYS_DURESS = -242,
+
+		[Description("ALWAYS_ALARM_SILENCE")]
+		ALWAYS_ALARM_SILENCE = -241,
+
+		[Description("ALWAYS_EMERGENCY")]
+		ALWAYS_EMERGENCY = -240,
+
+		[Description("BELLOUT")]
+		BELLOUT = -239,
+
+		[Description("SIRENOUT")]
+		SIRENOUT = -238,
+
+		[Description("FLASHING")]
+		FLASHING = -237,
+
+		[Description("DISARM")]
+		DISARM = -236,
+
+		[Description("FIREOUT")]
+		FIREOUT = -235,
+
+		[Description("STROBEOUT")]
+		STROBEOUT = -234,
+
+		[Description("MS_15")]
+		MS_15 = 1000058,
+
+		[Description("SEC_4")]
+		SEC_4 = 1000059,
+
+		[Description("SEC_8")]
+		SEC_8 = 1000060,
+
+		[Description("SEC_16")]
+		SEC_16 = 1000061,
+
+		[Description("SEC_32")]
+		SEC_32 = 1000062,
+
+		[Description("MIN_25")]
+		MIN_25 = 1000063,
+
+		[Description("SEC_25")]
+		SEC_25 = 1000064,
+
+		[Description("SEC_35")]
+		SEC_35 = 1000065,
+
+		[Description("SEC_40")]
+		SEC_40 = 1000066,
+
+		[Description("MIN_4_SEC_30")]
+		MIN_4_SEC_30 = 1000067,
+
+		[Description("MIN_7")]
+		MIN_7 = 1000068,
+
+		[Description("MIN_8")]
+		MIN_8 = 1000069,
+
+		[Description("MIN_11")]
+		MIN_11 = 1000070,
+
+		[Description("MIN_13_SEC_20")]
+		MIN_13_SEC_20 = 1000071,
+
+		[Description("HOUR_3_MIN_30")]
+		HOUR_3_MIN_30 = 1000072,
+
+		[Description("HOUR_11")]
+		HOUR_11 = 1000073,
+
+		[Description("HOUR_9")]
+		HOUR_9 = 1000074,
+
+		[Description("HOUR_14")]
+		HOUR_14 = 1000075,
+
+		[Description("HOUR_19")]
+		HOUR_19 = 1000076,
+
+		[Description("HOUR_20")]
+		HOUR_20 = 1000077,
+
+		[Description("SEC_1_MS_100")]
+		SEC_1_MS_100 = 1000078,
+
+		[Description("SEC_1_MS_700")]
+		SEC_1_MS_700 = 1000079,
+
+		[Description("SEC_1_MS_800")]
+		SEC_1_MS_800 = 1000080,
+
+		[Description("SEC_2_MS_100")]
+		SEC_2_MS_100 = 1000081,
+
+		[Description("SEC_2_MS_200")]
+		SEC_2_MS_200 = 1000082,
+
+		[Description("SEC_2_MS_500")]
+		SEC_2_MS_500 = 1000083,
+
+		[Description("SEC_2_MS_600")]
+		SEC_2_MS_600 = 1000084,
+
+		[Description("SEC_2_MS_800")]
+		SEC_2_MS_800 = 1000085,
+
+		[Description("SEC_2_MS_900")]
+		SEC_2_MS_900 = 1000086,
+
+		[Description("SEC_3_MS_100")]
+		SEC_3_MS_100 = 1000087,
+
+		[Description("SEC_3_MS_300")]
+		SEC_3_MS_300 = 1000088,
+
+		[Description("SEC_3_MS_400")]
+		SEC_3_MS_400 = 1000089,
+
+		[Description("SEC_3_MS_500")]
+		SEC_3_MS_500 = 1000090,
 	}
 }

@@ -109,7 +109,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
 			_phoneNumber.Value = parameter.PhoneNumber;
 			_notificationTestMessage.ExtraData = parameter.TestMessage;
-			_smsMessageDelay.LoadValueFrom(TimeType.InSec, parameter.TestMessageDelay, false);
+			_smsMessageDelay.LoadValueFrom(TimeType.SEC, parameter.TestMessageDelay, false);
 
 			// Editing an existing notification starts valid only if its stored number already
 			// passes the phone check.

@@ -287,7 +287,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored 0 means the retry happens at once, so it is shown as the Immediately item
             // and not as a 0 s value.
             if (backupIntervalBetweenSubsequentConnectionAttempts.Equals(0d))
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.Immediately;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.MIN_1_SEC_10;
             else
                 _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(backupIntervalBetweenSubsequentConnectionAttempts, false);
 

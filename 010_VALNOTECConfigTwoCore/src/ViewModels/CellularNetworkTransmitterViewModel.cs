@@ -436,9 +436,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _primaryAlwaysTryToConnectToPrimaryServer.ChangeStateAction = () =>
             {
                 if (_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable == false &&
-                    !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.DISABLED))
+                    !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE))
                 {
-                    _backupDisconnectAfter.SelectedItem = TimeElement.DISABLED;
+                    _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
                 }
             };
             // Mirror of the rule above: choosing any backup disconnect time other than DISABLED
@@ -446,7 +446,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // disconnect time set while that option is off.
             _backupDisconnectAfter.ChangeStateAction = () =>
             {
-                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.DISABLED) &&
+                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE) &&
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable == false)
                 {
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable = true;
@@ -629,7 +629,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // zero.
             if (backupIntervalBetweenSubsequentConnectionAttempts == 0)
             {
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.TIME_70_048_576;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.MIN_1_SEC_10;
             }
             else
             {
@@ -644,7 +644,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // DISABLED entry rather than a zero-second time.
             if (backupDisconnectAfter == 0)
             {
-                _backupDisconnectAfter.SelectedItem = TimeElement.DISABLED;
+                _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

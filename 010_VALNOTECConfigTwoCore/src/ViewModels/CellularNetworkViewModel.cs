@@ -195,7 +195,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 259200, 
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.Second
+                CustomValueType = TimeType.SEC
             };
 
             _connectionPrimaryServerGroup = new HeaderListItemModel
@@ -215,7 +215,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Min = 70,
                     Max = 1275, 
                     Sufix = Resource.UnitSecondSufix }, 
-                CustomValueType = TimeType.Second
+                CustomValueType = TimeType.SEC
             };
             _primaryNumberOfConnectionAttempts = new SliderListItemModel
             {
@@ -247,7 +247,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275, 
                     Sufix = Resource.UnitSecondSufix 
                 }, 
-                CustomValueType = TimeType.Second
+                CustomValueType = TimeType.SEC
             };
             _backupNumberOfConnectionAttempts = new SliderListItemModel
             {
@@ -268,7 +268,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 86400,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.Second,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false
             };
 
@@ -282,7 +282,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             { 
                 Text = Resource.AfterTime, 
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeType.Minute,
+                CustomValueType = TimeType.MIN,
             };
             _resetDevice = new CheckableListItemModel
             {
@@ -552,7 +552,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // value.
             if (backupInterval == 0)
             {
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.ComboValue1000023;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.MIN_1_SEC_10;
             }
             else
             {
@@ -570,7 +570,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             if (value == 0)
             {
-                _backupDisconnectAfter.SelectedItem = TimeElement.AfterAllreadyEstablished;
+                _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

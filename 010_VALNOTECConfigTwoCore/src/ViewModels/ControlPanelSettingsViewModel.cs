@@ -57,20 +57,20 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.TimeToDetect,
             ComboBoxItems = new List<object>
             {
-                TimeElement.SevenHoursFrom0To24Hours,
-                TimeElement.EightHoursFrom0To24Hours,
-                TimeElement.NineHoursFrom0To24Hours,
-                TimeElement.TenHoursFrom0To24Hours,
-                TimeElement.ElevenHoursFrom0To24Hours,
-                TimeElement.TwelveHoursFrom0To24Hours,
-                TimeElement.FourteenHoursFrom0To24Hours,
-                TimeElement.FifteenHoursFrom0To24Hours,
-                TimeElement.SixteenHoursFrom0To24Hours,
-                TimeElement.EighteenHoursFrom0To24Hours,
-                TimeElement.NineteenHoursFrom0To24Hours,
-                TimeElement.TwentyHoursFrom0To24Hours
+                TimeElement.HOUR_7,
+                TimeElement.HOUR_8,
+                TimeElement.HOUR_9,
+                TimeElement.HOUR_10,
+                TimeElement.HOUR_11,
+                TimeElement.HOUR_12,
+                TimeElement.HOUR_14,
+                TimeElement.HOUR_15,
+                TimeElement.HOUR_16,
+                TimeElement.HOUR_18,
+                TimeElement.HOUR_19,
+                TimeElement.HOUR_20
             },
-            CustomValueType = TimeValue.TimeType.Hours
+            CustomValueType = TimeValue.TimeType.HOUR
         };
         private readonly CheckableListItemModel _isCyclicallySendingNotifications = new CheckableListItemModel { Text = Resource.RepeatNotification };
         private readonly SliderListItemModel _lossOfWirelessDevicesRepeatEvery = new SliderListItemModel
@@ -92,7 +92,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Max = 100000,
                 Sufix = Resource.UnitMilisecondSufix
             },
-            CustomValueType = TimeValue.TimeType.MiliSeconds
+            CustomValueType = TimeValue.TimeType.MS
         };
         private readonly ComboBoxTimeItemModel _delayBetweenSignals = new ComboBoxTimeItemModel
         {
@@ -105,14 +105,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Max = 100000,
                 Sufix = Resource.UnitMilisecondSufix
             },
-            CustomValueType = TimeValue.TimeType.MiliSeconds
+            CustomValueType = TimeValue.TimeType.MS
         };
         private readonly CheckableListItemModel _isGsmWatchdog = new CheckableListItemModel { Text = Resource.MonitorEventState__StateGeneral__GSM_WATCHDOG };
         private readonly ComboBoxTimeItemModel _gsmReactAfterInactivityTime = new ComboBoxTimeItemModel
         {
             Text = Resource.AfterTime,
             ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-            CustomValueType = TimeValue.TimeType.Min
+            CustomValueType = TimeValue.TimeType.MIN
         };
         private readonly CheckableListItemModel _gsmResetDevice = new CheckableListItemModel { Text = Resource.DeviceReset };
         private readonly ComboBoxTimeItemModel _reportPowerFailureLongerThan = new ComboBoxTimeItemModel
@@ -120,27 +120,27 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.ReportPowerFailureLongerThan,
             ComboBoxItems = new List<object>
             {
-                TimeElement.TenSeconds,
-                TimeElement.FifteenSeconds,
-                TimeElement.TwentysSeconds,
-                TimeElement.OneMinute,
-                TimeElement.OneAndAHalfMinute,
-                TimeElement.FourMinutes,
-                TimeElement.FiveMinutes,
-                TimeElement.SevenMinutes,
-                TimeElement.EightMinutes,
-                TimeElement.ElevenMinutes,
-                TimeElement.TwentyFiveMinutes,
-                TimeElement.ThreeAndAHalfHours,
-                TimeElement.SixHoursFrom0To24Hours,
-                TimeElement.SevenHoursFrom0To24Hours,
-                TimeElement.EightHoursFrom0To24Hours,
-                TimeElement.NineHoursFrom0To24Hours,
+                TimeElement.SEC_10,
+                TimeElement.SEC_15,
+                TimeElement.SEC_20,
+                TimeElement.MIN_1,
+                TimeElement.MIN_1_SEC_30,
+                TimeElement.MIN_4,
+                TimeElement.MIN_5,
+                TimeElement.MIN_7,
+                TimeElement.MIN_8,
+                TimeElement.MIN_11,
+                TimeElement.MIN_25,
+                TimeElement.HOUR_3_MIN_30,
+                TimeElement.HOUR_6,
+                TimeElement.HOUR_7,
+                TimeElement.HOUR_8,
+                TimeElement.HOUR_9,
                 TimeElement.SixHoursFrom1To24Hours,
                 TimeElement.SevenHoursFrom1To24Hours,
                 TimeElement.EightHoursFrom1To24Hours
             },
-            CustomValueType = TimeValue.TimeType.Seconds
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private readonly PasswordTextListItemModel _serviceCode;
         private readonly PasswordTextListItemModel _intallerCode;
@@ -151,22 +151,22 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             Text = Resource.AlarmHistoryNotificationDisablingDelay,
             ComboBoxItems = new List<object> {
-                TimeElement.NotUsed,
-                TimeElement.TenSeconds,
-                TimeElement.FifteenSeconds,
-                TimeElement.TwentysSeconds,
-                TimeElement.ThirtySeconds,
-                TimeElement.OneMinute,
-                TimeElement.OneAndAHalfMinute,
-                TimeElement.TwoMinutes,
-                TimeElement.TwoAndAHalfMinutes,
-                TimeElement.FourMinutes,
-                TimeElement.FourAndAHalfMinutes,
-                TimeElement.FiveMinutes,
-                TimeElement.SevenMinutes,
-                TimeElement.FifteenMinutes
+                TimeElement.INACTIVE,
+                TimeElement.SEC_10,
+                TimeElement.SEC_15,
+                TimeElement.SEC_20,
+                TimeElement.SEC_30,
+                TimeElement.MIN_1,
+                TimeElement.MIN_1_SEC_30,
+                TimeElement.MIN_2,
+                TimeElement.MIN_2_SEC_30,
+                TimeElement.MIN_4,
+                TimeElement.MIN_4_SEC_30,
+                TimeElement.MIN_5,
+                TimeElement.MIN_7,
+                TimeElement.MIN_15
             },
-            CustomValueType = TimeValue.TimeType.Seconds,
+            CustomValueType = TimeValue.TimeType.SEC,
             Info = new Kp3wKeypad().NameShortcut ?? ""
         };
         private readonly CheckableListItemModel _isRequestArmingConfirmationInCaseOfFailure = new CheckableListItemModel
@@ -914,7 +914,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // option. Saving maps NotUsed back to that flag being off.
             if (!systemOptions.IsAfterDisarmingDisableAlarmHistoryNotification)
             {
-                _alarmHistoryNotificationDisablingDelay.SelectedItem = TimeElement.NotUsed;
+                _alarmHistoryNotificationDisablingDelay.SelectedItem = TimeElement.INACTIVE;
             }
             if (Support.AccessCodeLength)
             {
@@ -937,7 +937,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // because a zero delay has no matching entry in the list apart from NotUsed.
                     if(Math.Abs(alarmHistoryNotificationDisablingDelay) < 0.1)
                     {
-                        _alarmHistoryNotificationDisablingDelay.SelectedItem = TimeElement.TwentysSeconds;
+                        _alarmHistoryNotificationDisablingDelay.SelectedItem = TimeElement.SEC_20;
                     }
                     else
                     {
@@ -1144,7 +1144,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             // The flag is on for any selection other than NotUsed. The delay itself is saved
             // separately below, and only for panels that support it.
-            systemOptions.IsAfterDisarmingDisableAlarmHistoryNotification = !((TimeElement)_alarmHistoryNotificationDisablingDelay.SelectedItem == TimeElement.NotUsed);
+            systemOptions.IsAfterDisarmingDisableAlarmHistoryNotification = !((TimeElement)_alarmHistoryNotificationDisablingDelay.SelectedItem == TimeElement.INACTIVE);
             _memoryMapService.SetParam(config, systemOptions);
             if (Support.Locks.Contains(LockType.CommunicationParameters))
             {

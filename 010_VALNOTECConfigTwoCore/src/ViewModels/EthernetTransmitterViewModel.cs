@@ -151,7 +151,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 					Max = 3 * 24 * 60 * 60,
 					Sufix = Resource.UnitSecondSufix
 				},
-				CustomValueType = TimeType.Numeric
+				CustomValueType = TimeType.SEC
 			};
 			_connectionPrimaryServerGroup = new HeaderListItemModel {
 				Text = Resource.PrimaryServer
@@ -165,7 +165,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 					Max = 1275,
 					Sufix = Resource.UnitSecondSufix
 				},
-				CustomValueType = TimeType.Numeric
+				CustomValueType = TimeType.SEC
 			};
 			_primaryNumberOfConnectionAttempts = new SliderListItemModel {
 				Text = Resource.NumberOfConnectionAttemptsBeforeSwitchingToBackupServer,
@@ -189,7 +189,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 					Max = 1275,
 					Sufix = Resource.UnitSecondSufix
 				},
-				CustomValueType = TimeType.Numeric
+				CustomValueType = TimeType.SEC
 			};
 			_backupNumberOfConnectionAttempts = new SliderListItemModel {
 				Text = Resource.NumberOfConnectionAttemptsBeforeSwitchingToPrimaryServer,
@@ -207,7 +207,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 					Max = 24 * 60 * 60,
 					Sufix = Resource.UnitSecondSufix
 				},
-				CustomValueType = TimeType.Numeric
+				CustomValueType = TimeType.SEC
 			};
 			_isWatchdog = new CheckableListItemModel {
 				Text = Resource.MonitorEventState__StateGeneral__ETH_WATCHDOG,
@@ -215,7 +215,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			_ethernetReactAfterInactivityTime = new ComboBoxTimeItemModel {
 				Text = Resource.AfterTime,
 				ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-				CustomValueType = TimeType.TimeSpan
+				CustomValueType = TimeType.MIN
 			};
 			_resetDevice = new CheckableListItemModel {
 				Text = Resource.DeviceReset,
@@ -453,10 +453,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			// time and the interval lists by six, so repeated loads produce duplicate entries.
 			if (_context.CurrentContext.Properties.Support.ExtendedEthernetValues) {
 				(_testEventsPeriod.CustomValueSelector as NumericListItemModel).Min = 10;
-				_testEventsPeriod.ComboBoxItems.Insert(0, TimeElement.ExtendedValue1);
+				_testEventsPeriod.ComboBoxItems.Insert(0, TimeElement.SEC_10);
 				var extendedValues = new [] {
-					TimeElement.ExtendedValue1, TimeElement.ExtendedValue2, TimeElement.ExtendedValue3, 
-					TimeElement.ExtendedValue4, TimeElement.ExtendedValue5, TimeElement.ExtendedValue6, 
+					TimeElement.SEC_10, TimeElement.SEC_15, TimeElement.SEC_20, 
+					TimeElement.SEC_30, TimeElement.SEC_45, TimeElement.MIN_1, 
 				};
 
 				(_primaryIntervalBetweenSubsequentConnectionAttempts.CustomValueSelector as NumericListItemModel).Min = 10;
@@ -486,7 +486,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			// front of the list just above, so in that case the first entry is the first extended
 			// value.
 			if (backupInterval == 0) {
-				_backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = _backupIntervalBetweenSubsequentConnectionAttempts.ComboBoxItems.First() ?? TimeElement.ExtendedValue7;
+				_backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = _backupIntervalBetweenSubsequentConnectionAttempts.ComboBoxItems.First() ?? TimeElement.MIN_1_SEC_10;
 			}
 			else {
 				_backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(backupInterval, true);
@@ -499,7 +499,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			// A stored disconnect time of zero is shown as Never rather than loaded as a
 			// zero-second custom value.
 			if (disconnectBackupAfter == 0) {
-				_backupDisconnectAfter.SelectedItem = TimeElement.Never;
+				_backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
 			} else {
 				_backupDisconnectAfter.LoadValueFrom(disconnectBackupAfter, false);
 			}

@@ -51,20 +51,20 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly TextListItemModel _networkParameterDns1 = new TextListItemModel(15) { Text = Resources.Resource.DNS1, IsVisible = false, Hint = Resources.Resource.DNS1Hint };
         private readonly TextListItemModel _networkParameterDns2 = new TextListItemModel(15) { Text = Resources.Resource.DNS2, IsVisible = false, Hint = Resources.Resource.DNS2Hint };
 
-        private readonly ComboBoxTimeItemModel _testEventsPeriod = new ComboBoxTimeItemModel { Text = Resources.Resource.TestEventsPeriod, ComboBoxItems = TimeElementFactory.DualPathConnectivityTestPeriodBackupChannel.Cast<object>().ToList(), CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.TestEventsPeriod, Min = 20, Max = 259200, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.Seconds };
+        private readonly ComboBoxTimeItemModel _testEventsPeriod = new ComboBoxTimeItemModel { Text = Resources.Resource.TestEventsPeriod, ComboBoxItems = TimeElementFactory.DualPathConnectivityTestPeriodBackupChannel.Cast<object>().ToList(), CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.TestEventsPeriod, Min = 20, Max = 259200, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.SEC };
 
         private readonly HeaderListItemModel _connectionPrimaryServerGroup = new HeaderListItemModel { Text = Resources.Resource.PrimaryServer };
-        private readonly ComboBoxTimeItemModel _primaryIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalEthernetElements.Cast<object>().ToList(), CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, Min = 70, Max = 1275, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.Seconds };
+        private readonly ComboBoxTimeItemModel _primaryIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalEthernetElements.Cast<object>().ToList(), CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, Min = 70, Max = 1275, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.SEC };
         private readonly SliderListItemModel _primaryNumberOfConnectionAttempts = new SliderListItemModel { Text = Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToBackupServer, Min = 1, Max = 100 };
         private readonly CheckableListItemModel _primaryAlwaysTryToConnectToPrimaryServer = new CheckableListItemModel { Text = Resources.Resource.AlwaysTryToConnectToPrimaryServerAtFirst };
 
         private readonly HeaderListItemModel _connectionBackupServerGroup = new HeaderListItemModel { Text = Resources.Resource.BackupServer, IsVisible = false };
-        private readonly ComboBoxTimeItemModel _backupIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalEthernetElements.Cast<object>().ToList(), IsVisible = false, CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, Min = 70, Max = 1275, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.Seconds };
+        private readonly ComboBoxTimeItemModel _backupIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalEthernetElements.Cast<object>().ToList(), IsVisible = false, CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.IntervalBetweenSubsequentConnectionAttempts, Min = 70, Max = 1275, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.SEC };
         private readonly SliderListItemModel _backupNumberOfConnectionAttempts = new SliderListItemModel { Text = Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToPrimaryServer, Min = 1, Max = 100, IsVisible = false };
-        private readonly ComboBoxTimeItemModel _backupDisconnectAfter = new ComboBoxTimeItemModel { Text = Resources.Resource.DisconnectAfter, ComboBoxItems = TimeElementFactory.BackupServerDisconnectTimeElements.Cast<object>().ToList(), IsVisible = false, CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.DisconnectAfter, Min = 15, Max = 86400, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.Seconds };
+        private readonly ComboBoxTimeItemModel _backupDisconnectAfter = new ComboBoxTimeItemModel { Text = Resources.Resource.DisconnectAfter, ComboBoxItems = TimeElementFactory.BackupServerDisconnectTimeElements.Cast<object>().ToList(), IsVisible = false, CustomValueSelector = new NumericListItemModel { Text = Resources.Resource.DisconnectAfter, Min = 15, Max = 86400, Sufix = Resources.Resource.UnitSecondSufix }, CustomValueType = TimeType.SEC };
 
         private readonly CheckableListItemModel _isWatchdog = new CheckableListItemModel { Text = Resources.Resource.MonitorEventState__StateGeneral__ETH_WATCHDOG };
-        private readonly ComboBoxTimeItemModel _ethernetReactAfterInactivityTime = new ComboBoxTimeItemModel { Text = Resources.Resource.AfterTime, ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(), CustomValueType = TimeType.Minutes };
+        private readonly ComboBoxTimeItemModel _ethernetReactAfterInactivityTime = new ComboBoxTimeItemModel { Text = Resources.Resource.AfterTime, ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(), CustomValueType = TimeType.MIN };
         private readonly CheckableListItemModel _resetDevice = new CheckableListItemModel { Text = Resources.Resource.DeviceReset };
 
         private EthernetChannel _channel;
@@ -279,7 +279,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // written; it falls back to 20 s rather than loading 0, which lies below the custom
             // minimum of 70 s.
             if (eth_bServer_interval == 0) // For configurations that use default values that are never loaded
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.s20;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.SEC_20;
             else
                 _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(eth_bServer_interval);
 
@@ -293,7 +293,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Same rule as the backup interval: a raw 0 means the value was never written, so 30 s
             // is selected instead, since 0 lies below the custom minimum of 15 s.
             if (bServerDisconnectAfterTime == 0) // For configurations that use default values that are never loaded
-                _backupDisconnectAfter.SelectedItem = TimeElement.s30;
+                _backupDisconnectAfter.SelectedItem = TimeElement.SEC_30;
             else
                 _backupDisconnectAfter.LoadValueFrom(bServerDisconnectAfterTime);
 

@@ -45,23 +45,23 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ComboBoxItems = new List<object>
             {
                 (TimeElement)(-254), // no delay
-                TimeElement.t1_1_s,
-                TimeElement.t1_5_s,
-                TimeElement.t1_7_s,
-                TimeElement.t1_8_s,
-                TimeElement.t2_0_s,
-                TimeElement.t2_1_s,
-                TimeElement.t2_2_s,
-                TimeElement.t2_5_s,
-                TimeElement.t2_6_s,
-                TimeElement.t2_8_s,
-                TimeElement.t2_9_s,
-                TimeElement.t3_0_s,
-                TimeElement.t3_1_s,
-                TimeElement.t3_3_s,
-                TimeElement.t3_4_s,
-                TimeElement.t3_5_s,
-                TimeElement.MANUAL
+                TimeElement.SEC_1_MS_100,
+                TimeElement.SEC_1_MS_500,
+                TimeElement.SEC_1_MS_700,
+                TimeElement.SEC_1_MS_800,
+                TimeElement.SEC_2,
+                TimeElement.SEC_2_MS_100,
+                TimeElement.SEC_2_MS_200,
+                TimeElement.SEC_2_MS_500,
+                TimeElement.SEC_2_MS_600,
+                TimeElement.SEC_2_MS_800,
+                TimeElement.SEC_2_MS_900,
+                TimeElement.SEC_3,
+                TimeElement.SEC_3_MS_100,
+                TimeElement.SEC_3_MS_300,
+                TimeElement.SEC_3_MS_400,
+                TimeElement.SEC_3_MS_500,
+                TimeElement.CUSTOM
             },
             CustomValueSelector = new NumericListItemModel
             {
@@ -70,7 +70,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Max = 3600,
                 Sufix = Resource.UnitSecondSufix
             },
-            CustomValueType = TimeValue.TimeType.M_MANUAL
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private readonly ComboBoxTimeItemModel _timeForEntry = new ComboBoxTimeItemModel
         {
@@ -78,23 +78,23 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ComboBoxItems = new List<object>
             {
                 (TimeElement)(-254), // no delay
-                TimeElement.t1_1_s,
-                TimeElement.t1_5_s,
-                TimeElement.t1_7_s,
-                TimeElement.t1_8_s,
-                TimeElement.t2_0_s,
-                TimeElement.t2_1_s,
-                TimeElement.t2_2_s,
-                TimeElement.t2_5_s,
-                TimeElement.t2_6_s,
-                TimeElement.t2_8_s,
-                TimeElement.t2_9_s,
-                TimeElement.t3_0_s,
-                TimeElement.t3_1_s,
-                TimeElement.t3_3_s,
-                TimeElement.t3_4_s,
-                TimeElement.t3_5_s,
-                TimeElement.MANUAL
+                TimeElement.SEC_1_MS_100,
+                TimeElement.SEC_1_MS_500,
+                TimeElement.SEC_1_MS_700,
+                TimeElement.SEC_1_MS_800,
+                TimeElement.SEC_2,
+                TimeElement.SEC_2_MS_100,
+                TimeElement.SEC_2_MS_200,
+                TimeElement.SEC_2_MS_500,
+                TimeElement.SEC_2_MS_600,
+                TimeElement.SEC_2_MS_800,
+                TimeElement.SEC_2_MS_900,
+                TimeElement.SEC_3,
+                TimeElement.SEC_3_MS_100,
+                TimeElement.SEC_3_MS_300,
+                TimeElement.SEC_3_MS_400,
+                TimeElement.SEC_3_MS_500,
+                TimeElement.CUSTOM
             },
             CustomValueSelector = new NumericListItemModel
             {
@@ -103,7 +103,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Max = 3600,
                 Sufix = Resource.UnitSecondSufix
             },
-            CustomValueType = TimeValue.TimeType.M_MANUAL
+            CustomValueType = TimeValue.TimeType.SEC
         };
 
         private PartitionTransmitterObservable _partition;

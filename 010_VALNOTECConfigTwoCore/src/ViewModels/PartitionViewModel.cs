@@ -74,12 +74,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.ArmingDelayTimeForExit,
             ComboBoxItems = new List<object>
             {
-                TimeElement.T15mS,
-                TimeElement.T1Sec, TimeElement.T5Sec, TimeElement.T10Sec,
-                TimeElement.T30Sec, TimeElement.T45Sec,
-                TimeElement.T1Min, TimeElement.T3Min, TimeElement.T4Min,
-                TimeElement.T5Min, TimeElement.T10Min, TimeElement.T15Min,
-                TimeElement.T20Min, TimeElement.Custom
+                TimeElement.MS_15,
+                TimeElement.SEC_1, TimeElement.SEC_5, TimeElement.SEC_10,
+                TimeElement.SEC_30, TimeElement.SEC_45,
+                TimeElement.MIN_1, TimeElement.MIN_3, TimeElement.MIN_4,
+                TimeElement.MIN_5, TimeElement.MIN_10, TimeElement.MIN_15,
+                TimeElement.MIN_20, TimeElement.CUSTOM
             },
             CustomValueSelector = new NumericListItemModel
             {
@@ -88,27 +88,27 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Max = 1000,
                 Sufix = Resource.UnitSecondSufix
             },
-            CustomValueType = TimeValue.TimeType.Timer
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private readonly ComboBoxTimeItemModel _alarmTime = new ComboBoxTimeItemModel()
         {
             Text = Resource.AlarmDuration,
             ComboBoxItems = new List<object>
             {
-                TimeElement.T15mS,
-                TimeElement.T250mS,
-                TimeElement.T500mS,
-                TimeElement.T1Sec,
-                TimeElement.T2Sec,
-                TimeElement.T5Sec,
-                TimeElement.T10Sec,
-                TimeElement.T30Sec,
-                TimeElement.T45Sec,
-                TimeElement.T1Min,
-                TimeElement.T1Min30,
-                TimeElement.T2Min
+                TimeElement.MS_15,
+                TimeElement.MS_250,
+                TimeElement.MS_500,
+                TimeElement.SEC_1,
+                TimeElement.SEC_2,
+                TimeElement.SEC_5,
+                TimeElement.SEC_10,
+                TimeElement.SEC_30,
+                TimeElement.SEC_45,
+                TimeElement.MIN_1,
+                TimeElement.MIN_1_SEC_30,
+                TimeElement.MIN_2
             },
-            CustomValueType = TimeValue.TimeType.Timer
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private readonly CheckableListItemModel _isAutoArming = new CheckableListItemModel
         {

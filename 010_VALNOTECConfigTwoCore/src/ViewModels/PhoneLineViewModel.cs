@@ -43,7 +43,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.DisconnectExternalPhoneLineWhenServerConnected
         };
         /// <summary>
-        /// The first entry, TimeElement.None, stands for a stored value of 0. The load code selects
+        /// The first entry, TimeElement.INACTIVE, stands for a stored value of 0. The load code selects
         /// it directly rather than going through LoadValueFrom.
         /// </summary>
         private ComboBoxTimeItemModel _minimalTimeOfExternalPhoneLineVoltageAbsence = new ComboBoxTimeItemModel
@@ -51,7 +51,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.MinimalTimeOfExternalPhoneLineVoltageAbsence,
             ComboBoxItems = new List<object>
             {
-                TimeElement.None,
+                TimeElement.INACTIVE,
                 TimeElement.One25Seconds,
                 TimeElement.Two3Seconds,
                 TimeElement.Two35Seconds,
@@ -65,14 +65,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two20Seconds,
                 TimeElement.Two21Seconds
             },
-            CustomValueType = TimeValue.TimeType.Seconds
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private ComboBoxTimeItemModel _reportOffHookTimeLongerThan = new ComboBoxTimeItemModel
         {
             Text = Resource.ReportOffHookTimeLongerThan,
             ComboBoxItems = new List<object>
             {
-                TimeElement.None,
+                TimeElement.INACTIVE,
                 TimeElement.One25Seconds,
                 TimeElement.Two3Seconds,
                 TimeElement.Two35Seconds,
@@ -86,14 +86,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two20Seconds,
                 TimeElement.Two21Seconds
             },
-            CustomValueType = TimeValue.TimeType.Seconds
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private ComboBoxTimeItemModel _reportWhenIntervalsBetweenDialledDigits = new ComboBoxTimeItemModel
         {
             Text = Resource.ReportWhenIntervalsBetweenDialledDigits,
             ComboBoxItems = new List<object>
             {
-                TimeElement.None,
+                TimeElement.INACTIVE,
                 TimeElement.One25Seconds,
                 TimeElement.Two3Seconds,
                 TimeElement.Two35Seconds,
@@ -107,7 +107,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two20Seconds,
                 TimeElement.Two21Seconds
             },
-            CustomValueType = TimeValue.TimeType.Seconds
+            CustomValueType = TimeValue.TimeType.SEC
         };
         private CheckableListItemModel _isGenerateDialtone = new CheckableListItemModel
         {
@@ -148,7 +148,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two9Seconds,
                 TimeElement.Two10Seconds,
             },
-            CustomValueType = TimeValue.TimeType.Miliseconds
+            CustomValueType = TimeValue.TimeType.MS
         };
 
         public GroupListItemModel DtmfPhoneNumbers
@@ -190,7 +190,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two10Seconds,
                 TimeElement.Two11Seconds
             },
-            CustomValueType = TimeValue.TimeType.Miliseconds
+            CustomValueType = TimeValue.TimeType.MS
         };
 
         private ComboBoxListItemModel _firstProtocol = new ComboBoxListItemModel
@@ -237,7 +237,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.Two10Seconds,
                 TimeElement.Two11Seconds
             },
-            CustomValueType = TimeValue.TimeType.Miliseconds
+            CustomValueType = TimeValue.TimeType.MS
         };
         private ComboBoxListItemModel _secondProtocol = new ComboBoxListItemModel
         {
@@ -452,7 +452,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // "disabled" shows as None and not as a custom 0 s.
                 if (minimalTimeOfExternalPhoneLineVoltageAbsence == 0)
                 {
-                    _minimalTimeOfExternalPhoneLineVoltageAbsence.SelectedItem = TimeElement.None;
+                    _minimalTimeOfExternalPhoneLineVoltageAbsence.SelectedItem = TimeElement.INACTIVE;
                 }
                 else
                 {
@@ -463,7 +463,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var reportOffHookTimeLongerThan = Converters.TenMilisecondsToSeconds(_memoryMapService.GetParam<TransmitterReportOffHookTimeLongerThan>(config).Value);
             if (reportOffHookTimeLongerThan == 0)
             {
-                _reportOffHookTimeLongerThan.SelectedItem = TimeElement.None;
+                _reportOffHookTimeLongerThan.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {
@@ -473,7 +473,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var reportWhenIntervalsBetweenDialledDigits = Converters.TenMilisecondsToSeconds(_memoryMapService.GetParam<TransmitterReportWhenIntervalsBetweenDialledDigits>(config).Value);
             if (reportWhenIntervalsBetweenDialledDigits == 0)
             {
-                _reportWhenIntervalsBetweenDialledDigits.SelectedItem = TimeElement.None;
+                _reportWhenIntervalsBetweenDialledDigits.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

@@ -150,7 +150,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var minutatesTestPeriod = Converters.TenMilisecondsToMinutes(testPeriod.Value);
             if (minutatesTestPeriod == 0)
             {
-                _testEventsPeriod.SelectedItem = TimeElement.None;
+                _testEventsPeriod.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

@@ -90,21 +90,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         Text = Resource.TestEventsPeriod,
         ComboBoxItems = new List<object>()
         {
-          TimeElement.Off,
-          TimeElement.p10s,
-          TimeElement.p20s,
-          TimeElement.p30s,
-          TimeElement.p1m,
-          TimeElement.p5m,
-          TimeElement.p10m,
-          TimeElement.p15m,
-          TimeElement.p20m,
-          TimeElement.p30m,
-          TimeElement.p60m,
-          TimeElement.p6h,
-          TimeElement.p10h,
-          TimeElement.p1d,
-          TimeElement.Custom,
+          TimeElement.INACTIVE,
+          TimeElement.SEC_10,
+          TimeElement.SEC_20,
+          TimeElement.SEC_30,
+          TimeElement.MIN_1,
+          TimeElement.MIN_5,
+          TimeElement.MIN_10,
+          TimeElement.MIN_15,
+          TimeElement.MIN_20,
+          TimeElement.MIN_30,
+          TimeElement.HOUR_1,
+          TimeElement.HOUR_6,
+          TimeElement.HOUR_10,
+          TimeElement.DAY_1,
+          TimeElement.CUSTOM,
         },
         CustomValueSelector = new NumericListItemModel
         {
@@ -113,7 +113,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
           Max = 65535,
           Sufix = Resource.UnitMinuteSufix,
         },
-        CustomValueType = TimeValue.TimeType.MiliSecondWithFactor6000,
+        CustomValueType = TimeValue.TimeType.MIN,
       };
 
       _isFastEventMode = new CheckableListItemModel { Text = Resource.FastEventMode };
@@ -225,7 +225,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
       var currentSmsTestPeriod = Converters.TenMilisecondsToMinutes(_memoryMapService.GetParam<GaltaLio.Domain.MemoryMap.TransmitterSmsTestPeriod>(config).Value);
       if (currentSmsTestPeriod == 0)
       {
-        _testEventsPeriod.SelectedItem = TimeElement.Off;
+        _testEventsPeriod.SelectedItem = TimeElement.INACTIVE;
       }
       else
       {

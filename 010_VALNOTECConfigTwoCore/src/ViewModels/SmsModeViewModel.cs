@@ -90,21 +90,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.TestEventsPeriod,
                 ComboBoxItems = new List<object>
                 {
-                    TimeElement.Disabled,
-                    TimeElement.TenMins,
-                    TimeElement.EightHours,
-                    TimeElement.TwelveHours,
-                    TimeElement.TwentyFourHours,
-                    TimeElement.HalfHour,
-                    TimeElement.OneHour,
-                    TimeElement.TwoHours,
-                    TimeElement.ThreeHours,
-                    TimeElement.FourHours,
-                    TimeElement.SixHours,
-                    TimeElement.ElevenHours,
-                    TimeElement.FifteenHours,
-                    TimeElement.OneWeek,
-                    TimeElement.Custom
+                    TimeElement.INACTIVE,
+                    TimeElement.MIN_10,
+                    TimeElement.HOUR_8,
+                    TimeElement.HOUR_12,
+                    TimeElement.HOUR_24,
+                    TimeElement.MIN_30,
+                    TimeElement.HOUR_1,
+                    TimeElement.HOUR_2,
+                    TimeElement.HOUR_3,
+                    TimeElement.HOUR_4,
+                    TimeElement.HOUR_6,
+                    TimeElement.HOUR_11,
+                    TimeElement.HOUR_15,
+                    TimeElement.DAY_7,
+                    TimeElement.CUSTOM
                 },
                 CustomValueSelector = new NumericListItemModel
                 {
@@ -113,7 +113,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = ushort.MaxValue,
                     Sufix = Resource.UnitMinuteSufix
                 },
-                CustomValueType = TimeValue.TimeType.Min
+                CustomValueType = TimeValue.TimeType.MIN
             };
             _isFastEventMode = new CheckableListItemModel { Text = Resource.FastEventMode };
             
@@ -224,7 +224,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // of loading a zero-minute value.
             if (minutes.Equals(default))
             {
-                _testEventsPeriod.SelectedItem = TimeElement.Disabled;
+                _testEventsPeriod.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

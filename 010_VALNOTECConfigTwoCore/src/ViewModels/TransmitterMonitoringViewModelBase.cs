@@ -153,7 +153,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 3 * 24 * 60 * 60,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.Second
+                CustomValueType = TimeType.SEC
             };
             FrequencyOfSendingDeviceStatusReports = new ComboBoxTimeItemModel()
             {
@@ -166,7 +166,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 3 * 24 * 60 * 60,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.Second
+                CustomValueType = TimeType.SEC
             };
             _context = context;
             _monitoringHelper = new MonitoringHelper(context.ObservableDevice);

@@ -190,27 +190,27 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.ReportPowerFailureLongerThan,
                 ComboBoxItems = new List<object>
                 {
-                    TimeElement.SecondsZero,
-                    TimeElement.Seconds3,
-                    TimeElement.Seconds5,
-                    TimeElement.Seconds10,
-                    TimeElement.Seconds15,
-                    TimeElement.Seconds20,
-                    TimeElement.Seconds25,
-                    TimeElement.Seconds30,
-                    TimeElement.Seconds35,
-                    TimeElement.Seconds40,
-                    TimeElement.Minutes1,
-                    TimeElement.Minutes2,
-                    TimeElement.Minutes5,
-                    TimeElement.Minutes10,
-                    TimeElement.Minutes15,
-                    TimeElement.Minutes20,
-                    TimeElement.Minutes30,
-                    TimeElement.Minutes45,
-                    TimeElement.Minutes60
+                    TimeElement.INACTIVE,
+                    TimeElement.SEC_3,
+                    TimeElement.SEC_5,
+                    TimeElement.SEC_10,
+                    TimeElement.SEC_15,
+                    TimeElement.SEC_20,
+                    TimeElement.SEC_25,
+                    TimeElement.SEC_30,
+                    TimeElement.SEC_35,
+                    TimeElement.SEC_40,
+                    TimeElement.MIN_1,
+                    TimeElement.MIN_2,
+                    TimeElement.MIN_5,
+                    TimeElement.MIN_10,
+                    TimeElement.MIN_15,
+                    TimeElement.MIN_20,
+                    TimeElement.MIN_30,
+                    TimeElement.MIN_45,
+                    TimeElement.HOUR_1
                 },
-                CustomValueType = TimeValue.TimeType.Seconds
+                CustomValueType = TimeValue.TimeType.SEC
             };
             _isSleepWhenBatteryVoltageLessThan = new CheckableListItemModel {Text = Resource.SleepWhenBatteryVoltage};
             _sleepWhenBatteryVoltageLessThan = new SliderFloatingListItemModel
@@ -234,7 +234,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resource.AfterTime,
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeValue.TimeType.Minutes,
+                CustomValueType = TimeValue.TimeType.MIN,
             };
             _gsmResetDevice = new CheckableListItemModel {Text = Resource.DeviceReset};
             _isDualSim = new CheckableListItemModel {Text = Resource.UseBackupSimCard};

@@ -232,7 +232,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 259200,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.SECONDS
+                CustomValueType = TimeType.SEC
             };
             _testEventsPeriod = testEventsPeriod;
 
@@ -251,7 +251,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.SECONDS
+                CustomValueType = TimeType.SEC
             };
             _primaryIntervalBetweenSubsequentConnectionAttempts = primaryIntervalBetweenSubsequentConnectionAttempts;
 
@@ -283,7 +283,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.SECONDS,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false,
             };
             _backupIntervalBetweenSubsequentConnectionAttempts = backupIntervalBetweenSubsequentConnectionAttempts;
@@ -306,7 +306,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 86400,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.SECONDS,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false,
             };
             _backupDisconnectAfter = backupDisconnectAfter;
@@ -320,7 +320,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resource.AfterTime,
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeType.MINUTES,
+                CustomValueType = TimeType.MIN,
             };
             _resetAfterTime = resetAfterTime;
             var resetDevice = new CheckableListItemModel
@@ -597,9 +597,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored zero cannot be shown as a custom value, so it selects the TimeMinus10ms
             // entry instead of loading 0 s.
             if (backupInterval == 0d)
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.TimeMinus10ms;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.SEC_10;
             else
-                _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(TimeType.SECONDS, backupInterval);
+                _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(TimeType.SEC, backupInterval);
             var backupNumber = _memoryMapService.GetParam<TransmitterConectionAttemptsBeforeSwichingToServerPrimary>(config).Value;
             // A stored zero attempt count falls back to the parameter's Default, because the
             // slider's minimum is 1.
@@ -610,7 +610,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored zero disconnect time selects the 13 min 20 s entry, which is 800 s or 80000
             // in 10 ms units. A zero would be below the custom minimum of 70 s.
             if (disconnectAfter == 0d)
-                _backupDisconnectAfter.SelectedItem = TimeElement.Time_13m_20s;
+                _backupDisconnectAfter.SelectedItem = TimeElement.MIN_13_SEC_20;
             else
                 _backupDisconnectAfter.LoadValueFrom(disconnectAfter);
             // The watchdog parameter is read with WatchdogType.Wifi, so this screen reads and

@@ -242,7 +242,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Sufix = Resources.Resource.UnitSecondSufix
                 },
 
-                CustomValueType = TimeValue.TimeType.Seconds
+                CustomValueType = TimeValue.TimeType.SEC
             };
 
 
@@ -278,7 +278,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Sufix = Resources.Resource.UnitSecondSufix
                 },
 
-                CustomValueType = TimeValue.TimeType.Seconds
+                CustomValueType = TimeValue.TimeType.SEC
             };
 
         /// <summary>
@@ -335,7 +335,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Sufix = Resources.Resource.UnitSecondSufix
                 },
 
-                CustomValueType = TimeValue.TimeType.Seconds
+                CustomValueType = TimeValue.TimeType.SEC
             };
 
         private readonly SliderListItemModel _backupNumberOfConnectionAttempts = new SliderListItemModel
@@ -376,7 +376,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Sufix = Resources.Resource.UnitSecondSufix
             },
 
-            CustomValueType = TimeValue.TimeType.Seconds
+            CustomValueType = TimeValue.TimeType.SEC
         };
 
 
@@ -394,7 +394,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
 
-            CustomValueType = TimeValue.TimeType.Minutes
+            CustomValueType = TimeValue.TimeType.MIN
         };
 
 
@@ -831,7 +831,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             else
             {
                 _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(
-                    TimeValue.TimeType.Seconds,
+                    TimeValue.TimeType.SEC,
                     intervalBackupInSec);
             }
 

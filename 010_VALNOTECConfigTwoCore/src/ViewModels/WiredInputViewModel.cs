@@ -164,7 +164,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                     // A coupled sensitivity that maps to a plain value is shown as a custom time
                     // value; any other time element is shown as that single element.
-                    if (usedTimeElement == TimeElement.Value)
+                    if (usedTimeElement == TimeElement.UNKNOWN)
                     {
                         TimeValue inputTimeValue = new TimeValue(_sensitivity.CustomValueType, coupledSensitivity)
                             .AsTimeType(_sensitivity.CustomValueType);

@@ -15,7 +15,7 @@ using GaltaLio.Models;
 using GaltaLio.Services;
 using VALNOTEC.Config.Two.Core.Models.ListModels;
 using VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels;
-using VALNOTEC.Config.Two.Core.Resources;
+using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.Utils;
 using GaltaLio.Interfaces;
 using GaltaLio.Messages;
@@ -92,21 +92,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var result = new List<object>
             {
                 TimeElement.ALWAYS_NO,
-                TimeElement.NONE,
-                TimeElement.ONE_SEC,
-                TimeElement.FIVE_SECS,
-                TimeElement.TEN_SECS,
-                TimeElement.TWENTY_SECS,
-                TimeElement.ONE_MIN,
-                TimeElement.FIVE_MINS,
-                TimeElement.TEN_MINS,
-                TimeElement.TWENTY_MINS,
-                TimeElement.THIRTY_MINS,
-                TimeElement.FORTY_FIVE_MINS,
-                TimeElement.ONE_HOUR,
-                TimeElement.FIVE_MINUTES,
-                TimeElement.THIRTY_SECONDS,
-                TimeElement.HALF_SECOND,
+                TimeElement.INACTIVE,
+                TimeElement.SEC_1,
+                TimeElement.SEC_5,
+                TimeElement.SEC_10,
+                TimeElement.SEC_20,
+                TimeElement.MIN_1,
+                TimeElement.MIN_5,
+                TimeElement.MIN_10,
+                TimeElement.MIN_20,
+                TimeElement.MIN_30,
+                TimeElement.MIN_45,
+                TimeElement.HOUR_1,
+                TimeElement.MIN_5,
+                TimeElement.SEC_30,
+                TimeElement.MS_500,
                 TimeElement.CUSTOM
             };
 
@@ -116,7 +116,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 if (type == OutputType.GoToAlarmOnCentralStation || type == OutputType.GoToAlarmOnEmergency)
                 {
-                    result.Add(TimeElement.ALARM_MEMORY);
+                    result.Add(TimeElement.MEMORY);
                 }
             }
 
@@ -251,8 +251,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             if (duration == 0 && !Output.IsBistable)
             {
-                _reactionTime.SelectedItem = TimeElement.NONE;
-                _remoteReactionTime.SelectedItem = TimeElement.NONE;
+                _reactionTime.SelectedItem = TimeElement.INACTIVE;
+                _remoteReactionTime.SelectedItem = TimeElement.INACTIVE;
             }
 
             // A bistable output shows the "always" entry that matches its type instead of a
@@ -263,8 +263,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             else
             {
-                _reactionTime.LoadValueFrom(TimeValue.TimeType.SECONDS, duration, false);
-                _remoteReactionTime.LoadValueFrom(TimeValue.TimeType.SECONDS, duration, false);
+                _reactionTime.LoadValueFrom(TimeValue.TimeType.SEC, duration, false);
+                _remoteReactionTime.LoadValueFrom(TimeValue.TimeType.SEC, duration, false);
             }
         }
 
@@ -328,7 +328,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             switch (type)
             {
                 case OutputType.GoToAlarmOnCentralStation:
-                    return TimeElement.ALWAYS_ALARM;
+                    return TimeElement.ALWAYS_Alarm;
                 case OutputType.MenuSelect:
                     return TimeElement.ALWAYS_MENU;
                 case OutputType.HomeScreen:
@@ -397,7 +397,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         _memoryMapService.GetParam<CpxOutputDuration>(device.Config, Output.Id);
                     outputDurationParam.Value = 0;
                     _memoryMapService.SetParam(device.Config, outputDurationParam);
-                    _remoteReactionTime.SetSelectedValueTo(TimeElement.NONE);
+                    _remoteReactionTime.SetSelectedValueTo(TimeElement.INACTIVE);
                     _reactionTime.SetSelectedValueTo(TimeElement.ALWAYS_NO);
                     Output.IsBistable = !IsRemote;
                 }

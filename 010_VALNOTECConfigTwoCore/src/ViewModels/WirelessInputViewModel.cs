@@ -159,7 +159,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var delay = input.Delay == 0
                 ? Converters.TenMilisecondsToSeconds(CpxInputDelay.Default)
                 : input.Delay;
-            _delay.LoadValueFrom(TimeType.Sec, delay, false);
+            _delay.LoadValueFrom(TimeType.SEC, delay, false);
             _isAlarmAfterTimeForExit.Checked = input.IsAlarmAfterTimeForExit;
             _isIgnoreDuringArming.Checked = input.IsIgnoreDuringArming;
 

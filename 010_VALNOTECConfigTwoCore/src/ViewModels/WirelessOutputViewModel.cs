@@ -93,16 +93,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             return new List<object>
             {
                     TimeElement.ALWAYS,
-                    TimeElement.TIME1SECS,
-                    TimeElement.TIME2SECS,
-                    TimeElement.TIME4SECS,
-                    TimeElement.TIME8SECS,
-                    TimeElement.TIME16SECS,
-                    TimeElement.TIME32SECS,
-                    TimeElement.TIME24HOUR,
-                    TimeElement.TIME1500SECS,
-                    TimeElement.TIME45MINUTE,
-                    TimeElement.TIME10MINUTE,
+                    TimeElement.SEC_1,
+                    TimeElement.SEC_2,
+                    TimeElement.SEC_4,
+                    TimeElement.SEC_8,
+                    TimeElement.SEC_16,
+                    TimeElement.SEC_32,
+                    TimeElement.HOUR_24,
+                    TimeElement.MIN_25,
+                    TimeElement.MIN_45,
+                    TimeElement.MIN_10,
                     TimeElement.CUSTOM
                 };
         }
@@ -281,7 +281,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // empty selection.
             if (duration == 0 && !output.IsBistable)
             {
-                _duration.SelectedItem = TimeElement.TIME1SECS;
+                _duration.SelectedItem = TimeElement.SEC_1;
             }
 
             // A bistable output selects the type-specific "always" entry; a timed one loads its
@@ -292,7 +292,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             else
             {
-                _duration.LoadValueFrom(TimeValue.TimeType.Seconds, duration, false);
+                _duration.LoadValueFrom(TimeValue.TimeType.SEC, duration, false);
             }
 
             InitializeEmergencyButtons(output);
