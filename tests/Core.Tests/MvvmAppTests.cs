@@ -2,7 +2,6 @@ using System.Globalization;
 using System.Linq;
 using System.Threading.Tasks;
 using BrabeTia.MvvmApp.Converters;
-using BrabeTia.MvvmApp.Extensions;
 using BrabeTia.MvvmApp.Messages;
 using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;

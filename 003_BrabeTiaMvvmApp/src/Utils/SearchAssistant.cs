@@ -8,7 +8,7 @@ namespace BrabeTia.MvvmApp.Utils
     /// <summary>
     /// Static hub that links search results with the view models that show them.
     /// </summary>
-    public class SearchAssistant
+    public static class SearchAssistant
     {
         #region Events
 
@@ -40,7 +40,7 @@ namespace BrabeTia.MvvmApp.Utils
         /// Adds each visible item of a group, and of its nested items, whose path contains the
         /// search text.
         /// </summary>
-        public static void AddGroup(BaseViewModel sender, GroupListItemModel group, SearchedElementsGroup searchElementsGroups, string searchText, string prefix = null, BaseViewModel subViewModel = null)
+        public static void AddGroup(this BaseViewModel sender, GroupListItemModel group, SearchedElementsGroup searchElementsGroups, string searchText, string prefix = null, BaseViewModel subViewModel = null)
         {
             // A hidden group hides all its items from the search.
             if (!group.IsVisible)
@@ -75,7 +75,7 @@ namespace BrabeTia.MvvmApp.Utils
         /// <summary>
         /// Adds one element whose path contains the search text, ignoring case.
         /// </summary>
-        public static void AddSearchElement(BaseViewModel sender, string groupText, string elementText, SearchedElementsGroup searchElementsGroups, string searchText, string prefix = null, BaseViewModel subViewModel = null, object subListItem = null)
+        public static void AddSearchElement(this BaseViewModel sender, string groupText, string elementText, SearchedElementsGroup searchElementsGroups, string searchText, string prefix = null, BaseViewModel subViewModel = null, object subListItem = null)
         {
             var toSearch = string.Join(" -> ", groupText, elementText);
             var message = string.IsNullOrEmpty(prefix) ? toSearch : string.Join(" -> ", prefix, toSearch);

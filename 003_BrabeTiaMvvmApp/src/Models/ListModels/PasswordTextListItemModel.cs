@@ -142,6 +142,10 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         /// </summary>
         public string VisibleValue => IsVisible ? _value : string.Empty;
 
+        public const int ValueMaxLength_7 = 7;
+        public const int ValueMaxLength_15 = 15;
+        public const int ValueMaxLength_31 = 31;
+
         private int _maxLength = int.MaxValue;
         public int MaxLength
         {

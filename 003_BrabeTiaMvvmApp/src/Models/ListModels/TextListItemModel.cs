@@ -80,6 +80,10 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             set => SetProperty(ref _errorMessage, value);
         }
 
+        public const int ValueMaxLength_5 = 5;
+        public const int ValueMaxLength_15 = 15;
+        public const int ValueMaxLength_31 = 31;
+
         private int _maxLength;
         public int MaxLength
         {

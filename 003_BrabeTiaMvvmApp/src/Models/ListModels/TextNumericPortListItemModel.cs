@@ -24,7 +24,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
 
         #region-- construction --
 
-        public TextNumericPortListItemModel(int maxLength, IMvxMessenger _messenger) : base(maxLength)
+        public TextNumericPortListItemModel(int maxLenght, IMvxMessenger messenger) : base(maxLenght)
         {
             // Sets the same digits-only check as the base constructor.
             ValueRegexAction = Functions.IsOnlyDigits;
@@ -32,7 +32,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             {
                 // Only publishes the alert; reverting the value is left to whoever invokes
                 // ValueRestored.
-                _messenger.Publish(new SnackBarMessage(this,
+                messenger.Publish(new SnackBarMessage(this,
                     SnackBarMessageFactory.AlertMessage(Resource.WrongPortPreviousRestored)));
             });
         }
