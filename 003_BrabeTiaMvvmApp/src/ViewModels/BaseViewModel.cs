@@ -139,7 +139,7 @@ namespace BrabeTia.MvvmApp.ViewModels
 
         protected IMvxViewModelLoader _loaderService { get; private set; }
 
-        protected IMvxMessenger _messenger { get; private set; }
+        protected IMvxMessenger _messenger { get; set; }
 
         protected Logger _logger { get; private set; }
 
