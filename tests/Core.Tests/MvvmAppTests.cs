@@ -85,5 +85,14 @@ namespace Core.Tests
             Assert.Equal(MvxVisibility.Visible, converter.Convert(other, null, null, CultureInfo.InvariantCulture));
             Assert.Equal(MvxVisibility.Collapsed, converter.Convert(logDay, null, null, CultureInfo.InvariantCulture));
         }
+
+        [Fact]
+        public void CombinedConverterSkipsUnsetStepsAndConvertsBackToTheSource()
+        {
+            var converter = new CombiningConverter { Converter2 = new MathConverter() };
+
+            Assert.Equal(15.0, converter.Convert(20.0, typeof(double), "-5", CultureInfo.InvariantCulture));
+            Assert.Equal(20.0, converter.ConvertBack(15.0, typeof(double), "-5", CultureInfo.InvariantCulture));
+        }
     }
 }

@@ -16,9 +16,7 @@ namespace BrabeTia.MvvmApp.Converters
         public object Convert(object value, Type targetType,
             object parameter, CultureInfo culture)
         {
-            // With Converter1 null, value1 starts as null rather than the input, so Converter2
-            // receives null.
-            var value1 = Converter1?.Convert(value, targetType, parameter, culture);
+            var value1 = Converter1 != null ? Converter1.Convert(value, targetType, parameter, culture) : value;
             value1 = Converter2 != null ?
                                  Converter2.Convert(value1, targetType, parameter, culture) : value1;
             value1 = Converter3 != null ?
@@ -29,14 +27,13 @@ namespace BrabeTia.MvvmApp.Converters
         public object ConvertBack(object value, Type targetType,
             object parameter, CultureInfo culture)
         {
-            // Walks the converters in reverse order, 3 then 2 then 1, each calling Convert and
-            // each skipped when null.
-            var value1 = Converter3?.Convert(value, targetType, parameter, culture);
+            // Walks the converters in reverse order, 3 then 2 then 1, each skipped when null.
+            var value1 = Converter3?.ConvertBack(value, targetType, parameter, culture);
             // When Converter3 is absent, the original value is handed straight to Converter2.
             value1 = Converter2 != null ?
-                                 Converter2.Convert(Converter3 != null ? value1 : value, targetType, parameter, culture) : value1;
+                                 Converter2.ConvertBack(Converter3 != null ? value1 : value, targetType, parameter, culture) : value1;
             value1 = Converter1 != null ?
-                                 Converter1.Convert(Converter2 != null ? value1 : value, targetType, parameter, culture) : value1;
+                                 Converter1.ConvertBack(Converter2 != null ? value1 : value, targetType, parameter, culture) : value1;
             return value1;
         }
     }

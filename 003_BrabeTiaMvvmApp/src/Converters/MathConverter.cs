@@ -15,9 +15,7 @@ namespace BrabeTia.MvvmApp.Converters
 
         protected override double ConvertBack(double value, Type targetType, object parameter, CultureInfo culture)
         {
-            // This adds the offset again rather than subtracting it, so Convert and ConvertBack
-            // are not inverses.
-            return (value + double.Parse(parameter as string, NumberStyles.Any, CultureInfo.InvariantCulture));
+            return (value - double.Parse(parameter as string, NumberStyles.Any, CultureInfo.InvariantCulture));
         }
     }
 }
