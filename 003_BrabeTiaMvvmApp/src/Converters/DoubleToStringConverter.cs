@@ -22,9 +22,8 @@ namespace BrabeTia.MvvmApp.Converters
             {
                 try
                 {
-                    // Parsing uses the invariant culture with '.' as the separator, while Convert
-                    // formats in the current culture.
-                    result = double.Parse(value, CultureInfo.InvariantCulture);
+                    // Parsed in the current culture, the one Convert formats in.
+                    result = double.Parse(value);
                 }
                 catch (Exception)
                 {
