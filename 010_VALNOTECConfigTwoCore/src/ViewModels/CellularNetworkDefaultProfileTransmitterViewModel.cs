@@ -101,7 +101,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The primary server is written only when a standard cellular channel exists. Without
             // one, it is cleared in the map, and _channel is then likely null, so the backup
             // writes below depend on it existing.
-            if (_context.ObservableDevice.MonitoringChannels.Count(e => e.Type == GaltaLio.Domain.Monitoring.ChannelType.CelullarStandardConnectionChannel) > 0)
+            if (_context.ObservableDevice.MonitoringChannels.Count(e => e.Type == GaltaLio.Domain.Monitoring.ChannelType.CellularNetwork) > 0)
             {
                 // With validation off, the port is still parsed with long.Parse, so a value that
                 // is not a number throws here.

@@ -538,7 +538,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             // stops the operation.
                             if (_firmwareService.NotCompatible(deviceFirmware, connectedDevice.Properties.MinimumRecommendedFirmwareVersion))
                             {
-                                var confirmationDialogViewModel = DialogAssistant.AskUser(DialogType.Legacy,
+                                var confirmationDialogViewModel = DialogAssistant.AskUser(DialogType.FirmwareIncompatibleConfiguration,
                                     new[]
                                     {
                                         Functions.EnumDescriptionToString(connectedDevice.Type), deviceFirmware,
@@ -546,7 +546,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                     });
                                 confirmationDialogViewModel.HostingModel = this;
                                 var decision = await _navigationService.Navigate(confirmationDialogViewModel);
-                                if (decision == DialogResult.Yes)
+                                if (decision == DialogResult.Ok)
                                 {
                                     continueOperation = true;
                                 }

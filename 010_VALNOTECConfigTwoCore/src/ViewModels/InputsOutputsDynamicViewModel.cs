@@ -632,7 +632,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 return;
             }
 
-            var dialogViewModel = DialogAssistant.AskUser(DialogType.RemoveManyItems, modelsCollection.Length);
+            var dialogViewModel = DialogAssistant.AskUser(DialogType.RemoveItems, modelsCollection.Length);
             var result = await _navigationService.Navigate<DialogResult>(dialogViewModel);
             if (result == DialogResult.Cancel)
             {

@@ -505,7 +505,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                 // actions or no events. Cancel aborts the save or write.
                                 var emptyRules = _context.CpxObservableDevice.SmartHomeConfiguration.Rules
                                     .Any(r => r.Actions.Count() == 0 || r.Events.Count() == 0);
-                                var alertDialogViewModel = DialogAssistant.AskUser(DialogType.ConfirmationUnsaved);
+                                var alertDialogViewModel = DialogAssistant.AskUser(DialogType.DiscardCurrentConfiguration);
 					            alertDialogViewModel.Title = Resource.SmartHomeConfiguration;
 					            alertDialogViewModel.ConfirmationMessage = Resource.EmptyRulesConfigurationSaveConfirmation;
                                 if (emptyRules)
@@ -623,7 +623,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 				if(!(configurationChanged.DetectorsGroup || configurationChanged.SystemConfiguration || configurationChanged.UsersGroup || configurationChanged.SmartDevices))
 					return DialogResult.No;
 			}
-            var viewModel = DialogAssistant.AskUser(DialogType.Confirmation);
+            var viewModel = DialogAssistant.AskUser(DialogType.YesNo);
             var result = await _navigationService.Navigate<DialogResult>(viewModel);
             // Any answer other than Yes or No, such as closing the dialog, is treated as Cancel.
             if(result != DialogResult.Yes && result != DialogResult.No)

@@ -310,9 +310,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var smartRulesMessage = new Messages.SmartHome.SmartRulesRemoveConnectedDevicesMessage(this, modelsCollection, _context);
                 if (smartRulesMessage.ZonesWithRules.Any())
                 {
-                    var confirmationDialog = DialogAssistant.AskUser(DialogType.ConfirmNotCloseSmartRules, this);
+                    var confirmationDialog = DialogAssistant.AskUser(DialogType.RemoveConnectedSmartRules, this);
                     var confirmationDialogResult = await _navigationService.Navigate<DialogResult>(confirmationDialog);
-                    if (confirmationDialogResult != DialogResult.OK)
+                    if (confirmationDialogResult != DialogResult.Yes)
                     {
                         _messenger.Publish(smartRulesMessage);
                     }

@@ -18,7 +18,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             try
             {
-                if (ControlMode == SnapL_ControlPanelMode.PairWirelessDevice || ControlMode == SnapL_ControlPanelMode.UnpairWirelessDevice)
+                if (ControlMode == SnapL_ControlPanelMode.PairSmart || ControlMode == SnapL_ControlPanelMode.UnpairSmart)
                     WritePairUnpair();
                 else if (_connectionMode == ConnectionTaskType.RemoveDevices)
                     WriteRemoveDevices();

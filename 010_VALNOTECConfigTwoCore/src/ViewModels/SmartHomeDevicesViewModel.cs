@@ -326,9 +326,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             List<int> devicesToRemove = new List<int>();
             if (modelsCollection.Length > 0)
             {
-                ConfirmationDialogViewModel dialogViewModel = DialogAssistant.AskUser(DialogType.RemoveObjects, modelsCollection.Length);
+                ConfirmationDialogViewModel dialogViewModel = DialogAssistant.AskUser(DialogType.RemoveItems, modelsCollection.Length);
                 DialogResult dialogResult = await _navigationService.Navigate<DialogResult>(dialogViewModel);
-                if (dialogResult == DialogResult.Negative)
+                if (dialogResult == DialogResult.Cancel)
                 {
                     return false;
                 }
@@ -401,14 +401,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 return;
             }
-            var dialogViewModel = DialogAssistant.AskUser(DialogType.Ok);
+            var dialogViewModel = DialogAssistant.AskUser(DialogType.YesNo);
             dialogViewModel.Title = Resource.SmartHomeConfiguration;
             dialogViewModel.ConfirmationMessage = Resource.CompletelyRemoveRulesWithMissingDevices;
             var dialogResult = await _navigationService.Navigate<DialogResult>(dialogViewModel);
 
             // Only the custom button of the OK dialog removes whole rules; any other answer strips
             // just the missing device references from them.
-            var removeFully = dialogResult == DialogResult.Custom;
+            var removeFully = dialogResult == DialogResult.Yes;
             var message = new SmartConfigurationRemoveMissingDevicesMessage(this, rulesToModify, nodes, _context, removeFully);
             // The guard at the top already returns on an empty node list, so this is always true
             // here.
@@ -449,12 +449,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The device list is copied before the reset so the rule check can still see which
             // devices existed once the context is rebuilt.
             List<ISmartDevice> removedDevices = _context.ObservableDevice.SmartDevices.ToList();
-            var dialogViewModel = DialogAssistant.AskUser(DialogType.Ok);
+            var dialogViewModel = DialogAssistant.AskUser(DialogType.YesNo);
             dialogViewModel.Title = Resource.ResetSmartModule;
             dialogViewModel.ConfirmationMessage = Resource.SmartModuleResetWarning;
             DialogResult dialogResult = await _navigationService.Navigate<DialogResult>(dialogViewModel);
-            // Only an explicit cancel stops the reset; a negative or custom answer goes ahead.
-            if (dialogResult == DialogResult.Cancel)
+            // Only an explicit no stops the reset.
+            if (dialogResult == DialogResult.No)
             {
                 return;
             }

@@ -153,7 +153,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 					.Where(p => p.ArmingInput?.Id == WiredInputViewModel.Input.Id).FirstOrDefault();
 				if (assignedArmingPartition != null)
 				{
-					var confirm = DialogAssistant.AskUser(DialogType.ConfirmChangeRoll, assignedArmingPartition.DisplayName);
+					var confirm = DialogAssistant.AskUser(DialogType.LineRoleChanging, assignedArmingPartition.DisplayName);
 					var result = await _navigationService.Navigate<DialogResult>(confirm);
 					if (result == DialogResult.Cancel)
 					{

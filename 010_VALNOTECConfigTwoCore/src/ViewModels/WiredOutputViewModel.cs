@@ -556,7 +556,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 // The packet value starts with SilentAlarm already set, and the checked buttons
                 // are added to it.
-                var emergencyButtonMemoryMapService = new OutputEmergency { Value = OutputEmergency.EventButton.SilentAlarm };
+                var emergencyButtonMemoryMapService = new OutputEmergency { Value = OutputEmergency.EventButton.Silent };
 
                 // Each button table is a panel-wide param with one bit per output. Only this
                 // output's bit is changed, and the table is marked enabled.
@@ -599,7 +599,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Output.IsEmergencyButtonSilentAlarm = _isEmergencyButtonSilentAlarm.Checked;
                     if (_isEmergencyButtonSilentAlarm.Checked)
                     {
-                        emergencyButtonMemoryMapService.AddEmergency(OutputEmergency.EventButton.SilentAlarm);
+                        emergencyButtonMemoryMapService.AddEmergency(OutputEmergency.EventButton.Silent);
                     }
                 }
 

@@ -630,7 +630,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonFire = _isEmergencyButtonFire.Checked;
 
                 if (_isEmergencyButtonFire.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModuleFireOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Fire);
 
                 var pEmergencyHelp = _memoryMapService.GetParam<CpxEmergencyButtonHelp>(device.Config);
                 pEmergencyHelp.IsEnabled = true;
@@ -639,7 +639,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonHelp = _isEmergencyButtonHelp.Checked;
 
                 if (_isEmergencyButtonHelp.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModuleHelpOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Help);
 
                 var pEmergencyPanic = _memoryMapService.GetParam<CpxEmergencyButtonPanic>(device.Config);
                 pEmergencyPanic.IsEnabled = true;
@@ -648,7 +648,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonPanic = _isEmergencyButtonPanic.Checked;
 
                 if (_isEmergencyButtonPanic.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModulePanicOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Panic);
 
                 if (Output.WirelessDevice is ISirenWithEmergencyButtons d)
                 {

@@ -820,7 +820,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             // user first. Only Yes continues, and closing the dialog counts as No.
                             if (_firmwareService.NotCompatible(deviceFirmwareHex, connectedDevice.Properties.MinimumRecommendedFirmwareVersion))
                             {
-                                ConfirmationDialogViewModel vm = DialogAssistant.AskUser(DialogType.BadFirmwareVersion,
+                                ConfirmationDialogViewModel vm = DialogAssistant.AskUser(DialogType.FirmwareIncompatibleConfiguration,
                                     new[]
                                     {
                                         connectedDevice.Type.EnumDescriptionToString(),
@@ -828,7 +828,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                         connectedDevice.Properties.MinimumRecommendedFirmwareVersion
                                     });
                                 DialogResult result = await _navigationService.Navigate<DialogResult>(vm);
-                                if (result == DialogResult.Yes)
+                                if (result == DialogResult.Ok)
                                 {
                                     continueOperation = true;
                                 }
@@ -848,9 +848,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             async () =>
                             {
                                 ConfirmationDialogViewModel
-                                    vm = DialogAssistant.AskUser(DialogType.MaybeWrongSimTypeToWrite, null);
+                                    vm = DialogAssistant.AskUser(DialogType.DualSimIncompatible, null);
                                 DialogResult result = await _navigationService.Navigate<DialogResult>(vm);
-                                if (result == DialogResult.Yes)
+                                if (result == DialogResult.Ok)
                                 {
                                     continueOperation = true;
                                 }
@@ -926,7 +926,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     var config = _configurationService.GetConfigClone(_context.DeviceContext.Config);
                     if (_isConfigWritten.Checked)
                     {
-                        _snapService.UpdateConfigPart(config, GaltaLio.Domain.MemoryMap.Params.ParamGroup.System,
+                        _snapService.UpdateConfigPart(config, GaltaLio.Domain.MemoryMap.Params.ParamGroup.Settings,
                             _context.CurrentContext.Config);
                     }
 
@@ -938,7 +938,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                     if (_isDevicesWritten.Checked)
                     {
-                        _snapService.UpdateConfigPart(config, GaltaLio.Domain.MemoryMap.Params.ParamGroup.Zones,
+                        _snapService.UpdateConfigPart(config, GaltaLio.Domain.MemoryMap.Params.ParamGroup.DevicesWithZone,
                             _context.CurrentContext.Config);
                     }
 

@@ -434,7 +434,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var modelsCollection = ((IEnumerable)elements).Cast<BaseViewModel>().ToArray();
             if (modelsCollection.Length != 0)
             {
-                var viewModel = DialogAssistant.AskUser(DialogType.ZoneOrDeviceRemove, modelsCollection.Length);
+                var viewModel = DialogAssistant.AskUser(DialogType.RemoveItems, modelsCollection.Length);
                 var result = await _navigationService.Navigate<DialogResult>(viewModel);
                 if (result == DialogResult.Cancel)
                 {
@@ -459,9 +459,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var smartRulesMessage = new SmartRulesRemoveConnectedDevicesMessage(this, modelsCollection, _context);
                 if (smartRulesMessage.ZonesWithRules.Any())
                 {
-                    var dialog = DialogAssistant.AskUser(DialogType.SmartRulesDevicesRemove);
+                    var dialog = DialogAssistant.AskUser(DialogType.RemoveConnectedSmartRules);
                     var dialogResult = await _navigationService.Navigate<DialogResult>(dialog);
-                    smartRulesMessage.DisconnectOnly = dialogResult == DialogResult.Cancel;
+                    smartRulesMessage.DisconnectOnly = dialogResult == DialogResult.No;
                     _messenger.Publish(smartRulesMessage);
                 }
                 RemovedItem = true;

@@ -435,7 +435,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                             display = string.Join("\n", deviceNames.ToArray());
                         }
                         string[] ss = new[] { deviceToImportFrom.Type.ToString(), display };
-                        dialog = DialogAssistant.AskUser(DialogType.WarningMigration, ss);
+                        dialog = DialogAssistant.AskUser(DialogType.ImportedConfiguration, ss);
                     }
                 }
 
