@@ -214,7 +214,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 				}
 			}
 
-			foreach (Models.MonitoringEvent.MonitoringEventModelBase monitoringEvent in monitoringEventGroup.MonitoringEvents)
+			foreach (GaltaLio.Models.MonitoringEvent.MonitoringEventModelBase monitoringEvent in monitoringEventGroup.MonitoringEvents)
 			{
 				if (!monitoringEvent.IsSmsNotificationEvent)
 				{

@@ -758,8 +758,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     new UserObservable(
                         UserFactory.GetUnassignedUser(),
-                        order: 0,
-                        usedUserIds: device.Support.A1D8UserIds)
+                        0,
+                        device.Support.A1D8UserIds)
                 }
                 .Concat(device.Users)
                 .ToList<object>();

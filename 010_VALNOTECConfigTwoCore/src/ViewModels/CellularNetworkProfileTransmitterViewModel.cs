@@ -12,6 +12,7 @@ using SelriRix.Core.ObservableDevice.Transmitter.ConnectionChannel;
 using System;
 using System.Collections.Generic;
 using static GaltaLio.Resources.Resource;
+using Functions = GaltaLio.Utils.Functions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

@@ -32,6 +32,7 @@ using VALNOTEC.Config.Two.Core.Utils;
 using SelriRix.Core.ViewModels.LeftMenu.Transmitter.ConnectionChannels;
 using GaltaLio.Models;
 using GaltaLio.DataContext;
+using System.Threading;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

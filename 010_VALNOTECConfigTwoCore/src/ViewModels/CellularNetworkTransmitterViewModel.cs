@@ -21,6 +21,7 @@ using GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams;
 using GaltaLio.DataContext;
 using VALNOTEC.Config.Two.Core.Messages.ConfigurationMessages;
 using BrabeTia.MvvmApp.ViewModels;
+using static GaltaLio.Models.TimeValue;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

@@ -48,7 +48,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             foreach (var transmitterEvent in monitoringEventGroup.MonitoringEvents.OfType<TransmitterMonitoringEventModel>()
                          .Where(e => e.IsMonitoringEvent))
             {
-                DescriptionsGroup.Items.Add(new TextListItemModel
+                DescriptionsGroup.Items.Add(new TextListItemModel(31)
                 {
                     Id = (int)transmitterEvent.DeviceEvent.Id,
                     Text = transmitterEvent.Name,

@@ -20,6 +20,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         protected GroupListItemModel _partitionsGroup;
         protected bool _partitionGroupIsVisible;
 
+        protected DeviceWithPartitionsViewModel() : this(MvvmCross.Mvx.IoCProvider.Resolve<IDataContext>())
+        {
+        }
+
         public DeviceWithPartitionsViewModel(IDataContext context)
         {
             _partitionsGroup = new GroupListItemModel { Text = Resource.Partitions };

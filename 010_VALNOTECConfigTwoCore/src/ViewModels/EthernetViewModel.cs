@@ -101,8 +101,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The ports are built here rather than in field initialisers because they need the
             // instance's _messenger.
-            _primaryServerPortNumber = new TextNumericPortListItemModel(maxLenght: 5, messenger: _messenger) { Text = Resources.Resource.Port, ValueRegexAction = Functions.IsValidPort, Hint = Resources.Resource.PortNumberHint };
-            _backupServerPortNumber = new TextNumericPortListItemModel(maxLenght: 5, messenger: _messenger) { Text = Resources.Resource.Port, ValueRegexAction = Functions.IsValidPort, Hint = Resources.Resource.PortNumberHint, IsVisible = false };
+            _primaryServerPortNumber = new TextNumericPortListItemModel(5, _messenger) { Text = Resources.Resource.Port, ValueRegexAction = Functions.IsValidPort, Hint = Resources.Resource.PortNumberHint };
+            _backupServerPortNumber = new TextNumericPortListItemModel(5, _messenger) { Text = Resources.Resource.Port, ValueRegexAction = Functions.IsValidPort, Hint = Resources.Resource.PortNumberHint, IsVisible = false };
 
             _channel = new EthernetChannel();
 

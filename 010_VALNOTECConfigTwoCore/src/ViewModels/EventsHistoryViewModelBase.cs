@@ -31,6 +31,7 @@ using MvvmCross.Base;
 using MvvmCross.Plugin.Messenger;
 using MvvmCross.ViewModels;
 using OxyPlot.Axes;
+using Constants = VALNOTEC.Config.Two.Core.Utils.Constants;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

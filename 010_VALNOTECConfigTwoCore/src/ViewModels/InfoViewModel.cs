@@ -9,6 +9,7 @@ using BrabeTia.MvvmApp.Messages;
 using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.Utils;
+using Constants = VALNOTEC.Config.Two.Core.Utils.Constants;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

@@ -244,7 +244,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 d.Group = new ModelGroup(
                     groupId: d.Group.GroupId,
                     groupTitle: d.Group.GroupTitle,
-                    groupIds: groupIds
+                    usedGroups: groupIds
                 );
             }
 
@@ -262,7 +262,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 d.Group = new ModelGroup(
                     groupId: d.Group.GroupId,
                     groupTitle: d.Group.GroupTitle,
-                    groupIds: groupIdsStatic
+                    usedGroups: groupIdsStatic
                 );
             }
 

@@ -92,7 +92,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 // Published only after the context and the observable device are set, since
                 // receivers of the message read them from the shared context.
-                _configurationService.PublishNewConfiguration(new ConfigurationLoadedMessage(this, isRead: true, true));
+                _configurationService.PublishNewConfiguration(new ConfigurationLoadedMessage(this, true, true));
 
                 if (!isDefaultDevice)
                 {

@@ -22,6 +22,7 @@ using MvvmCross.ViewModels;
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using BrabeTia.MvvmApp.Extensions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

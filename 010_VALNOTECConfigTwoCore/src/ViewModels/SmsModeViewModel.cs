@@ -17,6 +17,7 @@ using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
+using BrabeTia.MvvmApp.Extensions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -345,7 +346,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The map stores the test period in units of 10 ms, so 10 minutes becomes 600 s, which
             // is 60000 units.
-            var milisecodns = Converters.MinutesToTenMiliseconds((long) _testEventsPeriod.SelectedValueInCustomValueType);
+            var milisecodns = Converters.MinutesToTenMiliseconds((long) _testEventsPeriod.SelectedValueInCustomValueType.Value);
             
             _memoryMapService.SetParam<CpxSmsTestPeriod>(config, milisecodns);
 

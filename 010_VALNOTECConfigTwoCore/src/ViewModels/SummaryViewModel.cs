@@ -14,6 +14,7 @@ using GaltaLio.Utils;
 using VALNOTEC.Config.Two.Core.Utils;
 using MvvmCross.Plugin.Messenger;
 using MvvmCross.ViewModels;
+using ConnectionChannelTypes = GaltaLio.Domain.ConnectionChannel.ConnectionChannelTypes;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

@@ -64,7 +64,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private void Initialize(NewConfigurationMessage message)
         {
-            Config config = _context.CurrentContext.Config;
+            GaltaLio.Domain.MemoryMap.Config config = _context.CurrentContext.Config;
 
             TransmitterSendWithEveryTestModifiers1 modifiers = _memoryMapService.GetParam<TransmitterSendWithEveryTestModifiers1>(config);
             _isPowerSupplyVoltage.Checked = modifiers.IsPowerSupplyVoltage;

@@ -31,6 +31,7 @@ using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.ViewModels;
 using Action = System.Action;
 using Snap = GaltaLio.Domain.Snap;
+using BrabeTia.MvvmApp.Extensions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

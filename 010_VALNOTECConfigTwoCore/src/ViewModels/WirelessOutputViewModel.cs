@@ -34,6 +34,7 @@ using GaltaLio.Domain.Errors;
 using GaltaLio.Models.DataKeypad;
 using GaltaLio.Models.Events.KeypadOperations;
 using VALNOTEC.Config.Two.Core.ObservableDevice;
+using static GaltaLio.Utils.Functions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {

@@ -450,8 +450,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _settingsNotChangedByWirelessDifferent)
             {
                 SavingWirelessSettingsDialogViewModel vm = Mvx.IoCProvider.IoCConstruct<SavingWirelessSettingsDialogViewModel>();
-                DialogResult result = await _navigationService.Navigate<DialogResult>(vm, null, new CancellationTokenSource().Token);
-                if (result != DialogResult.No)
+                DialogResult dialogResult = await _navigationService.Navigate<DialogResult>(vm, null, new CancellationTokenSource().Token);
+                if (dialogResult != DialogResult.No)
                 {
                     return false;
                 }

@@ -8,6 +8,8 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
     using BrabeTia.MvvmApp.Converters;
     using BrabeTia.MvvmApp.Messages;
     using BrabeTia.MvvmApp.Utils;
+    using GaltaLio.Utils;
+    using Constants = VALNOTEC.Config.Two.Core.Utils.Constants;
     using BrabeTia.MvvmApp.ViewModels;
     using GaltaLio.Domain.Connection;
     using GaltaLio.Domain.Device;
