@@ -32,7 +32,6 @@ using VALNOTEC.Config.Two.Core.Utils;
 using SelriRix.Core.ViewModels.LeftMenu.Transmitter.ConnectionChannels;
 using GaltaLio.Models;
 using GaltaLio.DataContext;
-using System.Threading;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -199,8 +198,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _primaryAlwaysTryToConnectToPrimaryServer.ChangeStateAction = () =>
             {
                 if (!_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable &&
-                        !_backupDisconnectAfter.SelectedValueObservable.Equals(Timeout.NotUseElement))
-                    _backupDisconnectAfter.SelectedItem = Timeout.NotUseElement;
+                        !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE))
+                    _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             };
 
             // The reverse rule: choosing a real "disconnect after" time turns "always try the
@@ -208,7 +207,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // unchecked together with a set disconnect time.
             _backupDisconnectAfter.ChangeStateAction = () =>
             {
-                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(Timeout.NotUseElement) &&
+                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE) &&
                         !_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable)
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable = true;
             };
@@ -306,7 +305,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored 0 means the backup link is never dropped, shown as the not used item.
             // UpdateContext writes that item's value back.
             if (backupDisconnectAfter.Equals(0d))
-                _backupDisconnectAfter.SelectedItem = Timeout.NotUseElement;
+                _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             else
                 _backupDisconnectAfter.LoadValueFrom(backupDisconnectAfter, false);
 

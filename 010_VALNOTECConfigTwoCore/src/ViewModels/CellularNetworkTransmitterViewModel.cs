@@ -192,7 +192,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 259200,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
 
             // Primary
@@ -211,7 +211,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _primaryNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -240,7 +240,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _backupNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -259,7 +259,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 86400,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false
             };
 
@@ -274,7 +274,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resource.AfterTime,
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeType.UnitDay
+                CustomValueType = TimeType.DAY
             };
             _resetDevice = new CheckableListItemModel()
             {

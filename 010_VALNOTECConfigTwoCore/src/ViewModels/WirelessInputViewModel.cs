@@ -455,28 +455,28 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The sync sections are rebuilt from scratch on every update, so sections whose
             // condition is no longer met do not carry over.
             Input.SnapLSections.Clear();
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputSerialNumber,
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.SerialNumber,
                 Functions.WirelessDeviceSerialNumberToString(Input.WirelessDevice.SerialNumber, true)));
             // The zone number is sent 1-based, with sub-index 1 for the input itself.
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputNumberPartition, 1, (Input.Id + 1)));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.LineIn, 1, (Input.Id + 1)));
             if (_externalWiredDetector.CheckedObservable)
             {
                 // Add is used rather than AddOrUpdateSection. This keeps a second section of the
                 // same type, sub-index 2, holding the external wired detector's 1-based number.
-                Input.SnapLSections.Add(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputNumberPartition, 2, (Input.ExternalWiredDetector + 1)));
+                Input.SnapLSections.Add(new SectionValue(Snap.Packets.SectionType.LineIn, 2, (Input.ExternalWiredDetector + 1)));
             }
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputVeryFrequentAlarms,  Input.VeryFrequentAlarms ? 1 : 0));
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputSignalAlarmWithLED, Input.SignalAlarmWithLED ? 1 : 0));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.VeryFrequentAlarms,  Input.VeryFrequentAlarms ? 1 : 0));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.SignalLED, Input.SignalAlarmWithLED ? 1 : 0));
             if (Input.IsInterlockingPermanent)
             {
                 // Permanent interlocking is sent as a section with no value. It is sent only when
                 // set.
-                Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputLocked));
+                Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.VeryFrequentAlarms));
             }
             // The counter is sent only when its sync value is non-zero.
             if (Input.WirelessDevice.KeeloqCounter.Sync != 0)
             {
-                Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputKeeloqCounter,
+                Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.SyncNumber,
                     Input.WirelessDevice.KeeloqCounter.Sync));
             }
             // All memory map parameters are read and written at the number captured before any
@@ -490,7 +490,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // The map stores the delay in 10 ms units, so 2.5 s becomes 250.
             inputDelay.Value = (uint)Converters.SecondsToTenMiliseconds(delay);
             _memoryMapService.SetParam(device.Config, inputDelay);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputDelay, inputDelay.Value));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_Delay, inputDelay.Value));
             // Zone numbers below the wired input count also have a wired sensitivity entry. It is
             // set to 0 for a zone used wirelessly.
             if (wirelessInputNumber < _context.ObservableDevice.Counts.WiredInputs)
@@ -507,7 +507,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Writing the input as wireless always marks the zone as enabled.
             opts.IsDisabled = false;
             _memoryMapService.SetParam(device.Config, opts);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxInputOptions, opts.Value));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_Options, opts.Value));
             // This must follow the write of the options above. It reads the options back, sets the
             // partition bits, and replaces the CpxInputOptions section with the combined value.
             // Calling it earlier would lose the partition bits when the options are written.
@@ -518,26 +518,26 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             mode.IsInterlockingPermanent = 
                 (InputResponseType)_responseType.SelectedItemObservable == (InputResponseType)(-1);
             _memoryMapService.SetParam(device.Config, mode);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxInputMode, mode.Value));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_Mode, mode.Value));
             var responseType = _memoryMapService.GetParam<CpxInputResponseType>(device.Config, wirelessInputNumber);
             // The stored response type is written even while permanently interlocked. The lock
             // itself is carried by the mode parameter.
             responseType.Value = (byte) Input.ResponseType;
             _memoryMapService.SetParam(device.Config, responseType);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxInputResponseType,
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_ResponseType,
                 responseType.Value));
             var interlockingDisruptions =
                 _memoryMapService.GetParam<CpxInputInterlockingDisruptions>(device.Config, wirelessInputNumber);
 
             interlockingDisruptions.Value = (byte) _interlockingDisruptionsSlider.Value;
             _memoryMapService.SetParam(device.Config, interlockingDisruptions);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputInterlockingDisruptions,
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_InterlockingDisruptions,
                 interlockingDisruptions.Value));
             
             var name = _memoryMapService.GetParam<CpxInputName>(device.Config, wirelessInputNumber);
             name.Value = _name.Value;
             _memoryMapService.SetParam(device.Config, name);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputName, name.Value));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.Name, name.Value));
 
             // The domain input shares the freshly built sections list with the observable. It is
             // appended to the device's wireless inputs, so each call adds one entry.
@@ -557,8 +557,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 opts.SetPartition(i, check);
             }
             _memoryMapService.SetParam(device.Config, opts);
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxInputOptions, opts.Value));
-            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.CpxWirelessInputPartitions, Functions.GetPartitionsMask(Input.Partitions)));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.InputData_Options, opts.Value));
+            Input.AddOrUpdateSection(new SectionValue(Snap.Packets.SectionType.Partitions, Functions.GetPartitionsMask(Input.Partitions)));
         }
     }
 }
