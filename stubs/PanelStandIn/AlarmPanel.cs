@@ -2,14 +2,16 @@
 // It sits behind the serial-port seam ISerialPortAdapter, takes SNAP frames as SnapPacketMediator writes them
 // (SYNC 0x54, HDB2 0x50, HDB1 0x30 + length code, DAB, SAB, zero-padded payload, CRC8 over all but SYNC),
 // drops frames whose header or CRC is wrong, and answers in the same framing from its own state: identification
-// words, memory image, users, wireless device lists, time, codes and firmware.
+// words, memory image, users, wireless device lists and database lines, time, codes and firmware.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using GaltaLio.Cryptography;
 using GaltaLio.Interfaces;
+using GaltaLio.Utils;
 
 namespace PanelStandIn
 {
@@ -37,7 +39,6 @@ namespace PanelStandIn
         public Dictionary<int, string> Info { get; } = new Dictionary<int, string>();
         public byte[] Memory { get; }
         public uint SerialNumber { get; }
-        public uint MapSize { get; }
         public string ServiceCode { get; set; }
         public string InstallerCode { get; set; }
         public HashSet<byte> Modules { get; } = new HashSet<byte>();
@@ -49,6 +50,13 @@ namespace PanelStandIn
         public byte[] UserTable { get; private set; } = new byte[0];
         /// <summary>Wireless lists by kind: 'd' detectors, 'k' remote controllers, 's' sirens, 't' smart tags; 12-byte records by number.</summary>
         public Dictionary<char, SortedDictionary<uint, byte[]>> Radio { get; } = "dkst".ToDictionary(c => c, c => new SortedDictionary<uint, byte[]>());
+        /// <summary>Smart-home sectors by index (1 to SectorCount), SectorSize bytes at most.</summary>
+        public SortedDictionary<byte, Sector> Sectors { get; } = new SortedDictionary<byte, Sector>();
+        public ushort SectorSize { get; set; } = 0x1000;
+        public byte SectorCount { get; set; } = 31;
+        /// <summary>SnapL device database lines (sections as text) by line id.</summary>
+        public SortedDictionary<uint, string> Lines { get; } = new SortedDictionary<uint, string>();
+        public char DatabaseMode { get; private set; } = 'n';
         public byte[] Firmware { get; private set; } = new byte[0];
         public string ReferenceKey { get; set; } = string.Empty;
         public bool ProgrammingMode { get; private set; }
@@ -65,10 +73,9 @@ namespace PanelStandIn
         public AlarmPanel(uint prodId, uint prodVer, uint softModules, uint flash, uint serialNumber, string serviceCode, string installerCode, uint mapSize = 0x8000, uint memorySize = 0)
         {
             SerialNumber = serialNumber;
-            MapSize = mapSize;
             ServiceCode = serviceCode;
             InstallerCode = installerCode;
-            Info[FirmwareInfo] = "00010000";
+            Info[FirmwareInfo] = "00010080";
             Info[FlashInfo] = flash.ToString("X8");
             Info[SerialInfo] = serialNumber.ToString("X8");
             Info[ProdIdInfo] = prodId.ToString("X8");
@@ -87,6 +94,21 @@ namespace PanelStandIn
             {
                 (band868 ? _frames868 : _frames433).Enqueue(new[] { U32Le(encrypted), U32Le(decrypted), U32Le(fixedPart), new[] { status } }.SelectMany(b => b).ToArray());
             }
+        }
+
+        /// <summary>
+        /// Sends a monitor event frame on the information port: CRC8 of the bytes after it, length, seconds since
+        /// 2000-01-02 and hundredths by the panel's clock, signal, BER, event class, data; after the 0x5A 0xA5 mark.
+        /// </summary>
+        public void Report(byte eventClass, byte[] data, byte signal = 0, byte ber = 0)
+        {
+            var time = Time - new DateTime(2000, 1, 2);
+            var frame = new List<byte> { 0, (byte)(10 + data.Length) };
+            frame.AddRange(BitConverter.GetBytes((uint)time.TotalSeconds));
+            frame.AddRange(new[] { (byte)(time.Milliseconds / 10), signal, ber, eventClass });
+            frame.AddRange(data);
+            frame[0] = Crc8(frame.Skip(1));
+            InformationPort.Send(new byte[] { 0x5A, 0xA5 }.Concat(frame).ToArray());
         }
 
         #region ISerialPortAdapter
@@ -167,12 +189,12 @@ namespace PanelStandIn
             return valid || TakeFrame(out frame);
         }
 
-        private void Send(bool ack, string name, params byte[][] parts)
+        private void Send(string name, params byte[][] parts)
         {
             var payload = Encoding.ASCII.GetBytes(name).Concat(parts.SelectMany(p => p)).ToList();
             var index = Array.FindIndex(SizeTable, s => s >= payload.Count);
             payload.AddRange(new byte[SizeTable[index] - payload.Count]);
-            var frame = new List<byte> { Sync, (byte)(Hdb2 | (ack ? 0x02 : 0)), (byte)(Hdb1 | index), ProgrammerAddress, PanelAddress };
+            var frame = new List<byte> { Sync, Hdb2 | 0x02, (byte)(Hdb1 | index), ProgrammerAddress, PanelAddress };
             frame.AddRange(payload);
             frame.Add(Crc8(frame.Skip(1)));
             frame.ForEach(_output.Enqueue);
@@ -213,9 +235,12 @@ namespace PanelStandIn
 
         private void Answer(byte[] frame)
         {
-            var ack = (frame[1] & 0x03) == 0x01;
             var p = frame.Skip(5).Take(frame.Length - 6).ToArray();
-            if (!ack)
+            if (p.Length == 0)
+            {
+                return;
+            }
+            if ((frame[1] & 0x03) != 0x01)
             {
                 // Raw mode requests without a name: 12 enters programming mode, 3 returns to diagnostic mode.
                 ProgrammingMode = p[0] == ProgrammingCode || (ProgrammingMode && p[0] != DiagnosticCode);
@@ -228,24 +253,24 @@ namespace PanelStandIn
                 case "C":
                     var info = int.Parse(Encoding.ASCII.GetString(p, 1, 2), NumberStyles.HexNumber);
                     Info.TryGetValue(info, out var value);
-                    Send(ack, "C", Ascii(info.ToString("X2") + ":" + (value ?? "").PadLeft(8, '0').Substring(0, 8)));
+                    Send("C", Ascii(info.ToString("X2") + ":" + (value ?? "").PadLeft(8, '0').Substring(0, 8)));
                     break;
                 case "P":
                     _authorization = code == ServiceCode ? '1' : code == InstallerCode ? '2' : '0';
-                    Send(ack, "P", Ascii(_authorization.ToString()));
+                    Send("P", Ascii(_authorization.ToString()));
                     break;
                 case "G":
                     var address = U32Be(p, 1);
                     var length = address + p[5] <= Memory.Length && CodeValid(Text(p, 6)) ? p[5] : 0;
-                    Send(ack, "G", p.Skip(1).Take(4).ToArray(), new[] { (byte)length }, Memory.Skip((int)address).Take(length).ToArray());
+                    Send("G", p.Skip(1).Take(4).ToArray(), new[] { (byte)length }, Memory.Skip((int)address).Take(length).ToArray());
                     break;
                 case "B":
                     Array.Copy(p, 3, _buffer, p[1], Math.Min(p[2], _buffer.Length - p[1]));
-                    Send(ack, "B", new[] { p[1], p[2] });
+                    Send("B", new[] { p[1], p[2] });
                     break;
                 case "c":
                 case "W":
-                    Send(ack, name, Ascii(WriteMemory(name == "c", U32Be(p, 1), p[5], p[6] << 8 | p[7]).ToString()));
+                    Send(name, Ascii(WriteMemory(name == "c", U32Be(p, 1), p[5], p[6] << 8 | p[7]).ToString()));
                     break;
                 case "s":
                     var choice = ReadChoice();
@@ -254,21 +279,21 @@ namespace PanelStandIn
                     {
                         WriteChoice(choice[1], choice[0], choice[2]);
                     }
-                    Send(ack, "s", new[] { (byte)(swapped ? 1 : 0) });
+                    Send("s", new[] { (byte)(swapped ? 1 : 0) });
                     break;
                 case "d":
                     if (DateTime.TryParseExact(code, "yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, out var time))
                     {
                         _clockOffset = time - DateTime.Now;
                     }
-                    Send(ack, "d", Ascii(Time.ToString("yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture)));
+                    Send("d", Ascii(Time.ToString("yy-MM-dd,HH:mm:ss", CultureInfo.InvariantCulture)));
                     break;
                 case "N":
                     // One pair (module type, active) for each module type asked about.
-                    Send(ack, "N", Ascii("1"), p.Skip(1).Reverse().SkipWhile(b => b == 0).Reverse().SelectMany(m => new[] { m, (byte)(Modules.Contains(m) ? 1 : 0) }).ToArray());
+                    Send("N", Ascii("1"), p.Skip(1).Reverse().SkipWhile(b => b == 0).Reverse().SelectMany(m => new[] { m, (byte)(Modules.Contains(m) ? 1 : 0) }).ToArray());
                     break;
                 case "E":
-                    Send(ack, "E", new[] { p[1], p[2] }, Ascii(new string(ReferenceKey.Skip(p[1]).Take(p[2]).ToArray()).PadRight(p[2], '\0')));
+                    Send("E", new[] { p[1], p[2] }, Ascii(new string(ReferenceKey.Skip(p[1]).Take(p[2]).ToArray()).PadRight(p[2], '\0')));
                     break;
                 case "b":
                     var ok = _authorization == '1' && U32Be(p, 1) <= 0x1000000;
@@ -280,7 +305,7 @@ namespace PanelStandIn
                         _pendingFirmware.RemoveRange(at, data.Length);
                         _pendingFirmware.InsertRange(at, data);
                     }
-                    Send(ack, "b", Ascii(ok ? "1" : "0"));
+                    Send("b", Ascii(ok ? "1" : "0"));
                     break;
                 case "u":
                     // Without the service code the update is refused ('a'); with it a received image is swapped in.
@@ -290,10 +315,10 @@ namespace PanelStandIn
                         _pendingFirmware.Clear();
                         _firmwareSwapped = true;
                     }
-                    Send(ack, "u", Ascii(_authorization == '1' ? "1" : "a"));
+                    Send("u", Ascii(_authorization == '1' ? "1" : "a"));
                     break;
                 case "y":
-                    Send(ack, "y", Ascii(_firmwareAccepted ? "1" : "0"));
+                    Send("y", Ascii(_firmwareAccepted ? "1" : "0"));
                     break;
                 case "Z":
                     // Reset: no reply; the panel starts again outside programming mode, without authorization,
@@ -320,10 +345,18 @@ namespace PanelStandIn
                     {
                         AnswerRadio(name, p);
                     }
+                    else if (name == "w")
+                    {
+                        AnswerSectors(p);
+                    }
+                    else if (name[0] == 'L')
+                    {
+                        AnswerDatabase(name, Text(p, 2));
+                    }
                     else
                     {
                         // Unknown or malformed request.
-                        Send(ack, "Z");
+                        Send("Z");
                     }
                     break;
             }
@@ -336,12 +369,12 @@ namespace PanelStandIn
             switch (name)
             {
                 case "jv":
-                    Send(true, name, new[] { (byte)(UserCapacity / 8) }, Bitmask(Users.Keys.Select(k => (uint)k), UserCapacity));
+                    Send(name, new[] { (byte)(UserCapacity / 8) }, Bitmask(Users.Keys.Select(k => (uint)k), UserCapacity));
                     break;
                 case "jg":
                     var found = Users.TryGetValue(id, out var record);
                     var result = !CodeValid(Text(p, 4)) ? "a" : found ? "1" : "0";
-                    Send(true, name, hexId, Ascii(result), result == "1" ? record : new byte[0]);
+                    Send(name, hexId, Ascii(result), result == "1" ? record : new byte[0]);
                     break;
                 case "js":
                 case "jd":
@@ -359,7 +392,7 @@ namespace PanelStandIn
                     {
                         Users.Remove(id);
                     }
-                    Send(true, name, hexId, Ascii(valid ? "1" : "a"));
+                    Send(name, hexId, Ascii(valid ? "1" : "a"));
                     break;
                 case "jw":
                     // The table is kept up to its last written 16-byte record; padding zeros after it are not users.
@@ -369,13 +402,13 @@ namespace PanelStandIn
                         table.RemoveRange(table.Count - 16, 16);
                     }
                     UserTable = table.ToArray();
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     break;
                 case "jr":
-                    Send(true, name, new[] { (byte)Math.Min(UserTable.Length, 250) }, UserTable.Take(250).ToArray());
+                    Send(name, new[] { (byte)Math.Min(UserTable.Length, 250) }, UserTable.Take(250).ToArray());
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     break;
             }
         }
@@ -387,18 +420,18 @@ namespace PanelStandIn
                 case "Ks":
                 case "Kp":
                     Listening = name == "Ks";
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     return;
                 case "Kg":
                 case "KG":
                     var frames = name == "Kg" ? _frames433 : _frames868;
                     var heard = Listening && frames.Count > 0;
-                    Send(true, name, Ascii(heard ? "1" : "0"), heard ? frames.Dequeue() : new byte[0]);
+                    Send(name, Ascii(heard ? "1" : "0"), heard ? frames.Dequeue() : new byte[0]);
                     return;
             }
             if (name.Length != 3 || !Radio.TryGetValue(name[2], out var list))
             {
-                Send(true, "Z");
+                Send("Z");
                 return;
             }
             switch (name[1])
@@ -412,32 +445,166 @@ namespace PanelStandIn
                     {
                         list[number] = record;
                     }
-                    Send(true, name, Ascii(error == null ? "1" : "0" + error));
+                    Send(name, Ascii(error == null ? "1" : "0" + error));
                     break;
                 case 'i':
                     var id = uint.Parse(Text(p, 3), NumberStyles.HexNumber);
                     var found = list.TryGetValue(id, out var device);
-                    Send(true, name, Ascii(id.ToString("X2").Substring(0, 2) + (found ? "1" : "u")), found ? device : new byte[0]);
+                    Send(name, Ascii(id.ToString("X2").Substring(0, 2) + (found ? "1" : "u")), found ? device : new byte[0]);
                     break;
                 case 'd':
                     var removed = list.Remove(p[3]);
-                    Send(true, name, Ascii(removed ? "1" : "0u"));
+                    Send(name, Ascii(removed ? "1" : "0u"));
                     break;
                 case 'e':
                     list.Clear();
-                    Send(true, name, Ascii("1"));
+                    Send(name, Ascii("1"));
                     break;
                 case 'v':
-                    Send(true, name, new[] { (byte)(RadioCapacity / 8) }, Bitmask(list.Keys, RadioCapacity));
+                    Send(name, new[] { (byte)(RadioCapacity / 8) }, Bitmask(list.Keys, RadioCapacity));
                     break;
                 case 'l':
-                    Send(true, name, new[] { (byte)list.Count }, list.Values.SelectMany(r => r).ToArray());
+                    Send(name, new[] { (byte)list.Count }, list.Values.SelectMany(r => r).ToArray());
                     break;
                 default:
-                    Send(true, "Z");
+                    Send("Z");
                     break;
             }
         }
+
+        /// <summary>
+        /// Smart-home sectors ("w" and a sub-command): i info, r read, w write, s save (marks the sector valid),
+        /// f clear one sector or all (0xFF), x run a scene (known when a valid sector names it). A reply repeats the
+        /// sub-command, as the request layouts describe; a refusal has '0' in its place, where the reader looks.
+        /// </summary>
+        private void AnswerSectors(byte[] p)
+        {
+            var index = p.Length > 2 ? p[2] : (byte)0;
+            Sectors.TryGetValue(index, out var sector);
+            var result = "1";
+            var data = new byte[0];
+            switch ((char)p[1])
+            {
+                case 'i':
+                    var valid = Sectors.Where(x => x.Value.Valid).Aggregate(0u, (bits, x) => bits | 1u << x.Key);
+                    result = SectorSize.ToString("X4") + SectorSize.ToString("X4") + SectorCount.ToString("X2") + valid.ToString("X8");
+                    break;
+                case 'r':
+                    var offset = p[3] | p[4] << 8;
+                    var part = sector?.Data.Skip(offset).Take(p[5]).ToArray();
+                    result = part != null && part.Length == p[5] ? "" : "0";
+                    data = result == "" ? new[] { index, p[3], p[4], p[5] }.Concat(part).ToArray() : data;
+                    break;
+                case 'w':
+                    sector = sector ?? (Sectors[index] = new Sector());
+                    sector.Valid = false;
+                    var at = p[3] | p[4] << 8;
+                    sector.Data.AddRange(new byte[Math.Max(0, at + p[5] - sector.Data.Count)]);
+                    sector.Data.RemoveRange(at, p[5]);
+                    sector.Data.InsertRange(at, p.Skip(6).Take(p[5]));
+                    break;
+                case 's':
+                    result = sector != null ? "1" : "0";
+                    if (sector != null)
+                    {
+                        sector.Valid = true;
+                    }
+                    break;
+                case 'f':
+                    if (index == 0xFF)
+                    {
+                        Sectors.Clear();
+                    }
+                    Sectors.Remove(index);
+                    break;
+                case 'x':
+                    var scene = Text(p, 2);
+                    result = Sectors.Values.Any(x => x.Valid && Encoding.UTF8.GetString(x.Data.ToArray()).Contains(scene)) ? "1" : "0";
+                    break;
+                default:
+                    Send("Z");
+                    return;
+            }
+            Send("w", result == "0" ? new byte[0] : new[] { p[1] }, Ascii(result), data);
+        }
+
+        /// <summary>
+        /// SnapL device database: LW writes a line ("id:sections"), LL lists line ids of a group after a given id
+        /// (ending with 0), LR reads a line back with its serial section first ("id:N<serial>"), LG erases a
+        /// group, LD erases the listed lines, La/Lp/Lu/Ld/Ln/LF switch the mode. Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
+        /// section (wireless inputs and outputs), 'Z' and 'h' lines with a Z-Wave section, 'U' the others.
+        /// </summary>
+        private void AnswerDatabase(string name, string text)
+        {
+            var type = text.Length > 0 ? text[0] : 'A';
+            switch (name)
+            {
+                case "LW":
+                    var colon = text.IndexOf(':');
+                    var written = colon > 0 && uint.TryParse(text.Substring(0, colon), out var line) && line > 0;
+                    if (written)
+                    {
+                        Lines[uint.Parse(text.Substring(0, colon))] = text.Substring(colon + 1).TrimEnd(';');
+                    }
+                    Send(name, Ascii(written ? ":1" : ":0C"));
+                    break;
+                case "LL":
+                    uint.TryParse(text.Substring(1), out var after);
+                    var ids = Lines.Keys.Where(i => i > after && InGroup(Lines[i], type)).Take(30).Select(i => i.ToString()).Concat(new[] { "0" });
+                    Send(name, Ascii(type + "1:" + string.Join(",", ids)));
+                    break;
+                case "LR":
+                    uint.TryParse(text.Split(',', ':')[0], out var id);
+                    if (!Lines.TryGetValue(id, out var data))
+                    {
+                        Send(name, Ascii(":0N"));
+                        break;
+                    }
+                    var sections = Sections(data);
+                    var serial = sections.FirstOrDefault(x => x.StartsWith("N"));
+                    var rest = sections.Where(x => x != serial);
+                    Send(name, Ascii(":1:" + string.Join(",", new[] { id + ":" + (serial ?? "N0") }.Concat(rest)) + ";"));
+                    break;
+                case "LG":
+                    foreach (var key in Lines.Keys.Where(k => InGroup(Lines[k], type)).ToList())
+                    {
+                        Lines.Remove(key);
+                    }
+                    Send(name, Ascii(type + "1"));
+                    break;
+                case "LD":
+                    foreach (var item in text.Split(','))
+                    {
+                        Lines.Remove(uint.TryParse(item, out var number) ? number : 0);
+                    }
+                    Send(name, Ascii(":1"));
+                    break;
+                case "La":
+                case "Lp":
+                case "Lu":
+                case "Ld":
+                case "Ln":
+                case "LF":
+                    // Mode switches: a (keeloq master), p (programming), u (detection), d (output test), n and F (main).
+                    DatabaseMode = name == "LF" ? 'n' : name[1];
+                    Send(name, Ascii(type + "1"));
+                    break;
+                default:
+                    Send("Z");
+                    break;
+            }
+        }
+
+        private static bool InGroup(string line, char type)
+        {
+            var kinds = Sections(line).Select(x => x.TrimStart('0', '1', '2', '3', '4', '5', '6', '7', '8', '9', ':')).Where(x => x.Length > 0).Select(x => x[0]).ToList();
+            var smart = kinds.Contains('h');
+            var radio = !smart && (kinds.Contains('i') || kinds.Contains('o'));
+            return type == 'A' || type == 'o' || ((type == 'Z' || type == 'h') && smart) || (type == 'R' && radio) || (type == 'U' && !smart && !radio);
+        }
+
+        /// <summary>Splits a line at the commas outside quoted names.</summary>
+        private static string[] Sections(string line) => Regex.Split(line, ",(?=(?:[^\"]*\"[^\"]*\")*[^\"]*$)");
 
         #endregion
 
@@ -523,19 +690,35 @@ namespace PanelStandIn
         #endregion
     }
 
+    public class Sector
+    {
+        public List<byte> Data { get; } = new List<byte>();
+        public bool Valid { get; set; }
+    }
+
     /// <summary>
-    /// The panel's information port (monitoring), a second serial port: it carries what the panel sends there.
+    /// The panel's information port (monitoring), a second serial port. While it is open, what the panel sends
+    /// there goes out as one stream TEA-encrypted (CFB, from the port's opening) with the monitor code, each
+    /// byte's bits mirrored; bytes sent while it is closed are lost.
     /// </summary>
     public class InformationPortAdapter : IInformationSerialPortAdapter
     {
         private readonly Queue<byte> _output = new Queue<byte>();
+        private TEA _cipher = new TEA();
+
+        /// <summary>The user's code the monitor stream is encrypted with; none leaves it plain.</summary>
+        public string MonitorCode { get; set; }
 
         public int WriteTimeout { get; set; }
         public int ReadTimeout { get; set; }
         public bool IsOpen { get; private set; }
         public bool IsOpening => false;
 
-        public void OpenPort() => IsOpen = true;
+        public void OpenPort()
+        {
+            _cipher = new TEA { Key = MonitorCode };
+            IsOpen = true;
+        }
 
         public void Close() => IsOpen = false;
 
@@ -552,7 +735,10 @@ namespace PanelStandIn
         {
             lock (_output)
             {
-                Array.ForEach(data, _output.Enqueue);
+                if (IsOpen)
+                {
+                    Array.ForEach(_cipher.Encrypt(data), b => _output.Enqueue(b.Reverse()));
+                }
             }
         }
 

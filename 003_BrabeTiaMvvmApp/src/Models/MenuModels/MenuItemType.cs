@@ -37,10 +37,19 @@ namespace BrabeTia.MvvmApp.Models.MenuModels
         MonitoringAdvanced,
         Protocol,
         DescriptionOfEvents,
-
-        // Protocol pages the main view places after the Global tab
         Global,
         ConnectionChannelRtc,
+        ProtocolAndDelays,
         SiaDc09Protocol,
+
+        // Names the callers use for the members above.
+        Mark = Header,
+        ConnectionChannelEthernet = Ethernet,
+        ConnectionChannelWifi = WiFi,
+        ConnectionChannelGprs = CellularNetwork,
+        Device = ZonesAndDevices,
+        RemoteControllers = ZonesAndDevices,
+        Partition = Partitions,
+        WiredInput = InputsOutputs,
     }
 }
