@@ -223,7 +223,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         if (_support.WirelessSirenWithZones)
                         {
-                            connectedDevices.Add(wo.WirelessDevice.Number, output);
+                            connectedDevices.Add((int)wo.WirelessDevice.Number, output);
                         }
                         else
                         {
@@ -291,7 +291,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         // With zone-capable wireless sirens, the siren is listed among the inputs
                         // and ordered by its wireless device number rather than as an output.
-                        inputs.Add(wo.WirelessDevice.Number, output);
+                        inputs.Add((int)wo.WirelessDevice.Number, output);
                     }
                     else
                     {

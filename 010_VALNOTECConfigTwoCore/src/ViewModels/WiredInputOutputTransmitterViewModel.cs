@@ -326,8 +326,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			var endAt = startAt + observableDevice.Counts.BidirectionalInputsOutputs;
 			var result = new List<object>(endAt);
 
-			var ids = _context.ObservableDevice.WiredOutputs.Select(wo => wo.Id)
-				.Concat(_context.ObservableDevice.WiredInputs.Select(wi => wi.Id));
+			var ids = _context.ObservableDevice.WiredOutputs.Select(wo => (int)wo.Id)
+				.Concat(_context.ObservableDevice.WiredInputs.Select(wi => (int)wi.Id));
 
 			for (var id = startAt; id < endAt; id++)
 			{
