@@ -21,6 +21,7 @@ using GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams;
 using GaltaLio.DataContext;
 using VALNOTEC.Config.Two.Core.Messages.ConfigurationMessages;
 using BrabeTia.MvvmApp.ViewModels;
+using static GaltaLio.Models.TimeValue;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -191,7 +192,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 259200,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
 
             // Primary
@@ -210,7 +211,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _primaryNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -239,7 +240,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _backupNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -258,7 +259,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 86400,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false
             };
 
@@ -273,7 +274,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resource.AfterTime,
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeType.UnitDay
+                CustomValueType = TimeType.DAY
             };
             _resetDevice = new CheckableListItemModel()
             {
