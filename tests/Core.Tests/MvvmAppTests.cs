@@ -2,7 +2,6 @@ using System.Globalization;
 using System.Linq;
 using System.Threading.Tasks;
 using BrabeTia.MvvmApp.Converters;
-using BrabeTia.MvvmApp.Extensions;
 using BrabeTia.MvvmApp.Messages;
 using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;
@@ -85,6 +84,15 @@ namespace Core.Tests
             Assert.Equal(MvxVisibility.Collapsed, converter.Convert(joinable, null, null, CultureInfo.InvariantCulture));
             Assert.Equal(MvxVisibility.Visible, converter.Convert(other, null, null, CultureInfo.InvariantCulture));
             Assert.Equal(MvxVisibility.Collapsed, converter.Convert(logDay, null, null, CultureInfo.InvariantCulture));
+        }
+
+        [Fact]
+        public void CombinedConverterSkipsUnsetStepsAndConvertsBackToTheSource()
+        {
+            var converter = new CombiningConverter { Converter2 = new MathConverter() };
+
+            Assert.Equal(15.0, converter.Convert(20.0, typeof(double), "-5", CultureInfo.InvariantCulture));
+            Assert.Equal(20.0, converter.ConvertBack(15.0, typeof(double), "-5", CultureInfo.InvariantCulture));
         }
     }
 }

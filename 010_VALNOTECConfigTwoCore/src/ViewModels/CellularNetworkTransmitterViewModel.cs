@@ -21,6 +21,7 @@ using GaltaLio.Domain.MemoryMap.Params.ParamTypes.CustomParams;
 using GaltaLio.DataContext;
 using VALNOTEC.Config.Two.Core.Messages.ConfigurationMessages;
 using BrabeTia.MvvmApp.ViewModels;
+using static GaltaLio.Models.TimeValue;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -191,7 +192,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 259200,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
 
             // Primary
@@ -210,7 +211,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _primaryNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -239,7 +240,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 1275,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond
+                CustomValueType = TimeType.SEC
             };
             _backupNumberOfConnectionAttempts = new SliderListItemModel()
             {
@@ -258,7 +259,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = 86400,
                     Sufix = Resource.UnitSecondSufix
                 },
-                CustomValueType = TimeType.UnitSecond,
+                CustomValueType = TimeType.SEC,
                 IsVisible = false
             };
 
@@ -273,7 +274,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 Text = Resource.AfterTime,
                 ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
-                CustomValueType = TimeType.UnitDay
+                CustomValueType = TimeType.DAY
             };
             _resetDevice = new CheckableListItemModel()
             {
@@ -436,9 +437,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _primaryAlwaysTryToConnectToPrimaryServer.ChangeStateAction = () =>
             {
                 if (_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable == false &&
-                    !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.DISABLED))
+                    !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE))
                 {
-                    _backupDisconnectAfter.SelectedItem = TimeElement.DISABLED;
+                    _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
                 }
             };
             // Mirror of the rule above: choosing any backup disconnect time other than DISABLED
@@ -446,7 +447,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // disconnect time set while that option is off.
             _backupDisconnectAfter.ChangeStateAction = () =>
             {
-                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.DISABLED) &&
+                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE) &&
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable == false)
                 {
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable = true;
@@ -629,7 +630,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // zero.
             if (backupIntervalBetweenSubsequentConnectionAttempts == 0)
             {
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.TIME_70_048_576;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.MIN_1_SEC_10;
             }
             else
             {
@@ -644,7 +645,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // DISABLED entry rather than a zero-second time.
             if (backupDisconnectAfter == 0)
             {
-                _backupDisconnectAfter.SelectedItem = TimeElement.DISABLED;
+                _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {

@@ -17,6 +17,7 @@ using BrabeTia.MvvmApp.Models;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
+using BrabeTia.MvvmApp.Extensions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -90,21 +91,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Text = Resource.TestEventsPeriod,
                 ComboBoxItems = new List<object>
                 {
-                    TimeElement.Disabled,
-                    TimeElement.TenMins,
-                    TimeElement.EightHours,
-                    TimeElement.TwelveHours,
-                    TimeElement.TwentyFourHours,
-                    TimeElement.HalfHour,
-                    TimeElement.OneHour,
-                    TimeElement.TwoHours,
-                    TimeElement.ThreeHours,
-                    TimeElement.FourHours,
-                    TimeElement.SixHours,
-                    TimeElement.ElevenHours,
-                    TimeElement.FifteenHours,
-                    TimeElement.OneWeek,
-                    TimeElement.Custom
+                    TimeElement.INACTIVE,
+                    TimeElement.MIN_10,
+                    TimeElement.HOUR_8,
+                    TimeElement.HOUR_12,
+                    TimeElement.HOUR_24,
+                    TimeElement.MIN_30,
+                    TimeElement.HOUR_1,
+                    TimeElement.HOUR_2,
+                    TimeElement.HOUR_3,
+                    TimeElement.HOUR_4,
+                    TimeElement.HOUR_6,
+                    TimeElement.HOUR_11,
+                    TimeElement.HOUR_15,
+                    TimeElement.DAY_7,
+                    TimeElement.CUSTOM
                 },
                 CustomValueSelector = new NumericListItemModel
                 {
@@ -113,7 +114,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Max = ushort.MaxValue,
                     Sufix = Resource.UnitMinuteSufix
                 },
-                CustomValueType = TimeValue.TimeType.Min
+                CustomValueType = TimeValue.TimeType.MIN
             };
             _isFastEventMode = new CheckableListItemModel { Text = Resource.FastEventMode };
             
@@ -224,7 +225,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // of loading a zero-minute value.
             if (minutes.Equals(default))
             {
-                _testEventsPeriod.SelectedItem = TimeElement.Disabled;
+                _testEventsPeriod.SelectedItem = TimeElement.INACTIVE;
             }
             else
             {
@@ -345,7 +346,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The map stores the test period in units of 10 ms, so 10 minutes becomes 600 s, which
             // is 60000 units.
-            var milisecodns = Converters.MinutesToTenMiliseconds((long) _testEventsPeriod.SelectedValueInCustomValueType);
+            var milisecodns = Converters.MinutesToTenMiliseconds((long) _testEventsPeriod.SelectedValueInCustomValueType.Value);
             
             _memoryMapService.SetParam<CpxSmsTestPeriod>(config, milisecodns);
 

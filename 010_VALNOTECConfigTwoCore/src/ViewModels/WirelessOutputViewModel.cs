@@ -34,6 +34,7 @@ using GaltaLio.Domain.Errors;
 using GaltaLio.Models.DataKeypad;
 using GaltaLio.Models.Events.KeypadOperations;
 using VALNOTEC.Config.Two.Core.ObservableDevice;
+using static GaltaLio.Utils.Functions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -93,16 +94,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             return new List<object>
             {
                     TimeElement.ALWAYS,
-                    TimeElement.TIME1SECS,
-                    TimeElement.TIME2SECS,
-                    TimeElement.TIME4SECS,
-                    TimeElement.TIME8SECS,
-                    TimeElement.TIME16SECS,
-                    TimeElement.TIME32SECS,
-                    TimeElement.TIME24HOUR,
-                    TimeElement.TIME1500SECS,
-                    TimeElement.TIME45MINUTE,
-                    TimeElement.TIME10MINUTE,
+                    TimeElement.SEC_1,
+                    TimeElement.SEC_2,
+                    TimeElement.SEC_4,
+                    TimeElement.SEC_8,
+                    TimeElement.SEC_16,
+                    TimeElement.SEC_32,
+                    TimeElement.HOUR_24,
+                    TimeElement.MIN_25,
+                    TimeElement.MIN_45,
+                    TimeElement.MIN_10,
                     TimeElement.CUSTOM
                 };
         }
@@ -281,7 +282,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // empty selection.
             if (duration == 0 && !output.IsBistable)
             {
-                _duration.SelectedItem = TimeElement.TIME1SECS;
+                _duration.SelectedItem = TimeElement.SEC_1;
             }
 
             // A bistable output selects the type-specific "always" entry; a timed one loads its
@@ -292,7 +293,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             else
             {
-                _duration.LoadValueFrom(TimeValue.TimeType.Seconds, duration, false);
+                _duration.LoadValueFrom(TimeValue.TimeType.SEC, duration, false);
             }
 
             InitializeEmergencyButtons(output);
@@ -630,7 +631,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonFire = _isEmergencyButtonFire.Checked;
 
                 if (_isEmergencyButtonFire.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModuleFireOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Fire);
 
                 var pEmergencyHelp = _memoryMapService.GetParam<CpxEmergencyButtonHelp>(device.Config);
                 pEmergencyHelp.IsEnabled = true;
@@ -639,7 +640,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonHelp = _isEmergencyButtonHelp.Checked;
 
                 if (_isEmergencyButtonHelp.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModuleHelpOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Help);
 
                 var pEmergencyPanic = _memoryMapService.GetParam<CpxEmergencyButtonPanic>(device.Config);
                 pEmergencyPanic.IsEnabled = true;
@@ -648,7 +649,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 Output.IsEmergencyButtonPanic = _isEmergencyButtonPanic.Checked;
 
                 if (_isEmergencyButtonPanic.Checked)
-                    emergency.AddEmergency(OutputEmergency.EventButton.ModulePanicOutput);
+                    emergency.AddEmergency(OutputEmergency.EventButton.Panic);
 
                 if (Output.WirelessDevice is ISirenWithEmergencyButtons d)
                 {

@@ -8,6 +8,8 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
     using BrabeTia.MvvmApp.Converters;
     using BrabeTia.MvvmApp.Messages;
     using BrabeTia.MvvmApp.Utils;
+    using GaltaLio.Utils;
+    using Constants = VALNOTEC.Config.Two.Core.Utils.Constants;
     using BrabeTia.MvvmApp.ViewModels;
     using GaltaLio.Domain.Connection;
     using GaltaLio.Domain.Device;
@@ -435,7 +437,7 @@ namespace VALNOTEC.Config.Two.Core.Services.ConfigurationService
                             display = string.Join("\n", deviceNames.ToArray());
                         }
                         string[] ss = new[] { deviceToImportFrom.Type.ToString(), display };
-                        dialog = DialogAssistant.AskUser(DialogType.WarningMigration, ss);
+                        dialog = DialogAssistant.AskUser(DialogType.ImportedConfiguration, ss);
                     }
                 }
 
