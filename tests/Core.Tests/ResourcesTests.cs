@@ -27,6 +27,19 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void BlankTemplateBecomesANewDevice()
+        {
+            var text = new string(System.Array.ConvertAll(Assets.blank_cpx300w, b => (char)b));
+            var device = new GaltaLio.Services.DeviceService(null, null, null, null)
+                .DeserializeDevice(GaltaLio.Domain.Device.DeviceType.CPX300W, text);
+            var cpx = Assert.IsType<GaltaLio.Domain.Device.CpxDevice.Models.Cpx300w>(device);
+            Assert.Equal(device.Counts.Partitions, cpx.Partitions.Count);
+            Assert.Equal(device.Counts.WiredInputs, device.WiredInputs.Count);
+            Assert.Equal(GaltaLio.Domain.Device.DeviceType.CPX300W, device.Config.DeviceType);
+            Assert.Equal("blank_cpx300w", device.Properties.BlankFileName);
+        }
+
+        [Fact]
         public void EnumDescriptionIsLookedUpAsResourceKey()
         {
             Assert.Equal(Resource.WiredOutputs, GroupType.WiredOutput.EnumDescriptionToString());
