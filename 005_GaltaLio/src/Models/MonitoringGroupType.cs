@@ -12,6 +12,15 @@ namespace GaltaLio.Models
 
 		DualSim,
 
-		SingleSim
+		SingleSim,
+
+		// Groups the configuration pages read that no member above stands for.
+		Grouped,
+		UnGrouped,
+		Alarms,
+		Troubles,
+		Restores,
+		Backup,
+		DualPath
 	}
 }

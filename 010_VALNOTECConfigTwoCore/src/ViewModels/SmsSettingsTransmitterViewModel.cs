@@ -999,8 +999,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     switch (eventModel.MonitoringGroupType)
                     {
-                        case MonitoringGroupType.OutputLine:
-                        case MonitoringGroupType.InputLine:
+                        case MonitoringGroupType.Output:
+                        case MonitoringGroupType.Zone:
                             allEvents.Add(eventModel);
                             break;
                     }
@@ -1370,8 +1370,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     if (comboBox.ExtraData is TransmitterMonitoringEventModel model)
                     {
-                        if (model.MonitoringGroupType == MonitoringGroupType.OutputLine ||
-                            model.MonitoringGroupType == MonitoringGroupType.InputLine)
+                        if (model.MonitoringGroupType == MonitoringGroupType.Output ||
+                            model.MonitoringGroupType == MonitoringGroupType.Zone)
                         {
                             var text = _monitoringHelper.GetMonitoringEventControlName(model, false, out var visible);
                             subItem.Text = text;
@@ -1399,8 +1399,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     if (comboBox.ExtraData is TransmitterMonitoringEventModel model)
                     {
-                        if (model.MonitoringGroupType == MonitoringGroupType.OutputLine ||
-                            model.MonitoringGroupType == MonitoringGroupType.InputLine)
+                        if (model.MonitoringGroupType == MonitoringGroupType.Output ||
+                            model.MonitoringGroupType == MonitoringGroupType.Zone)
                         {
                             result.Add(comboBox);
                         }
@@ -1436,8 +1436,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (message.IsRoleChanged)
             {
                 var usedGroup = message.ViewModel.LineRoleIsOutput
-                    ? MonitoringGroupType.OutputLine
-                    : MonitoringGroupType.InputLine;
+                    ? MonitoringGroupType.Output
+                    : MonitoringGroupType.Zone;
 
                 comboBoxes = comboBoxes.Where(c =>
                     ((TransmitterMonitoringEventModel) c.ExtraData).MonitoringGroupType == usedGroup).ToList();
@@ -1456,8 +1456,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // With no role change, the line's current role is used to pick the opposite
                     // group, as the code stands.
                     var usedGroup = message.ViewModel.LineRoleIsOutput
-                        ? MonitoringGroupType.InputLine
-                        : MonitoringGroupType.OutputLine;
+                        ? MonitoringGroupType.Zone
+                        : MonitoringGroupType.Output;
 
                     comboBoxes = comboBoxes.Where(c =>
                         ((TransmitterMonitoringEventModel) c.ExtraData).MonitoringGroupType == usedGroup).ToList();

@@ -20,7 +20,6 @@ using GaltaLio.Domain.WirelessDevices;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
 using VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels;
 using VALNOTEC.Config.Two.Core.Models.ListModels;
-using static GaltaLio.Utils.Functions;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Utils;
 using GaltaLio.Domain.Causes;
@@ -34,7 +33,6 @@ using GaltaLio.Domain.Errors;
 using GaltaLio.Models.DataKeypad;
 using GaltaLio.Models.Events.KeypadOperations;
 using VALNOTEC.Config.Two.Core.ObservableDevice;
-using static GaltaLio.Utils.Functions;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
@@ -555,7 +553,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Output.SnapLSections.Clear();
 
             Output.AddOrUpdateSection(new SectionValue(SectionType.SerialNumber, 
-                WirelessDeviceSerialNumberToString(Output.WirelessDevice.SerialNumber, true)));
+                Functions.WirelessDeviceSerialNumberToString(Output.WirelessDevice.SerialNumber, true)));
 
             Output.AddOrUpdateSection(new SectionValue(SectionType.LineOut, 1, context.WirelessOutputIdToNumber((int)Output.Id)));
 
