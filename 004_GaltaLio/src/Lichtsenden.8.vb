@@ -151,6 +151,7 @@ Partial Public Class Lichtsenden
         RadioButton3 = New RadioButton With {.Text = "sACN", .Location = New Point(250, 360), .AutoSize = True}
         pn.Controls.AddRange(New Control() {RadioButton1, RadioButton2, RadioButton3})
         Lb_Universe = NewLabel("Universe", 330, 362, 60)
+        Lb_Universe.BringToFront()
         TB_Universe_Art = NewTextBox(Mainform.senden_univ_art, 390)
         TB_Universe_ACN = NewTextBox(Mainform.senden_univ_acn, 390)
         Lb_Subnet = NewLabel("Subnet", 450, 362, 50)
@@ -279,6 +280,19 @@ Partial Public Class Lichtsenden
         Dim tb As New TextBox With {.Text = text, .Location = New Point(x, 360), .Size = New Size(54, 20)}
         pn.Controls.Add(tb)
         Return tb
+    End Function
+
+    ''' <summary>
+    ''' A UDP socket on the sACN port 5568 of all local addresses (this window sends on it,
+    ''' Lichtempfangen receives on it). Outside Windows it is opened shared (ReuseAddress): there
+    ''' the system refuses any other socket on 5568 of this machine beside it, where Windows lets
+    ''' a socket on one address stand beside it.
+    ''' </summary>
+    Friend Shared Function Open_sACN() As Net.Sockets.UdpClient
+        Dim u As New Net.Sockets.UdpClient()
+        If Not Environment.OSVersion.ToString.StartsWith("Microsoft") Then u.Client.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, True)
+        u.Client.Bind(New Net.IPEndPoint(Net.IPAddress.Any, 5568))
+        Return u
     End Function
 
     ''' <summary>
