@@ -195,7 +195,9 @@ Partial Public Class Mainform
 
         Dim con As Int16 = 0
         For Each prozess As Process In Process.GetProcesses
-            If prozess.ToString.EndsWith("GaltaLio)") Then con = con + 1
+            ' Mono reads the name when asked and throws for a process that ended meanwhile.
+            Try : If prozess.ToString.EndsWith("GaltaLio)") Then con = con + 1
+            Catch ex As InvalidOperationException : End Try
             If con > 1 Then Exit For
         Next
         If con > 1 Then con = 0

@@ -12,7 +12,7 @@ Public Class DiscoveryTests
     <Fact>
     Public Sub RefreshListsTheStandInsDevicesWithAddressAndName()
         fx.Ui(Sub() fx.Form.Button_new.PerformClick())
-        Assert.True(fx.WaitFor(Function() fx.Form.TreeView1.Nodes.Count >= 5))
+        Assert.True(fx.WaitFor(Function() fx.Listed().Length = 9))
         Assert.Equal("127.000.000.003    MasterGate", fx.Node("127.000.000.003").Text)
         Assert.Equal("127.000.000.004    PowerDim", fx.Node("127.000.000.004").Text)
     End Sub
@@ -32,5 +32,51 @@ Public Class DiscoveryTests
         ' The grid's subnet row shows the stand-in's subnet from the reply.
         Assert.Equal("255.0.0.0", fx.GridValue("Descriptor_Subn"))
     End Sub
+
+    <Fact>
+    Public Sub DeviceTypeAndLocationFiltersListOnlyMatchingDevices()
+        Dim f As GaltaLio.Mainform = fx.Form
+        fx.Ui(Sub() f.Dev_Choice.SelectedItem = " RailController")
+        Assert.True(fx.WaitFor(Function() fx.Listed() = "6"))
+        fx.Ui(Sub() f.Dev_Choice.SelectedIndex = 0)
+        fx.Ui(Sub() f.CB_Dev_Ort.SelectedItem = "Hall B")
+        Assert.True(fx.WaitFor(Function() fx.Listed() = "5 6"))
+        fx.Ui(Sub() f.CB_Dev_Ort.SelectedIndex = 0)
+        Assert.True(fx.WaitFor(Function() fx.Listed().Length = 9))
+    End Sub
+
+    <Fact>
+    Public Sub SortsOrderTheTreeByNameAndByAddress()
+        Dim f As GaltaLio.Mainform = fx.Form
+        Assert.True(fx.WaitFor(Function() fx.Listed().Length = 9))
+        fx.Ui(Sub() f.BtnNameSort.PerformClick())
+        Assert.Equal("2 3 5 4 6", fx.Listed())
+        fx.Ui(Sub() f.BtnIPSort.PerformClick())
+        Assert.Equal("2 3 4 5 6", fx.Listed())
+        fx.Ui(Sub() f.BtnIPSort.PerformClick())
+        Assert.Equal("6 5 4 3 2", fx.Listed())
+    End Sub
+
+    <Fact>
+    Public Sub PollingOffStopsTheBackgroundPollAndOnStartsItAgain()
+        Dim f As GaltaLio.Mainform = fx.Form
+        ' Selecting polls that device; the background poll reaches every device.
+        Assert.True(fx.WaitFor(Function() fx.Node("127.000.000.003") IsNot Nothing))
+        fx.Ui(Sub() f.TreeView1.SelectedNode = fx.Node("127.000.000.003"))
+        fx.Ui(Sub() f.Button_Polloff.PerformClick())
+        Assert.Equal("Poll on", fx.Ui(Function() f.Button_Polloff.Text))
+        Threading.Thread.Sleep(500)
+        Dim before As String = LastPoll()
+        Threading.Thread.Sleep(4000)
+        Assert.Equal(before, LastPoll())
+        fx.Ui(Sub() f.Button_Polloff.PerformClick())
+        Assert.Equal("Poll off", fx.Ui(Function() f.Button_Polloff.Text))
+        Assert.True(fx.WaitFor(Function() LastPoll() <> before))
+    End Sub
+
+    ''' <summary>When this program last polled device 127.0.0.2, as the stand-in tells.</summary>
+    Private Function LastPoll() As String
+        Return fx.Device("127.0.0.2").Split(" "c).Last().Split(","c).FirstOrDefault(Function(p) p.StartsWith(GatewayFixture.ProgramIp & "@"))
+    End Function
 
 End Class

@@ -13,12 +13,15 @@ Imports Microsoft.Win32
 Public Class GatewayFixture
     Implements IDisposable
 
+    ''' <summary>The program's address: not 127.0.0.1, so that another instance listening there
+    ''' on this machine takes none of the stand-in's replies.</summary>
+    Public Const ProgramIp As String = "127.0.0.11"
     Private Shared uiThread As Thread
     Private Shared mainWindow As GaltaLio.Mainform
     Private ReadOnly standIn As Process
 
     Public Sub New()
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.0.1")
+        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", ProgramIp)
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe")
         standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """") With {
@@ -63,6 +66,12 @@ Public Class GatewayFixture
             Thread.Sleep(100)
         Loop While DateTime.Now < until
         Return False
+    End Function
+
+    ''' <summary>The stand-in's devices in the tree, in tree order, by their last address byte
+    ''' ("127.000.000.003" gives "3"); devices of other stand-ins on this machine are left out.</summary>
+    Public Function Listed() As String
+        Return Ui(Function() String.Join(" ", mainWindow.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Name.StartsWith("127.000.000.")).Select(Function(n) CInt(n.Name.Split("."c)(3)))))
     End Function
 
     ''' <summary>The tree node of the device with this address, or Nothing.</summary>

@@ -14,7 +14,7 @@ Public Class StartTests
     Public Sub MainWindowOpensWithMenusAndListensOnTheConfiguredAddress()
         Dim form As GaltaLio.Mainform = fx.Form
         Assert.True(fx.Ui(Function() form.Visible))
-        Assert.Equal(New IPEndPoint(IPAddress.Loopback, 6454), form.ListenSocket(0).Client.LocalEndPoint)
+        Assert.Equal(New IPEndPoint(IPAddress.Parse(GatewayFixture.ProgramIp), 6454), form.ListenSocket(0).Client.LocalEndPoint)
         Assert.True(fx.Ui(Function() form.MenuStrip1.Visible))
         Assert.Equal(7, fx.Ui(Function() form.MenuStrip1.Items.Count))
         Assert.True(fx.Ui(Function() form.TreeView1.Visible))

@@ -495,9 +495,9 @@ Public Class Gateway
     End Sub
 
     Public Function Describe() As String
-        Return String.Format("{0} {1} OEM 0x{2:X} rev {3} fw {4}.{5:00} build {6} status 0x{7:X2} polls {8} clock {9:yyyy-MM-dd HH:mm:ss} long ""{10}"" message ""{11}"" patches {12} universes {13}",
+        Return String.Format("{0} {1} OEM 0x{2:X} rev {3} fw {4}.{5:00} build {6} status 0x{7:X2} polls {8} clock {9:yyyy-MM-dd HH:mm:ss} long ""{10}"" message ""{11}"" patches {12} universes {13} polled {14}",
             Ip, Text(ShortName), Oem, Revision, VerH, VerL, Build, Status, PollCount, DeviceNow(), Text(LongName), LastMessage,
-            Patches.Count, String.Join(",", DmxOut.Keys))
+            Patches.Count, String.Join(",", DmxOut.Keys), String.Join(",", Pollers.Select(Function(kv) kv.Key.ToString() & "@" & kv.Value.ToString("HH:mm:ss.fff"))))
     End Function
 
     Private Function DeviceNow() As DateTime
