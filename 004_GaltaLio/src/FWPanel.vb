@@ -68,7 +68,7 @@ Public Class FWPanel
                     ' example, "C:\fw\a.alf" becomes "C:\fw\".
                     Do
                         Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove((Mainform.akt_ofd_pfad.Length - 1), 1)
-                    Loop Until Mainform.akt_ofd_pfad.EndsWith("\")
+                    Loop Until Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
                     If Not rd Is Nothing Then
                         If file.EndsWith(".xml") Or file.EndsWith(".XML") Then
                             rd.Close()

@@ -660,7 +660,7 @@ Public Class FirmwareGUI
             akt_ofd_pfad = _file
             Do
                 akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                If akt_ofd_pfad.EndsWith("\") Then
+                If akt_ofd_pfad.EndsWith(Path.DirectorySeparatorChar) Then
                     Exit Do
                 End If
             Loop

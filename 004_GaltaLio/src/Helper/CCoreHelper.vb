@@ -969,7 +969,7 @@ Namespace Helper
                         ' Strips characters from the end until the string ends with a backslash,
                         ' so "C:\fw\a.alf" becomes "C:\fw\".
                         Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove(Mainform.akt_ofd_pfad.Length - 1, 1)
-                        If Mainform.akt_ofd_pfad.EndsWith("\") Then Exit While                       'endet mit Backslash index-leng-1 entfernen
+                        If Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) Then Exit While                       'endet mit Backslash index-leng-1 entfernen
                     End While
                     'Daten vom Stream in Array pushen.. auch ALF-Files kennzeichnen
                     If myStream IsNot Nothing Then
