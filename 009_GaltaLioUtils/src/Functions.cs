@@ -22,6 +22,13 @@ namespace GaltaLio.Utils
 {
     public static class Functions
     {
+        [Flags]
+        public enum BitFlag : ulong
+        {
+            FLAG_0 = 1,
+            FLAG_1 = 2,
+        }
+
         public static void ReplaceArrayContent(byte[] mainArray, byte[] otherArray, uint offset)
         {
             Array.Copy(otherArray, 0, mainArray, offset, otherArray.Length);
