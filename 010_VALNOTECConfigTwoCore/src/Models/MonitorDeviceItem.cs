@@ -202,7 +202,7 @@ namespace VALNOTEC.Config.Two.Core.Models
         /// <summary>
         /// Zero or less means no output is mapped, which hides the output number.
         /// </summary>
-        public int OutputNumber => SectionValue.GetValueIfAny(ExtraSections, SectionType.LineOut);
+        public int OutputNumber => SectionValue.GetValueIfAny<int>(ExtraSections, SectionType.LineOut);
         public bool DisplayOutputNumber => OutputNumber > 0;
 
         public MonitorDeviceItem(IWirelessDeviceService wirelessDeviceService, IColorService colorService, IParserService parserService)
