@@ -211,7 +211,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 SetProperty(ref _serialNumberString, value);
                 // The service reports both the numeric serial and the maximum input length for the
                 // typed text, and the control's limit follows that length.
-                _wirelessDeviceService.TryGetDevice(_serialNumberString, out var wirelessSerialNumber, out var maxLength);
+                CurrentWirelessDeviceType = _wirelessDeviceService.TryGetDevice(_serialNumberString, out var wirelessSerialNumber, out var maxLength)?.Type;
                 WirelessSerialNumber = wirelessSerialNumber;
 
                 _serialNumberControl.UpdateMaxLength(maxLength);
@@ -230,6 +230,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         public WirelessDeviceType? CurrentWirelessDeviceType { get; private set; }
 
         private uint WirelessSerialNumber { get; set; }
+
+        /// <summary>
+        /// Name of the device type the typed serial number stands for, shown beside it.
+        /// </summary>
+        private string WirelessType => CurrentWirelessDeviceType.HasValue ? Functions.EnumDescriptionToString(CurrentWirelessDeviceType.Value) : string.Empty;
 
         public bool IsCorrectDevice
         {
