@@ -153,6 +153,14 @@ namespace GaltaLio.Factories
             { TimeElement.SEC_3_MS_300, new TimeValue(TimeValue.TimeType.MS, 3300) },
             { TimeElement.SEC_3_MS_400, new TimeValue(TimeValue.TimeType.MS, 3400) },
             { TimeElement.SEC_3_MS_500, new TimeValue(TimeValue.TimeType.MS, 3500) },
+            { TimeElement.MS_150, new TimeValue(TimeValue.TimeType.MS, 150) },
+            { TimeElement.MS_600, new TimeValue(TimeValue.TimeType.MS, 600) },
+            { TimeElement.MS_700, new TimeValue(TimeValue.TimeType.MS, 700) },
+            { TimeElement.MS_800, new TimeValue(TimeValue.TimeType.MS, 800) },
+            { TimeElement.MS_900, new TimeValue(TimeValue.TimeType.MS, 900) },
+            { TimeElement.SEC_1_MS_200, new TimeValue(TimeValue.TimeType.MS, 1200) },
+            { TimeElement.SEC_1_MS_900, new TimeValue(TimeValue.TimeType.MS, 1900) },
+            { TimeElement.HOUR_17, new TimeValue(TimeValue.TimeType.HOUR, 17) },
 
             #endregion
         };

@@ -349,5 +349,29 @@ namespace GaltaLio.Models
 
 		[Description("SEC_3_MS_500")]
 		SEC_3_MS_500 = 1000090,
+
+		[Description("MS_150")]
+		MS_150 = 1000091,
+
+		[Description("MS_600")]
+		MS_600 = 1000092,
+
+		[Description("MS_700")]
+		MS_700 = 1000093,
+
+		[Description("MS_800")]
+		MS_800 = 1000094,
+
+		[Description("MS_900")]
+		MS_900 = 1000095,
+
+		[Description("SEC_1_MS_200")]
+		SEC_1_MS_200 = 1000096,
+
+		[Description("SEC_1_MS_900")]
+		SEC_1_MS_900 = 1000097,
+
+		[Description("HOUR_17")]
+		HOUR_17 = 1000098,
 	}
 }

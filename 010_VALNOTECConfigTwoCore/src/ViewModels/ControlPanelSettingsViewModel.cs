@@ -136,9 +136,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 TimeElement.HOUR_7,
                 TimeElement.HOUR_8,
                 TimeElement.HOUR_9,
-                TimeElement.SixHoursFrom1To24Hours,
-                TimeElement.SevenHoursFrom1To24Hours,
-                TimeElement.EightHoursFrom1To24Hours
+                TimeElement.HOUR_16,
+                TimeElement.HOUR_17,
+                TimeElement.HOUR_18
             },
             CustomValueType = TimeValue.TimeType.SEC
         };

@@ -52,18 +52,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ComboBoxItems = new List<object>
             {
                 TimeElement.INACTIVE,
-                TimeElement.One25Seconds,
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two10Seconds,
-                TimeElement.Two12Seconds,
-                TimeElement.Two19Seconds,
-                TimeElement.Two20Seconds,
-                TimeElement.Two21Seconds
+                TimeElement.MS_250,
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.SEC_1,
+                TimeElement.SEC_1_MS_200,
+                TimeElement.SEC_1_MS_900,
+                TimeElement.SEC_2,
+                TimeElement.SEC_2_MS_100
             },
             CustomValueType = TimeValue.TimeType.SEC
         };
@@ -73,18 +73,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ComboBoxItems = new List<object>
             {
                 TimeElement.INACTIVE,
-                TimeElement.One25Seconds,
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two10Seconds,
-                TimeElement.Two12Seconds,
-                TimeElement.Two19Seconds,
-                TimeElement.Two20Seconds,
-                TimeElement.Two21Seconds
+                TimeElement.MS_250,
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.SEC_1,
+                TimeElement.SEC_1_MS_200,
+                TimeElement.SEC_1_MS_900,
+                TimeElement.SEC_2,
+                TimeElement.SEC_2_MS_100
             },
             CustomValueType = TimeValue.TimeType.SEC
         };
@@ -94,18 +94,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             ComboBoxItems = new List<object>
             {
                 TimeElement.INACTIVE,
-                TimeElement.One25Seconds,
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two10Seconds,
-                TimeElement.Two12Seconds,
-                TimeElement.Two19Seconds,
-                TimeElement.Two20Seconds,
-                TimeElement.Two21Seconds
+                TimeElement.MS_250,
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.SEC_1,
+                TimeElement.SEC_1_MS_200,
+                TimeElement.SEC_1_MS_900,
+                TimeElement.SEC_2,
+                TimeElement.SEC_2_MS_100
             },
             CustomValueType = TimeValue.TimeType.SEC
         };
@@ -135,18 +135,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.DetectOffHookAfter,
             ComboBoxItems = new List<object>
             {
-                TimeElement.One05Seconds,
-                TimeElement.One15Seconds,
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.One1Seconds,
-                TimeElement.One2Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two9Seconds,
-                TimeElement.Two10Seconds,
+                TimeElement.MS_50,
+                TimeElement.MS_150,
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_100,
+                TimeElement.MS_200,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.MS_900,
+                TimeElement.SEC_1,
             },
             CustomValueType = TimeValue.TimeType.MS
         };
@@ -178,17 +178,17 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.HandshakeDelay,
             ComboBoxItems = new List<object>
             {
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.One1Seconds,
-                TimeElement.One2Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two9Seconds,
-                TimeElement.Two10Seconds,
-                TimeElement.Two11Seconds
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_100,
+                TimeElement.MS_200,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.MS_900,
+                TimeElement.SEC_1,
+                TimeElement.SEC_1_MS_100
             },
             CustomValueType = TimeValue.TimeType.MS
         };
@@ -225,17 +225,17 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Text = Resource.HandshakeDelay,
             ComboBoxItems = new List<object>
             {
-                TimeElement.Two3Seconds,
-                TimeElement.Two35Seconds,
-                TimeElement.One1Seconds,
-                TimeElement.One2Seconds,
-                TimeElement.Two5Seconds,
-                TimeElement.Two6Seconds,
-                TimeElement.Two7Seconds,
-                TimeElement.Two8Seconds,
-                TimeElement.Two9Seconds,
-                TimeElement.Two10Seconds,
-                TimeElement.Two11Seconds
+                TimeElement.MS_300,
+                TimeElement.MS_350,
+                TimeElement.MS_100,
+                TimeElement.MS_200,
+                TimeElement.MS_500,
+                TimeElement.MS_600,
+                TimeElement.MS_700,
+                TimeElement.MS_800,
+                TimeElement.MS_900,
+                TimeElement.SEC_1,
+                TimeElement.SEC_1_MS_100
             },
             CustomValueType = TimeValue.TimeType.MS
         };
