@@ -584,8 +584,10 @@ Public Class FirmwareGUI
     Private Sub FWTreeview_Dragdrop(sender As Object, e As DragEventArgs)
         Dim X As Integer = (Mainform.Width - pn.Width) / 2
         Dim Y As Integer = (Mainform.Height - pn.Height) / 2
-        Dim dragX As Integer = e.X - Mainform.Left - X
-        Dim dragY As Integer = e.Y - Mainform.Top - Y - 36
+        ' The drop point in the tree's own coordinates, as FWTreeView_DragOver takes it: window
+        ' frames differ between systems (none under a bare X server).
+        Dim dragX As Integer = FWTreeView.PointToClient(New Point(e.X, e.Y)).X
+        Dim dragY As Integer = FWTreeView.PointToClient(New Point(e.X, e.Y)).Y
 
         Helper.CCoreHelper.DebugPrint(dragX.ToString & "," & dragY.ToString)
 

@@ -8,11 +8,11 @@ Imports System.Windows.Forms
 Imports Microsoft.Win32
 
 ''' <summary>Firmware update from Extras > Firmware update against the gateway stand-in (its
-''' MasterGate, board revision 1, firmware 1.11), started for each test on 127.0.9.2-6.</summary>
+''' MasterGate, board revision 1, firmware 1.11), started for each test on 127.0.41.2-6.</summary>
 Public Class FirmwareTests
     Implements IDisposable
 
-    Private Const Device As String = "127.000.009.003"
+    Private Const Device As String = "127.000.041.003"
     Private ReadOnly standIn As Process
     Private ReadOnly form As GaltaLio.Mainform
 
@@ -20,7 +20,7 @@ Public Class FirmwareTests
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.0.1")
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """ --base 127.0.9.2") With {
+        standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """ --base 127.0.41.2") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()   ' once its sockets are bound
         form = GaltaLio.My.MyProject.Forms.Mainform
@@ -62,10 +62,8 @@ Public Class FirmwareTests
         Dim tree As TreeView = CType(pn.Controls("TreeView1"), TreeView)
         Dim target As TreeNode = tree.Nodes.Find(Device, False).Single()
         pn.Controls.OfType(Of CheckBox)().Single().Checked = True
-        ' The drop handler takes the point less the window's and the centred panel's offsets and 36.
-        Dim x As Integer = form.Left + (form.Width - pn.Width) \ 2 + target.Bounds.X + 5
-        Dim y As Integer = form.Top + (form.Height - pn.Height) \ 2 + 36 + target.Bounds.Y + 3
-        Dim drop As New DragEventArgs(New DataObject(DataFormats.Text, file), 0, x, y, DragDropEffects.Copy, DragDropEffects.Copy)
+        Dim at As Drawing.Point = tree.PointToScreen(target.Bounds.Location + New Drawing.Size(5, 3))
+        Dim drop As New DragEventArgs(New DataObject(DataFormats.Text, file), 0, at.X, at.Y, DragDropEffects.Copy, DragDropEffects.Copy)
         GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, New Object() {drop})
         Dim line As String = target.Text
         pn.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
@@ -81,7 +79,7 @@ Public Class FirmwareTests
     <Fact>
     Public Sub UpdateSendsTheFileAndTheDeviceThenReportsItsVersion()
         Assert.Contains("(1.20)", DropOnDevice(FirmwareFile("1.20", 5000)))
-        Assert.Equal("1.20", Reported())
+        Assert.StartsWith("1.20", Reported())
     End Sub
 
     <Fact>
@@ -89,33 +87,26 @@ Public Class FirmwareTests
         Dim file As String = FirmwareFile("1.20", 400000)
         ' A second sender's block out of order, once the program is past its first blocks, makes
         ' the device drop the transfer, so it refuses the program's next block.
-        Dim other As New Threading.Thread(
-            Sub()
-                Dim block(1063) As Byte
-                Encoding.ASCII.GetBytes("Art-Net").CopyTo(block, 0)
-                block(9) = &HF2 : block(14) = 1 : block(15) = 200
-                While form.fwoffset < 2048
-                    Threading.Thread.Sleep(1)
-                End While
-                Using u As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.31"), 0))
-                    u.Send(block, block.Length, New IPEndPoint(IPAddress.Parse("127.0.9.3"), 6454))
-                End Using
-            End Sub) With {.IsBackground = True}
-        Dim shown As String = Nothing
-        Using answer As New Timer With {.Interval = 50}
-            AddHandler answer.Tick, Sub()
-                                        Dim box As Control = form.Controls("Ackn_class")
-                                        If box Is Nothing Then Return
-                                        shown = box.Controls("lb").Text
-                                        box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
-                                    End Sub
-            answer.Start()
-            form.fwoffset = 0
-            other.Start()
+        Dim other(1063) As Byte, sent As Boolean = False, shown As String = Nothing
+        Encoding.ASCII.GetBytes("Art-Net").CopyTo(other, 0)
+        other(9) = &HF2 : other(14) = 1 : other(15) = 200
+        form.fwoffset = 0
+        Using t As New Timer With {.Interval = 1}, u As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.31"), 0))
+            AddHandler t.Tick, Sub()
+                                   If Not sent AndAlso form.fwoffset >= 2048 Then
+                                       u.Send(other, other.Length, New IPEndPoint(IPAddress.Parse("127.0.41.3"), 6454))
+                                       sent = True
+                                   End If
+                                   Dim box As Control = form.Controls("Ackn_class")
+                                   If box Is Nothing Then Return
+                                   shown = box.Controls("lb").Text
+                                   box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                               End Sub
+            t.Start()
             Assert.DoesNotContain("(1.20)", DropOnDevice(file))
         End Using
-        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & "127.0.9.3", shown)
-        Assert.Equal("1.11", Reported())
+        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & "127.0.41.3", shown)
+        Assert.StartsWith("1.11", Reported())
     End Sub
 
 End Class

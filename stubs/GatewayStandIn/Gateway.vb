@@ -364,6 +364,7 @@ Public Class Gateway
         Str(p, 328, Revision, 3)
         p(322) = &H24 : p(323) = 6 : p(324) = 1 : Str(p, 338, "12:00:00", 8)
         Put32(p, 360, CInt(Uptime().TotalSeconds)) : Put32(p, 364, Starts)
+        Put32(p, 377, 1048576) : Put32(p, 381, 4194304)   ' RAM and flash size (firmware debug)
         Str(p, 482, SwVersion, 24) : Str(p, 506, SwDate.ToString("yyyy-MM-dd HH:mm:ss"), 24)
         Dim size As Integer = If(FwImage Is Nothing, 196608, FwImage.Length)
         Put32(p, 554, size) : Put32(p, 558, size + 65536) : Put32(p, 562, 4194304 - size - 65536)
