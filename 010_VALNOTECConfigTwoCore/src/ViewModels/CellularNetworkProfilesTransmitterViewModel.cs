@@ -198,8 +198,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _primaryAlwaysTryToConnectToPrimaryServer.ChangeStateAction = () =>
             {
                 if (!_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable &&
-                        !_backupDisconnectAfter.SelectedValueObservable.Equals(Timeout.NotUseElement))
-                    _backupDisconnectAfter.SelectedItem = Timeout.NotUseElement;
+                        !_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE))
+                    _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             };
 
             // The reverse rule: choosing a real "disconnect after" time turns "always try the
@@ -207,7 +207,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // unchecked together with a set disconnect time.
             _backupDisconnectAfter.ChangeStateAction = () =>
             {
-                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(Timeout.NotUseElement) &&
+                if (!_backupDisconnectAfter.SelectedValueObservable.Equals(TimeElement.INACTIVE) &&
                         !_primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable)
                     _primaryAlwaysTryToConnectToPrimaryServer.CheckedObservable = true;
             };
@@ -287,7 +287,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored 0 means the retry happens at once, so it is shown as the Immediately item
             // and not as a 0 s value.
             if (backupIntervalBetweenSubsequentConnectionAttempts.Equals(0d))
-                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.Immediately;
+                _backupIntervalBetweenSubsequentConnectionAttempts.SelectedItem = TimeElement.MIN_1_SEC_10;
             else
                 _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(backupIntervalBetweenSubsequentConnectionAttempts, false);
 
@@ -305,7 +305,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A stored 0 means the backup link is never dropped, shown as the not used item.
             // UpdateContext writes that item's value back.
             if (backupDisconnectAfter.Equals(0d))
-                _backupDisconnectAfter.SelectedItem = Timeout.NotUseElement;
+                _backupDisconnectAfter.SelectedItem = TimeElement.INACTIVE;
             else
                 _backupDisconnectAfter.LoadValueFrom(backupDisconnectAfter, false);
 
