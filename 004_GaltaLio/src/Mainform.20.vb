@@ -265,7 +265,8 @@ Partial Public Class Mainform
                 Try
                     ' Only the first 14 bytes returned by Pollbytes are sent. This count must
                     ' follow any change in that array's length.
-                    SendSocket.Send(Pollbytes(False, IPAddress.None), 14, New Net.IPEndPoint(IPAddress.Broadcast, 6454))
+                    ' Outside Windows the poll goes to the adapter's own broadcast address.
+                    SendSocket.Send(Pollbytes(False, IPAddress.None), 14, New Net.IPEndPoint(If(Environment.OSVersion.ToString.StartsWith("Microsoft"), IPAddress.Broadcast, IPAddress.Parse(Helper.CCoreHelper.prepare_to_parse(alleaddr(0).bcastaddr))), 6454))
                 Catch ex As NullReferenceException
                     Helper.CCoreHelper.DebugPrint("NullReferenceException 0x101BB: " & ex.ToString)
                 Catch exs As Net.Sockets.SocketException

@@ -182,7 +182,8 @@ Public Class Gateway
     End Sub
 
     ' 0x4C58 (DALDARELDimReply.Send): header 16..53 at the same offsets, channel n's 20-byte
-    ' record at 60+20n goes to the 40-byte block at 100+40n, option relay r (540+8r) to 1100+8r.
+    ' record at 60+20n goes to the 40-byte block at 100+40n, option relay r (540+8r) to the
+    ' 12-byte record at 1100+12r.
     Private Sub StoreDim(d As Byte())
         Array.Copy(d, 16, Fam, 16, 38)
         For n As Integer = 0 To 23
@@ -190,7 +191,7 @@ Public Class Gateway
             Array.Copy(d, 66 + 20 * n, Fam, 106 + 40 * n, 11)
         Next
         For r As Integer = 0 To 2
-            Array.Copy(d, 540 + 8 * r, Fam, 1100 + 8 * r, 8)
+            Array.Copy(d, 540 + 8 * r, Fam, 1100 + 12 * r, 8)
         Next
         Note("settings 0x4C58 stored")
     End Sub
@@ -446,7 +447,7 @@ Public Class Gateway
     Private Function FamDefaults() As Byte()
         Select Case Kind
             Case Family.Dimmer
-                Dim p(1123) As Byte
+                Dim p(1135) As Byte
                 For i As Integer = 0 To 2
                     Put16(p, 26 + 2 * i, 230) : p(32 + i) = 16
                 Next

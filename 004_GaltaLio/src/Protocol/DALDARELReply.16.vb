@@ -355,7 +355,9 @@ Partial Public Class DALDARELReply : Implements System.ComponentModel.ICustomTyp
             Get
 
                 ' Same rule as for the IP address: valNet_Ipmode = 0 keeps the subnet editable and
-                ' any other mode locks it. The mode is read from the component cached in GetValue.
+                ' any other mode locks it. The mode is read from the component cached in GetValue;
+                ' Mono's grid asks before the first GetValue, and then the subnet counts as editable.
+                If lssreplay Is Nothing Then Return False
                 If lssreplay.valNet_Ipmode = 0 Then
                     Return False
                 Else

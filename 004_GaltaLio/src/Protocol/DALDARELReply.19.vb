@@ -588,6 +588,7 @@ Namespace Protocol
                     ' the last GetValue call on this descriptor. GetValue must have run before the
                     ' grid asks whether the row is locked. Only the value autoneg.setting in
                     ' valSetEtherMedia unlocks duplex; any other media value makes it read-only.
+                    If lssreplay Is Nothing Then Return False ' Mono's grid asks before GetValue
                     If lssreplay.valSetEtherMedia = autoneg.setting Then
                         Return False
                     Else
@@ -663,6 +664,7 @@ Namespace Protocol
                     ' This is the same rule as for duplex: the component comes from the last
                     ' GetValue call, and speed can be edited only while valSetEtherMedia equals
                     ' autoneg.setting.
+                    If lssreplay Is Nothing Then Return False ' Mono's grid asks before GetValue
                     If lssreplay.valSetEtherMedia = autoneg.setting Then
                         Return False
                     Else
