@@ -160,11 +160,14 @@ Partial Public Class Mainform
 
 
         Dim layoutPanel As New TableLayoutPanel
+        ' Laid out once it fills the window: at its default 100 px height the button's 10 % row
+        ' minus its margins would be 0 px high, and bt_resize cannot make a 0 pt font.
+        layoutPanel.SuspendLayout()
         layoutPanel.ColumnCount = 1   'anzahl spalten
         layoutPanel.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100))
         layoutPanel.RowCount = 2      'anzahl reihen
-        layoutPanel.RowStyles.Add(New ColumnStyle(SizeType.Percent, 10)) 'je 10% des panelbereiches
-        layoutPanel.RowStyles.Add(New ColumnStyle(SizeType.Percent, 90))
+        layoutPanel.RowStyles.Add(New RowStyle(SizeType.Percent, 10)) 'je 10% des panelbereiches
+        layoutPanel.RowStyles.Add(New RowStyle(SizeType.Percent, 90))
 
         layoutPanel.Controls.Add(RInfo_Button, 0, 0)
         layoutPanel.Controls.Add(RInfoGrid, 0, 1)
@@ -173,6 +176,7 @@ Partial Public Class Mainform
         layoutPanel.Location = New Point(0, 0)
         layoutPanel.Margin = New Padding(0)      ' einstellen des Randes in der Zelle
         RInfo.Controls.Add(layoutPanel)
+        layoutPanel.ResumeLayout()
 
         Try
             If TreeView1.SelectedNode.Nodes.Count > 0 Then
