@@ -57,4 +57,50 @@ Public Class InfoTests
         Assert.True(fx.WaitFor(Function() f.DoDiag.Equals(Net.IPAddress.None)))
     End Sub
 
+    ''' <summary>Opens the selected node's context menu (Shift+F10) and clicks its entry at index.</summary>
+    Private Sub ContextMenuClick(index As Integer)
+        fx.Ui(Sub()
+                  Dim tv As TreeView = fx.Form.TreeView1
+                  Protect(tv, "OnKeyDown", New KeyEventArgs(Keys.F10 Or Keys.Shift))
+                  Dim menu As ContextMenuStrip = tv.SelectedNode.ContextMenuStrip
+                  menu.Show(tv, Drawing.Point.Empty)
+                  ' What a mouse click on the entry raises (Mono's PerformClick raises Click only).
+                  Protect(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items(index)))
+              End Sub)
+    End Sub
+
+    ''' <summary>Raises a control's event through its protected On... method, as input would.</summary>
+    Private Shared Sub Protect(c As Object, method As String, e As EventArgs)
+        c.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
+
+    <Fact>
+    Public Sub StatusViewShowsTheDeviceState()
+        Dim f As GaltaLio.Mainform = fx.Form
+        MasterGate()
+        ' Levels sent to the gateway's first output universe: its state (0x4C54) reports their
+        ' channel count.
+        Dim dmx(529) As Byte
+        Text.Encoding.ASCII.GetBytes("Art-Net").CopyTo(dmx, 0)
+        dmx(9) = &H50 : dmx(11) = 14 : dmx(16) = 2
+        Using gw As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.12"), 0))
+            Dim sendDmx As Func(Of Boolean) = Function() gw.Send(dmx, dmx.Length, New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.3"), 6454)) > 0
+            Assert.True(fx.WaitFor(Function() sendDmx() AndAlso f.AktStateProt IsNot Nothing AndAlso f.AktStateProt.DMX_State(0).Eth_Protlen(0) = 512))
+            ContextMenuClick(0)
+            Dim view As Form = fx.Ui(Function() Application.OpenForms.OfType(Of GaltaLio.Statusview2)().Single())
+            Try
+                Assert.StartsWith("Statusansicht    MasterGate", fx.Ui(Function() view.Text))
+                Assert.True(fx.WaitFor(Function() Shown(view, "Channels") = "512"))
+            Finally
+                fx.Ui(Sub() view.Close())
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The value of the first status row with this caption.</summary>
+    Private Shared Function Shown(c As Control, caption As String) As String
+        If c.Name = "pn" AndAlso c.Controls.Count = 3 AndAlso c.Controls(0).Text = caption Then Return c.Controls(2).Text
+        Return c.Controls.Cast(Of Control)().Select(Function(x) Shown(x, caption)).FirstOrDefault(Function(v) v IsNot Nothing)
+    End Function
+
 End Class
