@@ -103,4 +103,57 @@ Public Class InfoTests
         Return c.Controls.Cast(Of Control)().Select(Function(x) Shown(x, caption)).FirstOrDefault(Function(v) v IsNot Nothing)
     End Function
 
+    <Fact>
+    Public Sub PatchingEditorReadsThePatchAndWritesAChangedOneBack()
+        Dim f As GaltaLio.Mainform = fx.Form
+        Dim root As TreeNode = MasterGate()
+        ' Patching is switched on in the device's settings and sent with Update.
+        Dim reply As GaltaLio.Protocol.DALDARELReply = root.Nodes(0).Tag
+        If reply.Patching <> GaltaLio.Protocol.anaus._on Then
+            fx.Ui(Sub()
+                      f.TreeView1.SelectedNode = root.Nodes(0)
+                      reply.Patching = GaltaLio.Protocol.anaus._on
+                      f.UpdateToolStripMenuItem.PerformClick()
+                      f.TreeView1.SelectedNode = root
+                  End Sub)
+            Assert.True(fx.WaitFor(Function() CType(root.Nodes(0).Tag, GaltaLio.Protocol.DALDARELReply).Patching = GaltaLio.Protocol.anaus._on))
+        End If
+        ContextMenuClick(10)
+        Dim pn As Control = fx.Ui(Function() f.Controls("Rangierung"))
+        Assert.NotNull(pn)
+        Try
+            Dim click As Action(Of String) = Sub(text) f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = text).PerformClick()))
+            Dim label13 As Func(Of String) = Function() pn.Controls.OfType(Of Label)().Select(Function(l) l.Text).FirstOrDefault(Function(t) t.StartsWith("Read from"))
+            Dim project As TextBox = fx.Ui(Function() pn.Controls("TextBox3_Project"))
+            click("1")
+            click("Read")
+            Answer("Yes")
+            Assert.True(fx.WaitFor(Function() label13() IsNot Nothing))
+            Assert.Equal("Read from 127.0.0.3  MasterGate", fx.Ui(label13))
+            ' A new project name goes to the device with the port's patch and comes back on reading.
+            Dim name As String = "Stage " & DateTime.Now.Ticks Mod 1000
+            fx.Ui(Sub() project.Text = name)
+            click("Send")
+            Answer("Yes")
+            fx.Ui(Sub() project.Text = "")
+            ' Sending leaves no port chosen: port 1 is chosen again to read it.
+            click("1")
+            click("Read")
+            Answer("Yes")
+            Assert.True(fx.WaitFor(Function() project.Text = name))
+        Finally
+            fx.Ui(Sub() pn.Dispose())
+        End Try
+    End Sub
+
+    ''' <summary>Answers the message box the program shows with the button of this text.</summary>
+    Private Sub Answer(button As String)
+        Assert.True(fx.WaitFor(Function()
+                                   Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+                                   If box Is Nothing Then Return False
+                                   box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
+                                   Return True
+                               End Function))
+    End Sub
+
 End Class
