@@ -10,6 +10,8 @@ namespace GaltaLio.Domain.Device {
   /// Base for every device model. Collections and config start empty, never null.
   /// </summary>
   public abstract class Device : IDevice {
+    /// <summary>Indexes of the constant parameters every memory map holds (Config.DeviceType reads the type word).</summary>
+    public static class ConstIndex { public const int Type = 1; }
     public abstract DeviceType Type { get; }
     public ICollection<IInput> WiredInputs { get; set; }
     public ICollection<IOutput> WiredOutputs { get; set; }
