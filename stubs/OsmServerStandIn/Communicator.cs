@@ -3,7 +3,10 @@
 // as a SNAP request and written into the panel stand-in, whose answer comes back as text;
 // "GETATTRIBUTE=n" asks the panel's device info n (below 100) or reads the communicator's own attributes;
 // raw hex frames ("0x00" type, 8-digit begin and end, data) write and read the configuration and
-// firmware images the communicator keeps in its flash (state built from the frames it was sent).
+// firmware images the communicator keeps in its flash (state built from the frames it was sent; configuration
+// frames come XOR-coded with the serial number's byte, as the program codes memory maps, and are kept plain,
+// so a read gives the plain map). "TMPUNLOCKCFG=code" and "CPGETUSERS=code" are checked by the panel ("P"),
+// "GETHWMODULES" asks the panel which module types it has ("N").
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -52,6 +55,16 @@ namespace OsmServerStandIn
                         value = Attributes.TryGetValue(n, out var v) ? v : "0";
                     return $"ATTRIBUTE({n}):0x{value}";
                 }
+                if (command.StartsWith("TMPUNLOCKCFG="))
+                    return "TMPUNLOCKCFG:" + (Snap("P" + command.Substring(13)) == "P1" ? "OK" : "EPERMISIONS");
+                if (command.StartsWith("CPGETUSERS="))
+                    return "CPGETUSERS:" + (Snap("P" + command.Substring(11)) == "P1" ? "OK" : "NOTALLOWED");
+                if (command == "GETHWMODULES")
+                {
+                    var answer = SnapBytes(new byte[] { (byte)'N', 1, 2, 3, 4, 5, 6, 7, 8 });
+                    var fitted = Enumerable.Range(0, (answer.Length - 2) / 2).Where(i => answer[3 + 2 * i] == 1).Select(i => answer[2 + 2 * i]);
+                    return "GETHWMODULES:EOK=" + string.Join(",", fitted);
+                }
                 if (command.StartsWith("TMPUNLOCKFRMW="))
                 {
                     FirmwareUnlocked = command.Substring(14) == FirmwareUnlockCode;
@@ -85,8 +98,10 @@ namespace OsmServerStandIn
                 if (begin == 0)
                     image.Clear();
                 image.AddRange(new byte[Math.Max(0, begin + data.Length - image.Count)]);
+                var serial = Panel.SerialNumber;
+                var code = image == Configuration ? (byte)(serial >> 24 ^ serial >> 16 ^ serial >> 8 ^ serial) : (byte)0;
                 for (var i = 0; i < data.Length; i++)
-                    image[begin + i] = data[i];
+                    image[begin + i] = (byte)(begin + i < 4 ? data[i] : data[i] ^ code);
                 if ((type & EndFrame) != 0)
                 {
                     if (image == Configuration) ConfigurationsCompleted++; else FirmwaresCompleted++;
@@ -102,7 +117,14 @@ namespace OsmServerStandIn
         /// <summary>Frames the payload as a named SNAP request to the panel and returns the panel's answer payload.</summary>
         public string Snap(string payload)
         {
-            var bytes = Encoding.UTF8.GetBytes(payload).ToList();
+            var data = SnapBytes(Encoding.UTF8.GetBytes(payload));
+            return Encoding.UTF8.GetString(data.Reverse().SkipWhile(b => b == 0).Reverse().ToArray());
+        }
+
+        /// <summary>The panel's answer payload, with the frame's zero padding.</summary>
+        public byte[] SnapBytes(byte[] payload)
+        {
+            var bytes = payload.ToList();
             var index = Array.FindIndex(SizeTable, s => s >= bytes.Count);
             bytes.AddRange(new byte[SizeTable[index] - bytes.Count]);
             var frame = new List<byte> { 0x54, 0x51, (byte)(0x30 | index), 0x03, 0x01 };
@@ -110,11 +132,7 @@ namespace OsmServerStandIn
             frame.Add(AlarmPanel.Crc8(frame.Skip(1)));
             Panel.Write(frame.ToArray());
             var answer = Panel.Read();
-            if (answer.Length < 6)
-                return string.Empty;
-            var size = SizeTable[answer[2] & 0x0F];
-            var data = answer.Skip(5).Take(size).Reverse().SkipWhile(b => b == 0).Reverse().ToArray();
-            return Encoding.UTF8.GetString(data);
+            return answer.Length < 6 ? new byte[0] : answer.Skip(5).Take(SizeTable[answer[2] & 0x0F]).ToArray();
         }
     }
 }

@@ -16,7 +16,7 @@ namespace GaltaLio.Services.HttpService
     /// </summary>
     public class HttpService : IHttpService
     {
-        private const string ServerApiUrl = @"http://backend.example/api/";
+        private static readonly string ServerApiUrl = Environment.GetEnvironmentVariable("BACKEND_API_URL") ?? @"http://backend.example/api/";
         private readonly RestClient _client;
         private readonly Logger _logger;
 

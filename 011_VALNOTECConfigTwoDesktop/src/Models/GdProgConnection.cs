@@ -8,7 +8,7 @@ namespace VALNOTEC.Config.Two.Desktop.Models
 	{
 		public GdProgConnection()
 		{
-			Type = Connection.ConnectionType.GdProg;
+			Type = GaltaLio.Domain.Connection.ConnectionType.GdProg;
 			// The group id is the numeric value of the connection type, so connections of one type
 			// share a group.
 			Group = new ModelGroup { GroupId = (long)Type, GroupTitle = Functions.EnumDescriptionToString(Type) };

@@ -13,7 +13,7 @@ namespace VALNOTEC.Config.Two.Desktop.Models
 
 		public SpProgConnection()
 		{
-			Type = Connection.ConnectionType.SpProg;
+			Type = GaltaLio.Domain.Connection.ConnectionType.SpProg;
 			Group = new ModelGroup { GroupId = (long)Type, GroupTitle = Functions.EnumDescriptionToString(Type) };
 		}
 
