@@ -51,9 +51,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// <summary>
         /// In text mode the key is converted to hex, using _hexMaxSize as the limit.
         /// </summary>
-        private string HexEncryptionKey => _isHexChecked ? _encryptionKey : _encryptionKey.Utf8ToHex(_hexMaxSize);
+        private string HexEncryptionKey => _isHexChecked ? _encryptionKey : Converters.Utf8ToHex(_encryptionKey, _hexMaxSize);
 
-        public bool IsCorrectHexString => !IsHexChecked || _encryptionKey.IsCorrectHexUtf8String(_hexMaxSize);
+        public bool IsCorrectHexString => !IsHexChecked || Converters.IsCorrectHexUtf8String(_encryptionKey, _hexMaxSize);
 
         private bool _isHexChecked;
         public bool IsHexChecked
@@ -64,7 +64,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 SetProperty(ref _isHexChecked, value);
                 // Switching mode converts the current key into the other form, so the text shown
                 // keeps the same meaning.
-                _encryptionKey = _isHexChecked ? EncryptionKey.Utf8ToHex(_hexMaxSize) : EncryptionKey.HexToUft8(_utf8MaxSize);
+                _encryptionKey = _isHexChecked ? Converters.Utf8ToHex(EncryptionKey, _hexMaxSize) : Converters.HexToUft8(EncryptionKey, _utf8MaxSize);
                 CurrentMaxSize = _isHexChecked ? _hexMaxSize : _utf8MaxSize;
                 RaisePropertyChanged(() => EncryptionKey);
             }

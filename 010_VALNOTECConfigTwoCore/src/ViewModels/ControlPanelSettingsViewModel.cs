@@ -550,7 +550,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             _networkParameterIP.ChangeStateAction = () =>
             {
-                bool isDhcp = ((IpType)_networkParameterIP.SelectedItem).IsDhcp();
+                bool isDhcp = IpUtils.IsDhcp((IpType)_networkParameterIP.SelectedItem);
                 _networkParameterAddress.IsVisible = !isDhcp;
                 _networkParameterMask.IsVisible = !isDhcp;
                 _networkParameterGate.IsVisible = !isDhcp;
@@ -560,7 +560,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _isUsersRemoteManagementEnable.ChangeStateAction = CheckEnableEdit;
             _isEthernetPhotoServer.ChangeStateAction = () =>
             {
-                bool isDhcp = ((IpType)_networkParameterIP.SelectedItem).IsDhcp();
+                bool isDhcp = IpUtils.IsDhcp((IpType)_networkParameterIP.SelectedItem);
                 _networkParameterAddress.IsVisible = !isDhcp;
                 _networkParameterMask.IsVisible = !isDhcp;
                 _networkParameterGate.IsVisible = !isDhcp;
@@ -691,8 +691,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _networkParameterGate.Value = _memoryMapService.GetParam<CpxEthernetNetworkParametersGate>(config).Value;
             _networkParameterDns1.Value = _memoryMapService.GetParam<CpxEthernetNetworkParametersDns1>(config).Value;
             _networkParameterDns2.Value = _memoryMapService.GetParam<CpxEthernetNetworkParametersDns2>(config).Value;
-            _networkParameterIP.SelectedItem = ethernetNetworkParametersIp.GetIpType();
-            _networkParameterIP.SelectedItem = ethernetNetworkParametersIp.GetIpType();
+            _networkParameterIP.SelectedItem = IpUtils.GetIpType(ethernetNetworkParametersIp);
+            _networkParameterIP.SelectedItem = IpUtils.GetIpType(ethernetNetworkParametersIp);
 
             _primaryApnName.Value = _memoryMapService.GetParam<CpxPrimaryNameApn>(config).Value;
             _primaryApnUserId.Value = _memoryMapService.GetParam<CpxPrimaryUseIdApn>(config).Value;
@@ -1049,7 +1049,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 // With DHCP selected, all static network fields are cleared. Load derives Fixed or
                 // DHCP from the stored address, so an empty address reads back as DHCP.
-                bool isDhcp = ((IpType)_networkParameterIP.SelectedItem).IsDhcp();
+                bool isDhcp = IpUtils.IsDhcp((IpType)_networkParameterIP.SelectedItem);
                 if (!validates || _networkParameterAddress.FieldValidates())
                 {
                     _memoryMapService.SetParam<CpxEthernetNetworkParametersAddress>(config, isDhcp ? "" : _networkParameterAddress.Value);

@@ -373,7 +373,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 		private void AddActions() {
 			_networkParameterIP.ChangeStateAction = () => {
-				bool isDhcp = ((IpType)_networkParameterIP.SelectedItem).IsDhcp();
+				bool isDhcp = IpUtils.IsDhcp((IpType)_networkParameterIP.SelectedItem);
 				_networkParameterAddress.IsVisible = !isDhcp;
 				_networkParameterMask.IsVisible = !isDhcp;
 				_networkParameterGate.IsVisible = !isDhcp;
@@ -446,7 +446,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			// Static or DHCP mode is inferred from the stored address alone. This must run after
 			// the address fields are filled, since changing the selection shows or hides them.
-			_networkParameterIP.SelectedItem = networkParameterAddress.GetIpType();
+			_networkParameterIP.SelectedItem = IpUtils.GetIpType(networkParameterAddress);
 			
 			// These changes mutate the shared item lists and selector minimums in place, and they
 			// run on every new configuration message. The test-period list grows by one entry each
@@ -562,7 +562,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			// In DHCP mode the static address, mask, gate and DNS are stored as empty strings.
 			// Only the address is gated by validation, because only it has a validation rule.
-			var isDhcp = ((IpType)_networkParameterIP.SelectedItem).IsDhcp();
+			var isDhcp = IpUtils.IsDhcp((IpType)_networkParameterIP.SelectedItem);
 			if (!validates || _networkParameterAddress.FieldValidates()) {
 				_memoryMapService.SetParam<TransmitterEthernetNetworkParametersAddress>(config, isDhcp ? "" : _networkParameterAddress.Value);
 			}
