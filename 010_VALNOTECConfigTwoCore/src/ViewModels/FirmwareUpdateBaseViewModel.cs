@@ -374,24 +374,24 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (firmwareUpdateResult == false && !TokenSource.IsCancellationRequested)
                 {
                     ErrorCaught = true;
-                    ErrorText = Resource.ProblemsWithFirmwareUpdate;
+                    ErrorText = Resource.ProblemWithFirmwareUpdate;
                 }
             }
             // osm exceptions
             catch (NoOsmException)
             {
                 ErrorCaught = true;
-                ErrorText = Resource.OsmNotFound;
+                ErrorText = Resource.OsmConnectionError;
             }
             catch (WrongOsmCodeException)
             {
                 ErrorCaught = true;
-                ErrorText = Resource.OsmWrongDeviceCode;
+                ErrorText = Resource.WrongOsmData;
             }
             catch (WrongOsmSerialException)
             {
                 ErrorCaught = true;
-                ErrorText = Resource.OsmWrongDeviceSerial;
+                ErrorText = Resource.WrongOsmData;
             }
             // other connection exceptions
             catch (MemoryOverflowException)
@@ -412,7 +412,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (!caughtCancellation)
                 {
                     ErrorCaught = true;
-                    ErrorText = Resource.ProblemsWithFirmwareUpdate;
+                    ErrorText = Resource.ProblemWithFirmwareUpdate;
                 }
             }
             finally

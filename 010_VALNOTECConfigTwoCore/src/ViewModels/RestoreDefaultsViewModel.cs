@@ -166,13 +166,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             catch (WrongCodeException ex)
             {
-                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, ex.DeviceType, null);
+                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, deviceType, null);
                 return await TryRestoreDefaults(connectionService, deviceType);
             }
             catch (DeviceTemporarilyBlockedException ex)
             {
                 _deviceTemporarilyBlocked = true;
-                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, ex.DeviceType, null);
+                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, deviceType, null);
                 return await TryRestoreDefaults(connectionService, deviceType);
             }
             catch (TaskCanceledException)

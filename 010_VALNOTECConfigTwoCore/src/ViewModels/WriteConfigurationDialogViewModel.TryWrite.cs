@@ -86,13 +86,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             catch (WrongCodeException ex)
             {
-                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, ex.DeviceType, null);
+                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, _context.CurrentContext.Type, null);
                 return await TryWriteCommand(viewModel, taskType);
             }
             catch (DeviceTemporarilyBlockedException ex)
             {
                 _deviceTemporarilyBlocked = true;
-                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, ex.DeviceType, null);
+                _appConfigurationService.SetServiceOrInstallerCode(ex.SerialNumber, _context.CurrentContext.Type, null);
                 return await TryWriteCommand(viewModel, taskType);
             }
             catch (OperationCanceledException)
