@@ -308,7 +308,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (readSmart)
                 {
                     ReadSmartDevice(viewModel, viewModel.TokenSource.Token);
-                    _smartDeviceReadData = _smartDeviceReadData.OrderBy(d => d.Id).ToList();
+                    _smartDeviceReadData = _smartDeviceReadData.OrderBy(d => d.Type).ToList();
                 }
                 else
                 {
@@ -536,7 +536,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 try
                 {
                     var data = _memoryMapService.Serialize(loadedDevice.Config);
-                    _memoryMapService.Deserialize(data);
+                    _memoryMapService.Deserialize(data, true);
                     // Set before the required modules are worked out, because the success message
                     // compares them against this context's modules.
                     _context.CurrentContext = loadedDevice;
