@@ -15,7 +15,7 @@ namespace VALNOTEC.Config.Two.Desktop.Services.DebugService
                 .Select(match => match.Value.Substring(match.Value.IndexOf(' ') + 1,
                     match.Value.Length - match.Value.IndexOf(' ') - 1));
             
-            return Converters.HexToBytes(string.Join("", lines));
+            return GaltaLio.Utils.Converters.HexToBytes(string.Join("", lines));
         }
     }
 }

@@ -205,7 +205,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.Control
                 _messenger.Publish(new StopListeningMessage(this));
                 ClearCommand();
                 var rawData = _fileService.LoadBinaryFile(path);
-                var fileDataText = Converters.ToUTF8String(rawData);
+                var fileDataText = GaltaLio.Utils.Converters.ToUTF8String(rawData);
                 var debugLogFile = _debugService.ParseDeviceStatusLog(fileDataText);
                 // First pass publishes only monitor events with the flag set to true; the text is
                 // parsed again for the second pass, which also publishes single events.

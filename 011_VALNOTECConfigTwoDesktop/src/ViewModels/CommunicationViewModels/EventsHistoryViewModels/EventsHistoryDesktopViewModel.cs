@@ -125,14 +125,14 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.EventsH
 				// Imported data cannot be saved back.
 				CanSaveToFile = false;
 
-				UpdateFilteredCollection(-1, justNewEvents: true);
+				UpdateFilteredCollection(-1, fromFile: true);
 			}
 			catch (Exception ex)
 			{
 				// Restores the snapshot; events added before the failure stay, so the list may end
 				// up holding both sets.
 				LogEvents.AddRange(tmpLogEvents);
-				UpdateFilteredCollection(-1, justNewEvents: true);
+				UpdateFilteredCollection(-1, fromFile: true);
 
 				_logger.Info($"Error parsing element in line {indexLine}. Error: {ex}");
 				await DialogAssistant.ShowInfoDialog(_navigationService, this, Resource.CanNotLoadFile, Resource.EventsHistory, false, false);
