@@ -13,14 +13,14 @@ Public Class DiscoveryTests
     Public Sub RefreshListsTheStandInsDevicesWithAddressAndName()
         fx.Ui(Sub() fx.Form.Button_new.PerformClick())
         Assert.True(fx.WaitFor(Function() fx.Listed().Length = 9))
-        Assert.Equal("127.000.000.003    MasterGate", fx.Node("127.000.000.003").Text)
-        Assert.Equal("127.000.000.004    PowerDim", fx.Node("127.000.000.004").Text)
+        Assert.Equal(GatewayFixture.Key(3) & "    MasterGate", fx.Node(GatewayFixture.Key(3)).Text)
+        Assert.Equal(GatewayFixture.Key(4) & "    PowerDim", fx.Node(GatewayFixture.Key(4)).Text)
     End Sub
 
     <Fact>
     Public Sub SelectingADeviceShowsItsPictureAndTheSettingsItReplied()
-        Assert.True(fx.WaitFor(Function() fx.Form.TreeView1.Nodes.Find("127.000.000.003", False).Length = 1))
-        Dim root As TreeNode = fx.Node("127.000.000.003")
+        Assert.True(fx.WaitFor(Function() fx.Form.TreeView1.Nodes.Find(GatewayFixture.Key(3), False).Length = 1))
+        Dim root As TreeNode = fx.Node(GatewayFixture.Key(3))
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root)
         Assert.Same(root.Tag, fx.Ui(Function() fx.Form.PropertyGrid1.SelectedObject))
         Assert.NotNull(fx.Ui(Function() fx.Form.Picture1.Image))
@@ -28,7 +28,7 @@ Public Class DiscoveryTests
         Assert.True(fx.WaitFor(Function() root.Nodes.Count > 0 AndAlso TypeOf root.Nodes(0).Tag Is GaltaLio.Protocol.DALDARELReply))
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root.Nodes(0))
         Dim reply As GaltaLio.Protocol.DALDARELReply = fx.Ui(Function() fx.Form.PropertyGrid1.SelectedObject)
-        Assert.Equal("127.000.000.003", reply.IP)
+        Assert.Equal(GatewayFixture.Key(3), reply.IP)
         ' The grid's subnet row shows the stand-in's subnet from the reply.
         Assert.Equal("255.0.0.0", fx.GridValue("Descriptor_Subn"))
     End Sub
@@ -61,8 +61,8 @@ Public Class DiscoveryTests
     Public Sub PollingOffStopsTheBackgroundPollAndOnStartsItAgain()
         Dim f As GaltaLio.Mainform = fx.Form
         ' Selecting polls that device; the background poll reaches every device.
-        Assert.True(fx.WaitFor(Function() fx.Node("127.000.000.003") IsNot Nothing))
-        fx.Ui(Sub() f.TreeView1.SelectedNode = fx.Node("127.000.000.003"))
+        Assert.True(fx.WaitFor(Function() fx.Node(GatewayFixture.Key(3)) IsNot Nothing))
+        fx.Ui(Sub() f.TreeView1.SelectedNode = fx.Node(GatewayFixture.Key(3)))
         fx.Ui(Sub() f.Button_Polloff.PerformClick())
         Assert.Equal("Poll on", fx.Ui(Function() f.Button_Polloff.Text))
         Threading.Thread.Sleep(500)
@@ -74,9 +74,9 @@ Public Class DiscoveryTests
         Assert.True(fx.WaitFor(Function() LastPoll() <> before))
     End Sub
 
-    ''' <summary>When this program last polled device 127.0.0.2, as the stand-in tells.</summary>
+    ''' <summary>When this program last polled device 2, as the stand-in tells.</summary>
     Private Function LastPoll() As String
-        Return fx.Device("127.0.0.2").Split(" "c).Last().Split(","c).FirstOrDefault(Function(p) p.StartsWith(GatewayFixture.ProgramIp & "@"))
+        Return fx.Device(GatewayFixture.Ip(2)).Split(" "c).Last().Split(","c).FirstOrDefault(Function(p) p.StartsWith(GatewayFixture.ProgramIp & "@"))
     End Function
 
 End Class

@@ -1,5 +1,6 @@
 Imports System.Diagnostics
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Win32
@@ -13,9 +14,10 @@ Imports Microsoft.Win32
 Public Class GatewayFixture
     Implements IDisposable
 
-    ''' <summary>The program's address: not 127.0.0.1, so that another instance listening there
-    ''' on this machine takes none of the stand-in's replies.</summary>
-    Public Const ProgramIp As String = "127.0.0.11"
+    ''' <summary>The program on 127.0.n.1, the stand-in's five devices on 127.0.n.2-6, with n taken
+    ''' from the process id, so that test runs side by side on this machine answer each other not.</summary>
+    Public Shared ReadOnly Net As Integer = 20 + Process.GetCurrentProcess().Id Mod 230
+    Public Shared ReadOnly ProgramIp As String = Ip(1)
     Private Shared uiThread As Thread
     Private Shared mainWindow As GaltaLio.Mainform
     Private ReadOnly standIn As Process
@@ -24,7 +26,7 @@ Public Class GatewayFixture
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", ProgramIp)
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """") With {
+        standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """ --base " & Ip(2)) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()   ' "gateway stand-in: ..." once its sockets are bound
         If uiThread Is Nothing Then
@@ -68,16 +70,79 @@ Public Class GatewayFixture
         Return False
     End Function
 
+    Public Shared Function Ip(n As Integer) As String
+        Return "127.0." & Net & "." & n
+    End Function
+
+    ''' <summary>The tree's key for the device 127.0.Net.n, as the program writes addresses.</summary>
+    Public Shared Function Key(n As Integer) As String
+        Return String.Format("127.000.{0:000}.{1:000}", Net, n)
+    End Function
+
     ''' <summary>The stand-in's devices in the tree, in tree order, by their last address byte
-    ''' ("127.000.000.003" gives "3"); devices of other stand-ins on this machine are left out.</summary>
+    ''' ("127.000.0nn.003" gives "3"); devices of other stand-ins on this machine are left out.</summary>
     Public Function Listed() As String
-        Return Ui(Function() String.Join(" ", mainWindow.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Name.StartsWith("127.000.000.")).Select(Function(n) CInt(n.Name.Split("."c)(3)))))
+        Return Ui(Function() String.Join(" ", mainWindow.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Name.StartsWith(Key(0).Remove(12))).Select(Function(n) CInt(n.Name.Split("."c)(3)))))
     End Function
 
     ''' <summary>The tree node of the device with this address, or Nothing.</summary>
     Public Function Node(ip As String) As TreeNode
         Return Ui(Function() mainWindow.TreeView1.Nodes.Find(ip, False).FirstOrDefault())
     End Function
+
+    ''' <summary>Starts a click or handler on the window's thread without waiting: it may wait for a confirmation.</summary>
+    Public Function Post(a As Action) As IAsyncResult
+        Return mainWindow.BeginInvoke(a)
+    End Function
+
+    ''' <summary>Clicks a button once the program enables it again (it disables its controls while
+    ''' a message waits), without waiting for the click's handler.</summary>
+    Public Function Press(b As Button) As IAsyncResult
+        Assert.True(WaitFor(Function() b.Enabled))
+        Return Post(Sub() b.PerformClick())
+    End Function
+
+    ''' <summary>Calls a private handler of the main window on its thread.</summary>
+    Public Sub Handler(name As String, ParamArray args As Object())
+        Ui(Sub() GetType(GaltaLio.Mainform).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mainWindow, args))
+    End Sub
+
+    ''' <summary>A private field of the main window (WithEvents fields are properties).</summary>
+    Public Function Member(Of T)(name As String) As T
+        Return CType(GetType(GaltaLio.Mainform).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mainWindow), T)
+    End Function
+
+    ''' <summary>Selects the device as a click does; the selection sets the target of the commands.</summary>
+    Public Sub Choose(key As String)
+        Assert.True(WaitFor(Function() Node(key) IsNot Nothing))
+        Ui(Sub() mainWindow.TreeView1.SelectedNode = Node(key))
+    End Sub
+
+    ''' <summary>Opens the device's context menu as a right click on it does.</summary>
+    Public Function ContextMenu(key As String) As ContextMenuStrip
+        Return Ui(Function()
+                      Dim r As Drawing.Rectangle = Node(key).Bounds
+                      Handler("TreeView1_MouseDown", mainWindow.TreeView1, New MouseEventArgs(MouseButtons.Right, 1, r.X + 2, r.Y + 2, 0))
+                      Dim menu As ContextMenuStrip = Member(Of ContextMenuStrip)("CMenu")
+                      menu.Show(mainWindow.TreeView1, r.Location)
+                      Return menu
+                  End Function)
+    End Function
+
+    ''' <summary>Clicks a menu item as the mouse does: Mono's PerformClick raises no ItemClicked.</summary>
+    Public Function ClickItem(item As ToolStripItem) As IAsyncResult
+        Return Post(Sub() GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item.Owner, {New ToolStripItemClickedEventArgs(item)}))
+    End Function
+
+    ''' <summary>Waits for the program's confirmation panel and clicks its button with this text.</summary>
+    Public Sub Answer(text As String)
+        Dim b As Button = Nothing
+        Assert.True(WaitFor(Function()
+                                b = mainWindow.Controls.OfType(Of Panel)().Where(Function(p) p.Name = "Ackn_class" AndAlso p.Visible).SelectMany(Function(p) p.Controls.OfType(Of Button)()).FirstOrDefault(Function(x) x.Visible AndAlso x.Text = text)
+                                Return b IsNot Nothing
+                            End Function))
+        Ui(Sub() b.PerformClick())
+    End Sub
 
     ''' <summary>The value of the property grid row whose descriptor class has this name.</summary>
     Public Function GridValue(descriptor As String) As Object
@@ -108,6 +173,14 @@ Public Class GatewayFixture
             Loop
             Return found
         End SyncLock
+    End Function
+
+    ''' <summary>One field of the device's "show" line: the word after its name, or the quoted text.</summary>
+    Public Function Field(ip As String, name As String) As String
+        Dim line As String = Device(ip)
+        Dim at As Integer = line.IndexOf(" " & name & " ") + name.Length + 2
+        If line(at) = """"c Then Return line.Substring(at + 1, line.IndexOf(""""c, at + 1) - at - 1)
+        Return line.Substring(at).Split(" "c)(0)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

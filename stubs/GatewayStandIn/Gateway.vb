@@ -39,7 +39,8 @@ Public Class Gateway
     Private ReadOnly Pollers As New Dictionary(Of IPAddress, DateTime)
     Private InputSeq As Byte, InputSent As DateTime
     Private PollCount As Integer, Starts As Integer = 1
-    Private BootTime As DateTime = DateTime.Now, ResetUntil As DateTime, ClockOffset As TimeSpan
+    Private BootTime As DateTime = DateTime.Now, ResetUntil As DateTime
+    Private ClockOffset As TimeSpan = New DateTime(2000, 1, 1) - DateTime.Now   ' the clock runs from 2000-01-01 until a time sync
     Private LastMessage As String = ""
     Private ReadOnly Events As New List(Of String)
     Private FwBuf As MemoryStream, FwType As Integer, FwBlock As Integer, FwWords As Integer

@@ -1,0 +1,99 @@
+Imports System.Windows.Forms
+
+Public Class CommandTests
+    Implements IClassFixture(Of GatewayFixture)
+
+    Private ReadOnly fx As GatewayFixture
+
+    Public Sub New(fx As GatewayFixture)
+        Me.fx = fx
+    End Sub
+
+    <Fact>
+    Public Sub IdentifyLightsTheDeviceUntilTheMessageIsConfirmed()
+        fx.Choose(GatewayFixture.Key(3))
+        Dim done As IAsyncResult = fx.Press(fx.Form.Button_Identify)
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "status") = "0x60"))
+        fx.Answer("OK")
+        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "status") = "0xE0"))
+    End Sub
+
+    <Fact>
+    Public Sub RightClickOnIdentifyMutesTheDevice()
+        fx.Choose(GatewayFixture.Key(4))
+        fx.Handler("Button_Identify_MouseDown_1", fx.Form.Button_Identify, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(4), "status") = "0xA0"))
+    End Sub
+
+    <Fact>
+    Public Sub ResetRestartsTheDeviceWhichTheNextPollFindsAgain()
+        fx.Choose(GatewayFixture.Key(5))
+        Assert.True(fx.WaitFor(Function() fx.Node(GatewayFixture.Key(5)).Nodes.Count > 0))
+        Dim before As Long = Starts()
+        Dim done As IAsyncResult = fx.Press(fx.Form.Button_Reset)
+        fx.Answer("OK")
+        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        ' Back after its restart, the device counts one more start in its next reply.
+        Assert.True(fx.WaitFor(Function() Starts() = before + 1, 15))
+    End Sub
+
+    Private Function Starts() As Long
+        Return fx.Ui(Function() CType(fx.Node(GatewayFixture.Key(5)).Nodes(0).Tag, GaltaLio.Protocol.DALDARELReply).valcountersinfo.PowerON_Starts)
+    End Function
+
+    <Fact>
+    Public Sub FactoryDefaultsRestoreTheDevicesSettings()
+        fx.Choose(GatewayFixture.Key(6))
+        fx.Handler("Button_Identify_MouseDown_1", fx.Form.Button_Identify, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(6), "status") = "0xA0"))
+        Dim done As IAsyncResult = fx.Press(fx.Form.Button_Default)
+        fx.Answer("OK")
+        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(6), "status") = "0xE0"))
+    End Sub
+
+    <Fact>
+    Public Sub TimeSyncFromTheContextMenuSetsTheDevicesClock()
+        fx.Choose(GatewayFixture.Key(3))
+        Assert.StartsWith("2000-01-01", fx.Field(GatewayFixture.Ip(3), "clock"))
+        Dim menu As ContextMenuStrip = fx.ContextMenu(GatewayFixture.Key(3))
+        Dim done As IAsyncResult = fx.ClickItem(fx.Ui(Function() menu.Items(9)))
+        fx.Answer("OK")
+        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "clock").StartsWith(DateTime.Now.ToString("yyyy-MM-dd"))))
+    End Sub
+
+    <Fact>
+    Public Sub NewLongNameFromTheContextMenuReachesTheDeviceAndTheNextPoll()
+        fx.Choose(GatewayFixture.Key(3))
+        Assert.True(fx.WaitFor(Function() fx.Node(GatewayFixture.Key(3)).Nodes.Count > 0))
+        fx.ContextMenu(GatewayFixture.Key(3))
+        fx.Ui(Sub() fx.Member(Of ToolStripButton)("btn_langname").PerformClick())
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "long").StartsWith("MasterGate v1.11 Rev.1 ")))
+        Assert.True(fx.WaitFor(Function() CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")))
+    End Sub
+
+    <Fact>
+    Public Sub MessageFromTheContextMenuReachesTheDevice()
+        fx.Choose(GatewayFixture.Key(2))
+        fx.ContextMenu(GatewayFixture.Key(2))
+        fx.Ui(Sub() fx.Member(Of ToolStripTextBox)("tbnews").Text = "lights out at ten")
+        fx.Ui(Sub() fx.Member(Of ToolStripButton)("btn_news").PerformClick())
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(2), "message") = "lights out at ten"))
+    End Sub
+
+    <Fact>
+    Public Sub IdentifyWithNoDeviceSelectedIsRefused()
+        ' In one go, so that no timer selects a device in between.
+        Assert.True(fx.WaitFor(Function() fx.Form.Button_Identify.Enabled))
+        Dim done As IAsyncResult = fx.Post(Sub()
+                                               fx.Form.TreeView1.SelectedNode = Nothing
+                                               fx.Form.Button_Identify.PerformClick()
+                                           End Sub)
+        Assert.True(fx.WaitFor(Function() fx.Form.Controls.OfType(Of Panel)().Any(Function(p) p.Visible AndAlso p.Controls.OfType(Of Label)().Any(Function(l) l.Text.EndsWith("!")))))
+        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.Equal("0xE0", fx.Field(GatewayFixture.Ip(2), "status"))
+    End Sub
+
+End Class
