@@ -39,7 +39,11 @@ Public Class GatewayFixture
                                       Application.Run()
                                   End Sub) With {.IsBackground = True}
             uiThread.SetApartmentState(ApartmentState.STA)
-            uiThread.Start()
+            ' Mono keeps the default instances in the call context, which a new thread inherits:
+            ' without this the thread would get a window another test made on its own thread.
+            Using ExecutionContext.SuppressFlow()
+                uiThread.Start()
+            End Using
             ready.WaitOne()
         Else
             Ui(Sub() mainWindow.Show())
