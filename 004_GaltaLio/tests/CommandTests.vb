@@ -35,7 +35,8 @@ Public Class CommandTests
         fx.Answer("OK")
         Assert.True(done.AsyncWaitHandle.WaitOne(5000))
         ' Back after its restart, the device counts one more start in its next reply.
-        Assert.True(fx.WaitFor(Function() Starts() = before + 1, 15))
+        ' (The background poll asks for that reply only after its first four rounds of 3 s.)
+        Assert.True(fx.WaitFor(Function() Starts() = before + 1, 30))
     End Sub
 
     Private Function Starts() As Long

@@ -36,7 +36,16 @@ Public Class GatewayFixture
                                       mainWindow = GaltaLio.My.MyProject.Forms.Mainform
                                       mainWindow.Show()
                                       ready.Set()
-                                      Application.Run()
+                                      ' Mono's X11 driver can fail inside its loop while another test's
+                                      ' window lives on a second thread; the loop then goes on.
+                                      Do
+                                          Try
+                                              Application.Run()
+                                              Exit Do
+                                          Catch ex As NullReferenceException
+                                              Console.WriteLine("window thread: " & ex.ToString())
+                                          End Try
+                                      Loop
                                   End Sub) With {.IsBackground = True}
             uiThread.SetApartmentState(ApartmentState.STA)
             ' Mono keeps the default instances in the call context, which a new thread inherits:
