@@ -1,41 +1,24 @@
-Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text
 Imports System.Windows.Forms
-Imports Microsoft.Win32
 
-''' <summary>Firmware update from Extras > Firmware update against the gateway stand-in (its
-''' MasterGate, board revision 1, firmware 1.11), started for each test on 127.0.41.2-6.</summary>
+''' <summary>Firmware update from Extras > Firmware update against the stand-in's MasterGate
+''' (board revision 1).</summary>
 Public Class FirmwareTests
-    Implements IDisposable
+    Implements IClassFixture(Of GatewayFixture)
 
-    Private Const Device As String = "127.000.041.003"
-    Private ReadOnly standIn As Process
-    Private ReadOnly form As GaltaLio.Mainform
+    Private Const Device As String = "127.000.000.003"
+    Private ReadOnly fx As GatewayFixture
 
-    Public Sub New()
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.0.1")
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """ --base 127.0.41.2") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
-        standIn.StandardOutput.ReadLine()   ' once its sockets are bound
-        form = GaltaLio.My.MyProject.Forms.Mainform
-        form.Show()
-        ' The firmware window takes a device once its 0x4C52 reply hangs below it.
-        Dim till As DateTime = DateTime.Now.AddSeconds(10)
-        Do
-            form.AktualisierenToolStripMenuItem.PerformClick()
-        Loop Until form.TreeView1.Nodes.Find(Device, False).Any(Function(n) n.Nodes.Count > 0) OrElse DateTime.Now > till
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        standIn.Kill()
-        standIn.Dispose()
-        form.Hide()
+    Public Sub New(fx As GatewayFixture)
+        Me.fx = fx
+        ' The firmware window takes a device once its 0x4C52 reply hangs below it; selecting asks for it.
+        Assert.True(fx.WaitFor(Function() fx.Node(Device) IsNot Nothing))
+        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = fx.Node(Device))
+        Assert.True(fx.WaitFor(Function() fx.Node(Device).Nodes.Count > 0))
     End Sub
 
     ''' <summary>A firmware file as the program reads it: revision text in bytes 4..33 (version,
@@ -54,9 +37,11 @@ Public Class FirmwareTests
         Return file
     End Function
 
-    ''' <summary>Drops the file on the device in the firmware window, as a drag from its file tile
-    ''' does, without the question; closes the window and gives the device's line as it was then.</summary>
+    ''' <summary>On the window's thread: drops the file on the device in the firmware window, as a
+    ''' drag from its file tile does, without the question; closes the window and gives the
+    ''' device's line as it was then.</summary>
     Private Function DropOnDevice(file As String) As String
+        Dim form As GaltaLio.Mainform = fx.Form
         form.FirmwareUpdateToolStripMenuItem.PerformClick()
         Dim pn As Control = form.Controls("FirmwareGUI")
         Dim tree As TreeView = CType(pn.Controls("TreeView1"), TreeView)
@@ -72,41 +57,47 @@ Public Class FirmwareTests
 
     ''' <summary>The firmware version in the device's next poll reply.</summary>
     Private Function Reported() As String
-        form.AktualisierenToolStripMenuItem.PerformClick()
-        Return CType(form.TreeView1.Nodes.Find(Device, False).Single().Tag, GaltaLio.Protocol.ArtReply).FirmwareVersion
+        fx.Ui(Sub() fx.Form.AktualisierenToolStripMenuItem.PerformClick())
+        Return fx.Ui(Function() CType(fx.Node(Device).Tag, GaltaLio.Protocol.ArtReply).FirmwareVersion)
     End Function
 
     <Fact>
     Public Sub UpdateSendsTheFileAndTheDeviceThenReportsItsVersion()
-        Assert.Contains("(1.20)", DropOnDevice(FirmwareFile("1.20", 5000)))
+        Dim file As String = FirmwareFile("1.20", 5000)
+        Assert.Contains("(1.20)", fx.Ui(Function() DropOnDevice(file)))
         Assert.StartsWith("1.20", Reported())
     End Sub
 
     <Fact>
     Public Sub ABlockTheDeviceRefusesEndsTheUpdateWithTheUploadError()
-        Dim file As String = FirmwareFile("1.20", 400000)
+        Dim before As String = Reported()
+        Dim file As String = FirmwareFile("1.30", 400000)
         ' A second sender's block out of order, once the program is past its first blocks, makes
         ' the device drop the transfer, so it refuses the program's next block.
         Dim other(1063) As Byte, sent As Boolean = False, shown As String = Nothing
         Encoding.ASCII.GetBytes("Art-Net").CopyTo(other, 0)
         other(9) = &HF2 : other(14) = 1 : other(15) = 200
-        form.fwoffset = 0
-        Using t As New Timer With {.Interval = 1}, u As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.31"), 0))
-            AddHandler t.Tick, Sub()
-                                   If Not sent AndAlso form.fwoffset >= 2048 Then
-                                       u.Send(other, other.Length, New IPEndPoint(IPAddress.Parse("127.0.41.3"), 6454))
-                                       sent = True
-                                   End If
-                                   Dim box As Control = form.Controls("Ackn_class")
-                                   If box Is Nothing Then Return
-                                   shown = box.Controls("lb").Text
-                                   box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
-                               End Sub
-            t.Start()
-            Assert.DoesNotContain("(1.20)", DropOnDevice(file))
-        End Using
-        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & "127.0.41.3", shown)
-        Assert.StartsWith("1.11", Reported())
+        Dim line As String = fx.Ui(
+            Function()
+                Using t As New Timer With {.Interval = 1}, u As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.31"), 0))
+                    AddHandler t.Tick, Sub()
+                                           If Not sent AndAlso fx.Form.fwoffset >= 2048 Then
+                                               u.Send(other, other.Length, New IPEndPoint(IPAddress.Parse("127.0.0.3"), 6454))
+                                               sent = True
+                                           End If
+                                           Dim box As Control = fx.Form.Controls("Ackn_class")
+                                           If box Is Nothing Then Return
+                                           shown = box.Controls("lb").Text
+                                           box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                       End Sub
+                    fx.Form.fwoffset = 0
+                    t.Start()
+                    Return DropOnDevice(file)
+                End Using
+            End Function)
+        Assert.DoesNotContain("(1.30)", line)
+        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & "127.0.0.3", shown)
+        Assert.Equal(before, Reported())
     End Sub
 
 End Class
