@@ -420,7 +420,7 @@ Partial Public Class Mainform
                     ' folder for the next dialog. For example, "C:\data\list.bin" becomes
                     ' "C:\data\".
                     akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                    If akt_ofd_pfad.EndsWith("\") = True Then
+                    If akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) = True Then
                         Exit Do
                     End If
                 Loop

@@ -524,7 +524,7 @@ Partial Public Class Mainform
                 ' time.
                 Do
                     akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                Loop While akt_ofd_pfad.EndsWith("\") = False
+                Loop While akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) = False
                 ' Opening and closing the stream creates the file, emptying an existing one,
                 ' before SaveTreeViewData writes it.
                 Using s As Stream = Sdia.OpenFile

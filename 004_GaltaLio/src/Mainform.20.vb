@@ -441,7 +441,7 @@ Partial Public Class Mainform
                     Do
                         akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
 
-                        If akt_ofd_pfad.EndsWith("\") Then
+                        If akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) Then
                             Exit Do
                         End If
                     Loop
@@ -489,22 +489,21 @@ Partial Public Class Mainform
 
         End If
 
-        ' Only the type is taken from daten. The data written comes from the selected node's tag,
-        ' so callers must pass that tag.
+        ' The reply written is daten (the snapshot passes each device's reply, not the selected one).
         If TypeOf (daten) Is Protocol.ArtReply Then
-            Dim product As Protocol.ArtReply = CType(Me.TreeView1.SelectedNode.Tag, Protocol.ArtReply)
+            Dim product As Protocol.ArtReply = CType(daten, Protocol.ArtReply)
             product.MakeXML(akt_ofd_datei, False)
         ElseIf TypeOf (daten) Is Protocol.DALDARELReply Then
-            Dim product As Protocol.DALDARELReply = CType(Me.TreeView1.SelectedNode.Tag, Protocol.DALDARELReply)
+            Dim product As Protocol.DALDARELReply = CType(daten, Protocol.DALDARELReply)
             product.MakeXML(akt_ofd_datei, False, Nothing)
         ElseIf TypeOf (daten) Is Protocol.LSSRCReply Then
-            Dim product As Protocol.LSSRCReply = CType(Me.TreeView1.SelectedNode.Tag, Protocol.LSSRCReply)
+            Dim product As Protocol.LSSRCReply = CType(daten, Protocol.LSSRCReply)
             product.MakeXML(akt_ofd_datei, False)
         ElseIf TypeOf (daten) Is Protocol.DALDARELDimReply Then
-            Dim product As Protocol.DALDARELDimReply = CType(Me.TreeView1.SelectedNode.Tag, Protocol.DALDARELDimReply)
+            Dim product As Protocol.DALDARELDimReply = CType(daten, Protocol.DALDARELDimReply)
             product.MakeXML(akt_ofd_datei, False, product.Revision)
         ElseIf TypeOf (daten) Is Protocol.LSSMPRMReply Then
-            Dim product As Protocol.LSSMPRMReply = CType(Me.TreeView1.SelectedNode.Tag, Protocol.LSSMPRMReply)
+            Dim product As Protocol.LSSMPRMReply = CType(daten, Protocol.LSSMPRMReply)
             product.MakeXML(akt_ofd_datei, False)
         Else
         End If
@@ -538,7 +537,7 @@ Partial Public Class Mainform
                     Do
                         akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
 
-                        If akt_ofd_pfad.EndsWith("\") Then
+                        If akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) Then
                             Exit Do
                         End If
                     Loop

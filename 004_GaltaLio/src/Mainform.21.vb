@@ -53,7 +53,7 @@ Partial Public Class Mainform
                     ' C:\cfg\box.xml becomes C:\cfg\.
                     Do
                         akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                    Loop Until akt_ofd_pfad.EndsWith("\")
+                    Loop Until akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
 
                     ' Opening creates or empties the chosen file. The stream is closed at once and
                     ' only the name is used afterwards.
@@ -262,7 +262,7 @@ Partial Public Class Mainform
 
                     Do
                         akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                    Loop Until akt_ofd_pfad.EndsWith("\")
+                    Loop Until akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
 
                     Using myStream As Stream = SaveFileDialog1.OpenFile()
 
@@ -345,7 +345,7 @@ Partial Public Class Mainform
 
                     Do
                         akt_ofd_pfad = akt_ofd_pfad.Remove(akt_ofd_pfad.Length - 1, 1)
-                    Loop Until akt_ofd_pfad.EndsWith("\")
+                    Loop Until akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
 
                     Using myStream As Stream = SaveFileDialog1.OpenFile()
 

@@ -9,7 +9,7 @@ Imports GaltaLio.Protocol
 ''' <summary>
 ''' The stand-in (stubs/GatewayStandIn) and the main window on its own thread with a message loop,
 ''' as the other tests against the stand-in use them (until their shared fixture is in); on
-''' 127.0.7.x, apart from other runs of the program on this machine.
+''' 127.0.8.x with subnet 255.255.255.0, apart from other runs of the program on this machine.
 ''' </summary>
 Public Class SettingsWindow
     Implements IDisposable
@@ -19,9 +19,9 @@ Public Class SettingsWindow
     Private ReadOnly standIn As Process
 
     Public Sub New()
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.7.1")
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --log --base 127.0.7.2") With {
+        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.8.1")
+        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.255.255.0")
+        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --log --base 127.0.8.2") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()
         Dim t As New Thread(Sub()
@@ -73,8 +73,13 @@ Public Class SettingsWindow
 
     ''' <summary>Selects the device's node (child n, or the device itself for -1) once its reply is in.</summary>
     Public Function Open(ip As String, n As Integer) As TreeNode
-        If Ui(Function() Form.TreeView1.Nodes.Find(ip, False).Length) = 0 Then Ui(Sub() Form.Button_new.PerformClick())
-        Assert.True(WaitFor(Function() Form.TreeView1.Nodes.Find(ip, False).Length = 1))
+        Dim polls As Integer = 0
+        Assert.True(WaitFor(Function()
+                                If Form.TreeView1.Nodes.Find(ip, False).Length = 1 Then Return True
+                                If polls Mod 80 = 0 Then Form.Button_new.PerformClick()
+                                polls += 1
+                                Return False
+                            End Function, 20), Ui(Function() String.Join(",", Form.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(x) x.Name & "=" & x.Text))))
         Dim root As TreeNode = Ui(Function() Form.TreeView1.Nodes.Find(ip, False)(0))
         Ui(Sub() Form.TreeView1.SelectedNode = root)
         If n < 0 Then Return root
@@ -85,7 +90,7 @@ Public Class SettingsWindow
                                 tries += 1
                                 If tries Mod 10 = 0 Then Form.TreeView1.SelectedNode = Nothing : Form.TreeView1.SelectedNode = root
                                 Return False
-                            End Function))
+                            End Function, 20))
         Ui(Sub() Form.TreeView1.SelectedNode = root.Nodes(n))
         Return root.Nodes(n)
     End Function
@@ -128,7 +133,7 @@ Public Class SettingsTests
                   Row(obj, name).SetValue(obj, v)
                   fx.Form.UpdateToolStripMenuItem.PerformClick()
               End Sub)
-        Assert.True(fx.WaitFor(Function() node.Tag IsNot old))
+        Assert.True(fx.WaitFor(Function() node.Tag IsNot old, 20))
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = Nothing)
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = node)
         If owner Is Nothing Then Return Value(name)
@@ -142,7 +147,7 @@ Public Class SettingsTests
                                 fx.WaitFor(Function()
                                                Dim d As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
                                                If d Is Nothing Then Return False
-                                               d.Controls.OfType(Of ComboBox)().First().Text = file
+                                               d.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
                                                d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
                                                Return True
                                            End Function)
@@ -150,45 +155,95 @@ Public Class SettingsTests
         t.Start()
     End Sub
 
+    ''' <summary>Runs a handler of the window from its message loop (a dialog it shows has its own loop) and waits for it.</summary>
     Private Sub Handler(name As String)
-        fx.Ui(Sub() GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty}))
+        Dim r As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub() GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty})))
+        Assert.True(r.AsyncWaitHandle.WaitOne(20000))
+        fx.Form.EndInvoke(r)
     End Sub
 
     <Fact>
     Public Sub ChangedSettingOfEachFamilyReachesTheDeviceAndComesBack()
-        Dim art As TreeNode = fx.Open("127.000.007.002", -1)
+        Dim art As TreeNode = fx.Open("127.000.008.002", -1)
         Assert.Equal("Stage", SendAndRefresh(art, "Standort", "Stage"))
-        Dim dal As TreeNode = fx.Open("127.000.007.003", 0)
+        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
         Assert.Equal(7, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", 7))
-        Dim dimmer As TreeNode = fx.Open("127.000.007.004", 1)
+        Dim dimmer As TreeNode = fx.Open("127.000.008.004", 1)
         Assert.Equal(70, SendAndRefresh(dimmer, "SyncTime", 70))
         ' The setter refuses what the device cannot take; the value stays.
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() fx.Ui(Sub() Row(dimmer.Tag, "SyncTime").SetValue(dimmer.Tag, 200)))
         Assert.IsType(Of ArgumentOutOfRangeException)(If(ex.InnerException, ex))
         Assert.Equal(70, Value("SyncTime"))
-        Dim mprm As TreeNode = fx.Open("127.000.007.005", 1)
+        Dim mprm As TreeNode = fx.Open("127.000.008.005", 1)
         Assert.Equal(onoff._on, SendAndRefresh(mprm, "RDM Enable", onoff._on, "Descriptor_RMPort"))
-        Dim rc As TreeNode = fx.Open("127.000.007.006", 1)
+        Dim rc As TreeNode = fx.Open("127.000.008.006", 1)
         Assert.Equal(CByte(5), SendAndRefresh(rc, "Master_Address", CByte(5)))
     End Sub
 
     <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
-        Dim dal As TreeNode = fx.Open("127.000.007.003", 0)
+        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
         Dim timeout As Integer = Value("Descriptor_Net_Timeout_MGRC")
-        Dim root As TreeNode = fx.Open("127.000.007.003", -1)
+        Dim root As TreeNode = fx.Open("127.000.008.003", -1)
         Dim place As String = Value("Standort")
         Answer(file)
         Handler("Btn_save_Click")
         Assert.Contains("<DALDARELReply", IO.File.ReadAllText(file))
         Assert.Equal("Elsewhere", SendAndRefresh(root, "Standort", "Elsewhere"))
-        fx.Open("127.000.007.003", 0)
+        fx.Open("127.000.008.003", 0)
         Assert.Equal(timeout + 2, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", timeout + 2))
-        fx.Open("127.000.007.003", -1)
+        fx.Open("127.000.008.003", -1)
         Answer(file)
         Handler("Btn_Restore_Click")
-        Assert.True(fx.WaitFor(Function() root.Tag.Standort = place AndAlso dal.Tag.Net_Timeout_MGRC = timeout))
+        Assert.True(fx.WaitFor(Function() root.Tag.Standort = place AndAlso dal.Tag.Net_Timeout_MGRC = timeout, 20))
+    End Sub
+
+    <Fact>
+    Public Sub SnapshotAndAutoCsvWriteAFilePerDevice()
+        fx.Open("127.000.008.004", 1)
+        fx.Ui(Sub() fx.Form.akt_snap_path = dir)
+        fx.Ui(Sub() fx.Form.SnapshotToolStripMenuItem.PerformClick())
+        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).xml"))
+        Assert.Contains("<DimReply_127_0_8_4", xml)
+        Assert.Null(fx.Form.akt_snap_path)
+        fx.Ui(Sub() fx.Form.akt_snap_path = dir)
+        fx.Ui(Sub() fx.Form.AutoCSVToolStripMenuItem.PerformClick())
+        Assert.Contains("127.0.8.4", IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).csv")))
+    End Sub
+
+    <Fact>
+    Public Sub OfflineParameterFileIsEditedAndSavedWithoutADevice()
+        Handler("btn_neue_Parameterdatei_Railcontroller_Click")
+        Dim root As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Last(Function(n) n.Text.StartsWith("XML-Datei")))
+        Assert.IsType(Of LSSRCReply)(root.Nodes(1).Tag)
+        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root.Nodes(1))
+        fx.Ui(Sub() Row(root.Nodes(1).Tag, "Master_Address").SetValue(root.Nodes(1).Tag, CByte(9)))
+        Dim file As String = Path.Combine(dir, "rail.xml")
+        Answer(file)
+        Handler("Button_set_Click")
+        ' The rail controller's settings are its packet body from byte 16 (master address at 20).
+        Dim x As New Xml.XmlDocument()
+        x.Load(file)
+        Assert.Equal(9, Convert.FromBase64String(x.SelectSingleNode("//Data/@Value").Value)(20 - 16))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceListSavedAndLoadedAgain()
+        fx.Open("127.000.008.003", 0)
+        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.008.")).Select(Function(n) n.Text & "/" & n.Nodes.Count))
+        Dim before As String = fx.Ui(mine)
+        Dim file As String = Path.Combine(dir, "devices.bin")
+        Answer(file)
+        fx.Ui(Sub() fx.Form.GerätelisteSpeichernToolStripMenuItem.PerformClick())
+        Assert.True(IO.File.Exists(file))
+        fx.Ui(Sub() fx.Form.TreeView1.Nodes.Clear())
+        Answer(file)
+        fx.Ui(Sub() fx.Form.GerätelisteEinlesenToolStripMenuItem.PerformClick())
+        Assert.Equal(before, fx.Ui(mine))
+        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.008.003")))
+        Assert.Equal("Hall A", CType(gate.Tag, ArtReply).Standort)
+        Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
     End Sub
 
 End Class

@@ -46,9 +46,12 @@ Module Program
             Dim gw As Gateway = g
             Start(Sub() Listen(gw.Sock, gw))
         Next
-        ' A socket bound to one address gets no broadcasts; this one takes those to 127.255.255.255.
-        Dim bc As UdpClient = Open(Broadcast)
-        Start(Sub() Listen(bc, Nothing))
+        ' A socket bound to one address gets no broadcasts; these take those to 127.255.255.255 and
+        ' to the base address's /24 (for a program set to subnet 255.255.255.0).
+        For Each a As IPAddress In {Broadcast, New IPAddress(New Byte() {127, b(1), b(2), 255})}
+            Dim bc As UdpClient = Open(a)
+            Start(Sub() Listen(bc, Nothing))
+        Next
         Start(AddressOf SendInputs)
         Console.WriteLine("gateway stand-in: " & String.Join(", ", Gateways.Select(Function(g) g.Ip.ToString() & " " & g.ShortText)))
 

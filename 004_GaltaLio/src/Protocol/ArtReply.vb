@@ -517,7 +517,7 @@ Public Class ArtReply
         Dim datei As String = Nothing
         Dim geraet As String = Nothing
         Dim opt As StringSplitOptions = StringSplitOptions.None
-        Dim trenner As String() = New String() {"\", "."}
+        Dim trenner As String() = New String() {"\", ".", IO.Path.DirectorySeparatorChar}
         ' The element suffix is the part of the path before the first "\" or ".". "node1.xml"
         ' gives ArtReply_node1, while "C:\x\node1.xml" gives "C:", which falls back to
         ' manually_created at 411.
@@ -658,7 +658,7 @@ Public Class ArtReply
             ' "\" as the next start folder. Paths returned by the dialog contain a "\".
             Do
                 Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove(Mainform.akt_ofd_pfad.Length - 1, 1)
-            Loop Until Mainform.akt_ofd_pfad.EndsWith("\")
+            Loop Until Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
 
             ' The file is opened only to learn its full name and is closed at once. The XML reader
             ' opens it again by name.

@@ -43,7 +43,7 @@ Namespace Protocol
                     ' always removes at least one. Example: "C:\cfg\pack.xml" becomes "C:\cfg\".
                     Do
                         Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove(Mainform.akt_ofd_pfad.Length - 1, 1)
-                    Loop Until Mainform.akt_ofd_pfad.EndsWith("\")
+                    Loop Until Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
                     ' Only the full path is taken from this stream. The XmlTextReader below opens
                     ' the file again by that path.
                     mystream = CType(mydialog.OpenFile(), System.IO.FileStream)

@@ -308,7 +308,7 @@ Partial Public Class DALDARELDimReply
 		Dim xmlWriter As Xml.XmlTextWriter
 		Dim sWrite As System.IO.StreamWriter
 
-		Dim separators() As String = {"\", "."}
+		Dim separators() As String = {"\", ".", IO.Path.DirectorySeparatorChar}
 		' The short name is the text before the first "\" or ".". For example, "unit.xml" gives
 		' "unit", while "C:\a\b.xml" gives "C:", which becomes "manually_created".
 		Dim parts() As String = strxmlfile.Split(separators, StringSplitOptions.None)

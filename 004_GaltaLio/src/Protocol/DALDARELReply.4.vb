@@ -17,7 +17,7 @@ Partial Public Class DALDARELReply
         Dim name As String = Nothing, modus As String = Nothing
         ' The path is cut at every backslash and every dot, and only the first piece is used.
         ' Example: "auto\dev.xml" gives "auto", and "dev.xml" gives "dev".
-        Dim split As String() = strxmlfile.Split(New String() {"\", "."}, StringSplitOptions.None)
+        Dim split As String() = strxmlfile.Split(New String() {"\", ".", IO.Path.DirectorySeparatorChar}, StringSplitOptions.None)
         modus = split(0)
         ' A path that starts with a drive letter gives a first piece such as "C:". Such files are
         ' marked manually_created rather than taking the drive name. Example: "C:\data\dev.xml"

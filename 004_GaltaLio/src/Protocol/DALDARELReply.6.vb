@@ -56,7 +56,7 @@ Namespace Protocol
                             ' Do...Loop Until removes at least one character before testing.
                             Do
                                 Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove(Mainform.akt_ofd_pfad.Length - 1, 1)
-                            Loop Until Mainform.akt_ofd_pfad.EndsWith("\")
+                            Loop Until Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
 
                             myStream = CType(.OpenFile, FileStream)
                             datei = myStream.Name.ToString

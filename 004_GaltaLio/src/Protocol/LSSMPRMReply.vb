@@ -201,7 +201,7 @@ Public Class LSSMPRMReply
     Public Sub MakeXML(ByVal strxmlfile As String, ByVal snap As Boolean)
         Dim pfad As String = Nothing, fname As String = Nothing
         Dim options As StringSplitOptions = StringSplitOptions.None
-        Dim wegtrenner As String() = New String() {"\", "."}
+        Dim wegtrenner As String() = New String() {"\", ".", IO.Path.DirectorySeparatorChar}
         ' The element name uses the first token of the path split at "\" and ".". For example,
         ' "setup.xml" gives "MPRMReply_setup". A full path such as "C:\cfg\x.xml" gives "C:",
         ' which is replaced by "manually_created". GetXML checks only the "MPRMReply" prefix.
@@ -372,7 +372,7 @@ Public Class LSSMPRMReply
                 ' folder with a trailing backslash. For example, "C:\cfg\a.xml" becomes "C:\cfg\".
                 Do
                     MainForm.akt_ofd_pfad = MainForm.akt_ofd_pfad.Remove(MainForm.akt_ofd_pfad.Length - 1, 1)
-                    If MainForm.akt_ofd_pfad.EndsWith("\") Then
+                    If MainForm.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar) Then
                         Exit Do
                     End If
                 Loop

@@ -23,7 +23,7 @@ Public Class LSSRCReply
 
     Private data(1500) As Byte
     Public timestamp As Long
-    Private valIP As IPAddress = IPAddress.Any
+    Private valIP As IPAddress = New IPAddress(0)   ' Mono's IPAddress.Any is not serializable (device list)
     Private valMAC(5) As Byte
     Private valFirmwareVerH As Byte
     Private valFirmwareVer As Byte
@@ -583,7 +583,7 @@ Public Class LSSRCReply
     ''' GaltaLio/RCReply_name, name being the file name up to the first "\" or ".".
     ''' </summary>
     Public Sub MakeXML(ByVal strxmlfile As String, ByVal snap As Boolean)
-        Dim fname As String = strxmlfile.Split(New String() {"\", "."}, StringSplitOptions.None)(0)
+        Dim fname As String = strxmlfile.Split(New String() {"\", ".", IO.Path.DirectorySeparatorChar}, StringSplitOptions.None)(0)
         If fname.EndsWith(":") Then fname = "manually_created"
         Dim pfad As String = strxmlfile
         If snap Then pfad = IO.Path.Combine(Application.StartupPath, "~tmp")
