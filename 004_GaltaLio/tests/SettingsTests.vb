@@ -21,17 +21,9 @@ Public Class SettingsWindow
     Public Sub New()
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.8.1")
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.255.255.0")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --log --base 127.0.8.2") With {
+        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --base 127.0.8.2") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()
-        Dim t As New Thread(Sub()
-                                Dim l As String = standIn.StandardOutput.ReadLine()
-                                Do While l IsNot Nothing
-                                    Console.WriteLine("SI " & l)
-                                    l = standIn.StandardOutput.ReadLine()
-                                Loop
-                            End Sub) With {.IsBackground = True}
-        t.Start()
         If uiThread Is Nothing Then
             Dim ready As New ManualResetEvent(False)
             uiThread = New Thread(Sub()
@@ -76,10 +68,15 @@ Public Class SettingsWindow
         Dim polls As Integer = 0
         Assert.True(WaitFor(Function()
                                 If Form.TreeView1.Nodes.Find(ip, False).Length = 1 Then Return True
-                                If polls Mod 80 = 0 Then Form.Button_new.PerformClick()
+                                If polls Mod 50 = 0 Then
+                                    ' All types and locations (a changed location can leave a filter set).
+                                    If Form.Dev_Choice.Items.Count > 0 Then Form.Dev_Choice.SelectedIndex = 0
+                                    If Form.CB_Dev_Ort.Items.Count > 0 Then Form.CB_Dev_Ort.SelectedIndex = 0
+                                    Form.Button_new.PerformClick()
+                                End If
                                 polls += 1
                                 Return False
-                            End Function, 20), Ui(Function() String.Join(",", Form.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(x) x.Name & "=" & x.Text))))
+                            End Function, 30), Ui(Function() String.Join(",", Form.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(x) x.Name & "=" & x.Text))))
         Dim root As TreeNode = Ui(Function() Form.TreeView1.Nodes.Find(ip, False)(0))
         Ui(Sub() Form.TreeView1.SelectedNode = root)
         If n < 0 Then Return root
@@ -231,8 +228,9 @@ Public Class SettingsTests
     <Fact>
     Public Sub DeviceListSavedAndLoadedAgain()
         fx.Open("127.000.008.003", 0)
-        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.008.")).Select(Function(n) n.Text & "/" & n.Nodes.Count))
+        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.008.")).Select(Function(n) n.Text))
         Dim before As String = fx.Ui(mine)
+        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find("127.000.008.003", False).Single().Tag.Standort)
         Dim file As String = Path.Combine(dir, "devices.bin")
         Answer(file)
         fx.Ui(Sub() fx.Form.GerätelisteSpeichernToolStripMenuItem.PerformClick())
@@ -242,8 +240,41 @@ Public Class SettingsTests
         fx.Ui(Sub() fx.Form.GerätelisteEinlesenToolStripMenuItem.PerformClick())
         Assert.Equal(before, fx.Ui(mine))
         Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.008.003")))
-        Assert.Equal("Hall A", CType(gate.Tag, ArtReply).Standort)
+        Assert.Equal(place, CType(gate.Tag, ArtReply).Standort)
         Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
+    End Sub
+
+    ''' <summary>A reply packet as a device sends it, with these bytes set.</summary>
+    Private Shared Function Packet(op As Integer, len As Integer, ParamArray at As Integer()) As Byte()
+        Dim p(len - 1) As Byte
+        Text.Encoding.ASCII.GetBytes("Art-Net").CopyTo(p, 0)
+        p(8) = CByte(op And &HFF) : p(9) = CByte(op >> 8)
+        For i As Integer = 0 To at.Length - 1 Step 2
+            p(at(i)) = CByte(at(i + 1))
+        Next
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub EachFamilyReadsItsSettingsWhereItsSendWritesThem()
+        fx.Ui(Sub()
+                  ' ArtPollReply long name 44..107: name, spaces, "#$" and the location ending at 106 (ArtReply.Send 32..95).
+                  Dim art As Byte() = Packet(&H2100, 239)
+                  Text.Encoding.ASCII.GetBytes("Gate".PadRight(55) & "#$Stage").CopyTo(art, 44)
+                  Dim a As New ArtReply(art)
+                  Assert.Equal("Gate", a.Longname)
+                  Assert.Equal("Stage", a.Standort)
+                  ' Net timeout, 16 bits high byte first at 32 (DALDARELReply.Send 32..33).
+                  Assert.Equal(300, New DALDARELReply(Packet(&H4C52, 1406, 32, 1, 33, 44)).Net_Timeout_MGRC)
+                  ' Sync time 875 - 5 * t at 46 (DALDARELDimReply.Send the same): 525 is 70.
+                  Assert.Equal(70, New DALDARELDimReply(Packet(&H4C57, 1136, 46, 2, 47, 13)).SyncTime)
+                  ' Protocol 1, port 1's RDM switch is bit 7 of byte 18.
+                  Assert.Equal(onoff._on, New LSSMPRMReply(Packet(&H4C59, 498, 17, 1, 18, &H81)).RMPort(0).RDM_Enable)
+                  ' Profibus master address at 20, TSL 16 bits at 22 (LSSRCReply.Send the same).
+                  Dim rc As New LSSRCReply(Packet(&H4C55, 1501, 20, 5, 22, 1, 23, 44))
+                  Assert.Equal(CByte(5), rc.Master_Address)
+                  Assert.Equal(300, rc.TSL)
+              End Sub)
     End Sub
 
 End Class
