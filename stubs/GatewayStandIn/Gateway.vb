@@ -365,6 +365,7 @@ Public Class Gateway
         Str(p, 328, Revision, 3)
         p(322) = &H24 : p(323) = 6 : p(324) = 1 : Str(p, 338, "12:00:00", 8)
         Put32(p, 360, CInt(Uptime().TotalSeconds)) : Put32(p, 364, Starts)
+        Put32(p, 377, 1048576) : Put32(p, 381, 4194304)   ' RAM and flash size (firmware debug)
         Str(p, 482, SwVersion, 24) : Str(p, 506, SwDate.ToString("yyyy-MM-dd HH:mm:ss"), 24)
         Dim size As Integer = If(FwImage Is Nothing, 196608, FwImage.Length)
         Put32(p, 554, size) : Put32(p, 558, size + 65536) : Put32(p, 562, 4194304 - size - 65536)
@@ -496,9 +497,9 @@ Public Class Gateway
     End Sub
 
     Public Function Describe() As String
-        Return String.Format("{0} {1} OEM 0x{2:X} rev {3} fw {4}.{5:00} build {6} status 0x{7:X2} polls {8} clock {9:yyyy-MM-dd HH:mm:ss} long ""{10}"" message ""{11}"" patches {12} universes {13}",
+        Return String.Format("{0} {1} OEM 0x{2:X} rev {3} fw {4}.{5:00} build {6} status 0x{7:X2} polls {8} clock {9:yyyy-MM-dd HH:mm:ss} long ""{10}"" message ""{11}"" patches {12} universes {13} polled {14}",
             Ip, Text(ShortName), Oem, Revision, VerH, VerL, Build, Status, PollCount, DeviceNow(), Text(LongName), LastMessage,
-            Patches.Count, String.Join(",", DmxOut.Keys))
+            Patches.Count, String.Join(",", DmxOut.Keys), String.Join(",", Pollers.Select(Function(kv) kv.Key.ToString() & "@" & kv.Value.ToString("HH:mm:ss.fff"))))
     End Function
 
     Private Function DeviceNow() As DateTime
