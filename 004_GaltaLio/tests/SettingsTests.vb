@@ -76,7 +76,7 @@ Public Class SettingsWindow
                                 End If
                                 polls += 1
                                 Return False
-                            End Function, 30), Ui(Function() String.Join(",", Form.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(x) x.Name & "=" & x.Text))))
+                            End Function, 30))
         Dim root As TreeNode = Ui(Function() Form.TreeView1.Nodes.Find(ip, False)(0))
         Ui(Sub() Form.TreeView1.SelectedNode = root)
         If n < 0 Then Return root
@@ -153,8 +153,11 @@ Public Class SettingsTests
     End Sub
 
     ''' <summary>Runs a handler of the window from its message loop (a dialog it shows has its own loop) and waits for it.</summary>
-    Private Sub Handler(name As String)
-        Dim r As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub() GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty})))
+    Private Sub Handler(name As String, Optional node As TreeNode = Nothing)
+        Dim r As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub()
+                                                                  If node IsNot Nothing Then fx.Form.TreeView1.SelectedNode = node
+                                                                  GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty})
+                                                              End Sub))
         Assert.True(r.AsyncWaitHandle.WaitOne(20000))
         fx.Form.EndInvoke(r)
     End Sub
@@ -185,15 +188,16 @@ Public Class SettingsTests
         Dim root As TreeNode = fx.Open("127.000.008.003", -1)
         Dim place As String = Value("Standort")
         Answer(file)
-        Handler("Btn_save_Click")
+        Handler("Btn_save_Click", root)
         Assert.Contains("<DALDARELReply", IO.File.ReadAllText(file))
         Assert.Equal("Elsewhere", SendAndRefresh(root, "Standort", "Elsewhere"))
         fx.Open("127.000.008.003", 0)
         Assert.Equal(timeout + 2, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", timeout + 2))
-        fx.Open("127.000.008.003", -1)
+        root = fx.Open("127.000.008.003", -1)
         Answer(file)
-        Handler("Btn_Restore_Click")
-        Assert.True(fx.WaitFor(Function() root.Tag.Standort = place AndAlso dal.Tag.Net_Timeout_MGRC = timeout, 20))
+        Handler("Btn_Restore_Click", root)
+        Dim ok As Boolean = fx.WaitFor(Function() root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout, 20)
+        Assert.True(ok, fx.Ui(Function() root.Tag.Standort & "/" & place & " " & root.Nodes(0).Tag.Net_Timeout_MGRC & "/" & timeout & " " & (root.TreeView IsNot Nothing)))
     End Sub
 
     <Fact>
@@ -214,11 +218,10 @@ Public Class SettingsTests
         Handler("btn_neue_Parameterdatei_Railcontroller_Click")
         Dim root As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Last(Function(n) n.Text.StartsWith("XML-Datei")))
         Assert.IsType(Of LSSRCReply)(root.Nodes(1).Tag)
-        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root.Nodes(1))
         fx.Ui(Sub() Row(root.Nodes(1).Tag, "Master_Address").SetValue(root.Nodes(1).Tag, CByte(9)))
         Dim file As String = Path.Combine(dir, "rail.xml")
         Answer(file)
-        Handler("Button_set_Click")
+        Handler("Button_set_Click", root.Nodes(1))
         ' The rail controller's settings are its packet body from byte 16 (master address at 20).
         Dim x As New Xml.XmlDocument()
         x.Load(file)
