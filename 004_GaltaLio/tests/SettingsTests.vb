@@ -9,7 +9,7 @@ Imports GaltaLio.Protocol
 ''' <summary>
 ''' The stand-in (stubs/GatewayStandIn) and the main window on its own thread with a message loop,
 ''' as the other tests against the stand-in use them (until their shared fixture is in); on
-''' 127.0.7.x, apart from other runs of the program on this machine.
+''' 127.0.8.x with subnet 255.255.255.0, apart from other runs of the program on this machine.
 ''' </summary>
 Public Class SettingsWindow
     Implements IDisposable
@@ -19,19 +19,11 @@ Public Class SettingsWindow
     Private ReadOnly standIn As Process
 
     Public Sub New()
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.7.1")
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --log --base 127.0.7.2") With {
+        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.8.1")
+        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.255.255.0")
+        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --base 127.0.8.2") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()
-        Dim t As New Thread(Sub()
-                                Dim l As String = standIn.StandardOutput.ReadLine()
-                                Do While l IsNot Nothing
-                                    Console.WriteLine("SI " & l)
-                                    l = standIn.StandardOutput.ReadLine()
-                                Loop
-                            End Sub) With {.IsBackground = True}
-        t.Start()
         If uiThread Is Nothing Then
             Dim ready As New ManualResetEvent(False)
             uiThread = New Thread(Sub()
@@ -73,8 +65,18 @@ Public Class SettingsWindow
 
     ''' <summary>Selects the device's node (child n, or the device itself for -1) once its reply is in.</summary>
     Public Function Open(ip As String, n As Integer) As TreeNode
-        If Ui(Function() Form.TreeView1.Nodes.Find(ip, False).Length) = 0 Then Ui(Sub() Form.Button_new.PerformClick())
-        Assert.True(WaitFor(Function() Form.TreeView1.Nodes.Find(ip, False).Length = 1))
+        Dim polls As Integer = 0
+        Assert.True(WaitFor(Function()
+                                If Form.TreeView1.Nodes.Find(ip, False).Length = 1 Then Return True
+                                If polls Mod 50 = 0 Then
+                                    ' All types and locations (a changed location can leave a filter set).
+                                    If Form.Dev_Choice.Items.Count > 0 Then Form.Dev_Choice.SelectedIndex = 0
+                                    If Form.CB_Dev_Ort.Items.Count > 0 Then Form.CB_Dev_Ort.SelectedIndex = 0
+                                    Form.Button_new.PerformClick()
+                                End If
+                                polls += 1
+                                Return False
+                            End Function, 30))
         Dim root As TreeNode = Ui(Function() Form.TreeView1.Nodes.Find(ip, False)(0))
         Ui(Sub() Form.TreeView1.SelectedNode = root)
         If n < 0 Then Return root
@@ -85,7 +87,7 @@ Public Class SettingsWindow
                                 tries += 1
                                 If tries Mod 10 = 0 Then Form.TreeView1.SelectedNode = Nothing : Form.TreeView1.SelectedNode = root
                                 Return False
-                            End Function))
+                            End Function, 20))
         Ui(Sub() Form.TreeView1.SelectedNode = root.Nodes(n))
         Return root.Nodes(n)
     End Function
@@ -128,7 +130,7 @@ Public Class SettingsTests
                   Row(obj, name).SetValue(obj, v)
                   fx.Form.UpdateToolStripMenuItem.PerformClick()
               End Sub)
-        Assert.True(fx.WaitFor(Function() node.Tag IsNot old))
+        Assert.True(fx.WaitFor(Function() node.Tag IsNot old, 20))
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = Nothing)
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = node)
         If owner Is Nothing Then Return Value(name)
@@ -142,7 +144,7 @@ Public Class SettingsTests
                                 fx.WaitFor(Function()
                                                Dim d As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
                                                If d Is Nothing Then Return False
-                                               d.Controls.OfType(Of ComboBox)().First().Text = file
+                                               d.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
                                                d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
                                                Return True
                                            End Function)
@@ -150,45 +152,132 @@ Public Class SettingsTests
         t.Start()
     End Sub
 
-    Private Sub Handler(name As String)
-        fx.Ui(Sub() GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty}))
+    ''' <summary>Runs a handler of the window from its message loop (a dialog it shows has its own loop) and waits for it.</summary>
+    Private Sub Handler(name As String, Optional node As TreeNode = Nothing)
+        Dim r As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub()
+                                                                  If node IsNot Nothing Then fx.Form.TreeView1.SelectedNode = node
+                                                                  GetType(GaltaLio.Mainform).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, {Nothing, EventArgs.Empty})
+                                                              End Sub))
+        Assert.True(r.AsyncWaitHandle.WaitOne(20000))
+        fx.Form.EndInvoke(r)
     End Sub
 
     <Fact>
     Public Sub ChangedSettingOfEachFamilyReachesTheDeviceAndComesBack()
-        Dim art As TreeNode = fx.Open("127.000.007.002", -1)
+        Dim art As TreeNode = fx.Open("127.000.008.002", -1)
         Assert.Equal("Stage", SendAndRefresh(art, "Standort", "Stage"))
-        Dim dal As TreeNode = fx.Open("127.000.007.003", 0)
+        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
         Assert.Equal(7, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", 7))
-        Dim dimmer As TreeNode = fx.Open("127.000.007.004", 1)
+        Dim dimmer As TreeNode = fx.Open("127.000.008.004", 1)
         Assert.Equal(70, SendAndRefresh(dimmer, "SyncTime", 70))
         ' The setter refuses what the device cannot take; the value stays.
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() fx.Ui(Sub() Row(dimmer.Tag, "SyncTime").SetValue(dimmer.Tag, 200)))
         Assert.IsType(Of ArgumentOutOfRangeException)(If(ex.InnerException, ex))
         Assert.Equal(70, Value("SyncTime"))
-        Dim mprm As TreeNode = fx.Open("127.000.007.005", 1)
+        Dim mprm As TreeNode = fx.Open("127.000.008.005", 1)
         Assert.Equal(onoff._on, SendAndRefresh(mprm, "RDM Enable", onoff._on, "Descriptor_RMPort"))
-        Dim rc As TreeNode = fx.Open("127.000.007.006", 1)
+        Dim rc As TreeNode = fx.Open("127.000.008.006", 1)
         Assert.Equal(CByte(5), SendAndRefresh(rc, "Master_Address", CByte(5)))
     End Sub
 
     <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
-        Dim dal As TreeNode = fx.Open("127.000.007.003", 0)
+        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
         Dim timeout As Integer = Value("Descriptor_Net_Timeout_MGRC")
-        Dim root As TreeNode = fx.Open("127.000.007.003", -1)
+        Dim root As TreeNode = fx.Open("127.000.008.003", -1)
         Dim place As String = Value("Standort")
         Answer(file)
-        Handler("Btn_save_Click")
+        Handler("Btn_save_Click", root)
         Assert.Contains("<DALDARELReply", IO.File.ReadAllText(file))
         Assert.Equal("Elsewhere", SendAndRefresh(root, "Standort", "Elsewhere"))
-        fx.Open("127.000.007.003", 0)
+        fx.Open("127.000.008.003", 0)
         Assert.Equal(timeout + 2, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", timeout + 2))
-        fx.Open("127.000.007.003", -1)
+        root = fx.Open("127.000.008.003", -1)
         Answer(file)
-        Handler("Btn_Restore_Click")
-        Assert.True(fx.WaitFor(Function() root.Tag.Standort = place AndAlso dal.Tag.Net_Timeout_MGRC = timeout))
+        Handler("Btn_Restore_Click", root)
+        Dim ok As Boolean = fx.WaitFor(Function() root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout, 20)
+        Assert.True(ok, fx.Ui(Function() root.Tag.Standort & "/" & place & " " & root.Nodes(0).Tag.Net_Timeout_MGRC & "/" & timeout & " " & (root.TreeView IsNot Nothing)))
+    End Sub
+
+    <Fact>
+    Public Sub SnapshotAndAutoCsvWriteAFilePerDevice()
+        fx.Open("127.000.008.004", 1)
+        fx.Ui(Sub() fx.Form.akt_snap_path = dir)
+        fx.Ui(Sub() fx.Form.SnapshotToolStripMenuItem.PerformClick())
+        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).xml"))
+        Assert.Contains("<DimReply_127_0_8_4", xml)
+        Assert.Null(fx.Form.akt_snap_path)
+        fx.Ui(Sub() fx.Form.akt_snap_path = dir)
+        fx.Ui(Sub() fx.Form.AutoCSVToolStripMenuItem.PerformClick())
+        Assert.Contains("127.0.8.4", IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).csv")))
+    End Sub
+
+    <Fact>
+    Public Sub OfflineParameterFileIsEditedAndSavedWithoutADevice()
+        Handler("btn_neue_Parameterdatei_Railcontroller_Click")
+        Dim root As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Last(Function(n) n.Text.StartsWith("XML-Datei")))
+        Assert.IsType(Of LSSRCReply)(root.Nodes(1).Tag)
+        fx.Ui(Sub() Row(root.Nodes(1).Tag, "Master_Address").SetValue(root.Nodes(1).Tag, CByte(9)))
+        Dim file As String = Path.Combine(dir, "rail.xml")
+        Answer(file)
+        Handler("Button_set_Click", root.Nodes(1))
+        ' The rail controller's settings are its packet body from byte 16 (master address at 20).
+        Dim x As New Xml.XmlDocument()
+        x.Load(file)
+        Assert.Equal(9, Convert.FromBase64String(x.SelectSingleNode("//Data/@Value").Value)(20 - 16))
+    End Sub
+
+    <Fact>
+    Public Sub DeviceListSavedAndLoadedAgain()
+        fx.Open("127.000.008.003", 0)
+        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.008.")).Select(Function(n) n.Text))
+        Dim before As String = fx.Ui(mine)
+        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find("127.000.008.003", False).Single().Tag.Standort)
+        Dim file As String = Path.Combine(dir, "devices.bin")
+        Answer(file)
+        fx.Ui(Sub() fx.Form.GerätelisteSpeichernToolStripMenuItem.PerformClick())
+        Assert.True(IO.File.Exists(file))
+        fx.Ui(Sub() fx.Form.TreeView1.Nodes.Clear())
+        Answer(file)
+        fx.Ui(Sub() fx.Form.GerätelisteEinlesenToolStripMenuItem.PerformClick())
+        Assert.Equal(before, fx.Ui(mine))
+        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.008.003")))
+        Assert.Equal(place, CType(gate.Tag, ArtReply).Standort)
+        Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
+    End Sub
+
+    ''' <summary>A reply packet as a device sends it, with these bytes set.</summary>
+    Private Shared Function Packet(op As Integer, len As Integer, ParamArray at As Integer()) As Byte()
+        Dim p(len - 1) As Byte
+        Text.Encoding.ASCII.GetBytes("Art-Net").CopyTo(p, 0)
+        p(8) = CByte(op And &HFF) : p(9) = CByte(op >> 8)
+        For i As Integer = 0 To at.Length - 1 Step 2
+            p(at(i)) = CByte(at(i + 1))
+        Next
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub EachFamilyReadsItsSettingsWhereItsSendWritesThem()
+        fx.Ui(Sub()
+                  ' ArtPollReply long name 44..107: name, spaces, "#$" and the location ending at 106 (ArtReply.Send 32..95).
+                  Dim art As Byte() = Packet(&H2100, 239)
+                  Text.Encoding.ASCII.GetBytes("Gate".PadRight(55) & "#$Stage").CopyTo(art, 44)
+                  Dim a As New ArtReply(art)
+                  Assert.Equal("Gate", a.Longname)
+                  Assert.Equal("Stage", a.Standort)
+                  ' Net timeout, 16 bits high byte first at 32 (DALDARELReply.Send 32..33).
+                  Assert.Equal(300, New DALDARELReply(Packet(&H4C52, 1406, 32, 1, 33, 44)).Net_Timeout_MGRC)
+                  ' Sync time 875 - 5 * t at 46 (DALDARELDimReply.Send the same): 525 is 70.
+                  Assert.Equal(70, New DALDARELDimReply(Packet(&H4C57, 1136, 46, 2, 47, 13)).SyncTime)
+                  ' Protocol 1, port 1's RDM switch is bit 7 of byte 18.
+                  Assert.Equal(onoff._on, New LSSMPRMReply(Packet(&H4C59, 498, 17, 1, 18, &H81)).RMPort(0).RDM_Enable)
+                  ' Profibus master address at 20, TSL 16 bits at 22 (LSSRCReply.Send the same).
+                  Dim rc As New LSSRCReply(Packet(&H4C55, 1501, 20, 5, 22, 1, 23, 44))
+                  Assert.Equal(CByte(5), rc.Master_Address)
+                  Assert.Equal(300, rc.TSL)
+              End Sub)
     End Sub
 
 End Class
