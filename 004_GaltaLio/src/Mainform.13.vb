@@ -135,7 +135,8 @@ Partial Public Class Mainform
 
     Private Sub DebugtxtÖffnenToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DebugtxtÖffnenToolStripMenuItem.Click
 
-        Process.Start("notepad.exe", Path.GetTempPath() + "debug.txt")
+        ' Outside Windows there is no notepad.exe: xdg-open shows it in the desktop's text viewer.
+        Process.Start(If(Environment.OSVersion.ToString.StartsWith("Microsoft"), "notepad.exe", "xdg-open"), Path.GetTempPath() + "debug.txt")
 
     End Sub
 

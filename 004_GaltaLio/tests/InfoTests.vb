@@ -9,10 +9,21 @@ Public Class InfoTests
         Me.fx = fx
     End Sub
 
-    ''' <summary>Selects the MasterGate (127.0.0.3) and waits for its 0x4C52 reply node.</summary>
+    ''' <summary>The stand-in's device n on the program's network (the MasterGate is 3), and its tree key.</summary>
+    Private Shared Function Address(n As Integer) As String
+        Return GatewayFixture.ProgramIp.Substring(0, GatewayFixture.ProgramIp.LastIndexOf("."c) + 1) & n
+    End Function
+
+    Private Shared Function Key(n As Integer) As String
+        Return String.Join(".", Address(n).Split("."c).Select(Function(b) CInt(b).ToString("000")))
+    End Function
+
+    ''' <summary>Selects the MasterGate (device 3) and waits for its 0x4C52 reply node.</summary>
     Private Function MasterGate() As TreeNode
-        Assert.True(fx.WaitFor(Function() fx.Node("127.000.000.003") IsNot Nothing))
-        Dim root As TreeNode = fx.Node("127.000.000.003")
+        ' The language switch empties the tree; Refresh finds the devices again.
+        If fx.Node(Key(3)) Is Nothing Then fx.Ui(Sub() fx.Form.Button_new.PerformClick())
+        Assert.True(fx.WaitFor(Function() fx.Node(Key(3)) IsNot Nothing))
+        Dim root As TreeNode = fx.Node(Key(3))
         fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root)
         Assert.True(fx.WaitFor(Function() root.Nodes.Count > 0 AndAlso TypeOf root.Nodes(0).Tag Is GaltaLio.Protocol.DALDARELReply))
         Return root
@@ -24,7 +35,7 @@ Public Class InfoTests
         MasterGate()
         fx.Ui(Sub() f.NetzwerkinformationenToolStripMenuItem.PerformClick())
         Dim info As GaltaLio.Protocol.AllCountersInfo = fx.Ui(Function() f.NWInfoGrid.SelectedObject)
-        Assert.Equal("127.000.000.003    MasterGate", fx.Ui(Function() f.NWInfo.Text))
+        Assert.Equal(Key(3) & "    MasterGate", fx.Ui(Function() f.NWInfo.Text))
         Assert.Equal(1L, info.Counters.PowerON_Starts)
         fx.Ui(Sub() f.NWInfo.Close())
     End Sub
@@ -35,7 +46,7 @@ Public Class InfoTests
         Dim root As TreeNode = MasterGate()
         fx.Ui(Sub() f.RoutinginformationToolStripMenuItem.PerformClick())
         Dim rows As String() = fx.Ui(Function() f.RInfoGrid.SelectedGridItem.Parent.GridItems.Cast(Of GridItem)().Select(Function(g) g.Label).ToArray())
-        Assert.Equal("127.000.000.003    MasterGate", fx.Ui(Function() f.RInfo.Text))
+        Assert.Equal(Key(3) & "    MasterGate", fx.Ui(Function() f.RInfo.Text))
         Assert.Equal(8, rows.Length)
         Assert.StartsWith("Buffer", rows(0))
         ' Its Update button hands the reply to the main grid, from where Update sends it.
@@ -83,8 +94,8 @@ Public Class InfoTests
         Dim dmx(529) As Byte
         Text.Encoding.ASCII.GetBytes("Art-Net").CopyTo(dmx, 0)
         dmx(9) = &H50 : dmx(11) = 14 : dmx(16) = 2
-        Using gw As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.12"), 0))
-            Dim sendDmx As Func(Of Boolean) = Function() gw.Send(dmx, dmx.Length, New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.3"), 6454)) > 0
+        Using gw As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse(Address(12)), 0))
+            Dim sendDmx As Func(Of Boolean) = Function() gw.Send(dmx, dmx.Length, New Net.IPEndPoint(Net.IPAddress.Parse(Address(3)), 6454)) > 0
             Assert.True(fx.WaitFor(Function() sendDmx() AndAlso f.AktStateProt IsNot Nothing AndAlso f.AktStateProt.DMX_State(0).Eth_Protlen(0) = 512))
             ContextMenuClick(0)
             Dim view As Form = fx.Ui(Function() Application.OpenForms.OfType(Of GaltaLio.Statusview2)().Single())
@@ -129,7 +140,7 @@ Public Class InfoTests
             click("Read")
             Answer("Yes")
             Assert.True(fx.WaitFor(Function() label13() IsNot Nothing))
-            Assert.Equal("Read from 127.0.0.3  MasterGate", fx.Ui(label13))
+            Assert.Equal("Read from " & Address(3) & "  MasterGate", fx.Ui(label13))
             ' A new project name goes to the device with the port's patch and comes back on reading.
             Dim name As String = "Stage " & DateTime.Now.Ticks Mod 1000
             fx.Ui(Sub() project.Text = name)
@@ -142,18 +153,147 @@ Public Class InfoTests
             Answer("Yes")
             Assert.True(fx.WaitFor(Function() project.Text = name))
         Finally
-            fx.Ui(Sub() pn.Dispose())
+            ' Closing asks first when a port shows unsent changes.
+            f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "X").PerformClick()))
+            Assert.True(fx.WaitFor(Function()
+                                       Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+                                       If box IsNot Nothing Then box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                       Return f.Controls("Rangierung") Is Nothing AndAlso f.messagelock = 0
+                                   End Function))
         End Try
     End Sub
 
-    ''' <summary>Answers the message box the program shows with the button of this text.</summary>
-    Private Sub Answer(button As String)
+    <Fact>
+    Public Sub ProgramSettingsAreSavedToTheRegistryAndReadAtTheNextStart()
+        Dim f As GaltaLio.Mainform = fx.Form
+        Dim before As Short = fx.Ui(Function() f.Programmeinstellungen.PollInterval)
+        Dim wanted As Short = If(before = 2500S, 2600S, 2500S)
+        ' The settings box runs its own wait loop until it is closed.
+        f.BeginInvoke(New Action(Sub() f.ProgrammeinstellungenToolStripMenuItem.PerformClick()))
+        Assert.True(fx.WaitFor(Function() f.Controls("Settingsbox") IsNot Nothing))
+        Dim box As Control = fx.Ui(Function() f.Controls("Settingsbox"))
+        Try
+            Dim grid As PropertyGrid = fx.Ui(Function() box.Controls("settingsgrid"))
+            Assert.Same(f.Programmeinstellungen, fx.Ui(Function() grid.SelectedObject))
+            fx.Ui(Sub() f.Programmeinstellungen.PollInterval = wanted)   ' as the grid sets it
+            fx.Ui(Sub() box.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save settings" OrElse b.Text = "Einstellungen speichern").PerformClick())
+            Assert.Equal(CStr(wanted), CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "Polling", Nothing)))
+            ' What the next start reads.
+            Assert.Equal(wanted, New GaltaLio.Protocol.Settings(f.BUILD).PollInterval)
+        Finally
+            fx.Ui(Sub()
+                      f.Programmeinstellungen.PollInterval = before
+                      f.Programmeinstellungen.SetRegEntries()
+                      box.Controls("Settingsbox_Kopf").Controls.OfType(Of Button)().Single().PerformClick()
+                  End Sub)
+        End Try
+        Assert.True(fx.WaitFor(Function() f.Controls("Settingsbox") Is Nothing AndAlso f.messagelock = 0))
+    End Sub
+
+    <Fact>
+    Public Sub LanguageSwitchShowsTheMenusInTheOtherLanguage()
+        Dim f As GaltaLio.Mainform = fx.Form
+        Dim shown As New List(Of String)
+        For i As Integer = 1 To 2
+            UserClick(f.SpracheToolStripMenuItem)
+            shown.Add(fx.Ui(Function() f.DateiToolStripMenuItem.Text & "|" & f.PollingAusToolStripMenuItem.Text & "|" & f.SpracheToolStripMenuItem.Text))
+        Next
+        Assert.Contains("File|Polling off|Deutsch", shown)
+        Assert.Contains("Datei Menuitem|Polling aus|English", shown)
+    End Sub
+
+    ''' <summary>Clicks from the window's message loop, as a user does: code run through Invoke
+    ''' runs in the calling thread's culture.</summary>
+    Private Sub UserClick(item As ToolStripItem, Optional wait As Boolean = True)
+        Dim done As Boolean
+        fx.Ui(Sub()
+                  Dim t As New Timer With {.Interval = 1}
+                  AddHandler t.Tick, Sub()
+                                         t.Dispose()
+                                         item.PerformClick()
+                                         done = True
+                                     End Sub
+                  t.Start()
+              End Sub)
+        If wait Then Assert.True(fx.WaitFor(Function() done))
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheProgramVersion()
+        Dim f As GaltaLio.Mainform = fx.Form
+        f.BeginInvoke(New Action(Sub() f.AboutToolStripMenuItem.PerformClick()))
+        Assert.True(fx.WaitFor(Function() f.Controls("About") IsNot Nothing))
+        Dim about As Control = fx.Ui(Function() f.Controls("About"))
+        Dim text As String = fx.Ui(Function() about.Controls.OfType(Of Label)().Single().Text)
+        Assert.StartsWith("GaltaLio" & vbNewLine & "Build " & f.BUILD, text)
+        fx.Ui(Sub() about.Controls.OfType(Of Button)().Single().PerformClick())
+        Assert.True(fx.WaitFor(Function() f.Controls("About") Is Nothing AndAlso f.messagelock = 0))
+    End Sub
+
+    <Fact>
+    Public Sub LogWindowsShowWhatTheProgramLogged()
+        Dim f As GaltaLio.Mainform = fx.Form
+        ' A setting from a file that does not convert is logged and kept for Last Errors.
+        Dim source As String = "InfoTests " & DateTime.Now.Ticks
+        fx.Ui(Sub()
+                  Dim param As Object = 0S
+                  f.errStr = GaltaLio.Helper.CCoreHelper.paramAssign(f.errStr, source, param, "x")
+              End Sub)
+        Dim line As String = source & " not assigned. Reason: InvalidCastException"
+        Assert.Contains(line, IO.File.ReadAllText(IO.Path.GetTempPath() & "debug.txt"))
+        fx.Ui(Sub() f.MessagesToolStripMenuItem.PerformClick())
+        Assert.True(fx.Ui(Function() f.debugform.Visible AndAlso f.Diagprintbox.Text.Contains(line)))
+        fx.Ui(Sub() f.MessagesToolStripMenuItem.PerformClick())
+        f.BeginInvoke(New Action(Sub() f.LastErrorsToolStripMenuItem.PerformClick()))
+        Assert.Equal("Last Errors", Answer("OK"))
+        Assert.True(fx.WaitFor(Function() f.errStr = String.Empty))
+        ' The protocol log lists the packets received from now on.
+        fx.Ui(Sub() f.ProtokolleToolStripMenuItem.PerformClick())
+        Assert.True(fx.WaitFor(Function() f.protdebugform.Visible AndAlso f.ProtDiagprintbox.Text.Contains("OpPollReply")))
+        fx.Ui(Sub()
+                  f.btn_stop.PerformClick()
+                  f.btn_hide.PerformClick()
+              End Sub)
+        Assert.False(fx.Ui(Function() f.protdebugflag OrElse f.protdebugform.Visible))
+    End Sub
+
+    <Fact>
+    Public Sub HelpLooksForItsChmFileAndDebugTxtOpensInTheTextViewer()
+        Dim f As GaltaLio.Mainform = fx.Form
+        ' The start looked for the help file beside the program; there is none.
+        Assert.Contains("=== GaltaLio_xxx.chm not in the start directory of application ===", fx.Ui(Function() f.Diagprintbox.Text))
+        ' Opening it, the help viewer reports that it cannot show the missing file.
+        UserClick(f.HilfeToolStripMenuItem1, False)
+        Answer("OK")
+        ' Debug.txt goes to the desktop's opener, here a script that notes what it was given.
+        Dim bin As String = IO.Path.Combine(IO.Path.GetTempPath(), "infotests-" & Process.GetCurrentProcess().Id)
+        IO.Directory.CreateDirectory(bin)
+        Dim opened As String = IO.Path.Combine(bin, "opened")
+        IO.File.WriteAllText(IO.Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & opened & "'" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(bin, "xdg-open")).WaitForExit()
+        Dim path As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & path)
+        Try
+            UserClick(f.DebugtxtÖffnenToolStripMenuItem)
+            Assert.True(fx.WaitFor(Function() IO.File.Exists(opened)))
+            Assert.Equal(IO.Path.GetTempPath() & "debug.txt", IO.File.ReadAllText(opened).Trim())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+            IO.Directory.Delete(bin, True)
+        End Try
+    End Sub
+
+    ''' <summary>Answers the message box the program shows with the button of this text; gives its title.</summary>
+    Private Function Answer(button As String) As String
+        Dim title As String = Nothing
         Assert.True(fx.WaitFor(Function()
                                    Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
                                    If box Is Nothing Then Return False
+                                   title = box.Text
                                    box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
                                    Return True
                                End Function))
-    End Sub
+        Return title
+    End Function
 
 End Class

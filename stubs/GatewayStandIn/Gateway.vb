@@ -50,7 +50,9 @@ Public Class Gateway
         Me.Ip = ip
         Oem = Kinds(kind)(0)
         Revision = Kinds(kind)(1)
-        Mac = New Byte() {2, &H4C, &H53, 0, CByte(kind), ip.GetAddressBytes()(3)}
+        ' The third address byte too: stand-ins on other 127.0.n nets of this machine, which the
+        ' program also finds, must not share MACs (the program matches state replies by MAC).
+        Mac = New Byte() {2, &H4C, &H53, ip.GetAddressBytes()(2), CByte(kind), ip.GetAddressBytes()(3)}
         VerL = CByte(10 + kind)
         Build = 300 + kind
         SwVersion = "V" & VerH & "." & VerL

@@ -1671,9 +1671,11 @@ Namespace Helper
         End Sub
 
         Public Shared Sub Switch_to(ByVal lang As String)
-            ' Affects only the calling thread. An unknown culture name throws from the CultureInfo
-            ' constructor.
+            ' An unknown culture name throws from the CultureInfo constructor. The default is set
+            ' too: replies are handed to the window thread by BeginInvoke, which runs them in the
+            ' receiving thread's culture, and the filters compare their texts with the lists'.
             Thread.CurrentThread.CurrentUICulture = New CultureInfo(lang)
+            CultureInfo.DefaultThreadCurrentUICulture = Thread.CurrentThread.CurrentUICulture
             DebugPrint("Ab jetzt " & CultureInfo.CurrentUICulture.ToString)
         End Sub
 
