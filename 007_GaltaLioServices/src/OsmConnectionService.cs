@@ -194,9 +194,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.OnGetServiceCode = () => inputModel.ServiceCode;
@@ -380,9 +380,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.Alive = () =>
@@ -476,9 +476,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.CancelToken = inputModel.Token;
@@ -583,9 +583,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.CancelToken = inputModel.Token;
@@ -803,9 +803,9 @@ namespace GaltaLio.Services
                 };
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.Alive = () =>
@@ -881,9 +881,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.Alive = () =>
@@ -982,9 +982,9 @@ namespace GaltaLio.Services
 
                 actions.Finished = (cancelled, ex) =>
                 {
-                    wait = false;
                     isCancelled = cancelled;
                     exception = ex;
+                    wait = false;
                 };
 
                 actions.Alive = () =>

@@ -6,7 +6,8 @@
 // firmware images the communicator keeps in its flash (state built from the frames it was sent; configuration
 // frames come XOR-coded with the serial number's byte, as the program codes memory maps, and are kept plain,
 // so a read gives the plain map). "TMPUNLOCKCFG=code" and "CPGETUSERS=code" are checked by the panel ("P"),
-// "GETHWMODULES" asks the panel which module types it has ("N").
+// "GETHWMODULES" asks the panel which module types it has ("N"), CPGETDETECTORS/KEYFOBS/TAG list its
+// wireless devices ("Kl", as "number:serial" entries, EEMPTY when none).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -65,6 +66,13 @@ namespace OsmServerStandIn
                     var fitted = Enumerable.Range(0, (answer.Length - 2) / 2).Where(i => answer[3 + 2 * i] == 1).Select(i => answer[2 + 2 * i]);
                     return "GETHWMODULES:EOK=" + string.Join(",", fitted);
                 }
+                var kind = command == "CPGETDETECTORS" ? 'd' : command == "CPGETKEYFOBS" ? 'k' : command == "CPGETTAG" ? 't' : '\0';
+                if (kind != '\0')
+                {
+                    var list = SnapBytes(new[] { (byte)'K', (byte)'l', (byte)kind });
+                    var entries = Enumerable.Range(0, list[3]).Select(i => BitConverter.ToUInt32(list, 4 + 12 * i) + ":" + BitConverter.ToUInt32(list, 8 + 12 * i).ToString("X7"));
+                    return command + ":" + (list[3] == 0 ? "EEMPTY" : string.Join(",", entries));
+                }
                 if (command.StartsWith("TMPUNLOCKFRMW="))
                 {
                     FirmwareUnlocked = command.Substring(14) == FirmwareUnlockCode;
@@ -87,8 +95,8 @@ namespace OsmServerStandIn
             var answer = new byte[0];
             if ((type & GetConfig) != 0)
             {
-                answer = Configuration.Skip(begin).Take(Math.Max(0, end - begin)).ToArray();
-                end = begin + answer.Length;
+                // Flash past the image is erased and reads 0xFF.
+                answer = Configuration.Concat(Enumerable.Repeat((byte)0xFF, Math.Max(0, end - Configuration.Count))).Skip(begin).Take(Math.Max(0, end - begin)).ToArray();
             }
             else if ((type & (ConfigFrame | FirmwareFrame)) != 0)
             {
@@ -118,7 +126,7 @@ namespace OsmServerStandIn
         public string Snap(string payload)
         {
             var data = SnapBytes(Encoding.UTF8.GetBytes(payload));
-            return Encoding.UTF8.GetString(data.Reverse().SkipWhile(b => b == 0).Reverse().ToArray());
+            return Encoding.UTF8.GetString(data, 0, Array.FindLastIndex(data, b => b != 0) + 1);
         }
 
         /// <summary>The panel's answer payload, with the frame's zero padding.</summary>

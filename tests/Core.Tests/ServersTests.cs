@@ -1,0 +1,100 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+using System.Threading.Tasks;
+using BrabeTia.Desktop.Services;
+using GaltaLio.Domain.Connection;
+using GaltaLio.Domain.Device;
+using GaltaLio.Exceptions;
+using GaltaLio.Models;
+using GaltaLio.Resources;
+using GaltaLio.Services;
+using OsmServerStandIn;
+using PanelStandIn;
+using VALNOTEC.Config.Two.Desktop.Models;
+using VALNOTEC.Config.Two.Desktop.Services;
+using Xunit;
+
+namespace Core.Tests
+{
+    public class ServersTests
+    {
+        internal static int FreePort()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            var port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
+        }
+
+        internal static MemoryMapService MemoryMap() => new MemoryMapService(new BinarySerializeService(), new CryptographyService(), new CrcService());
+
+        internal static IDevice Blank() => new DeviceService(null, null, null, null)
+            .DeserializeDevice(DeviceType.CPX230NWB, new string(Array.ConvertAll(Assets.blank_cpx230nwb, b => (char)b)));
+
+        /// <summary>Settings kept in a folder of the test's own (Settings.set lies under the application data folder).</summary>
+        internal static AppConfigurationDesktopService Settings()
+        {
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Directory.CreateTempSubdirectory().FullName);
+            return new AppConfigurationDesktopService(new FileDesktopService(), new JsonSerializeService());
+        }
+
+        [Fact]
+        public void RemoteServerSignsInWithThePasswordAndReadsThePanelConfiguration()
+        {
+            var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678");
+            panel.Modules.Add((byte)DeviceModule.RADIO_868);
+            var communicator = new Communicator(panel);
+            var memoryMap = MemoryMap();
+            var blank = Blank();
+            communicator.Configuration.AddRange(memoryMap.Serialize(blank.Config));
+            var port = FreePort();
+            using var server = new OsmServer(communicator, port, "cp", "10597059", "1234") { Password = "secret" };
+
+            // The saved connection points at this machine.
+            var settings = Settings();
+            var config = (AppConfigurationDesktop)settings.GetConfiguration();
+            var connection = new OsmConnection { IP = "127.0.0.1", Port = port.ToString(), AnalyzerName = "tester" };
+            config.OsmConnections.Add(connection);
+            config.ConnectionId = connection.Id;
+            config.ConnectionType = ConnectionType.OsmServer;
+            settings.SetOsmSerial("10597059");
+            settings.SetOsmDeviceCode("1234");
+            settings.SetOsmDeviceType(OsmDeviceType.CP);
+            settings.SetOsmPassword("wrong");
+
+            var crypto = new CryptographyService();
+            var deviceService = new DeviceService(null, memoryMap, new BinarySerializeService(), null);
+            var snap = new SnapService(new CrcService(), deviceService, memoryMap, new BinarySerializeService(), crypto, new ParserService(), null, new FirmwareService());
+            var osm = new OsmConnectionService(deviceService, memoryMap, new WirelessDeviceService(null), new UserService(null, new CrcService(), crypto),
+                crypto, settings, snap, null, new FirmwareService());
+            var asked = 0;
+            var input = new ReadMemoryInputModel
+            {
+                Token = CancellationToken.None,
+                ServiceCode = "1234",
+                ConnectionFeedback = new ConnectionFeedbackModel
+                {
+                    UpdateStepNumber = _ => { }, ChangeProgressValue = _ => { }, UpdateDeviceSteps = _ => { },
+                    GetOsmPassword = () => { asked++; return Task.FromResult<string>(null); },
+                },
+            };
+
+            Assert.Throws<WrongOsmPaswordException>(() => osm.ReadConfiguration(input));
+            Assert.Equal(1, asked);
+
+            settings.SetOsmPassword("secret");
+            var device = osm.ReadConfiguration(input);
+
+            Assert.Equal(DeviceType.CPX230NWB, device.Type);
+            Assert.Equal(0x00A1B2C3u, device.SerialNumber);
+            // The read gives the family's type word (OnConfigRead deserializes as CPX); all else is the panel's.
+            blank.Config.SetParam(new GaltaLio.Domain.MemoryMap.Params.ParamTypes.WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
+            Assert.Equal(blank.Config, device.Config);
+        }
+    }
+}
