@@ -65,9 +65,9 @@ namespace BackendStandIn
             if (request.HttpMethod == "POST" && path.EndsWith("ReportIssue"))
             {
                 var json = JObject.Parse(body);
-                var report = new Report { Sender = (string)json["Sender"], Message = (string)json["Message"] };
-                foreach (var attachment in json["Attachments"] ?? new JArray())
-                    report.Attachments[(string)attachment["FileName"]] = Convert.FromBase64String((string)attachment["Data"] ?? "");
+                var report = new Report { Sender = Field(json, "Sender"), Message = Field(json, "Message") };
+                foreach (JObject attachment in json.GetValue("Attachments", StringComparison.OrdinalIgnoreCase) ?? new JArray())
+                    report.Attachments[Field(attachment, "FileName")] = Convert.FromBase64String(Field(attachment, "Data") ?? "");
                 lock (Reports) Reports.Add(report);
                 Send(response, 200, null);
             }
@@ -97,12 +97,12 @@ namespace BackendStandIn
                     return;
                 }
                 var json = JObject.Parse(body);
-                if (!Devices.TryGetValue((string)json["SerialNumber"] ?? "", out var device))
+                if (!Devices.TryGetValue(Field(json, "SerialNumber") ?? "", out var device))
                 {
                     Send(response, 404, new { title = "NoSuchDeviceException", detail = "device not connected", status = 404 });
                     return;
                 }
-                var command = (string)json["Command"] ?? "";
+                var command = Field(json, "Command") ?? "";
                 var result = device.Execute(command);
                 if (result == null && command.StartsWith("0x0002") || result == null && command.StartsWith("0x0006"))
                     Send(response, 200, new { Response = "", Status = "NOT SEND", Error = "DEV_LOCKED" });
@@ -116,6 +116,9 @@ namespace BackendStandIn
                 Send(response, 404, null);
             }
         }
+
+        // Clients name the fields in either case.
+        private static string Field(JObject json, string name) => (string)json.GetValue(name, StringComparison.OrdinalIgnoreCase);
 
         private static void Send(HttpListenerResponse response, int status, object body)
         {

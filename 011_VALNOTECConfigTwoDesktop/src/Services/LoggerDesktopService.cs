@@ -28,7 +28,7 @@ namespace VALNOTEC.Config.Two.Desktop.Services
             _pathToFile = Path.Combine(directoryPath, $"{DateTime.Now:yyyy-MM-dd_HH-mm-ss}.log");
 
             var layoutRendererDefinition = typeof(EncryptLayoutRendererWrapper);
-            ConfigurationItemFactory.Default.LayoutRenderers.RegisterDefinition("Encrypt", layoutRendererDefinition);
+            LogManager.Setup().SetupExtensions(e => e.RegisterLayoutRenderer("Encrypt", layoutRendererDefinition));
 
             var fileTarget = new FileTarget("logfile")
             {

@@ -72,7 +72,7 @@ namespace GaltaLio.Services.ConnectionService.OcsConnectionService.Steps
                 if (configHeader.PoolAddressEnd < junkDataThreshold)
                 {
                     byteMem = new byte[configHeader.PoolAddressEnd];
-                    Array.Copy(firstFrame.bytes, 0, byteMem, 0, firstFrame.bytes.Length);
+                    Array.Copy(firstFrame.bytes, 0, byteMem, 0, Math.Min(byteMem.Length, firstFrame.bytes.Length));
                 }
                 else
                 {
