@@ -3,7 +3,9 @@
 // getConnectorsState lists the communicator's connector; initAuth/auth run the chap-md5 sign-in, checking
 // MD5("analyzer:password:challenge") against the server's password (a wrong one gets challengeResult FAIL);
 // while a password is set and the session is not signed in every other command is refused with error 010;
-// queryDevices reports the one panel behind the communicator; sendAnyCommand/sendAnyCommandRaw pass the
+// queryDevices reports the one panel behind the communicator; editDevice stores its access code and keys;
+// getDeviceRecvBufferSize gives the communicator's receive buffer;
+// sendAnyCommand/sendAnyCommandRaw pass the
 // device command to the Communicator and return its answer.
 using System;
 using System.Collections.Generic;
@@ -28,6 +30,9 @@ namespace OsmServerStandIn
         public string DeviceType { get; set; }
         public string SerialNumber { get; set; }
         public string AccessCode { get; set; }
+        public string Key { get; set; }
+        public string SmsKey { get; set; }
+        public int RecvBufferSize { get; set; } = 1024;
         public List<string> Received { get; } = new List<string>();
 
         public OsmServer(Communicator communicator, int port, string deviceType, string serialNumber, string accessCode)
@@ -132,6 +137,14 @@ namespace OsmServerStandIn
                     reply.SetAttributeValue("sn", SerialNumber);
                     reply.SetAttributeValue("ac", AccessCode);
                     reply.SetAttributeValue("src", ConnectorName);
+                    return reply;
+                case "getDeviceRecvBufferSize":
+                    reply.SetAttributeValue("size", RecvBufferSize);
+                    return reply;
+                case "editDevice":
+                    AccessCode = (string)msg.Attribute("ac") ?? AccessCode;
+                    Key = (string)msg.Attribute("key");
+                    SmsKey = (string)msg.Attribute("SMSkey");
                     return reply;
                 case "sendAnyCommand":
                 case "sendAnyCommandRaw":

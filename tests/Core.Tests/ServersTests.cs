@@ -8,6 +8,7 @@ using System.Threading.Tasks;
 using BrabeTia.Desktop.Services;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Device;
+using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Exceptions;
 using GaltaLio.Models;
 using GaltaLio.Resources;
@@ -43,46 +44,45 @@ namespace Core.Tests
             return new AppConfigurationDesktopService(new FileDesktopService(), new JsonSerializeService());
         }
 
+        /// <summary>The program's remote-server connection, its saved connection pointing at a server stand-in on this machine.</summary>
+        private static OsmConnectionService Osm(OsmServer server, int port, out AppConfigurationDesktopService settings)
+        {
+            settings = Settings();
+            var config = (AppConfigurationDesktop)settings.GetConfiguration();
+            var connection = new OsmConnection { IP = "127.0.0.1", Port = port.ToString(), AnalyzerName = "tester" };
+            config.OsmConnections.Add(connection);
+            config.ConnectionId = connection.Id;
+            config.ConnectionType = ConnectionType.OsmServer;
+            settings.SetOsmSerial(server.SerialNumber);
+            settings.SetOsmDeviceCode("1234");
+            settings.SetOsmDeviceType(OsmDeviceType.CP);
+            var crypto = new CryptographyService();
+            var memoryMap = MemoryMap();
+            var deviceService = new DeviceService(null, memoryMap, new BinarySerializeService(), null);
+            var snap = new SnapService(new CrcService(), deviceService, memoryMap, new BinarySerializeService(), crypto, new ParserService(), null, new FirmwareService());
+            return new OsmConnectionService(deviceService, memoryMap, new WirelessDeviceService(null), new UserService(null, new CrcService(), crypto),
+                crypto, settings, snap, null, new FirmwareService());
+        }
+
+        private static ConnectionFeedbackModel Feedback(Func<Task<string>> askPassword = null) => new ConnectionFeedbackModel
+        {
+            UpdateStepNumber = _ => { }, ChangeProgressValue = _ => { }, UpdateDeviceSteps = _ => { }, IsWritingConfiguration = _ => { }, GetOsmPassword = askPassword,
+        };
+
         [Fact]
         public void RemoteServerSignsInWithThePasswordAndReadsThePanelConfiguration()
         {
             var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678");
             panel.Modules.Add((byte)DeviceModule.RADIO_868);
             var communicator = new Communicator(panel);
-            var memoryMap = MemoryMap();
             var blank = Blank();
-            communicator.Configuration.AddRange(memoryMap.Serialize(blank.Config));
+            communicator.Configuration.AddRange(MemoryMap().Serialize(blank.Config));
             var port = FreePort();
             using var server = new OsmServer(communicator, port, "cp", "10597059", "1234") { Password = "secret" };
-
-            // The saved connection points at this machine.
-            var settings = Settings();
-            var config = (AppConfigurationDesktop)settings.GetConfiguration();
-            var connection = new OsmConnection { IP = "127.0.0.1", Port = port.ToString(), AnalyzerName = "tester" };
-            config.OsmConnections.Add(connection);
-            config.ConnectionId = connection.Id;
-            config.ConnectionType = ConnectionType.OsmServer;
-            settings.SetOsmSerial("10597059");
-            settings.SetOsmDeviceCode("1234");
-            settings.SetOsmDeviceType(OsmDeviceType.CP);
+            var osm = Osm(server, port, out var settings);
             settings.SetOsmPassword("wrong");
-
-            var crypto = new CryptographyService();
-            var deviceService = new DeviceService(null, memoryMap, new BinarySerializeService(), null);
-            var snap = new SnapService(new CrcService(), deviceService, memoryMap, new BinarySerializeService(), crypto, new ParserService(), null, new FirmwareService());
-            var osm = new OsmConnectionService(deviceService, memoryMap, new WirelessDeviceService(null), new UserService(null, new CrcService(), crypto),
-                crypto, settings, snap, null, new FirmwareService());
             var asked = 0;
-            var input = new ReadMemoryInputModel
-            {
-                Token = CancellationToken.None,
-                ServiceCode = "1234",
-                ConnectionFeedback = new ConnectionFeedbackModel
-                {
-                    UpdateStepNumber = _ => { }, ChangeProgressValue = _ => { }, UpdateDeviceSteps = _ => { },
-                    GetOsmPassword = () => { asked++; return Task.FromResult<string>(null); },
-                },
-            };
+            var input = new ReadMemoryInputModel { Token = CancellationToken.None, ServiceCode = "1234", ConnectionFeedback = Feedback(() => { asked++; return Task.FromResult<string>(null); }) };
 
             Assert.Throws<WrongOsmPaswordException>(() => osm.ReadConfiguration(input));
             Assert.Equal(1, asked);
@@ -93,7 +93,26 @@ namespace Core.Tests
             Assert.Equal(DeviceType.CPX230NWB, device.Type);
             Assert.Equal(0x00A1B2C3u, device.SerialNumber);
             // The read gives the family's type word (OnConfigRead deserializes as CPX); all else is the panel's.
-            blank.Config.SetParam(new GaltaLio.Domain.MemoryMap.Params.ParamTypes.WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
+            blank.Config.SetParam(new WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
+            Assert.Equal(blank.Config, device.Config);
+        }
+
+        [Fact]
+        public void RemoteServerWritesTheConfigurationThatIsReadBack()
+        {
+            var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678");
+            var communicator = new Communicator(panel);
+            var port = FreePort();
+            using var server = new OsmServer(communicator, port, "cp", "10597059", "1234");
+            var osm = Osm(server, port, out _);
+            var blank = Blank();
+            blank.SerialNumber = panel.SerialNumber;
+
+            osm.WriteConfiguration(new WriteMemoryInputModel { Token = CancellationToken.None, ServiceCode = "1234", Device = blank, ConfigurationReReadSkip = true, ConnectionFeedback = Feedback() });
+            var device = osm.ReadConfiguration(new ReadMemoryInputModel { Token = CancellationToken.None, ServiceCode = "1234", ConnectionFeedback = Feedback() });
+
+            Assert.Equal(1, communicator.ConfigurationsCompleted);
+            blank.Config.SetParam(new WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
             Assert.Equal(blank.Config, device.Config);
         }
     }
