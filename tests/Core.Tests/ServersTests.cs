@@ -115,5 +115,27 @@ namespace Core.Tests
             blank.Config.SetParam(new WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
             Assert.Equal(blank.Config, device.Config);
         }
+
+        [Fact]
+        public void RemoteServerTakesFirmwareOnlyWithTheUpdateCode()
+        {
+            var communicator = new Communicator(new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678")) { FirmwareUnlockCode = "4321" };
+            var port = FreePort();
+            using var server = new OsmServer(communicator, port, "cp", "10597059", "1234");
+            var osm = Osm(server, port, out _);
+            var feedback = Feedback();
+            feedback.CheckFirmwareVersion = (version, device) => Task.FromResult(true);
+            var image = Enumerable.Range(0, 3000).Select(i => (byte)(i * 7)).ToArray();
+            var input = new FirmwareUpdateInputModel { Token = CancellationToken.None, FirmwareData = image, FirmwareCode = "1111", ConnectionFeedback = feedback };
+
+            Assert.True(Assert.Throws<FirmwareUpdateException>(() => osm.UpdateFirmware(input)).IsWrongCode);
+            Assert.Empty(communicator.Firmware);
+
+            input.FirmwareCode = "4321";
+            osm.UpdateFirmware(input);
+
+            Assert.Equal(image, communicator.Firmware);
+            Assert.Equal(1, communicator.FirmwaresCompleted);
+        }
     }
 }
