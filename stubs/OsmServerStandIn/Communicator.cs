@@ -7,7 +7,8 @@
 // frames come XOR-coded with the serial number's byte, as the program codes memory maps, and are kept plain,
 // so a read gives the plain map). "TMPUNLOCKCFG=code" and "CPGETUSERS=code" are checked by the panel ("P"),
 // "GETHWMODULES" asks the panel which module types it has ("N"), CPGETDETECTORS/KEYFOBS/TAG list its
-// wireless devices ("Kl", as "number:serial" entries, EEMPTY when none).
+// wireless devices ("Kl", as "number:serial" entries, EEMPTY when none). Raw external-flash reads (event
+// history) read the panel's memory image, the flash the communicator sits on.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -19,7 +20,7 @@ namespace OsmServerStandIn
 {
     public class Communicator
     {
-        private const byte ConfigFrame = 0x01, FirmwareFrame = 0x02, EndFrame = 0x04, GetConfig = 0x08;
+        private const byte ConfigFrame = 0x01, FirmwareFrame = 0x02, EndFrame = 0x04, GetConfig = 0x08, ReadEflash = 0x10;
         private static readonly int[] SizeTable = { 0, 1, 2, 3, 4, 5, 6, 7, 8, 16, 32, 64, 128, 256, 256, 256 };
 
         public AlarmPanel Panel { get; }
@@ -97,6 +98,11 @@ namespace OsmServerStandIn
             {
                 // Flash past the image is erased and reads 0xFF.
                 answer = Configuration.Concat(Enumerable.Repeat((byte)0xFF, Math.Max(0, end - Configuration.Count))).Skip(begin).Take(Math.Max(0, end - begin)).ToArray();
+            }
+            else if ((type & ReadEflash) != 0)
+            {
+                answer = Panel.Memory.Skip(begin).Take(Math.Max(0, end - begin)).ToArray();
+                end = begin + answer.Length;
             }
             else if ((type & (ConfigFrame | FirmwareFrame)) != 0)
             {

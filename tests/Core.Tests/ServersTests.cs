@@ -137,5 +137,29 @@ namespace Core.Tests
             Assert.Equal(image, communicator.Firmware);
             Assert.Equal(1, communicator.FirmwaresCompleted);
         }
+
+        [Fact]
+        public void RemoteServerReadsTheEventHistoryNewestPageFirst()
+        {
+            // Event pages of 1024 bytes (event list version 1) at 0x11000-0x11800; the page being written is page 0.
+            var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678", memorySize: 0x12000);
+            panel.Info[(int)DeviceInfo.ScmdIdEfifoBegin] = "00011000";
+            panel.Info[(int)DeviceInfo.ScmdIdEfifoEnd] = "00011800";
+            // Page mark, sequence number 7 and its complement, then no events.
+            Array.Clear(panel.Memory, 0x11000, 1024);
+            new byte[] { 0xAA, 0x55, 0x55, 0xAA, 7, 0, 0, 0, 0xF8, 0xFF, 0xFF, 0xFF }.CopyTo(panel.Memory, 0x11000);
+            var port = FreePort();
+            using var server = new OsmServer(new Communicator(panel), port, "cp", "10597059", "1234");
+            var osm = Osm(server, port, out _);
+            var sectors = new System.Collections.Generic.List<GaltaLio.Domain.History.HistoryLogicalSector>();
+
+            GaltaLio.Domain.History.HistoryInfo info = null;
+
+            osm.ReadEventsHistory(new ReadHistoryInputModel { Token = CancellationToken.None, ConnectionFeedback = Feedback(), OnHistoryInfoReceived = i => info = i, OnHistorySectorReceived = s => { sectors.Add(s); return true; } });
+
+            // The page before it (the ring's last) holds no page mark, so the read stops there.
+            Assert.Equal(panel.Memory.Skip(0x11000).Take(1024), Assert.Single(sectors).RawData);
+            Assert.NotNull(info);
+        }
     }
 }

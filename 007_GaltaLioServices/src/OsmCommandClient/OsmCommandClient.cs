@@ -187,7 +187,8 @@ namespace GaltaLio.Services.OsmCommandClient
                         new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_SIZE),
                         new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_START_INDEX_EX),
                         new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_START_INDEX),
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_WRITE_INDEX)
+                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_WRITE_INDEX),
+                        new DeviceAttribute(DeviceInfo.ScmdIdEfifoVersion)
                     });
                 }
             }
