@@ -22,6 +22,8 @@ using Xunit;
 
 namespace Core.Tests
 {
+    // These set the process's application data folder, so they run one after another.
+    [Collection("Application data")]
     public class BackendTests
     {
         // HttpService reads its address once, so the tests share one back end; the command service's address is read per client.
@@ -38,7 +40,7 @@ namespace Core.Tests
         [Fact]
         public async Task ReportIssueIsPostedWithTheLogAndTheChosenFile()
         {
-            var settings = ServersTests.Settings();
+            ServersTests.Settings();
             var logger = new LoggerDesktopService();
             logger.Prepare();
             NLog.LogManager.GetLogger("Report").Info("before the report");

@@ -17,6 +17,8 @@ using ZXing;
 
 namespace Core.Tests
 {
+    // These set the process's application data folder, so they run one after another.
+    [Collection("Application data")]
     public class DesktopTests
     {
         /// <summary>The desktop settings with the main window's placement left out (WPF does not run here).</summary>

@@ -21,6 +21,8 @@ using Xunit;
 
 namespace Core.Tests
 {
+    // These set the process's application data folder, so they run one after another.
+    [Collection("Application data")]
     public class ServersTests
     {
         internal static int FreePort()
