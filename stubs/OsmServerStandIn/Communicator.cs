@@ -63,7 +63,7 @@ namespace OsmServerStandIn
                     return "CPGETUSERS:" + (Snap("P" + command.Substring(11)) == "P1" ? "OK" : "NOTALLOWED");
                 if (command == "GETHWMODULES")
                 {
-                    var answer = SnapBytes(new byte[] { (byte)'N', 1, 2, 3, 4, 5, 6, 7, 8 });
+                    var answer = SnapBytes(new byte[] { (byte)'N', 0, 1, 2, 3, 4, 5, 6, 7, 8 });
                     var fitted = Enumerable.Range(0, (answer.Length - 2) / 2).Where(i => answer[3 + 2 * i] == 1).Select(i => answer[2 + 2 * i]);
                     return "GETHWMODULES:EOK=" + string.Join(",", fitted);
                 }
