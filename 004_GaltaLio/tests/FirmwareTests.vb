@@ -10,7 +10,7 @@ Imports System.Windows.Forms
 Public Class FirmwareTests
     Implements IClassFixture(Of GatewayFixture)
 
-    Private Const Device As String = "127.000.000.003"
+    Private Shared ReadOnly Device As String = GatewayFixture.Key(3)
     Private ReadOnly fx As GatewayFixture
 
     Public Sub New(fx As GatewayFixture)
@@ -79,10 +79,10 @@ Public Class FirmwareTests
         other(9) = &HF2 : other(14) = 1 : other(15) = 200
         Dim line As String = fx.Ui(
             Function()
-                Using t As New Timer With {.Interval = 1}, u As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.31"), 0))
+                Using t As New Timer With {.Interval = 1}, u As New UdpClient(New IPEndPoint(IPAddress.Parse(GatewayFixture.Ip(31)), 0))
                     AddHandler t.Tick, Sub()
                                            If Not sent AndAlso fx.Form.fwoffset >= 2048 Then
-                                               u.Send(other, other.Length, New IPEndPoint(IPAddress.Parse("127.0.0.3"), 6454))
+                                               u.Send(other, other.Length, New IPEndPoint(IPAddress.Parse(GatewayFixture.Ip(3)), 6454))
                                                sent = True
                                            End If
                                            Dim box As Control = fx.Form.Controls("Ackn_class")
@@ -96,7 +96,7 @@ Public Class FirmwareTests
                 End Using
             End Function)
         Assert.DoesNotContain("(1.30)", line)
-        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & "127.0.0.3", shown)
+        Assert.Equal(GaltaLio.My.Resources.Strings.Str_Upload_Fehler_fuer & GatewayFixture.Ip(3), shown)
         Assert.Equal(before, Reported())
     End Sub
 
