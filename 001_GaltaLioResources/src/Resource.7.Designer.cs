@@ -469,6 +469,12 @@ namespace GaltaLio.Resources {
             }
         }
         
+        public static string TooLargeFileSize {
+            get {
+                return ResourceManager.GetString("TooLargeFileSize", resourceCulture);
+            }
+        }
+        
         public static string ZoneTEOLBInactiveEmpty {
             get {
                 return ResourceManager.GetString("ZoneTEOLBInactiveEmpty", resourceCulture);

@@ -328,7 +328,7 @@ namespace GaltaLio.Services
 
                 var authorizationType = _snapService.CheckCode(code);
                 
-                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer });
+                CheckAutorizationType(authorizationType, serialNumber, new List<AuthorizationType> { AuthorizationType.Admin, AuthorizationType.Installer }, deviceType);
 
                 var firmwareVer = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.FirmwareVersion));
                 var hardwareVer = Converters.HexToUInt(_snapService.GetDeviceInfo(DeviceInfo.ScmdIdProdId));
@@ -859,18 +859,18 @@ namespace GaltaLio.Services
         /// type must be in the allowed list, otherwise it is reported as a wrong code. The code is
         /// validated by the panel, and this only maps the panel's answer.
         /// </summary>
-        private void CheckAutorizationType(AuthorizationType authorizationType, uint serialNumber, ICollection<AuthorizationType> correctAuthorizaitonTypes)
+        private void CheckAutorizationType(AuthorizationType authorizationType, uint serialNumber, ICollection<AuthorizationType> correctAuthorizaitonTypes, DeviceType deviceType = DeviceType.None)
         {
             switch (authorizationType)
             {
                 case AuthorizationType.None:
-                    throw new WrongCodeException { SerialNumber = serialNumber };
+                    throw new WrongCodeException { SerialNumber = serialNumber, DeviceType = deviceType };
                 case AuthorizationType.DeviceTemporarilyBlocked:
-                    throw new DeviceTemporarilyBlockedException { SerialNumber = serialNumber };
+                    throw new DeviceTemporarilyBlockedException { SerialNumber = serialNumber, DeviceType = deviceType };
                 default:
                     if(!correctAuthorizaitonTypes.Contains(authorizationType))
                     {
-                        throw new WrongCodeException { SerialNumber = serialNumber };
+                        throw new WrongCodeException { SerialNumber = serialNumber, DeviceType = deviceType };
                     }
                     break;
             }

@@ -1,10 +1,25 @@
 using GaltaLio.Domain.Device;
+using MvvmCross.Plugin.Messenger;
 using GaltaLio.DataContext;
 
 namespace GaltaLio.DataContext
 {
 	public class DataContext : IDataContext
 	{
+		public DataContext()
+		{
+		}
+
+		public DataContext(IMvxMessenger messenger)
+		{
+			Messenger = messenger;
+		}
+
+		public IMvxMessenger Messenger
+		{
+			get;
+		}
+
 		public IObservableDevice ObservableDevice
 		{
 			get; set;

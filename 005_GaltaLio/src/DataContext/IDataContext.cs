@@ -1,9 +1,15 @@
 using GaltaLio.Domain.Device;
+using MvvmCross.Plugin.Messenger;
 
 namespace GaltaLio.DataContext
 {
 	public interface IDataContext
 	{
+		IMvxMessenger Messenger
+		{
+			get;
+		}
+
 		IObservableDevice ObservableDevice
 		{
 			get; set;

@@ -14,6 +14,9 @@ namespace GaltaLio.Factories
 		public static readonly byte UnassignedUserId = 0xFF;
 
 		public static readonly byte AdminUserId = 0;
+
+		// The name field holds its terminating zero.
+		public static readonly int MaxUserNameLenght = User.NameSize - 1;
 		private static readonly char AdminCodeChar = '1';
 		private static readonly RandomNumberGenerator rng = RandomNumberGenerator.Create();
 

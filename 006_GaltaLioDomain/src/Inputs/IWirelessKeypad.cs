@@ -1,4 +1,5 @@
 using System;
+using GaltaLio.Domain.WirelessDevices;
 
 namespace GaltaLio.Domain.Inputs
 {
@@ -11,5 +12,7 @@ namespace GaltaLio.Domain.Inputs
         /// Read-only, so it is fixed by the keypad type.
         /// </summary>
         bool SupportMultiPartitions { get; }
+
+        WirelessDevice WirelessDevice { get; }
     }
 }
