@@ -43,6 +43,7 @@ namespace GaltaLio.Domain.MemoryMap.Params
         public override void Deserialize(BinaryReader reader)
         {
             byte[] bufferToConvert = reader.ReadBytes(Length); //it will always read static length
+            Array.Reverse(bufferToConvert); // undoes the reversed byte order Serialize writes
             string temp = Encoding.UTF8.GetString(bufferToConvert);
             int length = temp.IndexOf('\0');
             temp = temp.Substring(0, length < 0 ? temp.Length : length);
