@@ -136,6 +136,22 @@ namespace Core.Tests
             Assert.False(await load);
         }
 
+        // ConfigurationService.MigrateConfiguration up to SetLoadedConfiguration.
+        [Fact]
+        public void MigrationCarriesASharedSettingOntoTheOtherTypesTemplate()
+        {
+            _context.FileContext = NewConfiguration(DeviceType.CPX200NB);
+            ChangeInputDelay();
+            var emiConfig = _emi.Deserialize(_configuration.GetFileContent(true));
+
+            var target = NewConfiguration(DeviceType.CPX300W);
+            var migrated = _devices.CreateNewDeviceWithImport(target.Config, emiConfig, AuthorizationType.Installer, out var notImported);
+
+            Assert.Equal(DeviceType.CPX300W, migrated.Type);
+            Assert.Equal(4321u, InputDelay(migrated));
+            Assert.Empty(notImported);
+        }
+
         [Fact]
         public async Task DamagedFileIsRefusedByItsCrc()
         {
