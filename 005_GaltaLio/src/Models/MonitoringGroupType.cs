@@ -21,6 +21,25 @@ namespace GaltaLio.Models
 		Troubles,
 		Restores,
 		Backup,
-		DualPath
+		DualPath,
+
+		// Groups the event factories build.
+		Inputs,
+		Outputs,
+		Partitions,
+		Full,
+		InputsGroup,
+		OutputsGroup,
+		PartitionsGroup,
+		Input,
+		Sim1,
+		ControlPanel,
+		ZoneEvent,
+		Alarm,
+		SmartHomeBackup,
+		SmartHomeMain,
+		ZoneSensor,
+		WireOutput,
+		Information
 	}
 }

@@ -632,7 +632,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             var events = new List<MonitoringEventModelBase>();
             events.Add(new CpxMonitoringEventModel
             {
-                Name = StripMarks(Resource.MonitorEventEvent_INPUT_POWER_FAILURE, true),
+                Name = Resource.MonitorEventEvent_INPUT_POWER_FAILURE.StripMarks(true),
                 DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerFailure, 8),
                 IsSmsNotificationEvent = false,
                 IsGroupEvent = true,
@@ -645,7 +645,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             var events = new List<MonitoringEventModelBase>();
             events.Add(new CpxMonitoringEventModel
             {
-                Name = StripMarks(Resource.MonitorEventEvent_INPUT_POWER_RESTORE, true),
+                Name = Resource.MonitorEventEvent_INPUT_POWER_RESTORE.StripMarks(true),
                 DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputPowerRestore, 8),
                 IsSmsNotificationEvent = false,
                 IsGroupEvent = true,
@@ -695,7 +695,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             var events = new List<MonitoringEventModelBase>();
             events.Add(new CpxMonitoringEventModel
             {
-                Name = StripMarks(Resource.MonitorEventEvent_INPUT_LOST, true),
+                Name = Resource.MonitorEventEvent_INPUT_LOST.StripMarks(true),
                 DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputLost, 8),
                 IsSmsNotificationEvent = false,
                 IsGroupEvent = true,
@@ -708,7 +708,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             var events = new List<MonitoringEventModelBase>();
             events.Add(new CpxMonitoringEventModel
             {
-                Name = StripMarks(Resource.MonitorEventEvent_INPUT_RESTORE, true),
+                Name = Resource.MonitorEventEvent_INPUT_RESTORE.StripMarks(true),
                 DeviceEvent = new MonitoringEventBase(MonitoringEventType.InputRestore, 8),
                 IsSmsNotificationEvent = false,
                 IsGroupEvent = true,

@@ -1,0 +1,8 @@
+namespace GaltaLio.Domain.Monitoring.MonitoringEvent
+{
+    // Values are not given anywhere in the sources; numbered in order of first use.
+    public enum LockFacilityType
+    {
+        SMSLimit = 0
+    }
+}
