@@ -1,114 +1,48 @@
-Imports System.Diagnostics
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
-Imports Microsoft.Win32
 Imports GaltaLio.Protocol
 
-''' <summary>
-''' The stand-in (stubs/GatewayStandIn) and the main window on its own thread with a message loop,
-''' as the other tests against the stand-in use them (until their shared fixture is in); on
-''' 127.0.8.x with subnet 255.255.255.0, apart from other runs of the program on this machine.
-''' </summary>
-Public Class SettingsWindow
-    Implements IDisposable
+Public Class SettingsTests
+    Implements IClassFixture(Of GatewayFixture)
 
-    Private Shared uiThread As Thread
-    Private Shared mainWindow As GaltaLio.Mainform
-    Private ReadOnly standIn As Process
+    Private ReadOnly fx As GatewayFixture
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "settings-" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New()
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", "127.0.8.1")
-        Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.255.255.0")
-        standIn = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe") & """ --base 127.0.8.2") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
-        standIn.StandardOutput.ReadLine()
-        If uiThread Is Nothing Then
-            Dim ready As New ManualResetEvent(False)
-            uiThread = New Thread(Sub()
-                                      mainWindow = GaltaLio.My.MyProject.Forms.Mainform
-                                      mainWindow.Show()
-                                      ready.Set()
-                                      Application.Run()
-                                  End Sub) With {.IsBackground = True}
-            uiThread.SetApartmentState(ApartmentState.STA)
-            uiThread.Start()
-            ready.WaitOne()
-        Else
-            Ui(Sub() mainWindow.Show())
-        End If
+    Public Sub New(fx As GatewayFixture)
+        Me.fx = fx
+        Directory.CreateDirectory(dir)
     End Sub
-
-    Public ReadOnly Property Form As GaltaLio.Mainform
-        Get
-            Return mainWindow
-        End Get
-    End Property
-
-    Public Function Ui(Of T)(f As Func(Of T)) As T
-        Return CType(mainWindow.Invoke(f), T)
-    End Function
-
-    Public Sub Ui(a As Action)
-        mainWindow.Invoke(a)
-    End Sub
-
-    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 10) As Boolean
-        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
-        Do
-            If Ui(condition) Then Return True
-            Thread.Sleep(100)
-        Loop While DateTime.Now < until
-        Return False
-    End Function
 
     ''' <summary>Selects the device's node (child n, or the device itself for -1) once its reply is in.</summary>
-    Public Function Open(ip As String, n As Integer) As TreeNode
+    Private Function Open(ip As String, n As Integer) As TreeNode
         Dim polls As Integer = 0
-        Assert.True(WaitFor(Function()
-                                If Form.TreeView1.Nodes.Find(ip, False).Length = 1 Then Return True
+        Assert.True(fx.WaitFor(Function()
+                                If fx.Form.TreeView1.Nodes.Find(ip, False).Length = 1 Then Return True
                                 If polls Mod 50 = 0 Then
                                     ' All types and locations (a changed location can leave a filter set).
-                                    If Form.Dev_Choice.Items.Count > 0 Then Form.Dev_Choice.SelectedIndex = 0
-                                    If Form.CB_Dev_Ort.Items.Count > 0 Then Form.CB_Dev_Ort.SelectedIndex = 0
-                                    Form.Button_new.PerformClick()
+                                    If fx.Form.Dev_Choice.Items.Count > 0 Then fx.Form.Dev_Choice.SelectedIndex = 0
+                                    If fx.Form.CB_Dev_Ort.Items.Count > 0 Then fx.Form.CB_Dev_Ort.SelectedIndex = 0
+                                    fx.Form.Button_new.PerformClick()
                                 End If
                                 polls += 1
                                 Return False
                             End Function, 30))
-        Dim root As TreeNode = Ui(Function() Form.TreeView1.Nodes.Find(ip, False)(0))
-        Ui(Sub() Form.TreeView1.SelectedNode = root)
+        Dim root As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find(ip, False)(0))
+        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root)
         If n < 0 Then Return root
         ' The family reply makes its node once the extended one has; selecting again polls again.
         Dim tries As Integer = 0
-        Assert.True(WaitFor(Function()
+        Assert.True(fx.WaitFor(Function()
                                 If root.Nodes.Count > n AndAlso root.Nodes(n).Tag IsNot Nothing Then Return True
                                 tries += 1
-                                If tries Mod 10 = 0 Then Form.TreeView1.SelectedNode = Nothing : Form.TreeView1.SelectedNode = root
+                                If tries Mod 10 = 0 Then fx.Form.TreeView1.SelectedNode = Nothing : fx.Form.TreeView1.SelectedNode = root
                                 Return False
                             End Function, 20))
-        Ui(Sub() Form.TreeView1.SelectedNode = root.Nodes(n))
+        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = root.Nodes(n))
         Return root.Nodes(n)
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Ui(Sub() mainWindow.Hide())
-        standIn.StandardInput.Close()
-        standIn.WaitForExit(5000)
-    End Sub
-End Class
-
-Public Class SettingsTests
-    Implements IClassFixture(Of SettingsWindow)
-
-    Private ReadOnly fx As SettingsWindow
-    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "settings-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New(fx As SettingsWindow)
-        Me.fx = fx
-        Directory.CreateDirectory(dir)
-    End Sub
 
     ''' <summary>A grid row of obj: by property name, or by descriptor class name.</summary>
     Private Function Row(obj As Object, name As String) As PropertyDescriptor
@@ -164,36 +98,36 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub ChangedSettingOfEachFamilyReachesTheDeviceAndComesBack()
-        Dim art As TreeNode = fx.Open("127.000.008.002", -1)
+        Dim art As TreeNode = Open("127.000.000.002", -1)
         Assert.Equal("Stage", SendAndRefresh(art, "Standort", "Stage"))
-        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
+        Dim dal As TreeNode = Open("127.000.000.003", 0)
         Assert.Equal(7, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", 7))
-        Dim dimmer As TreeNode = fx.Open("127.000.008.004", 1)
+        Dim dimmer As TreeNode = Open("127.000.000.004", 1)
         Assert.Equal(70, SendAndRefresh(dimmer, "SyncTime", 70))
         ' The setter refuses what the device cannot take; the value stays.
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() fx.Ui(Sub() Row(dimmer.Tag, "SyncTime").SetValue(dimmer.Tag, 200)))
         Assert.IsType(Of ArgumentOutOfRangeException)(If(ex.InnerException, ex))
         Assert.Equal(70, Value("SyncTime"))
-        Dim mprm As TreeNode = fx.Open("127.000.008.005", 1)
+        Dim mprm As TreeNode = Open("127.000.000.005", 1)
         Assert.Equal(onoff._on, SendAndRefresh(mprm, "RDM Enable", onoff._on, "Descriptor_RMPort"))
-        Dim rc As TreeNode = fx.Open("127.000.008.006", 1)
+        Dim rc As TreeNode = Open("127.000.000.006", 1)
         Assert.Equal(CByte(5), SendAndRefresh(rc, "Master_Address", CByte(5)))
     End Sub
 
     <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
-        Dim dal As TreeNode = fx.Open("127.000.008.003", 0)
+        Dim dal As TreeNode = Open("127.000.000.003", 0)
         Dim timeout As Integer = Value("Descriptor_Net_Timeout_MGRC")
-        Dim root As TreeNode = fx.Open("127.000.008.003", -1)
+        Dim root As TreeNode = Open("127.000.000.003", -1)
         Dim place As String = Value("Standort")
         Answer(file)
         Handler("Btn_save_Click", root)
         Assert.Contains("<DALDARELReply", IO.File.ReadAllText(file))
         Assert.Equal("Elsewhere", SendAndRefresh(root, "Standort", "Elsewhere"))
-        fx.Open("127.000.008.003", 0)
+        Open("127.000.000.003", 0)
         Assert.Equal(timeout + 2, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", timeout + 2))
-        root = fx.Open("127.000.008.003", -1)
+        root = Open("127.000.000.003", -1)
         Answer(file)
         Handler("Btn_Restore_Click", root)
         Dim ok As Boolean = fx.WaitFor(Function() root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout, 20)
@@ -202,15 +136,15 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub SnapshotAndAutoCsvWriteAFilePerDevice()
-        fx.Open("127.000.008.004", 1)
+        Open("127.000.000.004", 1)
         fx.Ui(Sub() fx.Form.akt_snap_path = dir)
         fx.Ui(Sub() fx.Form.SnapshotToolStripMenuItem.PerformClick())
-        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).xml"))
-        Assert.Contains("<DimReply_127_0_8_4", xml)
+        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.000.004).xml"))
+        Assert.Contains("<DimReply_127_0_0_4", xml)
         Assert.Null(fx.Form.akt_snap_path)
         fx.Ui(Sub() fx.Form.akt_snap_path = dir)
         fx.Ui(Sub() fx.Form.AutoCSVToolStripMenuItem.PerformClick())
-        Assert.Contains("127.0.8.4", IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.008.004).csv")))
+        Assert.Contains("127.0.0.4", IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.000.004).csv")))
     End Sub
 
     <Fact>
@@ -230,10 +164,10 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub DeviceListSavedAndLoadedAgain()
-        fx.Open("127.000.008.003", 0)
-        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.008.")).Select(Function(n) n.Text))
+        Open("127.000.000.003", 0)
+        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.000.")).Select(Function(n) n.Text))
         Dim before As String = fx.Ui(mine)
-        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find("127.000.008.003", False).Single().Tag.Standort)
+        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find("127.000.000.003", False).Single().Tag.Standort)
         Dim file As String = Path.Combine(dir, "devices.bin")
         Answer(file)
         fx.Ui(Sub() fx.Form.GerätelisteSpeichernToolStripMenuItem.PerformClick())
@@ -242,7 +176,7 @@ Public Class SettingsTests
         Answer(file)
         fx.Ui(Sub() fx.Form.GerätelisteEinlesenToolStripMenuItem.PerformClick())
         Assert.Equal(before, fx.Ui(mine))
-        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.008.003")))
+        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.000.003")))
         Assert.Equal(place, CType(gate.Tag, ArtReply).Standort)
         Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
     End Sub
