@@ -39,7 +39,8 @@ Public Class Gateway
     Private ReadOnly Pollers As New Dictionary(Of IPAddress, DateTime)
     Private InputSeq As Byte, InputSent As DateTime
     Private PollCount As Integer, Starts As Integer = 1
-    Private BootTime As DateTime = DateTime.Now, ResetUntil As DateTime, ClockOffset As TimeSpan
+    Private BootTime As DateTime = DateTime.Now, ResetUntil As DateTime
+    Private ClockOffset As TimeSpan = New DateTime(2000, 1, 1) - DateTime.Now   ' the clock runs from 2000-01-01 until a time sync
     Private LastMessage As String = ""
     Private ReadOnly Events As New List(Of String)
     Private FwBuf As MemoryStream, FwType As Integer, FwBlock As Integer, FwWords As Integer
@@ -50,7 +51,9 @@ Public Class Gateway
         Me.Ip = ip
         Oem = Kinds(kind)(0)
         Revision = Kinds(kind)(1)
-        Mac = New Byte() {2, &H4C, &H53, 0, CByte(kind), ip.GetAddressBytes()(3)}
+        ' The third address byte too: stand-ins on other 127.0.n nets of this machine, which the
+        ' program also finds, must not share MACs (the program matches state replies by MAC).
+        Mac = New Byte() {2, &H4C, &H53, ip.GetAddressBytes()(2), CByte(kind), ip.GetAddressBytes()(3)}
         VerL = CByte(10 + kind)
         Build = 300 + kind
         SwVersion = "V" & VerH & "." & VerL
