@@ -98,36 +98,36 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub ChangedSettingOfEachFamilyReachesTheDeviceAndComesBack()
-        Dim art As TreeNode = Open("127.000.000.002", -1)
+        Dim art As TreeNode = Open(GatewayFixture.Key(2), -1)
         Assert.Equal("Stage", SendAndRefresh(art, "Standort", "Stage"))
-        Dim dal As TreeNode = Open("127.000.000.003", 0)
+        Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
         Assert.Equal(7, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", 7))
-        Dim dimmer As TreeNode = Open("127.000.000.004", 1)
+        Dim dimmer As TreeNode = Open(GatewayFixture.Key(4), 1)
         Assert.Equal(70, SendAndRefresh(dimmer, "SyncTime", 70))
         ' The setter refuses what the device cannot take; the value stays.
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() fx.Ui(Sub() Row(dimmer.Tag, "SyncTime").SetValue(dimmer.Tag, 200)))
         Assert.IsType(Of ArgumentOutOfRangeException)(If(ex.InnerException, ex))
         Assert.Equal(70, Value("SyncTime"))
-        Dim mprm As TreeNode = Open("127.000.000.005", 1)
+        Dim mprm As TreeNode = Open(GatewayFixture.Key(5), 1)
         Assert.Equal(onoff._on, SendAndRefresh(mprm, "RDM Enable", onoff._on, "Descriptor_RMPort"))
-        Dim rc As TreeNode = Open("127.000.000.006", 1)
+        Dim rc As TreeNode = Open(GatewayFixture.Key(6), 1)
         Assert.Equal(CByte(5), SendAndRefresh(rc, "Master_Address", CByte(5)))
     End Sub
 
     <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
-        Dim dal As TreeNode = Open("127.000.000.003", 0)
+        Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
         Dim timeout As Integer = Value("Descriptor_Net_Timeout_MGRC")
-        Dim root As TreeNode = Open("127.000.000.003", -1)
+        Dim root As TreeNode = Open(GatewayFixture.Key(3), -1)
         Dim place As String = Value("Standort")
         Answer(file)
         Handler("Btn_save_Click", root)
         Assert.Contains("<DALDARELReply", IO.File.ReadAllText(file))
         Assert.Equal("Elsewhere", SendAndRefresh(root, "Standort", "Elsewhere"))
-        Open("127.000.000.003", 0)
+        Open(GatewayFixture.Key(3), 0)
         Assert.Equal(timeout + 2, SendAndRefresh(dal, "Descriptor_Net_Timeout_MGRC", timeout + 2))
-        root = Open("127.000.000.003", -1)
+        root = Open(GatewayFixture.Key(3), -1)
         Answer(file)
         Handler("Btn_Restore_Click", root)
         Dim ok As Boolean = fx.WaitFor(Function() root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout, 20)
@@ -136,15 +136,15 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub SnapshotAndAutoCsvWriteAFilePerDevice()
-        Open("127.000.000.004", 1)
+        Open(GatewayFixture.Key(4), 1)
         fx.Ui(Sub() fx.Form.akt_snap_path = dir)
         fx.Ui(Sub() fx.Form.SnapshotToolStripMenuItem.PerformClick())
-        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.000.004).xml"))
-        Assert.Contains("<DimReply_127_0_0_4", xml)
+        Dim xml As String = IO.File.ReadAllText(Path.Combine(dir, "PowerDim (" & GatewayFixture.Key(4) & ").xml"))
+        Assert.Contains("<DimReply_" & GatewayFixture.Ip(4).Replace(".", "_"), xml)
         Assert.Null(fx.Form.akt_snap_path)
         fx.Ui(Sub() fx.Form.akt_snap_path = dir)
         fx.Ui(Sub() fx.Form.AutoCSVToolStripMenuItem.PerformClick())
-        Assert.Contains("127.0.0.4", IO.File.ReadAllText(Path.Combine(dir, "PowerDim (127.000.000.004).csv")))
+        Assert.Contains(GatewayFixture.Ip(4), IO.File.ReadAllText(Path.Combine(dir, "PowerDim (" & GatewayFixture.Key(4) & ").csv")))
     End Sub
 
     <Fact>
@@ -164,10 +164,10 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub DeviceListSavedAndLoadedAgain()
-        Open("127.000.000.003", 0)
-        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("127.000.000.")).Select(Function(n) n.Text))
+        Open(GatewayFixture.Key(3), 0)
+        Dim mine As Func(Of String) = Function() String.Join("|", fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith(GatewayFixture.Key(0).Remove(12))).Select(Function(n) n.Text))
         Dim before As String = fx.Ui(mine)
-        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find("127.000.000.003", False).Single().Tag.Standort)
+        Dim place As String = fx.Ui(Function() fx.Form.TreeView1.Nodes.Find(GatewayFixture.Key(3), False).Single().Tag.Standort)
         Dim file As String = Path.Combine(dir, "devices.bin")
         Answer(file)
         fx.Ui(Sub() fx.Form.GerätelisteSpeichernToolStripMenuItem.PerformClick())
@@ -176,7 +176,7 @@ Public Class SettingsTests
         Answer(file)
         fx.Ui(Sub() fx.Form.GerätelisteEinlesenToolStripMenuItem.PerformClick())
         Assert.Equal(before, fx.Ui(mine))
-        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("127.000.000.003")))
+        Dim gate As TreeNode = fx.Ui(Function() fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith(GatewayFixture.Key(3))))
         Assert.Equal(place, CType(gate.Tag, ArtReply).Standort)
         Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
     End Sub
