@@ -4,3 +4,4 @@ namespace GaltaLio.Logs { internal static class NamespaceMarker { } }
 namespace GaltaLio.ResourceData { internal static class NamespaceMarker { } }
 namespace GaltaLio.Models.RequestsAndResponses.Responses { internal static class NamespaceMarker { } }
 namespace GaltaLio.Domain.Device.WirelessModule { internal static class NamespaceMarker { } }
+namespace VALNOTEC.Config.Two.Desktop.Controls { internal static class NamespaceMarker { } }

@@ -33,7 +33,7 @@ namespace VALNOTEC.Config.Two.Desktop.Views
         private async Task AskStopEventListening(CancelEventArgs e)
         {
             var nav = Mvx.IoCProvider.Resolve<IMvxNavigationService>();
-            var vm = DialogAssistant.AskUser(DialogType.BTNoYes, hostModel: ViewModel);
+            var vm = DialogAssistant.AskUser(DialogType.BTNoYes, viewModel: ViewModel);
 
             if (await nav.Navigate<DialogResult>(vm) == BrabeTia.MvvmApp.Utils.DialogResult.No)
             {
