@@ -124,20 +124,10 @@ namespace Core.Tests
                 ioc.RegisterSingleton<IInformationSerialPortAdapter>(new ClosedPort());
                 ioc.RegisterType<ISerialPortChecker, SerialPortChecker>();
                 ioc.RegisterType<IMvxNativeVisibility, WpfVisibility>();
-                ioc.RegisterSingleton<IEventMonitoringService>(() => DispatchProxy.Create<IEventMonitoringService, NoEventMonitoring>());
                 ioc.RegisterSingleton<IMvxViewPresenter>(this);
                 ioc.Resolve<ILoggerService>().Prepare();
                 return new VALNOTEC.Config.Two.Core.App();
             }
-        }
-
-        /// <summary>
-        /// 007's EventMonitoringService is still outside the build (its event factories need enum members nothing
-        /// defines); ConfigurationService takes one, but the start calls none of it.
-        /// </summary>
-        public class NoEventMonitoring : DispatchProxy
-        {
-            protected override object Invoke(MethodInfo method, object[] args) => throw new System.NotSupportedException(method.Name);
         }
 
         [Fact]

@@ -19,9 +19,8 @@ using Xunit;
 
 namespace Core.Tests
 {
-    // New, save and open run through the program's services as App.cs joins them. IEventMonitoringService
-    // (007's EventMonitoringService) is still out of the build, so the steps after the device is set in
-    // memory (events, observable device) are not reached here.
+    // New, save and open run through the program's services as App.cs joins them, up to the device set in
+    // memory; the steps after it (events, observable device) are not covered here.
     public class ConfigurationFileTests
     {
         private readonly IDataContext _context;

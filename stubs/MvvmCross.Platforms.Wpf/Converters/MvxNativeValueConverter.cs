@@ -28,5 +28,7 @@ namespace MvvmCross.Platforms.Wpf.Converters
         public MvxNativeValueConverter() : base(new T())
         {
         }
+
+        protected new T Wrapped => (T)base.Wrapped;
     }
 }
