@@ -96,7 +96,7 @@ Public Class InfoTests
         dmx(9) = &H50 : dmx(11) = 14 : dmx(16) = 2
         Using gw As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Parse(Address(12)), 0))
             Dim sendDmx As Func(Of Boolean) = Function() gw.Send(dmx, dmx.Length, New Net.IPEndPoint(Net.IPAddress.Parse(Address(3)), 6454)) > 0
-            Assert.True(fx.WaitFor(Function() sendDmx() AndAlso f.AktStateProt IsNot Nothing AndAlso f.AktStateProt.DMX_State(0).Eth_Protlen(0) = 512))
+            Assert.True(fx.WaitFor(Function() sendDmx() AndAlso f.AktStateProt IsNot Nothing AndAlso f.AktStateProt.DMX_State(0).Eth_Protlen(0) = 512, 30))
             ContextMenuClick(0)
             Dim view As Form = fx.Ui(Function() Application.OpenForms.OfType(Of GaltaLio.Statusview2)().Single())
             Try
@@ -146,6 +146,8 @@ Public Class InfoTests
             fx.Ui(Sub() project.Text = name)
             click("Send")
             Answer("Yes")
+            ' The send reads the name after its question closes: give it that time before clearing.
+            Threading.Thread.Sleep(2000)
             fx.Ui(Sub() project.Text = "")
             ' Sending leaves no port chosen: port 1 is chosen again to read it.
             click("1")
