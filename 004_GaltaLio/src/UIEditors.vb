@@ -8,18 +8,11 @@ Imports GaltaLio.Protocol
 ''' RCParameterEditor) draw themselves onto the main form: the editor opens the panel and keeps
 ''' the messages running until the panel reports ready, then hands the changed object back.
 ''' </summary>
-Public Class PasswordUIEditor
+Public MustInherit Class PanelUIEditor
     Inherits UITypeEditor
 
     Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
         Return UITypeEditorEditStyle.Modal
-    End Function
-
-    Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
-        Dim ed As New PasswordEditor(CType(value, PasswordConfig))
-        ed.paint(New String() {My.Resources.Strings.Str_Altes_Passwort, My.Resources.Strings.Str_Neues_Passwort, My.Resources.Strings.Str_Neues_Passwort_wiederholen})
-        WaitReady(AddressOf ed.ready)
-        Return value
     End Function
 
     ''' <summary>
@@ -33,64 +26,59 @@ Public Class PasswordUIEditor
     End Sub
 End Class
 
-Public Class TimeUnitUIEditor
-    Inherits UITypeEditor
+Public Class PasswordUIEditor
+    Inherits PanelUIEditor
 
-    Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
-        Return UITypeEditorEditStyle.Modal
+    Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
+        Dim ed As New PasswordEditor(CType(value, PasswordConfig))
+        ed.paint(New String() {My.Resources.Strings.Str_Altes_Passwort, My.Resources.Strings.Str_Neues_Passwort, My.Resources.Strings.Str_Neues_Passwort_wiederholen})
+        WaitReady(AddressOf ed.ready)
+        Return value
     End Function
+End Class
+
+Public Class TimeUnitUIEditor
+    Inherits PanelUIEditor
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         Dim ed As New TimeUnitEditor(CType(value, TimeUnitConfig))
         ed.paint(New String() {})
-        PasswordUIEditor.WaitReady(AddressOf ed.ready)
+        WaitReady(AddressOf ed.ready)
         Return value
     End Function
 End Class
 
 Public Class TimeUnitUIEditor2
-    Inherits UITypeEditor
-
-    Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
-        Return UITypeEditorEditStyle.Modal
-    End Function
+    Inherits PanelUIEditor
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         Dim ed As New TimeUnitEditor2(CType(value, TimeUnitConfig2))
         ed.paint(New String() {})
-        PasswordUIEditor.WaitReady(AddressOf ed.ready)
+        WaitReady(AddressOf ed.ready)
         Return value
     End Function
 End Class
 
 Public Class TimeUnitUIEditor3
-    Inherits UITypeEditor
-
-    Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
-        Return UITypeEditorEditStyle.Modal
-    End Function
+    Inherits PanelUIEditor
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         Dim ed As New TimeUnitEditor3(CType(value, TimeUnitConfig3))
         ed.paint(New String() {})
-        PasswordUIEditor.WaitReady(AddressOf ed.ready)
+        WaitReady(AddressOf ed.ready)
         Return value
     End Function
 End Class
 
 Public Class RCParameterUIEditor
-    Inherits UITypeEditor
-
-    Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
-        Return UITypeEditorEditStyle.Modal
-    End Function
+    Inherits PanelUIEditor
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         Dim ed As New RCParameterEditor(CType(value, RCParameterConfig))
         Dim descr As String = String.Empty
         If context IsNot Nothing AndAlso context.PropertyDescriptor IsNot Nothing Then descr = context.PropertyDescriptor.Description
         ed.paint(descr)
-        PasswordUIEditor.WaitReady(AddressOf ed.ready)
+        WaitReady(AddressOf ed.ready)
         Return value
     End Function
 End Class
