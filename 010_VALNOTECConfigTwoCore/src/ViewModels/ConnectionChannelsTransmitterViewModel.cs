@@ -81,6 +81,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         _selectedChannels.Count(e => e.Type == channelType) <= 0)
                     {
                         var param = GetChannelParam(config, channelType);
+                        // A type with no priority parameter (Cs14) has nothing to clear.
+                        if (param == null)
+                            continue;
                         // A priority of 0 marks a channel as unused; every type in AllChannelTypes
                         // that is not selected gets it, and when nothing is selected all of them
                         // do.

@@ -106,6 +106,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     if (_selectedChannels == null || _selectedChannels.Count(e => e.Type == channelType) == 0)
                     {
                         var param = GetChannelParam(config, channelType);
+                        // A type with no priority parameter (Cs14) has nothing to clear.
+                        if (param == null)
+                            continue;
                         param.Value = 0;
                         _memoryMapService.SetParam(config, param);
                     }

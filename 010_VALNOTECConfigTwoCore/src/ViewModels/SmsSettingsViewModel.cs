@@ -231,6 +231,66 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		#endregion
 	
 		#region Constructors
+		public SmsSettingsViewModel(IMemoryMapService memoryMapService, IDataContext context)
+		{
+			_memoryMapService = memoryMapService;
+			_context = context;
+			_monitoringHelper = new MonitoringHelper(_context.ObservableDevice);
+			_comboBoxesWithActions = new List<ComboBoxListItemModel>();
+			Title = Resource.SmsSettings;
+
+			OptionsGroup = new GroupListItemModel { Text = Resource.SmsSettings };
+			SmsEventsGroup = new GroupListItemModel { Text = Resource.CustomSmsMessages };
+			ValidityPeriodGroup = new GroupListItemModel { Text = Resource.ValidityPeriodOfOutgoingSmsMessages };
+			LimitsGroup = new GroupListItemModel { Text = Resource.Limits };
+
+			_isCallBeforeSendingSms = new CheckableListItemModel { Text = Resource.CallBeforeSendingSms };
+			_isRemoveUnsentSms = new CheckableListItemModel { Text = Resource.RemoveUnsentSmsMessagesOnPartitionDisarming };
+			_restrictionKind = new ComboBoxListItemModel
+			{
+				Text = Resource.AcceptSMSCommands,
+				ComboBoxItems = Enum.GetValues(typeof(RestrictionKind)).Cast<object>().ToList()
+			};
+			var periods = Enum.GetValues(typeof(SmsPeriodType)).Cast<object>().ToList();
+			_testsSentToServerPeriodically = new ComboBoxListItemModel { Text = Resource.TestsSentToServerPeriodically, ComboBoxItems = periods };
+			_eventsSentToServerPeriod = new ComboBoxListItemModel { Text = Resource.EventsSentToServer, ComboBoxItems = periods };
+			_eventsSentToUserPeriod = new ComboBoxListItemModel { Text = Resource.EventsSentToUser, ComboBoxItems = periods };
+			_answersForSMSCommandsPeriod = new ComboBoxListItemModel { Text = Resource.AnswersForSMSCommands, ComboBoxItems = periods };
+
+			_isLimits = new CheckableListItemModel { Text = Resource.Active };
+			_maxQuantity = new SliderListItemModel { Text = Resource.MaximumQuantity, Min = 1, Max = 100 };
+			_counterReset = new ComboBoxTimeItemModel
+			{
+				Text = Resource.CounterReset,
+				ComboBoxItems = new List<object>
+				{
+					TimeElement.HOUR_1,
+					TimeElement.HOUR_2,
+					TimeElement.HOUR_3,
+					TimeElement.HOUR_6,
+					TimeElement.HOUR_12,
+					TimeElement.HOUR_24,
+					TimeElement.CUSTOM
+				},
+				CustomValueSelector = new NumericListItemModel
+				{
+					Text = Resource.CounterReset,
+					Min = 1,
+					Max = ushort.MaxValue,
+					Sufix = Resource.UnitMinuteSufix
+				},
+				CustomValueType = TimeValue.TimeType.MIN
+			};
+			_isCyclicTestsSendToServer = new CheckableListItemModel { Text = Resource.TestsSentToServerPeriodically };
+			_isEventsSentToServer = new CheckableListItemModel { Text = Resource.EventsSentToServer };
+			_isEventsSentToUser = new CheckableListItemModel { Text = Resource.EventsSentToUser };
+			_isAnswersForSMSCommands = new CheckableListItemModel { Text = Resource.AnswersForSMSCommands };
+
+			InitializeGroups();
+			_subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
+			_subscriptionTokens.Add(_messenger.Subscribe<SearchMessage>(Search));
+		}
+
 		private void InitializeCollections()
 		{
 			SmsForwards = new ObservableCollection<SmsForwardModel>();
