@@ -7,6 +7,7 @@ using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Models.MenuModels;
 using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Domain.Device;
+using GaltaLio.Models;
 using GaltaLio.Resources;
 using MvvmCross;
 using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
@@ -31,6 +32,18 @@ namespace Core.Tests
         public SettingsPagesTests(ITestOutputHelper o) { _out = o; }
 
         public void Dispose() => File.Delete(_file);
+
+        // The connection channels dialog of the left menu: the chosen channels ticked and saved.
+        private void SelectChannels(params string[] channels)
+        {
+            var node = _main.LeftMenuTabs.OfType<MenuNodeModel>().First(m => m.Content is ConnectionChannelsBaseViewModel);
+            _main.SetContentCommand(node);
+            var dialog = (ConnectionChannelsBaseViewModel)node.Content;
+            Appear(dialog);
+            foreach (var channel in channels)
+                dialog.ChannelsGroup.Items.OfType<CheckableListItemModel>().Single(i => i.Text == channel).Checked = true;
+            dialog.SaveCommand();
+        }
 
         // The save dialog: the user picks the test's file.
         private class SaveTo : IWindowsDialogService
@@ -60,14 +73,16 @@ namespace Core.Tests
         }
 
         // Chooses the page in the left menu; the page is queued to write its fields when it is left or saved.
-        private T Open<T>() where T : BaseViewModel
+        private T Open<T>() where T : BaseViewModel => (T)Open(typeof(T));
+
+        private BaseViewModel Open(Type pageType)
         {
-            var item = _main.LeftMenuTabs.OfType<MenuItemBaseModel>().First(m => m.Content is T);
+            var item = _main.LeftMenuTabs.OfType<MenuItemModel>().First(m => pageType.IsInstanceOfType(m.Content));
             _main.LeftMenuSelectedItem = item;
             var queue = (Queue<IContextUpdater>)typeof(MainViewModel).GetField("_updateQueue", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(_main);
             WindowHelper.WaitUntil(() => queue.Contains(item.Content as IContextUpdater), 10);
             Appear(item.Content);
-            return (T)item.Content;
+            return item.Content;
         }
 
         // The Save menu entry (Save As), with the file dialog answered.
@@ -79,22 +94,98 @@ namespace Core.Tests
         }
 
         // Open: the saved file loaded through ConfigurationService, which builds the left menu anew.
-        private T Reopen<T>() where T : BaseViewModel
+        private T Reopen<T>() where T : BaseViewModel => (T)Reopen(typeof(T));
+
+        private BaseViewModel Reopen(Type pageType)
         {
             Assert.True(Mvx.IoCProvider.Resolve<IConfigurationService>().LoadConfiguration(File.ReadAllBytes(_file), false, null, false).Result);
-            return (T)_main.LeftMenuTabs.First(m => m.Content is T).Content;
+            return _main.LeftMenuTabs.Select(m => m.Content).First(pageType.IsInstanceOfType);
         }
 
-        // The page's list item shown under the given text.
-        private static TItem Item<TItem>(BaseViewModel page, string text) where TItem : ListItemModel
+        // The page's first visible list item shown under the given text (in the given group).
+        private static TItem Item<TItem>(BaseViewModel page, string text, string group = null) where TItem : ListItemModel
         {
-            var groups = page.GetType().GetProperties().Where(p => typeof(ListItemModel).IsAssignableFrom(p.PropertyType))
+            var groups = page.GetType().GetProperties().Where(p => typeof(ListItemModel).IsAssignableFrom(p.PropertyType) && (group == null || p.Name == group))
                 .Select(p => (ListItemModel)p.GetValue(page)).Where(g => g != null);
-            return All(groups).OfType<TItem>().First(i => i.Text == text);
+            return All(groups).OfType<TItem>().First(i => i.Text == text && i.IsVisible && (i is CheckableListItemModel || i is ComboBoxListItemModel || i is ComboBoxTimeItemModel || i is SliderListItemModel || i is NumericListItemModel || i is TextListItemModel));
         }
 
-        private static IEnumerable<ListItemModel> All(IEnumerable<ListItemModel> items) =>
-            items.SelectMany(i => new[] { i }.Concat(All(i.Items ?? new List<ListItemModel>())));
+        private static string Text(string resourceName) => (string)typeof(Resource).GetProperty(resourceName)?.GetValue(null) ?? resourceName;
+
+        // What the user does on an item: a box toggled, another choice picked, another number or the given text entered.
+        private static void Change(ListItemModel item, string text)
+        {
+            switch (item)
+            {
+                case CheckableListItemModel box: box.Checked = !box.Checked; break;
+                case ComboBoxListItemModel list: list.SelectedItem = list.ComboBoxItems.First(i => !Equals(i, list.SelectedItem)); break;
+                case ComboBoxTimeItemModel time: time.SelectedItem = time.ComboBoxItems.First(i => !Equals(i, time.SelectedItem) && !Equals(i, TimeElement.CUSTOM)); break;
+                case SliderListItemModel slider: slider.Value = slider.Value == slider.Min ? slider.Max : slider.Min; break;
+                case NumericListItemModel number: number.Value = number.Value == number.Min ? number.Max : number.Min; break;
+                case TextListItemModel field: field.Value = text; break;
+            }
+        }
+
+        private static object Shown(ListItemModel item) => item switch
+        {
+            CheckableListItemModel box => box.Checked,
+            ComboBoxListItemModel list => list.SelectedItem,
+            ComboBoxTimeItemModel time => time.SelectedItem,
+            SliderListItemModel slider => slider.Value,
+            NumericListItemModel number => number.Value,
+            TextListItemModel field => field.Value,
+            _ => null
+        };
+
+        private static IEnumerable<ListItemModel> All(IEnumerable<ListItemModel> items, HashSet<ListItemModel> seen = null)
+        {
+            seen = seen ?? new HashSet<ListItemModel>();
+            foreach (var item in items.Where(seen.Add))
+            {
+                yield return item;
+                foreach (var child in All(item.Items ?? new List<ListItemModel>(), seen))
+                    yield return child;
+            }
+        }
+
+        // One page of each family on a panel type that shows it: the item changed on the page is shown changed
+        // on the page built for the saved and reopened file.
+        [Theory]
+        [InlineData(DeviceType.CPX230NWB, typeof(SmsSettingsViewModel), null, "OptionsGroup", nameof(Resource.CallBeforeSendingSms), null)]
+        [InlineData(DeviceType.CPX200NB, typeof(SmsSettingsViewModel), null, "ValidityPeriodGroup", nameof(Resource.EventsSentToUser), null)]
+        [InlineData(DeviceType.CPX300W, typeof(TcpIpMonitoringViewModel), null, "EventsGroup", "Input arm", null)]
+        [InlineData(DeviceType.CPX200NB, typeof(SmsMonitoringViewModel), null, "EventsGroup", "Input tamper", null)]
+        [InlineData(DeviceType.CPX230NWB, typeof(EventsModifiersViewModel), null, "SendWithAllTestsGroup", nameof(Resource.SignalQuality), null)]
+        [InlineData(DeviceType.CPX300W, typeof(EthernetViewModel), nameof(Resource.Ethernet), "ConnectionGroup", nameof(Resource.TestEventsPeriod), null)]
+        [InlineData(DeviceType.CPX300W, typeof(WifiViewModel), nameof(Resource.Wifi), "ConnectionGroup", nameof(Resource.IntervalBetweenSubsequentConnectionAttempts), null)]
+        [InlineData(DeviceType.CPX230NWB, typeof(CellularNetworkViewModel), nameof(Resource.CellularNetwork), "ServersGroup", "APN", "internet.example")]
+        [InlineData(DeviceType.CPX300W, typeof(CellularNetworkViewModel), nameof(Resource.CellularNetwork), "LinkControlGroup", "GPRS watchdog", null)]
+        public void PageChangeIsInTheSavedFile(DeviceType type, Type pageType, string channel, string group, string text, string value)
+        {
+            NewConfiguration(type);
+            if (channel != null)
+                SelectChannels(Text(channel));
+            var page = Open(pageType);
+            if (channel != null)
+            {
+                // A channel page is saved only with its primary server filled in.
+                Change(Item<ListItemModel>(page, Resource.Address, "ServersGroup"), "127.0.0.2");
+                Change(Item<ListItemModel>(page, Resource.Port, "ServersGroup"), "4711");
+            }
+            var item = Item<ListItemModel>(page, Text(text), group);
+            var before = Shown(item);
+            Change(item, value);
+            var changed = Shown(item);
+            Assert.NotEqual(before, changed);
+
+            Assert.True(Save(), "wrong: " + BrabeTia.MvvmApp.Utils.ValidatorAssistant.FirstWrongField?.Text + " " + BrabeTia.MvvmApp.Utils.ValidatorAssistant.FirstWrongModel);
+
+            var opened = Reopen(pageType);
+            Appear(opened);
+            Assert.Equal(changed, Shown(Item<ListItemModel>(opened, Text(text), group)));
+            if (channel != null)
+                Assert.Equal("127.0.0.2", Shown(Item<ListItemModel>(opened, Resource.Address, "ServersGroup")));
+        }
 
         [Fact]
         public void ControlPanelSettingsChangeIsInTheSavedFile()
