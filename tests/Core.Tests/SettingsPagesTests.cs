@@ -5,7 +5,11 @@ using System.Linq;
 using BrabeTia.Desktop.Services;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Models.MenuModels;
+using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
+using GaltaLio.DataContext;
+using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Services;
 using GaltaLio.Domain.Device;
 using GaltaLio.Models;
 using GaltaLio.Resources;
@@ -15,7 +19,6 @@ using VALNOTEC.Config.Two.Core.Utils;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels;
 using Xunit;
-using Xunit.Abstractions;
 
 namespace Core.Tests
 {
@@ -25,11 +28,9 @@ namespace Core.Tests
     [Collection("Process container")]
     public class SettingsPagesTests : IDisposable
     {
-        private readonly ITestOutputHelper _out;
         private readonly string _file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cmi");
         private MainViewModel _main;
-
-        public SettingsPagesTests(ITestOutputHelper o) { _out = o; }
+        private HeadlessSetup _setup;
 
         public void Dispose() => File.Delete(_file);
 
@@ -57,9 +58,9 @@ namespace Core.Tests
         // StartViewModel's New: NewConfigurationViewModel.NewConfigurationCommand with the chosen panel.
         private void NewConfiguration(DeviceType type)
         {
-            var setup = HeadlessSetup.StartApp();
+            _setup = HeadlessSetup.StartApp();
             Mvx.IoCProvider.RegisterSingleton<IWindowsDialogService>(new SaveTo(_file));
-            _main = (MainViewModel)setup.Shown.Single();
+            _main = (MainViewModel)_setup.Shown.Single();
             var newConfiguration = _main.RightMenuModelsDevice.OfType<MenuItemModel>().Select(m => m.Content).OfType<NewConfigurationViewModel>().Single();
             newConfiguration.NewConfigurationCommand(newConfiguration.ControlPanels.First(d => d.Type == type));
             Appear((BaseViewModel)_main.LeftMenuSelectedItem.GetType().GetProperty("Content").GetValue(_main.LeftMenuSelectedItem));
@@ -80,7 +81,8 @@ namespace Core.Tests
             var item = _main.LeftMenuTabs.OfType<MenuItemModel>().First(m => pageType.IsInstanceOfType(m.Content));
             _main.LeftMenuSelectedItem = item;
             var queue = (Queue<IContextUpdater>)typeof(MainViewModel).GetField("_updateQueue", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(_main);
-            WindowHelper.WaitUntil(() => queue.Contains(item.Content as IContextUpdater), 10);
+            if (item.Content is IContextUpdater updater)
+                WindowHelper.WaitUntil(() => queue.Contains(updater), 10);
             Appear(item.Content);
             return item.Content;
         }
@@ -107,7 +109,7 @@ namespace Core.Tests
         {
             var groups = page.GetType().GetProperties().Where(p => typeof(ListItemModel).IsAssignableFrom(p.PropertyType) && (group == null || p.Name == group))
                 .Select(p => (ListItemModel)p.GetValue(page)).Where(g => g != null);
-            return All(groups).OfType<TItem>().First(i => i.Text == text && i.IsVisible && (i is CheckableListItemModel || i is ComboBoxListItemModel || i is ComboBoxTimeItemModel || i is SliderListItemModel || i is NumericListItemModel || i is TextListItemModel));
+            return All(groups).OfType<TItem>().First(i => i.Text == text && i.IsVisible && (i is CheckableListItemModel || i is ComboBoxListItemModel || i is ComboBoxTimeItemModel || i is SliderListItemModel || i is NumericListItemModel || i is TextListItemModel || i is PasswordTextListItemModel));
         }
 
         private static string Text(string resourceName) => (string)typeof(Resource).GetProperty(resourceName)?.GetValue(null) ?? resourceName;
@@ -178,7 +180,7 @@ namespace Core.Tests
             var changed = Shown(item);
             Assert.NotEqual(before, changed);
 
-            Assert.True(Save(), "wrong: " + BrabeTia.MvvmApp.Utils.ValidatorAssistant.FirstWrongField?.Text + " " + BrabeTia.MvvmApp.Utils.ValidatorAssistant.FirstWrongModel);
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
 
             var opened = Reopen(pageType);
             Appear(opened);
@@ -203,6 +205,97 @@ namespace Core.Tests
             Assert.NotSame(page, opened);
             Assert.Equal(!was, Item<CheckableListItemModel>(opened, Resource.PremisesArming).Checked);
             Assert.Equal(6, Item<NumericListItemModel>(opened, Resource.AccessCodeLength).Value);
+        }
+
+        // The search box: each page adds what matches, the search view lists it, and choosing a result opens its page.
+        [Fact]
+        public void SearchFindsAnItemOnASettingsPageAndOpensThePage()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            SelectChannels(Resource.Ethernet);
+
+            _main.FilterText = Resource.CallBeforeSendingSms.ToUpper();
+
+            var search = _setup.Shown.OfType<SearchViewModel>().Single();
+            var found = search.SearchedElementsGroups.SelectMany(g => g.SearchedElements).ToList();
+            var element = found.Single(e => e.Item is CheckableListItemModel box && box.Text == Resource.CallBeforeSendingSms);
+            Assert.IsType<SmsSettingsViewModel>(element.ViewModel);
+            search.NavigateToSelectedItemCommand(element);
+            WindowHelper.WaitUntil(() => _main.LeftMenuSelectedItem != null, 10);
+            Assert.Same(element.ViewModel, ((MenuItemModel)_main.LeftMenuSelectedItem).Content);
+            Assert.Same(element, SearchAssistant.SearchedElement);
+
+            // A channel page adds its items only while its channel is chosen.
+            _main.FilterText = Resource.Address;
+            search = _setup.Shown.OfType<SearchViewModel>().Last();
+            var pages = search.SearchedElementsGroups.SelectMany(g => g.SearchedElements).Select(e => e.ViewModel).ToList();
+            search.CloseCommand();
+            Assert.Contains(pages, p => p is EthernetViewModel);
+            Assert.DoesNotContain(pages, p => p is WifiViewModel);
+        }
+
+        // Validation: a field outside its rule is shown invalid, the save stops before the file dialog, and the page
+        // holding the field is chosen in the menu.
+        [Fact]
+        public void ValueOutsideItsRuleStopsTheSaveAndLeadsToItsPage()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            SelectChannels(Resource.Ethernet);
+            var page = Open<EthernetViewModel>();
+            Item<TextListItemModel>(page, Resource.Address, "ServersGroup").Value = "127.0.0.2";
+            var port = Item<TextListItemModel>(page, Resource.Port, "ServersGroup");
+            port.Value = "70000";
+            Open<SummaryViewModel>();
+
+            Assert.False(Save());
+
+            Assert.False(port.Validates);
+            Assert.Same(port, ValidatorAssistant.FirstWrongField);
+            Assert.Same(page, ((MenuItemModel)_main.LeftMenuSelectedItem).Content);
+        }
+
+        // A field the page hides (the backup server while it is off) is not checked, whatever it holds.
+        [Fact]
+        public void HiddenFieldOutsideItsRuleDoesNotStopTheSave()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            SelectChannels(Resource.Ethernet);
+            var page = Open<EthernetViewModel>();
+            Item<TextListItemModel>(page, Resource.Address, "ServersGroup").Value = "127.0.0.2";
+            Item<TextListItemModel>(page, Resource.Port, "ServersGroup").Value = "4711";
+            var backup = Item<CheckableListItemModel>(page, Resource.BackupServer, "ServersGroup");
+            backup.Checked = true;
+            var backupPort = All(backup.Items).OfType<TextListItemModel>().Concat(All(new[] { page.ServersGroup }).OfType<TextListItemModel>())
+                .First(i => i.Text == Resource.Port && i.IsVisible && i.Value == "");
+            backupPort.Value = "port";
+            backup.Checked = false;
+
+            Assert.False(backupPort.IsVisible);
+            Assert.True(Save());
+        }
+
+        // A code field takes no text outside its rule as its value; text typed in the box is written by UpdateContext
+        // only without validation, with validation the stored code stays.
+        [Fact]
+        public void UpdateContextWritesAFieldOutsideItsRuleOnlyWithoutValidation()
+        {
+            NewConfiguration(DeviceType.CPX200NB);
+            var page = Open<ControlPanelSettingsViewModel>();
+            var context = Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext;
+            var memoryMap = Mvx.IoCProvider.Resolve<IMemoryMapService>();
+            var stored = memoryMap.GetParam<CpxInstallerCode>(context.Config).Value;
+            var code = Item<PasswordTextListItemModel>(page, Resource.InstallerCode);
+            code.Value = "12x";
+            Assert.Equal(stored, code.Value);
+            // Text typed in the box is kept as it is and checked at the save.
+            code.SetAnyValue("12x");
+            Assert.False(code.FieldValidates());
+
+            page.UpdateContext(context);
+            Assert.Equal(stored, memoryMap.GetParam<CpxInstallerCode>(context.Config).Value);
+
+            page.UpdateContext(context, false);
+            Assert.Equal("12x", memoryMap.GetParam<CpxInstallerCode>(context.Config).Value);
         }
     }
 }
