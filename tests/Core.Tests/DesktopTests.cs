@@ -22,7 +22,7 @@ namespace Core.Tests
     public class DesktopTests
     {
         /// <summary>The desktop settings with the main window's placement left out (WPF does not run here).</summary>
-        private class HeadlessSettings : AppConfigurationDesktopService
+        internal class HeadlessSettings : AppConfigurationDesktopService
         {
             public HeadlessSettings() : base(new FileDesktopService(), new JsonSerializeService()) { }
             public override void PrepareConfiguration() { }
