@@ -15,7 +15,7 @@ using GaltaLio.Utils;
 
 namespace PanelStandIn
 {
-    public class AlarmPanel : ISerialPortAdapter
+    public partial class AlarmPanel : ISerialPortAdapter
     {
         private static readonly int[] SizeTable = { 0, 1, 2, 3, 4, 5, 6, 7, 8, 16, 32, 64, 128, 256, 256, 256 };
         private const byte Sync = 0x54, Hdb2 = 0x50, Hdb1 = 0x30, PanelAddress = 0x03, ProgrammerAddress = 0x01;
@@ -251,6 +251,7 @@ namespace PanelStandIn
             switch (name)
             {
                 case "C":
+                    RefreshInfo();
                     var info = int.Parse(Encoding.ASCII.GetString(p, 1, 2), NumberStyles.HexNumber);
                     Info.TryGetValue(info, out var value);
                     Send("C", Ascii(info.ToString("X2") + ":" + (value ?? "").PadLeft(8, '0').Substring(0, 8)));

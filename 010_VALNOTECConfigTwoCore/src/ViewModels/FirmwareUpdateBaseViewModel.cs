@@ -363,8 +363,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 UpdateFirmware(firmwareData, firmwarePack, TokenSource.Token, firmwareCode);
                 firmwareUpdateResult = true;
             }
-            // access code exception
-            catch (WrongCodeException)
+            // access code exception (the serial and server connections report it as a firmware update exception)
+            catch (Exception e) when (e is WrongCodeException || (e as FirmwareUpdateException)?.IsWrongCode == true)
             {
                 // ask for firmware code
                 firmwareCode = await AskForFirmwareCode() ?? throw new TaskCanceledException();
