@@ -12,8 +12,8 @@ namespace PanelStandIn
     {
         /// <summary>Device info numbers of the history ring and the reference key (SNAP "C" request).</summary>
         public const int EfifoBeginInfo = 27, EfifoEndInfo = 28, CurrentPageInfo = 100, PagesEndInfo = 101, KeyLengthInfo = 102;
-        /// <summary>A page (FIFO version 1): mark 0xAA5555AA, sequential number, its complement, then entries.</summary>
-        public const int HistoryPageSize = 1024, HistoryHeaderSize = 12;
+        /// <summary>A page (FIFO version 2): mark 0xAA5555AA, sequential number, its complement, then entries.</summary>
+        public const int HistoryPageSize = 4096, HistoryHeaderSize = 12;
         private int _historySequence = -1, _historyWrite;
 
         /// <summary>Pages in the history ring; the page after the newest is kept erased, so at most all but one hold events.</summary>

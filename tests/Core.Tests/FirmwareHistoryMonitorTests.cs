@@ -162,6 +162,8 @@ namespace Core.Tests
             Mvx.IoCProvider.Resolve<IAppConfigurationService>().SetServiceOrInstallerCode(0x00A1B2C3, DeviceType.CPX230NWB, "5678");
             var vm = (EventsHistoryDesktopViewModel)Mvx.IoCProvider.Resolve<IEventsHistoryViewModel>();
             await Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate(vm);
+            // The window's chart loads its plot when shown.
+            ((EventsHistoryChartViewModel)vm.ChartViewModel).LoadDataPlot();
             vm.StartConnectionCommand();
             Until(() => vm.LogEvents.Count >= expected && !vm.IsReadingHistory);
             return vm;
@@ -171,10 +173,10 @@ namespace Core.Tests
         public async Task HistoryPagesBecomeNamedEventsSavedAsCsvAndElgAndImportedBack()
         {
             var panel = Panel();
-            LogPowerFailures(panel, 60);
+            LogPowerFailures(panel, 200);
             Start(panel);
 
-            var vm = await ReadHistory(60);
+            var vm = await ReadHistory(200);
             picked.Path = Path.Combine(folder, "history.csv");
             await vm.SaveToFileCommand();
             picked.Path = Path.Combine(folder, "history.elg");
@@ -184,19 +186,20 @@ namespace Core.Tests
             var elg = (EventsHistoryDesktopViewModel)Mvx.IoCProvider.Resolve<IEventsHistoryViewModel>();
             await elg.ImportFromFile(Path.Combine(folder, "history.elg"));
 
-            Assert.Equal(60, vm.LogEvents.Count);
+            Assert.Equal(200, vm.LogEvents.Count);
             Assert.Equal(vm.LogEvents.Count, ((EventsHistoryChartViewModel)vm.ChartViewModel).Series_Signal.Points.Count);
+            Assert.Equal("Output 1 power failure", vm.LogEvents[0].Text);
             Assert.Equal(DeviceType.CPX230NWB, vm.Type);
             Assert.Equal(vm.LogEvents.Select(e => e.Text), csv.LogEvents.Select(e => e.Text));
             Assert.Equal(vm.LogEvents.Select(e => e.Text), elg.LogEvents.Select(e => e.Text));
-            Assert.Equal("00A1B2C3", elg.SerialNumber);
+            Assert.Equal(vm.SerialNumber, elg.SerialNumber);
         }
 
         [Fact]
         public async Task HistoryReadStopsAtAPageWithABadCrc()
         {
             var panel = Panel();
-            LogPowerFailures(panel, 60);
+            LogPowerFailures(panel, 200);
             // The first entry of the oldest page (its CRC follows the page header and the guard mark).
             panel.Memory[panel.HistoryStart + AlarmPanel.HistoryHeaderSize + 1] ^= 0xFF;
             Start(panel);
@@ -205,8 +208,9 @@ namespace Core.Tests
             Thread.Sleep(500);
 
             Assert.False(vm.IsReadingHistory);
-            Assert.NotEmpty(vm.LogEvents);
-            Assert.True(vm.LogEvents.Count < 60);
+            // The newest page is read; the oldest one ends the read.
+            Assert.Equal(200 - 157, vm.LogEvents.Count);
+            Assert.Equal("Output 158 power failure", vm.LogEvents[0].Text);
         }
 
         [Fact]
