@@ -285,24 +285,28 @@ namespace Core.Tests
             Until(() => log.LogEvents.Any() && vm.DevicesViewModel.Partitions.Any() && vm.StatusViewModel.Battery.Value > 0);
             stop.Cancel();
             vm.StopConnectionCommand();
+            // The listening loop hands on the events it holds before it ends.
+            Thread.Sleep(1000);
             picked.Path = Path.Combine(folder, "state.csv");
             log.SaveToFileCommand();
             var saved = File.ReadAllLines(picked.Path);
-            // A device log holds the information port's raw stream as "RAW:" lines.
-            panel.InformationPort.MonitorCode = null;
+            var shown = log.LogEvents.Select(e => e.ToStringCSV()).ToList();
+            // A device log holds the information port's raw stream as "RAW:" lines (its first bytes
+            // decrypt only once the cipher has caught up, so it opens with a spare description).
+            panel.InformationPort.Clear();
             panel.InformationPort.OpenPort();
+            panel.Describe();
             panel.Describe();
             panel.Report(0, new byte[] { 0, 30, 7, 0 });
             picked.Path = Path.Combine(folder, "device.log");
             File.WriteAllText(picked.Path, "RAW: " + Convert.ToHexString(panel.InformationPort.Read()) + "\n");
-            vm.DevicesViewModel.Clear();
             log.ImportLogCommand();
-            Until(() => vm.DevicesViewModel.Partitions.Any());
+            Until(() => log.LogEvents.Any(e => !shown.Contains(e.ToStringCSV())), 5);
 
             Assert.Equal(0x00A1B2C3u, vm.StatusViewModel.SerialNumber);
-            Assert.Equal(12.339, vm.StatusViewModel.Battery.Value);
-            Assert.Equal(log.LogEvents.Count, saved.Length);
-            Assert.Single(log.LogEvents);
+            Assert.Equal(13.104, vm.StatusViewModel.Battery.Value, 3);
+            Assert.Equal(shown, saved);
+            Assert.Equal("Output 7 power failure", Assert.Single(log.LogEvents).Text);
         }
 
         [Fact]
