@@ -305,6 +305,7 @@ namespace Core.Tests
 
             Assert.Equal(0x00A1B2C3u, vm.StatusViewModel.SerialNumber);
             Assert.Equal(13.104, vm.StatusViewModel.Battery.Value, 3);
+            Assert.Equal(2, vm.DevicesViewModel.Partitions.Count);
             Assert.Equal(shown, saved);
             Assert.Equal("Output 7 power failure", Assert.Single(log.LogEvents).Text);
         }
