@@ -1,7 +1,7 @@
 // Stands in for the alarm control panel's event history and its self-description on the information port
-// (the rest of the panel stand-in is AlarmPanel.cs). Events the panel logs go into a ring of history pages at
-// the end of its memory image, read back with "G" at the addresses its "C" device info gives; the firmware
-// reference key's length is given there too.
+// (the rest of the panel stand-in is AlarmPanel.cs). Events the panel logs go into a ring of history pages
+// (FIFO version 2) at the end of its memory image, read back with "G" at the addresses its "C" device info then
+// gives; the firmware reference key's length is given there too.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -41,6 +41,14 @@ namespace PanelStandIn
             }
             entry.CopyTo(Memory, PageAddress(_historySequence) + _historyWrite);
             _historyWrite += entry.Length - 1;
+            // The device info follows: the ring's bounds, the oldest page and the end of the newest one
+            // (each past the page header).
+            var oldest = Math.Max(0, _historySequence - HistoryPages + 2);
+            Info[EfifoBeginInfo] = HistoryStart.ToString("X8");
+            Info[EfifoEndInfo] = Memory.Length.ToString("X8");
+            Info[FifoVersionInfo] = "00000002";
+            Info[CurrentPageInfo] = (PageAddress(oldest) + HistoryHeaderSize).ToString("X8");
+            Info[PagesEndInfo] = (PageAddress(_historySequence) + HistoryPageSize + HistoryHeaderSize).ToString("X8");
         }
 
         /// <summary>
@@ -54,20 +62,8 @@ namespace PanelStandIn
             Report(14, new byte[2].Concat(words.SelectMany(w => w)).ToArray());
         }
 
-        /// <summary>
-        /// The device info that follows the panel's state: the ring's bounds, the oldest page and the end of
-        /// the newest one (each past the page header), and the reference key's length.
-        /// </summary>
-        private void RefreshInfo()
-        {
-            var newest = Math.Max(0, _historySequence);
-            var oldest = Math.Max(0, newest - HistoryPages + 2);
-            Info[EfifoBeginInfo] = HistoryStart.ToString("X8");
-            Info[EfifoEndInfo] = Memory.Length.ToString("X8");
-            Info[CurrentPageInfo] = (PageAddress(oldest) + HistoryHeaderSize).ToString("X8");
-            Info[PagesEndInfo] = (PageAddress(newest) + HistoryPageSize + HistoryHeaderSize).ToString("X8");
-            Info[KeyLengthInfo] = ReferenceKey.Length.ToString("X8");
-        }
+        /// <summary>The device info that follows the panel's state: the reference key's length.</summary>
+        private void RefreshInfo() => Info[KeyLengthInfo] = ReferenceKey.Length.ToString("X8");
 
         private int PageAddress(int sequence) => HistoryStart + sequence % HistoryPages * HistoryPageSize;
 

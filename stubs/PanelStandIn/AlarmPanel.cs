@@ -82,7 +82,7 @@ namespace PanelStandIn
             Info[ProdVerInfo] = prodVer.ToString("X8");
             Info[MapSizeInfo] = mapSize.ToString("X8");
             Info[SoftModulesInfo] = softModules.ToString("X8");
-            Info[FifoVersionInfo] = "00000002";
+            Info[FifoVersionInfo] = "00000001";
             Memory = Enumerable.Repeat((byte)0xFF, (int)Math.Max(memorySize, FirstConfig + 2 * mapSize)).ToArray();
             WriteChoice(FirstConfig, FirstConfig + mapSize, 1);
         }
