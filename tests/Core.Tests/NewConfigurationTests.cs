@@ -12,6 +12,8 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Device.CpxDevice;
+using GaltaLio.Domain.Device.Transmitters;
+using GaltaLio.Domain.Inputs;
 using GaltaLio.Domain.MemoryMap;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
 using GaltaLio.Models;
@@ -142,6 +144,21 @@ namespace Core.Tests
             Assert.Equal(2, _file.Asked);
             Assert.Equal(type, Context.CurrentContext.Type);
             Assert.Equal("4321", Setting(Context.CurrentContext));
+        }
+
+        // The template's pools, saved once and opened, give the partitions and inputs their factory defaults.
+        [Fact]
+        public void TransmitterTemplateSavedOnceOpensWithItsPools()
+        {
+            Start(false);
+            var devices = Mvx.IoCProvider.Resolve<IDeviceService>();
+            var blank = devices.DeserializeDevice(DeviceType.LX20B, Mvx.IoCProvider.Resolve<IAssetsService>().GetResourceTextAssets("blank_lx20b"));
+
+            var opened = (ITransmitterDevice)devices.CreateNewDevice(MemoryMap.Deserialize(MemoryMap.Serialize(blank.Config, 0), true));
+
+            Assert.Equal(blank.Counts.Partitions, opened.Partitions.Count);
+            Assert.All(opened.Partitions, p => Assert.Equal(30, p.TimeForEntry));
+            Assert.All(opened.WiredInputs, i => Assert.Equal(40u, ((ITransmitterWiredInput)i).Sensitivity));
         }
 
         [Fact]

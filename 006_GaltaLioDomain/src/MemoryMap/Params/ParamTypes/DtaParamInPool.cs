@@ -31,8 +31,8 @@ namespace GaltaLio.Domain.MemoryMap.Params.ParamTypes
             writer.Write(UsedBytes);
             if (Data != null)
             {
-                // Data is written in reverse order, while Deserialize reads it as is.
-                writer.Write(Data.Reverse().ToArray());
+                // Written as Deserialize reads it, so a saved pool reads back the same.
+                writer.Write(Data);
             }
             int bytesToWrite = AllocatedBytes - UsedBytes;
             if (bytesToWrite > 0)
