@@ -162,6 +162,31 @@ namespace Core.Tests
         }
 
         [Fact]
+        public async Task AnEmiWithItsOwnCodesAsksForOneOnOpeningAndTakesTheRightOne()
+        {
+            Start(false);
+            NewConfiguration(DeviceType.CPX300W);
+            MemoryMap.SetParam(Context.CurrentContext.Config, new CpxServiceCode { Value = "2468" });
+            MemoryMap.SetParam(Context.CurrentContext.Config, new CpxInstallerCode { Value = "4711" });
+            ChangeSetting();
+            Assert.True(await SaveAs(".emi"));
+            NewConfiguration(DeviceType.CPX300W);
+
+            var open = ((OpenConfigurationDesktopViewModel)Mvx.IoCProvider.Resolve<IOpenConfigurationViewModel>()).RenavigateAction();
+            var ask = _setup.Shown.OfType<AccessToEmiFileDialogViewModel>().Single();
+            var code = (PasswordTextListItemModel)ask.PasswordGroup.Single();
+            code.Value = "1357";
+            ask.OpenCommand();
+            Assert.True(ask.ErrorVisible);
+            code.Value = "2468";
+            ask.OpenCommand();
+
+            Assert.True((bool)await open);
+            Assert.Equal(AuthorizationType.FirmwareUpdate, Context.CurrentContext.AuthorizationType);
+            Assert.Equal("4321", Setting(Context.CurrentContext));
+        }
+
+        [Fact]
         public async Task AFieldThatFailsValidationStopsTheSaveBeforeTheFileDialog()
         {
             var main = Start(true);

@@ -14,7 +14,8 @@ using GaltaLio.Utils;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Serialization;
 
-// Each device class with a BlankFileName gets a template: a memory map holding only its device
+// Each supported device class (the types New configuration offers) gets a template, named by its
+// BlankFileName: a memory map holding only its device
 // type (every other parameter keeps its class default) is built into a device the way
 // DeviceService.CreateNewDevice builds one from a read memory map, and the device's settable data
 // is written as JSON with the settings of JsonSerializeService. A transmitter's builder indexes its
