@@ -21,6 +21,7 @@ namespace Core.Tests
 {
     // New, save and open run through the program's services as App.cs joins them, up to the device set in
     // memory; the steps after it (events, observable device) are not covered here.
+    [Collection("Process container")]
     public class ConfigurationFileTests
     {
         private readonly IDataContext _context;
