@@ -55,14 +55,14 @@ namespace Core.Tests
             public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => _path;
         }
 
-        // StartViewModel's New: NewConfigurationViewModel.NewConfigurationCommand with the chosen panel.
+        // StartViewModel's New: NewConfigurationViewModel.NewConfigurationCommand with the chosen device.
         private void NewConfiguration(DeviceType type)
         {
             _setup = HeadlessSetup.StartApp();
             Mvx.IoCProvider.RegisterSingleton<IWindowsDialogService>(new SaveTo(_file));
             _main = (MainViewModel)_setup.Shown.Single();
             var newConfiguration = _main.RightMenuModelsDevice.OfType<MenuItemModel>().Select(m => m.Content).OfType<NewConfigurationViewModel>().Single();
-            newConfiguration.NewConfigurationCommand(newConfiguration.ControlPanels.First(d => d.Type == type));
+            newConfiguration.NewConfigurationCommand(newConfiguration.ControlPanels.Concat(newConfiguration.Transmitters).First(d => d.Type == type));
             Appear((BaseViewModel)_main.LeftMenuSelectedItem.GetType().GetProperty("Content").GetValue(_main.LeftMenuSelectedItem));
         }
 

@@ -68,6 +68,35 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private readonly IMemoryMapService _memoryMapService;
 
+        public WiredInputTransmitterViewModel(IMemoryMapService memoryMapService, GaltaLio.DataContext.IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.Details };
+            _interlockinGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.Interlocking };
+            _responseType = new ComboBoxListItemModel { Text = GaltaLio.Resources.Resource.ResponseType, ComboBoxItems = _unarmedResponseTypes };
+            _mode = new ComboBoxListItemModel { Text = GaltaLio.Resources.Resource.Mode, ComboBoxItems = Enum.GetValues(typeof(InputMode)).Cast<object>().ToList() };
+            _sensitivity = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.Sensitivity,
+                ComboBoxItems = GaltaLio.Factories.TimeElementFactory.SignalTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = GaltaLio.Resources.Resource.Sensitivity, Min = 10, Max = 100000, Sufix = GaltaLio.Resources.Resource.UnitMilisecondSufix },
+                CustomValueType = TimeValue.TimeType.MS
+            };
+            _isLocked = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.Locked, IsVisible = false };
+            _isInterlocking = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.Interlocking };
+            _interlockingDisruptionsSlider = new SliderListItemModel { Text = GaltaLio.Resources.Resource.AfterNumberOfViolations, Min = 1, Max = byte.MaxValue };
+            _interlockingDuration = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.Duration,
+                ComboBoxItems = new List<object> { TimeElement.MIN_1, TimeElement.MIN_5, TimeElement.MIN_10, TimeElement.MIN_30, TimeElement.HOUR_1, TimeElement.CUSTOM },
+                CustomValueSelector = new NumericListItemModel { Text = GaltaLio.Resources.Resource.Duration, Min = 1, Max = ushort.MaxValue, Sufix = GaltaLio.Resources.Resource.UnitMinuteSufix },
+                CustomValueType = TimeValue.TimeType.MIN
+            };
+
+            InitializeGroups();
+            AddActions();
+        }
+
         #endregion Private Fileds
 
         #region Observable Properites

@@ -31,8 +31,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
     {
         #region Constructors
 
-        public WiredOutputTransmitterViewModel()
+        public WiredOutputTransmitterViewModel(IDataContext context, IMemoryMapService memoryMapService)
         {
+            _context = context;
+            _memoryMapService = memoryMapService;
             _reactionTime = new ComboBoxTimeItemModel();
             _isWhenMobileDataWatchdog = new CheckableListItemModel();
             _isWhenMobileNetworkWatchdog = new CheckableListItemModel();
