@@ -150,7 +150,7 @@ namespace Core.Tests
             }
         }
 
-        // One page of each family on a panel type that shows it: the item changed on the page is shown changed
+        // One page of each family on a panel or transmitter type that shows it: the item changed on the page is shown changed
         // on the page built for the saved and reopened file.
         [Theory]
         [InlineData(DeviceType.CPX230NWB, typeof(SmsSettingsViewModel), null, "OptionsGroup", nameof(Resource.CallBeforeSendingSms), null)]
@@ -162,6 +162,8 @@ namespace Core.Tests
         [InlineData(DeviceType.CPX300W, typeof(WifiViewModel), nameof(Resource.Wifi), "ConnectionGroup", nameof(Resource.IntervalBetweenSubsequentConnectionAttempts), null)]
         [InlineData(DeviceType.CPX230NWB, typeof(CellularNetworkViewModel), nameof(Resource.CellularNetwork), "ServersGroup", "APN", "internet.example")]
         [InlineData(DeviceType.CPX300W, typeof(CellularNetworkViewModel), nameof(Resource.CellularNetwork), "LinkControlGroup", "GPRS watchdog", null)]
+        [InlineData(DeviceType.WX2NB, typeof(TransmitterSettingsViewModel), null, "CommunicationStabilityGroup", nameof(Resource.ReportPowerFailureLongerThan), null)]
+        [InlineData(DeviceType.WX2NB, typeof(TransmitterTcpIpMonitoringViewModel), null, "DualPathGroup", nameof(Resource.ConnectivityTestPeriodBackupChannel), null)]
         public void PageChangeIsInTheSavedFile(DeviceType type, Type pageType, string channel, string group, string text, string value)
         {
             NewConfiguration(type);

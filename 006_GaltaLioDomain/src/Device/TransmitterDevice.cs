@@ -11,7 +11,7 @@ namespace GaltaLio.Domain.Device
     /// Base for transmitter models, with default display names for inputs and outputs based on
     /// Counts and the support flags.
     /// </summary>
-    public abstract class TransmitterDevice : Device, ITransmitterDevice
+    public abstract class TransmitterDevice : Device, ITransmitterDevice, IInputFormattingDevice
     {
         public ICollection<Partitions.TransmitterPartition> Partitions { get; set; }
         public ICollection<Profile.ConnectionChannelProfile> ConnectionChannelProfiles { get; set; }

@@ -93,6 +93,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 CustomValueType = TimeValue.TimeType.MIN
             };
 
+            Group = new GaltaLio.Models.ModelGroup { GroupId = (long)GroupType.WiredInput, GroupTitle = Functions.EnumDescriptionToString(GroupType.WiredInput) };
             InitializeGroups();
             AddActions();
         }

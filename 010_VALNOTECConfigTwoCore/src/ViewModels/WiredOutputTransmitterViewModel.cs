@@ -35,19 +35,38 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             _context = context;
             _memoryMapService = memoryMapService;
-            _reactionTime = new ComboBoxTimeItemModel();
-            _isWhenMobileDataWatchdog = new CheckableListItemModel();
-            _isWhenMobileNetworkWatchdog = new CheckableListItemModel();
-            _isWhenEthernetWatchdog = new CheckableListItemModel();
-            _isWhenWifiDataWatchdog = new CheckableListItemModel();
-            _isNoGsmSignal = new CheckableListItemModel();
-            _isNoWifiSignal = new CheckableListItemModel();
+            _reactionTime = new ComboBoxTimeItemModel
+            {
+                Text = Resource.OutputReactionTime,
+                ComboBoxItems = new List<object> { TimeElement.ALWAYS }.Concat(GaltaLio.Factories.TimeElementFactory.SignalTimeElements.Cast<object>()).ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.OutputReactionTime, Min = 10, Max = 100000, Sufix = Resource.UnitMilisecondSufix },
+                CustomValueType = TimeValue.TimeType.MS
+            };
+            _isWhenMobileDataWatchdog = new CheckableListItemModel { Text = Resource.WhenMobileDataWatchdog };
+            _isWhenMobileNetworkWatchdog = new CheckableListItemModel { Text = Resource.WhenMobileNetworkWatchdog };
+            _isWhenEthernetWatchdog = new CheckableListItemModel { Text = Resource.WhenEthernetWatchdog };
+            _isWhenWifiDataWatchdog = new CheckableListItemModel { Text = Resource.WhenWifiDataWatchdog };
+            _isNoGsmSignal = new CheckableListItemModel { Text = Resource.NoGsmSignal };
+            _isNoWifiSignal = new CheckableListItemModel { Text = Resource.NoWifiSignal };
             _isNoConnectionToServer = new CheckableListItemModel();
-            _isWhenIncomingCallDetectedFromNumber = new CheckableListItemModel();
+            _isWhenIncomingCallDetectedFromNumber = new CheckableListItemModel { Text = Resource.WhenIncomingCallDetectedFromNumber };
             _incomingPhoneNumbers = new List<PhoneNumberListItemModel>();
-            _isDepententOnStateTransitions = new CheckableListItemModel();
-            _timeOfOutputActivation = new ComboBoxTimeItemModel();
+            _isDepententOnStateTransitions = new CheckableListItemModel { Text = Resource.DependentOnStateTransitions };
+            _timeOfOutputActivation = new ComboBoxTimeItemModel
+            {
+                Text = Resource.TimeOfOutputActivation,
+                ComboBoxItems = GaltaLio.Factories.TimeElementFactory.SignalTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.TimeOfOutputActivation, Min = 10, Max = 100000, Sufix = Resource.UnitMilisecondSufix },
+                CustomValueType = TimeValue.TimeType.MS
+            };
             _comboBoxesWithActions = new List<ComboBoxListItemModel>();
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _additionalActivationConditionsGroup = new GroupListItemModel { Text = Resource.AdditionalActivationConditions };
+            _advancedSettingsGroup = new GroupListItemModel { Text = Resource.Advanced };
+            _eventsControlGroup = new GroupListItemModel { Text = Resource.Events };
+            Group = new GaltaLio.Models.ModelGroup { GroupId = (long)GroupType.WiredOutput, GroupTitle = Functions.EnumDescriptionToString(GroupType.WiredOutput) };
+            InitializeGroups();
+            AddActions();
         }
 
         #endregion
