@@ -66,7 +66,7 @@ namespace VALNOTEC.Config.Two.Desktop.Services
                 case ConnectionType.GdProg:
                     connection = _appConfigurationDesktopInstance.GdProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
                     break;
-                case ConnectionType.Modem:
+                case ConnectionType.SpProg:
                     connection = _appConfigurationDesktopInstance.SpProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
                     break;
                 case ConnectionType.MiniProg:
@@ -86,12 +86,12 @@ namespace VALNOTEC.Config.Two.Desktop.Services
                 ResetConfiguration();
             }
 
-            if (_baseConfig.ConnectionType != ConnectionType.Modem)
+            if (_baseConfig.ConnectionType != ConnectionType.SpProg)
             {
                 return GetConnectionName();
             }
 
-            // Modem connections have a separate information port, which the other types lack.
+            // SpProg connections have a separate information port, which the other types lack.
             var connection = _appConfigurationDesktopInstance.SpProgConnections.SingleOrDefault(e => e.Id.Equals(_appConfigurationDesktopInstance.ConnectionId));
             return connection?.InformationPort?.Name;
         }
@@ -144,12 +144,12 @@ namespace VALNOTEC.Config.Two.Desktop.Services
         }
 
         /// <summary>
-        /// Defaults take the language from the current thread culture and a modem connection.
+        /// Defaults take the language from the current thread culture and an SpProg connection.
         /// </summary>
         public override AppConfigurationBase GetBaseConfiguration() => new AppConfigurationDesktop
         {
             LanguageShortcut = Thread.CurrentThread.CurrentCulture.Name,
-            ConnectionType = ConnectionType.Modem,
+            ConnectionType = ConnectionType.SpProg,
             WindowWidth = 1200,
             WindowHeight = 700,
             WindowLeft = 160,

@@ -1,0 +1,151 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Threading;
+using System.Threading.Tasks;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Models.MenuModels;
+using BrabeTia.MvvmApp.ViewModels;
+using BrabeTia.Desktop.Services;
+using GaltaLio.DataContext;
+using GaltaLio.Domain.Connection;
+using GaltaLio.Domain.Device;
+using GaltaLio.Models;
+using GaltaLio.Services;
+using MvvmCross;
+using PanelStandIn;
+using VALNOTEC.Config.Two.Core.ViewModels;
+using VALNOTEC.Config.Two.Core.ViewModels.AddConnectionViewModels;
+using VALNOTEC.Config.Two.Desktop.Models;
+using VALNOTEC.Config.Two.Desktop.Services;
+using VALNOTEC.Config.Two.Desktop.ViewModels;
+using Xunit;
+
+namespace Core.Tests
+{
+    // The panel jobs through the view models as the desktop joins them, the panel stand-in behind the serial-port seam.
+    [Collection("Process container")]
+    public class PanelJobsTests
+    {
+        /// <summary>The serial ports this machine lists (the desktop asks Windows' WMI and Bluetooth for them).</summary>
+        private class TwoPorts : ISystemPortsService
+        {
+            private readonly ICollection<SystemPort> _usb = new[] { "COM3", "COM4" }.Select(n => new SystemPort { Name = n, Text = n, PortType = PortType.USB }).ToList();
+            public ICollection<SystemPort> GetUsbPorts() => _usb;
+            public ICollection<SystemPort> GetPairedBluetoothDevices() => new List<SystemPort>();
+            public ICollection<SystemPort> GetAvailableBluetoothDevices() => new List<SystemPort>();
+            public void RefreshAvaliablePorts(CancellationToken token) { }
+            public bool PairDevice(SystemPort device) => false;
+        }
+
+        /// <summary>The desktop settings without the main window's placement, which WPF gives (it does not run here).</summary>
+        private class HeadlessSettings : AppConfigurationDesktopService
+        {
+            public HeadlessSettings() : base(new FileDesktopService(), new JsonSerializeService()) { }
+            public override void PrepareConfiguration() { }
+        }
+
+        private const uint Serial = 0x00A1B2C3;
+
+        // CPX230NWB (as in SnapServiceTests) with the program's default service code.
+        private static AlarmPanel Panel(string serviceCode = "0000") => new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, Serial, serviceCode, "5678");
+
+        private static IDevice Blank() => Mvx.IoCProvider.Resolve<IDeviceService>().DeserializeDevice(DeviceType.CPX230NWB,
+            Mvx.IoCProvider.Resolve<IAssetsService>().GetResourceTextAssets("blank_cpx230nwb"));
+
+        /// <summary>Gives the panel a configuration through the program's SNAP service, as a write to it does.</summary>
+        private static void Program(AlarmPanel panel, IDevice device)
+        {
+            var snap = Mvx.IoCProvider.Resolve<ISnapService>();
+            snap.OpenConnection(panel, CancellationToken.None, new ConnectionFeedbackModel { ReceivedMessageFromDevice = () => { }, ChangeProgressValue = _ => { } });
+            snap.SetProgrammingModeRequest();
+            snap.CheckCode(panel.ServiceCode);
+            snap.SendConfig(device.Config, device.Properties);
+            snap.CloseConnection();
+        }
+
+        /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
+        private static T Shown<T>(HeadlessSetup setup) where T : class
+        {
+            for (var i = 0; i < 200; i++)
+            {
+                lock (setup.Shown)
+                {
+                    if (setup.Shown.OfType<T>().LastOrDefault() is T shown)
+                        return shown;
+                }
+                Thread.Sleep(50);
+            }
+            throw new TimeoutException(typeof(T).Name + " was not shown");
+        }
+
+        /// <summary>Starts the app on the panel; the window's start view is up (its presenter sets this on showing it).</summary>
+        private static HeadlessSetup Start(AlarmPanel panel)
+        {
+            var setup = HeadlessSetup.StartApp(panel);
+            setup.Shown.OfType<MainViewModel>().Single().InStartView = true;
+            return setup;
+        }
+
+        private static T Menu<T>(HeadlessSetup setup) => setup.Shown.OfType<MainViewModel>().Single().RightMenuModelsDevice
+            .OfType<MenuItemModel>().Select(m => m.Content).OfType<T>().Single();
+
+        /// <summary>Opens the connection settings with the settings in the given folder, as the menu entry does.</summary>
+        private static ConnectionSettingsDesktopViewModel ConnectionSettings(string folder, out HeadlessSettings settings)
+        {
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder);
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(settings = new HeadlessSettings());
+            Mvx.IoCProvider.RegisterSingleton<ISystemPortsService>(new TwoPorts());
+            Mvx.IoCProvider.RegisterSingleton<IAddConnectionViewModel>(Mvx.IoCProvider.IoCConstruct<AddConnectionDesktopViewModel>());
+            return (ConnectionSettingsDesktopViewModel)Mvx.IoCProvider.Resolve<IConnectionSettingsViewModel>();
+        }
+
+        [Fact]
+        public void ConnectionAddedAndSelectedIsSavedAndReadBackAtTheNextStart()
+        {
+            var setup = Start(Panel());
+            var folder = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME");
+            var dialog = ConnectionSettings(folder, out var settings);
+
+            dialog.AddConnectionCommand();
+            var add = Shown<AddConnectionDesktopViewModel>(setup);
+            add.SpProgSelectedCommand();
+            ((TextListItemModel)add.ConnectionDefinitionGroup[0]).Value = "Panel";
+            add.Ports.SelectedItem = add.Ports.ComboBoxItems[0];
+            add.InformationPorts.SelectedItem = add.InformationPorts.ComboBoxItems[1];
+            add.AddConnectionCommand();
+            Assert.True(SpinWait.SpinUntil(() => dialog.ConnectionsGroup.Any(c => c.IsSelected), 5000));
+            dialog.SaveConfigurationCommand();
+
+            Assert.IsType<SnapConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
+            Assert.Equal("COM3", settings.GetConnectionName());
+
+            HeadlessSetup.StartApp(Panel());
+            var next = ConnectionSettings(folder, out settings);
+
+            var connection = Assert.IsType<SpProgConnection>(Assert.Single(next.ConnectionsGroup));
+            Assert.True(connection.IsSelected);
+            Assert.Equal("Panel", connection.Name);
+            Assert.Equal(ConnectionType.SpProg, settings.GetConnectionType());
+            Assert.Equal("COM3", settings.GetConnectionName());
+            Assert.Equal("COM4", settings.GetInformationConnectionName());
+            Assert.IsType<SnapConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
+        }
+
+        [Fact]
+        public async Task ReadConfigurationBringsThePanelsConfigurationIntoMemoryAndTheLeftMenu()
+        {
+            var panel = Panel();
+            var setup = Start(panel);
+            var blank = Blank();
+            Program(panel, blank);
+
+            Assert.True(await Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand());
+
+            var context = Mvx.IoCProvider.Resolve<IDataContext>();
+            Assert.Equal(DeviceType.CPX230NWB, context.CurrentContext.Type);
+            Assert.Equal(Serial, context.CurrentContext.SerialNumber);
+            Assert.NotEmpty(setup.Shown.OfType<MainViewModel>().Single().LeftMenuTabs);
+        }
+    }
+}
