@@ -10,7 +10,14 @@ using BrabeTia.Desktop.Services;
 using GaltaLio.DataContext;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Device;
+using GaltaLio.Domain.MemoryMap;
+using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Domain.WirelessDevices;
 using GaltaLio.Models;
+using GaltaLio.Utils;
+using MvvmCross.Navigation;
+using VALNOTEC.Config.Two.Core.Models.ZonesAndDevices;
+using VALNOTEC.Config.Two.Core.ObservableDevice;
 using GaltaLio.Services;
 using MvvmCross;
 using PanelStandIn;
@@ -63,6 +70,20 @@ namespace Core.Tests
             snap.SendConfig(device.Config, device.Properties);
             snap.CloseConnection();
         }
+
+        /// <summary>Reads the configuration in the panel's memory through the program's SNAP service.</summary>
+        private static Config ReadBack(AlarmPanel panel)
+        {
+            var snap = Mvx.IoCProvider.Resolve<ISnapService>();
+            snap.OpenConnection(panel, CancellationToken.None, new ConnectionFeedbackModel { ReceivedMessageFromDevice = () => { }, ChangeProgressValue = _ => { } });
+            snap.SetProgrammingModeRequest();
+            snap.CheckCode(panel.ServiceCode);
+            var config = snap.GetConfig(panel.ServiceCode, DeviceType.CPX230NWB);
+            snap.CloseConnection();
+            return config;
+        }
+
+        private static uint InputDelay(Config config) => Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInputDelay>(config, 10).Value;
 
         /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
         private static T Shown<T>(HeadlessSetup setup) where T : class
@@ -130,6 +151,48 @@ namespace Core.Tests
             Assert.Equal("COM3", settings.GetConnectionName());
             Assert.Equal("COM4", settings.GetInformationConnectionName());
             Assert.IsType<SnapConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
+        }
+
+        [Fact]
+        public async Task RestoreDefaultsReturnsThePanelsMemoryToTheBlankConfiguration()
+        {
+            var panel = Panel();
+            var setup = Start(panel);
+            var changed = Blank();
+            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(changed.Config, new CpxInputDelay(10) { Value = 4321 });
+            Program(panel, changed);
+            Assert.Equal(4321u, InputDelay(ReadBack(panel)));
+
+            var restore = Menu<RestoreDefaultsViewModel>(setup).RestoreDefaultsCommand();
+            Shown<RestoreDefaultsDialogViewModel>(setup).RestoreCommand();
+            await restore;
+
+            Assert.Equal(InputDelay(Blank().Config), InputDelay(ReadBack(panel)));
+            Assert.DoesNotContain(setup.Shown, v => v is ProgressDialogViewModel);
+        }
+
+        [Fact]
+        public async Task DetectedWirelessDeviceFillsTheDialogWithItsSerialNumber()
+        {
+            var panel = Panel();
+            var setup = Start(panel);
+            var context = Mvx.IoCProvider.Resolve<IDataContext>();
+            context.CurrentContext = Blank();
+            context.ObservableDevice = ObservableDeviceFactory.Create(context.CurrentContext, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(context.CurrentContext));
+            // Opened as ZonesAndDevicesViewModel.DetectDeviceCommand opens it; its type check takes the device.
+            var dialog = Mvx.IoCProvider.IoCConstruct<DetectWirelessDeviceDialogViewModel>();
+            dialog.IsCorrectWirelessDeviceType = (device, complete) => new ValidateDeviceTypeResult { DeviceIsSupported = true };
+            var detected = Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate<List<KeeloqFrameSBase>>(dialog);
+
+            // A button pressed on the device: its frame carries the serial number in the fixed part.
+            panel.Transmit(0x12345678, 0x00000007, 0xA1111111);
+            Assert.True(SpinWait.SpinUntil(() => dialog.IsCorrectDeviceType, 10000));
+            dialog.AddCommand();
+
+            Assert.Equal(0x1111111u, dialog.SerialNumber);
+            Assert.Contains(Functions.WirelessDeviceSerialNumberToString(0x1111111, false), dialog.DeviceInfo);
+            Assert.Equal(0x1111111u, Assert.Single(await detected).SerialNumber);
+            Assert.False(panel.Listening);
         }
 
         [Fact]
