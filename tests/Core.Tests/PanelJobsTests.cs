@@ -12,8 +12,12 @@ using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.MemoryMap;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Domain.Device.CpxDevice;
+using GaltaLio.Domain.Users;
 using GaltaLio.Domain.WirelessDevices;
+using GaltaLio.Factories;
 using GaltaLio.Models;
+using GaltaLio.Resources;
 using GaltaLio.Utils;
 using MvvmCross.Navigation;
 using VALNOTEC.Config.Two.Core.Models.ZonesAndDevices;
@@ -85,16 +89,34 @@ namespace Core.Tests
 
         private static uint InputDelay(Config config) => Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInputDelay>(config, 10).Value;
 
+        /// <summary>The program's read through the connection service the settings chose, with the stored code.</summary>
+        private static ICpxDevice ReadThroughService() => (ICpxDevice)Mvx.IoCProvider.Resolve<IConnectionService>().ReadConfiguration(new ReadMemoryInputModel
+        {
+            Token = CancellationToken.None,
+            ConnectionFeedback = new ConnectionFeedbackModel
+            {
+                UpdateDeviceSteps = _ => { }, UpdateStepNumber = _ => { }, ChangeProgressValue = _ => { }, ReceivedMessageFromDevice = () => { },
+                GetSnapCode = (serial, type) => Task.FromResult(Mvx.IoCProvider.Resolve<IAppConfigurationService>().GetServiceOrInstallerCode(serial, type)),
+            },
+        });
+
+        /// <summary>The configuration in memory as a read leaves it: the device's copy, the edited copy and its observable.</summary>
+        private static IDataContext InMemory(IDevice device)
+        {
+            var context = Mvx.IoCProvider.Resolve<IDataContext>();
+            context.CurrentContext = device;
+            context.DeviceContext = Mvx.IoCProvider.Resolve<IDeviceService>().GetDeviceClone(device);
+            context.ObservableDevice = ObservableDeviceFactory.Create(device, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(device));
+            return context;
+        }
+
         /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
-        private static T Shown<T>(HeadlessSetup setup) where T : class
+        private static T Shown<T>(HeadlessSetup setup, T other = null) where T : class
         {
             for (var i = 0; i < 200; i++)
             {
-                lock (setup.Shown)
-                {
-                    if (setup.Shown.OfType<T>().LastOrDefault() is T shown)
-                        return shown;
-                }
+                if (setup.Shown.ToArray().OfType<T>().LastOrDefault() is T shown && shown != other)
+                    return shown;
                 Thread.Sleep(50);
             }
             throw new TimeoutException(typeof(T).Name + " was not shown");
@@ -193,6 +215,61 @@ namespace Core.Tests
             Assert.Contains(Functions.WirelessDeviceSerialNumberToString(0x1111111, false), dialog.DeviceInfo);
             Assert.Equal(0x1111111u, Assert.Single(await detected).SerialNumber);
             Assert.False(panel.Listening);
+        }
+
+        [Fact]
+        public async Task WrittenSettingUserAndWirelessDeviceReachThePanelAndASecondReadReturnsThem()
+        {
+            var panel = Panel();
+            var setup = Start(panel);
+            Program(panel, Blank());
+            var device = ReadThroughService();
+            InMemory(device);
+            // What the pages change in memory: a setting, a user, a detected wireless detector on a free zone.
+            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(device.Config, new CpxInputDelay(10) { Value = 4321 });
+            device.Users.Add(new User(device) { Id = 3, Code = "2468", Name = "Anna" });
+            var detector = Mvx.IoCProvider.Resolve<IWirelessDeviceService>().GetDeviceInstance(0x1111111);
+            detector.Number = Mvx.IoCProvider.Resolve<IInputService>().GetAvailableWirelessLineId();
+            device.WirelessInputs.Add(InputFactory.GetWirelessInput(detector));
+
+            var write = Menu<WriteConfigurationDialogViewModel>(setup);
+            write.ViewAppearing();
+            Assert.True(write.CanWrite);
+            Assert.True(await write.StartWriteConfigurationCommand());
+
+            Assert.Equal(detector.SerialNumber, BitConverter.ToUInt32(Assert.Single(panel.Radio['d'].Values), 4));
+            Assert.Contains((byte)3, panel.Users.Keys);
+            var read = ReadThroughService();
+            Assert.Equal(4321u, InputDelay(read.Config));
+            Assert.Equal("2468", read.Users.Single(u => u.Id == 3).Code);
+            Assert.Equal(0x1111111u, Assert.Single(read.WirelessInputs).WirelessDevice.SerialNumber);
+        }
+
+        /// <summary>The user types a code into the code dialog and confirms it.</summary>
+        private static void Enter(PasswordDialogViewModel dialog, string code)
+        {
+            ((PasswordTextListItemModel)dialog.GeneralGroup.Single()).Value = code;
+            dialog.RetryCommand();
+        }
+
+        [Fact]
+        public async Task ReadWithAWrongCodeIsRefusedWithTheProgramsMessage()
+        {
+            var panel = Panel("4321");
+            var setup = Start(panel);
+            Program(panel, Blank());
+
+            // The stored (default) code is refused, so the program asks for one; the code typed is refused too.
+            var read = Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand();
+            var asked = Shown<PasswordDialogViewModel>(setup);
+            Assert.Equal(Resource.ServiceOrInstallerCodeRequired, asked.Title);
+            Enter(asked, "1111");
+            var again = Shown(setup, asked);
+            Assert.Equal(Resource.WrongServiceOrInstallerCode, again.Title);
+            await again.CloseCommand();
+
+            Assert.False(await read);
+            Assert.Null(Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext);
         }
 
         [Fact]
