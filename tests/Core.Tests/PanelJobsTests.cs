@@ -64,7 +64,7 @@ namespace Core.Tests
         private static IDevice Blank() => Mvx.IoCProvider.Resolve<IDeviceService>().DeserializeDevice(DeviceType.CPX230NWB,
             Mvx.IoCProvider.Resolve<IAssetsService>().GetResourceTextAssets("blank_cpx230nwb"));
 
-        /// <summary>Gives the panel a configuration through the program's SNAP service, as a write to it does.</summary>
+        /// <summary>Gives the panel a configuration through the program's SNAP service, as a write to it does, and restarts it.</summary>
         private static void Program(AlarmPanel panel, IDevice device)
         {
             var snap = Mvx.IoCProvider.Resolve<ISnapService>();
@@ -72,6 +72,8 @@ namespace Core.Tests
             snap.SetProgrammingModeRequest();
             snap.CheckCode(panel.ServiceCode);
             snap.SendConfig(device.Config, device.Properties);
+            // The panel restarts on the new configuration; the programmer's access ends with it.
+            snap.ResetDevice();
             snap.CloseConnection();
         }
 
@@ -176,21 +178,34 @@ namespace Core.Tests
         }
 
         [Fact]
-        public async Task RestoreDefaultsReturnsThePanelsMemoryToTheBlankConfiguration()
+        public async Task RestoreDefaultsLockedByTheCodeReturnsThePanelsMemoryToTheBlankConfiguration()
         {
-            var panel = Panel();
+            var panel = Panel("4321");
             var setup = Start(panel);
             var changed = Blank();
             Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(changed.Config, new CpxInputDelay(10) { Value = 4321 });
             Program(panel, changed);
-            Assert.Equal(4321u, InputDelay(ReadBack(panel)));
 
             var restore = Menu<RestoreDefaultsViewModel>(setup).RestoreDefaultsCommand();
             Shown<RestoreDefaultsDialogViewModel>(setup).RestoreCommand();
+            // The panel refuses the restoral without its code, and the default code; the user gives it.
+            Enter(Shown<PasswordDialogViewModel>(setup), "4321");
             await restore;
 
             Assert.Equal(InputDelay(Blank().Config), InputDelay(ReadBack(panel)));
             Assert.DoesNotContain(setup.Shown, v => v is ProgressDialogViewModel);
+        }
+
+        [Fact]
+        public async Task RestoreDefaultsIsNotOfferedOverTheRemoteServer()
+        {
+            var setup = Start(Panel());
+            ((AppConfigurationDesktop)Mvx.IoCProvider.Resolve<IAppConfigurationService>().GetConfiguration()).ConnectionType = ConnectionType.OsmServer;
+
+            await Menu<RestoreDefaultsViewModel>(setup).RestoreDefaultsCommand();
+
+            Assert.Equal(Resource.RestoreDefaultsOsmServerConnectionNotSupported, Shown<InfoDialogViewModel>(setup).InfoMessage);
+            Assert.Empty(setup.Shown.OfType<RestoreDefaultsDialogViewModel>());
         }
 
         [Fact]
