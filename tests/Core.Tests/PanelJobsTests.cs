@@ -103,13 +103,12 @@ namespace Core.Tests
         });
 
         /// <summary>The configuration in memory as a read leaves it: the device's copy, the edited copy and its observable.</summary>
-        private static IDataContext InMemory(IDevice device)
+        private static void InMemory(IDevice device)
         {
             var context = Mvx.IoCProvider.Resolve<IDataContext>();
             context.CurrentContext = device;
             context.DeviceContext = Mvx.IoCProvider.Resolve<IDeviceService>().GetDeviceClone(device);
             context.ObservableDevice = ObservableDeviceFactory.Create(device, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(device));
-            return context;
         }
 
         /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
@@ -213,9 +212,7 @@ namespace Core.Tests
         {
             var panel = Panel();
             var setup = Start(panel);
-            var context = Mvx.IoCProvider.Resolve<IDataContext>();
-            context.CurrentContext = Blank();
-            context.ObservableDevice = ObservableDeviceFactory.Create(context.CurrentContext, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(context.CurrentContext));
+            InMemory(Blank());
             // Opened as ZonesAndDevicesViewModel.DetectDeviceCommand opens it; its type check takes the device.
             var dialog = Mvx.IoCProvider.IoCConstruct<DetectWirelessDeviceDialogViewModel>();
             dialog.IsCorrectWirelessDeviceType = (device, complete) => new ValidateDeviceTypeResult { DeviceIsSupported = true };
@@ -292,15 +289,19 @@ namespace Core.Tests
         {
             var panel = Panel();
             var setup = Start(panel);
-            var blank = Blank();
-            Program(panel, blank);
+            var changed = Blank();
+            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(changed.Config, new CpxInputDelay(10) { Value = 4321 });
+            Program(panel, changed);
 
             Assert.True(await Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand());
 
             var context = Mvx.IoCProvider.Resolve<IDataContext>();
             Assert.Equal(DeviceType.CPX230NWB, context.CurrentContext.Type);
             Assert.Equal(Serial, context.CurrentContext.SerialNumber);
-            Assert.NotEmpty(setup.Shown.OfType<MainViewModel>().Single().LeftMenuTabs);
+            Assert.Equal(4321u, InputDelay(context.CurrentContext.Config));
+            var main = setup.Shown.OfType<MainViewModel>().Single();
+            Assert.False(main.InStartView);
+            Assert.Contains(main.LeftMenuTabs.OfType<MenuItemModel>(), m => m.Content is ZonesAndDevicesViewModel);
         }
     }
 }
