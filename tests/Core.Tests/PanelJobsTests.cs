@@ -89,7 +89,14 @@ namespace Core.Tests
             return config;
         }
 
-        private static uint InputDelay(Config config) => Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInputDelay>(config, 10).Value;
+        private static string ZoneName(Config config) => Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInputName>(config, 0).Value;
+
+        /// <summary>A setting changed as the pages change it: the first zone's name.</summary>
+        private static T Renamed<T>(T device, string name = "Front door") where T : IDevice
+        {
+            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(device.Config, new CpxInputName(0) { Value = name });
+            return device;
+        }
 
         /// <summary>The program's read through the connection service the settings chose, with the stored code.</summary>
         private static ICpxDevice ReadThroughService() => (ICpxDevice)Mvx.IoCProvider.Resolve<IConnectionService>().ReadConfiguration(new ReadMemoryInputModel
@@ -181,9 +188,7 @@ namespace Core.Tests
         {
             var panel = Panel("4321");
             var setup = Start(panel);
-            var changed = Blank();
-            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(changed.Config, new CpxInputDelay(10) { Value = 4321 });
-            Program(panel, changed);
+            Program(panel, Renamed(Blank()));
 
             var restore = Menu<RestoreDefaultsViewModel>(setup).RestoreDefaultsCommand();
             Shown<RestoreDefaultsDialogViewModel>(setup).RestoreCommand();
@@ -191,7 +196,7 @@ namespace Core.Tests
             Enter(Shown<PasswordDialogViewModel>(setup), "4321");
             await restore;
 
-            Assert.Equal(InputDelay(Blank().Config), InputDelay(ReadBack(panel)));
+            Assert.Equal(ZoneName(Blank().Config), ZoneName(ReadBack(panel)));
             Assert.DoesNotContain(setup.Shown, v => v is ProgressDialogViewModel);
         }
 
@@ -238,7 +243,7 @@ namespace Core.Tests
             var device = ReadThroughService();
             InMemory(device);
             // What the pages change in memory: a setting, a user, a detected wireless detector on a free zone.
-            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(device.Config, new CpxInputDelay(10) { Value = 4321 });
+            Renamed(device);
             device.Users.Add(new User(device) { Id = 3, Code = "2468", Name = "Anna" });
             var detector = Mvx.IoCProvider.Resolve<IWirelessDeviceService>().GetDeviceInstance(0x1111111);
             detector.Number = Mvx.IoCProvider.Resolve<IInputService>().GetAvailableWirelessLineId();
@@ -252,7 +257,7 @@ namespace Core.Tests
             Assert.Equal(detector.SerialNumber, BitConverter.ToUInt32(Assert.Single(panel.Radio['d'].Values), 4));
             Assert.Contains((byte)3, panel.Users.Keys);
             var read = ReadThroughService();
-            Assert.Equal(4321u, InputDelay(read.Config));
+            Assert.Equal("Front door", ZoneName(read.Config));
             Assert.Equal("2468", read.Users.Single(u => u.Id == 3).Code);
             Assert.Equal(0x1111111u, Assert.Single(read.WirelessInputs).WirelessDevice.SerialNumber);
         }
@@ -289,16 +294,14 @@ namespace Core.Tests
         {
             var panel = Panel();
             var setup = Start(panel);
-            var changed = Blank();
-            Mvx.IoCProvider.Resolve<IMemoryMapService>().SetParam(changed.Config, new CpxInputDelay(10) { Value = 4321 });
-            Program(panel, changed);
+            Program(panel, Renamed(Blank()));
 
             Assert.True(await Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand());
 
             var context = Mvx.IoCProvider.Resolve<IDataContext>();
             Assert.Equal(DeviceType.CPX230NWB, context.CurrentContext.Type);
             Assert.Equal(Serial, context.CurrentContext.SerialNumber);
-            Assert.Equal(4321u, InputDelay(context.CurrentContext.Config));
+            Assert.Equal("Front door", ZoneName(context.CurrentContext.Config));
             var main = setup.Shown.OfType<MainViewModel>().Single();
             Assert.False(main.InStartView);
             Assert.Contains(main.LeftMenuTabs.OfType<MenuItemModel>(), m => m.Content is ZonesAndDevicesViewModel);
