@@ -243,7 +243,8 @@ namespace Core.Tests
             var device = ReadThroughService();
             InMemory(device);
             // What the pages change in memory: a setting, a user, a detected wireless detector on a free zone.
-            Renamed(device);
+            var memoryMap = Mvx.IoCProvider.Resolve<IMemoryMapService>();
+            memoryMap.SetParam(device.Config, new CpxEthernetPrimaryServerAddress { Value = "127.0.0.1" });
             device.Users.Add(new User(device) { Id = 3, Code = "2468", Name = "Anna" });
             var detector = Mvx.IoCProvider.Resolve<IWirelessDeviceService>().GetDeviceInstance(0x1111111);
             detector.Number = Mvx.IoCProvider.Resolve<IInputService>().GetAvailableWirelessLineId();
@@ -257,7 +258,7 @@ namespace Core.Tests
             Assert.Equal(detector.SerialNumber, BitConverter.ToUInt32(Assert.Single(panel.Radio['d'].Values), 4));
             Assert.Contains((byte)3, panel.Users.Keys);
             var read = ReadThroughService();
-            Assert.Equal("Front door", ZoneName(read.Config));
+            Assert.Equal("127.0.0.1", memoryMap.GetParam<CpxEthernetPrimaryServerAddress>(read.Config).Value);
             Assert.Equal("2468", read.Users.Single(u => u.Id == 3).Code);
             Assert.Equal(0x1111111u, Assert.Single(read.WirelessInputs).WirelessDevice.SerialNumber);
         }
