@@ -118,6 +118,24 @@ namespace Core.Tests
             context.ObservableDevice = ObservableDeviceFactory.Create(device, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(device));
         }
 
+        /// <summary>A detected wireless detector added on the first free zone of the configuration in memory.</summary>
+        private static void AddDetector(ICpxDevice device)
+        {
+            InMemory(device);
+            var detector = Mvx.IoCProvider.Resolve<IWirelessDeviceService>().GetDeviceInstance(0x1111111);
+            detector.Number = Mvx.IoCProvider.Resolve<IInputService>().GetAvailableWirelessLineId();
+            device.WirelessInputs.Add(InputFactory.GetWirelessInput(detector));
+        }
+
+        /// <summary>Opens the detection dialog as ZonesAndDevicesViewModel.DetectDeviceCommand does, its type check taking the device.</summary>
+        private static DetectWirelessDeviceDialogViewModel Detect(out Task<List<KeeloqFrameSBase>> detected)
+        {
+            var dialog = Mvx.IoCProvider.IoCConstruct<DetectWirelessDeviceDialogViewModel>();
+            dialog.IsCorrectWirelessDeviceType = (device, complete) => new ValidateDeviceTypeResult { DeviceIsSupported = true };
+            detected = Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate<List<KeeloqFrameSBase>>(dialog);
+            return dialog;
+        }
+
         /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
         private static T Shown<T>(HeadlessSetup setup, T other = null) where T : class
         {
@@ -218,10 +236,7 @@ namespace Core.Tests
             var panel = Panel();
             var setup = Start(panel);
             InMemory(Blank());
-            // Opened as ZonesAndDevicesViewModel.DetectDeviceCommand opens it; its type check takes the device.
-            var dialog = Mvx.IoCProvider.IoCConstruct<DetectWirelessDeviceDialogViewModel>();
-            dialog.IsCorrectWirelessDeviceType = (device, complete) => new ValidateDeviceTypeResult { DeviceIsSupported = true };
-            var detected = Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate<List<KeeloqFrameSBase>>(dialog);
+            var dialog = Detect(out var detected);
 
             // A button pressed on the device: its frame carries the serial number in the fixed part.
             panel.Transmit(0x12345678, 0x00000007, 0xA1111111);
@@ -235,27 +250,40 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void DetectedDeviceAlreadyInTheConfigurationIsNotAddedAgain()
+        {
+            var panel = Panel();
+            Start(panel);
+            var device = (ICpxDevice)Blank();
+            AddDetector(device);
+            InMemory(device);
+            var dialog = Detect(out _);
+
+            panel.Transmit(0x12345678, 0x00000007, 0xA1111111);
+
+            Assert.True(SpinWait.SpinUntil(() => dialog.ErrorText == Resource.WirelessDeviceWithThisSerialNumberAlreadyExists, 10000));
+            Assert.False(dialog.IsCorrectDeviceType);
+        }
+
+        [Fact]
         public async Task WrittenSettingUserAndWirelessDeviceReachThePanelAndASecondReadReturnsThem()
         {
             var panel = Panel();
             var setup = Start(panel);
             Program(panel, Blank());
             var device = ReadThroughService();
-            InMemory(device);
-            // What the pages change in memory: a setting, a user, a detected wireless detector on a free zone.
+            // What the pages change in memory: a detected wireless detector on a free zone, a user, a setting.
+            AddDetector(device);
+            device.Users.Add(new User(device) { Id = 3, Code = "2468", Name = "Anna" });
             var memoryMap = Mvx.IoCProvider.Resolve<IMemoryMapService>();
             memoryMap.SetParam(device.Config, new CpxEthernetPrimaryServerAddress { Value = "127.0.0.1" });
-            device.Users.Add(new User(device) { Id = 3, Code = "2468", Name = "Anna" });
-            var detector = Mvx.IoCProvider.Resolve<IWirelessDeviceService>().GetDeviceInstance(0x1111111);
-            detector.Number = Mvx.IoCProvider.Resolve<IInputService>().GetAvailableWirelessLineId();
-            device.WirelessInputs.Add(InputFactory.GetWirelessInput(detector));
 
             var write = Menu<WriteConfigurationDialogViewModel>(setup);
             write.ViewAppearing();
             Assert.True(write.CanWrite);
             Assert.True(await write.StartWriteConfigurationCommand());
 
-            Assert.Equal(detector.SerialNumber, BitConverter.ToUInt32(Assert.Single(panel.Radio['d'].Values), 4));
+            Assert.Equal(0x1111111u, BitConverter.ToUInt32(Assert.Single(panel.Radio['d'].Values), 4));
             Assert.Contains((byte)3, panel.Users.Keys);
             var read = ReadThroughService();
             Assert.Equal("127.0.0.1", memoryMap.GetParam<CpxEthernetPrimaryServerAddress>(read.Config).Value);
