@@ -425,7 +425,7 @@ namespace GaltaLio.Services.OsmCommandClient
                         {
                             _actions.OnGetOsmData(new ConnectionException());
                             SetTerminate();
-                            throw new OsmConnectionDataException("Device cannot connect to OSM (SERIAL)");
+                            throw new OsmConnectionDataException("Device cannot connect to OSM (SERIAL)", new ConnectionException());
                         },
                     };
                     SendCommandBlocking(queyDevicesPacket, queryDevicesAction);
@@ -497,7 +497,8 @@ namespace GaltaLio.Services.OsmCommandClient
                     exc.Source = "TCP Server";
                 }
 
-                threadException = exc;
+                // A device the server does not give is reported as the error the OSM data prompt was shown for.
+                threadException = (exc as OsmConnectionDataException)?.InnerException ?? exc;
             }
             finally
             {
