@@ -27,7 +27,7 @@ namespace Core.Tests
     public class BackendTests
     {
         // HttpService reads its address once, so the tests share one back end; the command service's address is read per client.
-        private static readonly Backend Server = StartBackend();
+        internal static readonly Backend Server = StartBackend();
 
         private static Backend StartBackend()
         {

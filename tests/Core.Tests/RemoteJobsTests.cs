@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
+using System.Runtime.CompilerServices;
 using System.Threading;
 using System.Threading.Tasks;
 using BrabeTia.MvvmApp.Models.ListModels;
@@ -16,10 +18,27 @@ using OsmServerStandIn;
 using PanelStandIn;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels;
+using System.Text;
+using BrabeTia.MvvmApp.Messages;
+using BrabeTia.MvvmApp.Models.MenuModels;
+using MvvmCross.Navigation;
+using MvvmCross.Plugin.Messenger;
+using VALNOTEC.Config.Two.Core.Messages;
+using VALNOTEC.Config.Two.Core.ObservableDevice;
+using VALNOTEC.Config.Two.Desktop.Services;
+using VALNOTEC.Config.Two.Desktop.ViewModels.OthersViewModels.InfoViewModels;
 using Xunit;
 
 namespace Core.Tests
 {
+    internal static class BackendFirst
+    {
+        // HttpService reads the back end's address once, at its first use, and every start runs the update check:
+        // the back-end stand-in is up before any test.
+        [ModuleInitializer]
+        internal static void Start() => _ = BackendTests.Server;
+    }
+
     // The jobs that reach a server, run the way the program joins them.
     [Collection("Process container")]
     public class RemoteJobsTests
@@ -48,6 +67,17 @@ namespace Core.Tests
             dialog.RetryCommand();
             return dialog;
         }
+
+        /// <summary>The file dialog answers with the path the test picked.</summary>
+        private class PickedFile : BrabeTia.Desktop.Services.IWindowsDialogService
+        {
+            public string Path;
+            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
+            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
+        }
+
+        private static T Menu<T>(HeadlessSetup setup) => setup.Shown.OfType<MainViewModel>().Single().RightMenuModelsDevice
+            .OfType<MenuItemModel>().Select(m => m.Content).OfType<T>().Single();
 
         [Fact]
         public async Task RemoteServerChosenInConnectionSettingsReadsThePanelAfterThePrompts()
@@ -93,6 +123,63 @@ namespace Core.Tests
             var device = Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext;
             Assert.Equal(DeviceType.CPX230NWB, device.Type);
             Assert.Equal(0x00A1B2C3u, device.SerialNumber);
+        }
+
+        [Fact]
+        public async Task ReportIssueFromTheInfoPageReachesTheBackEndWithTheConfigurationTheLogAndTheChosenFile()
+        {
+            var setup = HeadlessSetup.StartApp();
+            var picked = new PickedFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "notes.txt") };
+            File.WriteAllText(picked.Path, "siren sounds twice");
+            Mvx.IoCProvider.RegisterSingleton<BrabeTia.Desktop.Services.IWindowsDialogService>(picked);
+            // A configuration in memory, as a read or a new configuration leaves it.
+            var context = Mvx.IoCProvider.Resolve<IDataContext>();
+            context.CurrentContext = Mvx.IoCProvider.Resolve<IDeviceService>().DeserializeDevice(DeviceType.CPX230NWB,
+                Mvx.IoCProvider.Resolve<IAssetsService>().GetResourceTextAssets("blank_cpx230nwb"));
+            context.ObservableDevice = ObservableDeviceFactory.Create(context.CurrentContext, Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(context.CurrentContext));
+            var info = Menu<InfoViewModel>(setup);
+            await Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate(info);
+            string snack = null;
+            using var token = Mvx.IoCProvider.Resolve<IMvxMessenger>().Subscribe<SnackBarMessage>(m => snack = m.SnackBarMessageModel.Message, MvxReference.Strong);
+
+            info.ReportIssueCommand();
+            var report = Until(() => setup.Shown.OfType<ReportIssueDesktopViewModel>().FirstOrDefault());
+            report.Message = "Zone 3 keeps tripping";
+            report.AdditionalOptionsGroup.OfType<TextListItemModel>().Single(f => f.Text == Resource.Email).Value = "installer@example.com";
+            report.AdditionalOptionsGroup.OfType<CheckableListItemModel>().Single().Checked = true;
+            report.ChooseFileCommand();
+            report.SendEmailsCommand();
+
+            Assert.Equal(Resource.EmailHasBeenSent, Until(() => snack));
+            Assert.DoesNotContain(info, setup.Shown);
+            var posted = BackendTests.Server.Reports.Single(r => r.Message == "Zone 3 keeps tripping");
+            Assert.Equal("installer@example.com", posted.Sender);
+            Assert.Equal("siren sounds twice", Encoding.UTF8.GetString(posted.Attachments[picked.Path]));
+            Assert.Contains(Mvx.IoCProvider.Resolve<ILoggerService>().GetLoggerFilePath(), posted.Attachments.Keys);
+            Assert.NotEmpty(posted.Attachments["config.emi"]);
+        }
+
+        [Fact]
+        public async Task UpdateCheckAtStartOffersTheNewVersionWhichIsDownloadedForTheInstaller()
+        {
+            var current = new ApplicationDesktopService().GetVerion().Split('.');
+            // Above any version published before, so it is the back end's current one.
+            var newer = BackendTests.Server.Publish($"{int.Parse(current[0]) + 1 + BackendTests.Server.Versions.Count}.0.0.0", "setup-next.msi", new byte[] { 5, 6, 7 });
+            string saved = null;
+            var setup = HeadlessSetup.StartApp();
+            using var token = Mvx.IoCProvider.Resolve<IMvxMessenger>().Subscribe<UpdateApplicationMessage>(m => saved = m.FileName, MvxReference.Strong);
+
+            // The window's presenter tells that the start view is up; a second later the program asks the back end.
+            Mvx.IoCProvider.Resolve<IMvxMessenger>().Publish(new StartViewInitializedMessage(this));
+            var dialog = Until(() => setup.Shown.OfType<NewApplicationVersionDialogViewModel>().FirstOrDefault());
+            Assert.Equal(newer.Number, dialog.NewVersion);
+            // The info page, built at start, shows the same version.
+            Assert.Equal(newer.Number, Until(() => Menu<InfoViewModel>(setup).AvailableVersion));
+            dialog.UpdateCommand();
+
+            Assert.Equal(newer.Data, File.ReadAllBytes(Until(() => saved)));
+            Assert.Equal("setup-next.msi", Path.GetFileName(saved));
+            Assert.False(dialog.ShowError);
         }
     }
 }
