@@ -21,11 +21,13 @@ using VALNOTEC.Config.Two.Desktop.ViewModels;
 using System.Text;
 using BrabeTia.MvvmApp.Messages;
 using BrabeTia.MvvmApp.Models.MenuModels;
+using MvvmCross.IoC;
 using MvvmCross.Navigation;
 using MvvmCross.Plugin.Messenger;
 using VALNOTEC.Config.Two.Core.Messages;
 using VALNOTEC.Config.Two.Core.ObservableDevice;
 using VALNOTEC.Config.Two.Desktop.Services;
+using VALNOTEC.Config.Two.Desktop.Services.UpdateService;
 using VALNOTEC.Config.Two.Desktop.ViewModels.OthersViewModels.InfoViewModels;
 using Xunit;
 
@@ -79,21 +81,19 @@ namespace Core.Tests
         private static T Menu<T>(HeadlessSetup setup) => setup.Shown.OfType<MainViewModel>().Single().RightMenuModelsDevice
             .OfType<MenuItemModel>().Select(m => m.Content).OfType<T>().Single();
 
-        [Fact]
-        public async Task RemoteServerChosenInConnectionSettingsReadsThePanelAfterThePrompts()
+        private static HeadlessSetup StartInStartView()
         {
-            var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678");
-            var communicator = new Communicator(panel);
-            communicator.Configuration.AddRange(ServersTests.MemoryMap().Serialize(ServersTests.Blank().Config));
-            var port = ServersTests.FreePort();
-            using var server = new OsmServer(communicator, port, "cp", "10597059", "4321") { Password = "secret" };
             var setup = HeadlessSetup.StartApp();
             // The window's start view is up (its presenter sets this on showing it).
             setup.Shown.OfType<MainViewModel>().Single().InStartView = true;
             // The settings as the desktop keeps them, less the main window's placement (WPF does not run here).
             Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            return setup;
+        }
 
-            // Connection settings: add a remote server connection, keep it selected, save.
+        /// <summary>Connection settings: a remote server connection added, kept selected and saved.</summary>
+        private static void ChooseRemoteServer(HeadlessSetup setup, int port)
+        {
             var settings = (ConnectionSettingsDesktopViewModel)Mvx.IoCProvider.Resolve<IConnectionSettingsViewModel>();
             settings.AddConnectionCommand();
             var add = Until(() => setup.Shown.OfType<AddConnectionDesktopViewModel>().FirstOrDefault());
@@ -104,6 +104,19 @@ namespace Core.Tests
             add.AddConnectionCommand();
             Until(() => settings.ConnectionsGroup.Count == 1);
             settings.SaveConfigurationCommand();
+        }
+
+        [Fact]
+        public async Task RemoteServerChosenInConnectionSettingsReadsThePanelAfterThePrompts()
+        {
+            var panel = new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678");
+            var communicator = new Communicator(panel);
+            communicator.Configuration.AddRange(ServersTests.MemoryMap().Serialize(ServersTests.Blank().Config));
+            var port = ServersTests.FreePort();
+            using var server = new OsmServer(communicator, port, "cp", "10597059", "4321") { Password = "secret" };
+            var setup = StartInStartView();
+
+            ChooseRemoteServer(setup, port);
             Assert.IsType<OsmConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
 
             var read = Mvx.IoCProvider.IoCConstruct<ReadConfigurationViewModel>();
@@ -126,9 +139,32 @@ namespace Core.Tests
         }
 
         [Fact]
+        public async Task RemoteServerReadAsksTheAccessCodeAgainWhenTheServerRefusesIt()
+        {
+            var communicator = new Communicator(new AlarmPanel(0x00600400, 0x0002030E, 0x8000, 0, 0x00A1B2C3, "1234", "5678"));
+            communicator.Configuration.AddRange(ServersTests.MemoryMap().Serialize(ServersTests.Blank().Config));
+            var port = ServersTests.FreePort();
+            using var server = new OsmServer(communicator, port, "cp", "10597059", "4321");
+            var setup = StartInStartView();
+            ChooseRemoteServer(setup, port);
+
+            var reading = Mvx.IoCProvider.IoCConstruct<ReadConfigurationViewModel>().StartReadConfigurationCommand();
+            Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "1111"), (Resource.Type, OsmDeviceType.CP));
+            Answer(setup, (Resource.ServiceCode, "1234"));
+            var again = Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "4321"), (Resource.Type, OsmDeviceType.CP));
+
+            Assert.True(await reading);
+            Assert.Equal(Resource.InvalidAccessCode, again.ExtraInfo);
+            Assert.Equal(Resource.WrongOsmData, again.Title);
+            Assert.Equal(0x00A1B2C3u, Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext.SerialNumber);
+        }
+
+        [Fact]
         public async Task ReportIssueFromTheInfoPageReachesTheBackEndWithTheConfigurationTheLogAndTheChosenFile()
         {
             var setup = HeadlessSetup.StartApp();
+            // The desktop's App logs its arguments on activation, so the session's log file is there.
+            NLog.LogManager.GetLogger("App").Info("Arguments: ");
             var picked = new PickedFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "notes.txt") };
             File.WriteAllText(picked.Path, "siren sounds twice");
             Mvx.IoCProvider.RegisterSingleton<BrabeTia.Desktop.Services.IWindowsDialogService>(picked);
@@ -180,6 +216,61 @@ namespace Core.Tests
             Assert.Equal(newer.Data, File.ReadAllBytes(Until(() => saved)));
             Assert.Equal("setup-next.msi", Path.GetFileName(saved));
             Assert.False(dialog.ShowError);
+        }
+
+        [Fact]
+        public async Task ReportIssueLeavesOutAChosenFileOverOneMegabyteAndSendsTheRest()
+        {
+            var setup = HeadlessSetup.StartApp();
+            NLog.LogManager.GetLogger("App").Info("Arguments: ");
+            var picked = new PickedFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "dump.bin") };
+            File.WriteAllBytes(picked.Path, new byte[1048577]);
+            Mvx.IoCProvider.RegisterSingleton<BrabeTia.Desktop.Services.IWindowsDialogService>(picked);
+            var info = Menu<InfoViewModel>(setup);
+            await Mvx.IoCProvider.Resolve<IMvxNavigationService>().Navigate(info);
+
+            info.ReportIssueCommand();
+            var report = Until(() => setup.Shown.OfType<ReportIssueDesktopViewModel>().FirstOrDefault());
+            report.Message = "Memory dump attached";
+            report.ChooseFileCommand();
+            report.SendEmailsCommand();
+
+            Assert.True(report.IsAttachmentTooBig);
+            var posted = Until(() => BackendTests.Server.Reports.SingleOrDefault(r => r.Message == "Memory dump attached"));
+            Assert.Equal(new[] { Mvx.IoCProvider.Resolve<ILoggerService>().GetLoggerFilePath() }, posted.Attachments.Keys);
+        }
+
+        /// <summary>The settings as the desktop keeps them in the given folder, and the update service Setup registers on them.</summary>
+        private static void SettingsIn(string folder)
+        {
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder);
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            Mvx.IoCProvider.LazyConstructAndRegisterSingleton<IUpdateService, UpdateDesktopService>();
+        }
+
+        [Fact]
+        public void VersionSkippedInTheNewVersionDialogIsNotOfferedAtTheNextStart()
+        {
+            var current = new ApplicationDesktopService().GetVerion().Split('.');
+            var newer = BackendTests.Server.Publish($"{int.Parse(current[0]) + 1 + BackendTests.Server.Versions.Count}.0.0.0", "setup-skip.msi", new byte[] { 9 });
+            var setup = HeadlessSetup.StartApp();
+            var folder = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME");
+            SettingsIn(folder);
+            Mvx.IoCProvider.Resolve<IMvxMessenger>().Publish(new StartViewInitializedMessage(this));
+            var dialog = Until(() => setup.Shown.OfType<NewApplicationVersionDialogViewModel>().FirstOrDefault());
+
+            dialog.SkipThisVersionCommand();
+
+            Assert.DoesNotContain(dialog, setup.Shown);
+            setup = HeadlessSetup.StartApp();
+            SettingsIn(folder);
+            Mvx.IoCProvider.Resolve<IMvxMessenger>().Publish(new StartViewInitializedMessage(this));
+            var update = Mvx.IoCProvider.Resolve<IUpdateService>();
+            // The check at start has asked the back end; it offers nothing.
+            Assert.Equal(newer.Number, Until(() => update.GetAvaliableVersion()));
+            Thread.Sleep(200);
+            Assert.Empty(setup.Shown.OfType<NewApplicationVersionDialogViewModel>());
+            Assert.True(update.IsNewerVersionAvailable(false));
         }
     }
 }
