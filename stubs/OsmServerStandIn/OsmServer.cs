@@ -3,7 +3,8 @@
 // getConnectorsState lists the communicator's connector; initAuth/auth run the chap-md5 sign-in, checking
 // MD5("analyzer:password:challenge") against the server's password (a wrong one gets challengeResult FAIL);
 // while a password is set and the session is not signed in every other command is refused with error 010;
-// queryDevices reports the one panel behind the communicator when asked for its serial number (any other is unknown); editDevice stores its access code and keys;
+// queryDevices reports the one panel behind the communicator when asked for its serial number (any other is unknown);
+// editDevice stores its access code and keys;
 // getDeviceRecvBufferSize gives the communicator's receive buffer;
 // sendAnyCommand/sendAnyCommandRaw pass the
 // device command to the Communicator and return its answer.

@@ -497,7 +497,8 @@ namespace GaltaLio.Services.OsmCommandClient
                     exc.Source = "TCP Server";
                 }
 
-                // A device the server does not give is reported as the error the OSM data prompt was shown for.
+                // A device the server does not give ends the session with the error the OSM data prompt was
+                // shown for (serial number or access code), which the caller's retry handles.
                 threadException = (exc as OsmConnectionDataException)?.InnerException ?? exc;
             }
             finally
