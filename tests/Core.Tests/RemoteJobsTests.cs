@@ -102,7 +102,7 @@ namespace Core.Tests
             foreach (var (label, value) in new[] { (Resource.Name, "office"), (Resource.Ip, "127.0.0.1"), (Resource.Port, port.ToString()), (Resource.AnalyzerName, "tester") })
                 fields.Single(f => f.Text == label).Value = value;
             add.AddConnectionCommand();
-            Until(() => settings.ConnectionsGroup.Count == 1);
+            Until(() => settings.ConnectionsGroup.Any(c => c.IsSelected));
             settings.SaveConfigurationCommand();
         }
 
@@ -119,7 +119,7 @@ namespace Core.Tests
             ChooseRemoteServer(setup, port);
             Assert.IsType<OsmConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
 
-            var read = Mvx.IoCProvider.IoCConstruct<ReadConfigurationViewModel>();
+            var read = Menu<ReadConfigurationViewModel>(setup);
             var reading = read.StartReadConfigurationCommand();
             // The server asks to sign in: the password prompt, after which the read offers a retry.
             Answer(setup, (Resource.OsmPassword, "secret"));
@@ -148,7 +148,7 @@ namespace Core.Tests
             var setup = StartInStartView();
             ChooseRemoteServer(setup, port);
 
-            var reading = Mvx.IoCProvider.IoCConstruct<ReadConfigurationViewModel>().StartReadConfigurationCommand();
+            var reading = Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand();
             Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "1111"), (Resource.Type, OsmDeviceType.CP));
             Answer(setup, (Resource.ServiceCode, "1234"));
             var again = Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "4321"), (Resource.Type, OsmDeviceType.CP));
