@@ -149,6 +149,7 @@ namespace Core.Tests
             ChooseRemoteServer(setup, port);
 
             var reading = Menu<ReadConfigurationViewModel>(setup).StartReadConfigurationCommand();
+            // A wrong access code typed: the server's entry refuses it, and the prompt comes back with the reason.
             Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "1111"), (Resource.Type, OsmDeviceType.CP));
             Answer(setup, (Resource.ServiceCode, "1234"));
             var again = Answer(setup, (Resource.SerialNumber, "10597059"), (Resource.DeviceAccessCode, "4321"), (Resource.Type, OsmDeviceType.CP));
