@@ -132,6 +132,48 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private readonly IMemoryMapService _memoryMapService;
 
+        public WiredInputViewModel(IMemoryMapService memoryMapService, GaltaLio.DataContext.IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _interlockinGroup = new GroupListItemModel { Text = Resource.Interlocking };
+            _name = new TextListItemModel(31) { Text = Resource.Name };
+            _zoneNumber = new ComboBoxListItemModel { Text = Resource.ZoneNumber };
+            _zoneNumberTEOL = new ComboBoxListItemModel { Text = Resource.ZoneTEOLB, IsVisible = false };
+            _mode = new ComboBoxListItemModel
+            {
+                Text = Resource.ZoneMode,
+                ComboBoxItems = new List<object> { InputMode.NC, InputMode.NO, InputMode.EOL_NC, InputMode.EOL_NO, InputMode.DEOL_NC, InputMode.DEOL_NO }
+            };
+            _responseType = new ComboBoxListItemModel { Text = Resource.ResponseTypeZone };
+            _isLocked = new CheckableListItemModel { Text = Resource.Locked, IsVisible = false };
+            _isInterlocking = new CheckableListItemModel { Text = Resource.Interlocking };
+            _interlockingDisruptionsSlider = new SliderListItemModel { Text = Resource.AfterNumberOfViolations, Min = 1, Max = byte.MaxValue };
+            _isInterlockingAfterTimeForExit = new CheckableListItemModel { Text = Resource.AfterTimeForExit };
+            _delay = new ComboBoxTimeItemModel
+            {
+                Text = Resource.Delay,
+                ComboBoxItems = TimeElementFactory.DeviceDelayTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.Delay, Min = 1, Max = 900, Sufix = Resource.UnitSecondSufix },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _sensitivity = new ComboBoxTimeItemModel
+            {
+                Text = Resource.Sensitivity,
+                ComboBoxItems = TimeElementFactory.SignalTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.Sensitivity, Min = 10, Max = 100000, Sufix = Resource.UnitMilisecondSufix },
+                CustomValueType = TimeValue.TimeType.MS
+            };
+            _isAlarmAfterTimeForExit = new CheckableListItemModel { Text = Resource.AlarmAfterTimeForExit };
+            _isIgnoreDuringArming = new CheckableListItemModel { Text = Resource.IgnoreDuringArming };
+            _isChime = new CheckableListItemModel { Text = Resource.Chime };
+
+            Group = new ModelGroup { GroupId = (long)GroupType.DevicesWithZones, GroupTitle = Functions.EnumDescriptionToString(GroupType.DevicesWithZones) };
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+        }
+
         public void Remove()
         {
             _messenger.Publish(new RemoveDeviceMessage(this, this, async () => { await CloseCommand(); }));

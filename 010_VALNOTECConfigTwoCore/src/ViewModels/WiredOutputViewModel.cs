@@ -51,6 +51,42 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly IMemoryMapService _memoryMapService;
         private int _noActions;
 
+        public WiredOutputViewModel(IMemoryMapService memoryMapService, GaltaLio.DataContext.IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _emergencyButtonsGroup = new GroupListItemModel { Text = Resource.EmergencyButtons };
+            _name = new TextListItemModel(31) { Text = Resource.Name };
+            _outputNumber = new ComboBoxListItemModel { Text = Resource.OutputNumber };
+            _type = new ComboBoxListItemModel
+            {
+                Text = Resource.Type,
+                ComboBoxItems = Enum.GetValues(typeof(OutputType)).Cast<OutputType>().Where(t => t <= OutputType.Remote).Cast<object>().ToList()
+            };
+            _reactionTime = new ComboBoxTimeItemModel
+            {
+                Text = Resource.OutputReactionTime,
+                CustomValueSelector = new NumericListItemModel { Text = Resource.OutputReactionTime, Min = 1, Max = 86400, Sufix = Resource.UnitSecondSufix },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _remoteReactionTime = new ComboBoxTimeItemModel
+            {
+                Text = Resource.OutputReactionTime,
+                ComboBoxItems = new List<object> { TimeElement.INACTIVE }.Concat(TimeElementFactory.DeviceDelayTimeElements.Cast<object>()).ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.OutputReactionTime, Min = 1, Max = 86400, Sufix = Resource.UnitSecondSufix },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _isEmergencyButtonFire = new CheckableWithIconListItemModel { Text = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE };
+            _isEmergencyButtonHelp = new CheckableWithIconListItemModel { Text = Resource.MonitorEventEvent_KEYPAD_ALARM_HELP };
+            _isEmergencyButtonPanic = new CheckableWithIconListItemModel { Text = Resource.EmergencyButton };
+            _isEmergencyButtonSilentAlarm = new CheckableWithIconListItemModel { Text = Resource.MonitorEventEvent_KEYPAD_ALARM_SILENT };
+
+            Group = new ModelGroup { GroupId = (long)GroupType.WiredOutput, GroupTitle = Functions.EnumDescriptionToString(GroupType.WiredOutput) };
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+        }
+
         public override IDictionary<short, bool> Partitions => Output.Partitions;
 
         public override IList<ListItemPartitionModel> PartitionsInfo

@@ -16,7 +16,7 @@ namespace GaltaLio.Domain.Device.CpxDevice
     /// Base for control panel models. It holds the editable collections and gives output naming and
     /// wired/wireless output numbering from the model's Counts.
     /// </summary>
-    public abstract class CpxDevice : Device, ICpxDevice
+    public abstract class CpxDevice : Device, ICpxDevice, IOutputFormattingDevice
     {
         public ICollection<WirelessInput> WirelessInputs { get; set; }
         public ICollection<SmartTag.SmartTag> SmartTags { get; set; }

@@ -1,0 +1,107 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using BrabeTia.Desktop.Services;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Models.MenuModels;
+using BrabeTia.MvvmApp.ViewModels;
+using GaltaLio.DataContext;
+using GaltaLio.Domain.Device;
+using GaltaLio.Domain.Device.CpxDevice;
+using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Services;
+using MvvmCross;
+using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
+using VALNOTEC.Config.Two.Core.ViewModels;
+using VALNOTEC.Config.Two.Desktop.ViewModels;
+using Xunit;
+
+namespace Core.Tests
+{
+    // Each test starts the app, makes a new configuration, edits one page as the left menu opens it,
+    // saves through the save page and opens the saved .emi back.
+    [Collection("Process container")]
+    public class DevicesUsersSmartHomePagesTests
+    {
+        private HeadlessSetup _setup;
+        private MainViewModel _main;
+        private IDataContext _context;
+
+        // The save dialog's file picker: answers with a file in a new folder.
+        private class SaveTo : IWindowsDialogService
+        {
+            public readonly string File = Path.Combine(Directory.CreateTempSubdirectory().FullName, "saved.emi");
+            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => null;
+            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => File;
+        }
+
+        private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 10000));
+
+        // The app as the desktop starts it, then NewConfigurationViewModel.NewConfigurationCommand.
+        private ICpxDevice NewConfiguration(DeviceType type, PanelStandIn.AlarmPanel panel = null)
+        {
+            _setup = HeadlessSetup.StartApp(panel);
+            _main = (MainViewModel)_setup.Shown.Single();
+            Mvx.IoCProvider.Resolve<MvvmCross.Plugin.Messenger.IMvxMessenger>().Subscribe<BrabeTia.MvvmApp.Messages.SnackBarMessage>(x => System.Console.WriteLine("SNACK " + x.SnackBarMessageModel?.Message), MvvmCross.Plugin.Messenger.MvxReference.Strong);
+            var dialog = Mvx.IoCProvider.IoCConstruct<NewConfigurationViewModel>();
+            System.AppDomain.CurrentDomain.FirstChanceException += (s, e) => System.Console.WriteLine("FCE " + e.Exception.GetType() + e.Exception.Message + e.Exception.StackTrace);
+            dialog.NewConfigurationCommand(dialog.ControlPanels.First(d => d.Type == type));
+            _context = Mvx.IoCProvider.Resolve<IDataContext>();
+            return (ICpxDevice)_context.CurrentContext;
+        }
+
+        // A click on the page's left-menu entry: MainViewModel.SetContent queues it for UpdateContext.
+        private T Open<T>() where T : BaseViewModel
+        {
+            var item = _main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content is T);
+            _main.SetContent(item, true);
+            // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened.
+            var queue = (Queue<IContextUpdater>)typeof(MainViewModel)
+                .GetField("_updateQueue", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(_main);
+            var updater = item.Content as IContextUpdater;
+            Wait(() => _setup.Shown.Contains(item.Content) && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
+            return (T)item.Content;
+        }
+
+        // Leaving the page for the summary runs its UpdateContext; then the right menu's "Save as" (its
+        // RenavigateAction, as MainViewModel.NavigateTo runs it) writes the file, which is opened back.
+        private ICpxDevice SaveAndOpen()
+        {
+            Open<SummaryViewModel>();
+            var picker = new SaveTo();
+            var save = new SaveConfigurationDesktopViewModel(Mvx.IoCProvider.Resolve<IConfigurationService>(), picker,
+                new FileDesktopService(), Mvx.IoCProvider.Resolve<IDeviceService>(), _context);
+            Assert.True((bool)save.RenavigateAction().Result);
+            var emi = Mvx.IoCProvider.Resolve<IEmiService>().Deserialize(File.ReadAllBytes(picker.File));
+            var code = Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInstallerCode>(_context.CurrentContext.Config).Value;
+            var access = Mvx.IoCProvider.Resolve<IConfigurationService>().AccessToEmiFromCode(code, emi);
+            return (ICpxDevice)Mvx.IoCProvider.Resolve<IDeviceService>().CreateNewDevice(emi, access.AuthorizationType, true);
+        }
+
+        private T Dialog<T>() => Assert.IsType<T>(_setup.Shown.Last());
+
+        [Fact]
+        public void WiredZoneRemovedAndAddedBackOnZonesAndDevicesIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+            var zone1 = page.ZonesAndDevicesViewModelsSortedAndFiltered.OfType<WiredInputViewModel>().Single(z => z.Input.Id == 0);
+
+            page.RemoveElementsCommand(new[] { zone1 });
+            Dialog<ConfirmationDialogViewModel>().Action1Command();
+            Wait(() => !page.ZonesAndDevicesViewModelsSortedAndFiltered.Contains(zone1));
+            page.AddZoneOrDeviceCommand();
+            var dialog = Assert.IsAssignableFrom<AddZoneOrDeviceDialogBaseViewModel>(_setup.Shown.Last());
+            dialog.WiredInputSelectedCommand();
+            var zoneNumber = dialog.DeviceLineGroup.Items.OfType<ComboBoxListItemModel>().First(c => c.IsVisible);
+            zoneNumber.SelectedItem = Assert.Single(zoneNumber.ComboBoxItems);
+            dialog.DeviceLineGroup.Items.OfType<TextListItemModel>().Single().Value = "Hall";
+            dialog.AddCommand();
+            var saved = SaveAndOpen();
+
+            Assert.Equal("Hall", saved.WiredInputs.Single(i => i.Id == 0).Name);
+        }
+    }
+}
