@@ -11,6 +11,7 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Device.CpxDevice;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Domain.Users;
 using GaltaLio.Services;
 using MvvmCross;
 using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
@@ -52,18 +53,25 @@ namespace Core.Tests
             return (ICpxDevice)_context.CurrentContext;
         }
 
-        // A click on the page's left-menu entry: MainViewModel.SetContent queues it for UpdateContext.
-        private T Open<T>() where T : BaseViewModel
+        // A click on the page's left-menu entry: MainViewModel.SetContent (BeforeNavigate, then NavigateTo).
+        private T Click<T>() where T : BaseViewModel
         {
-            var item = _main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content is T);
-            _main.SetContent(item, true);
-            // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened.
+            var page = (T)_main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content is T).Content;
+            _main.SetContent(_main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content == page), true);
+            return page;
+        }
+
+        // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened.
+        private T Opened<T>(T page) where T : BaseViewModel
+        {
             var queue = (Queue<IContextUpdater>)typeof(MainViewModel)
                 .GetField("_updateQueue", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(_main);
-            var updater = item.Content as IContextUpdater;
-            Wait(() => _setup.Shown.Contains(item.Content) && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
-            return (T)item.Content;
+            var updater = page as IContextUpdater;
+            Wait(() => _setup.Shown.Contains(page) && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
+            return page;
         }
+
+        private T Open<T>() where T : BaseViewModel => Opened(Click<T>());
 
         // Leaving the page for the summary runs its UpdateContext; then the right menu's "Save as" (its
         // RenavigateAction, as MainViewModel.NavigateTo runs it) writes the file, which is opened back.
@@ -102,6 +110,63 @@ namespace Core.Tests
             var saved = SaveAndOpen();
 
             Assert.Equal("Hall", saved.WiredInputs.Single(i => i.Id == 0).Name);
+        }
+    
+        [Fact]
+        public void PartitionAddedWithAZoneAssignedIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            var page = Open<PartitionsViewModel>();
+
+            page.AddPartitionCommand();
+            var partition = page.PartitionViewModels.OrderBy(p => p.Partition.Id).Last();
+            partition.AddDeviceCommand();
+            var dialog = Dialog<AddDeviceToPartitionViewModel>();
+            var zone1 = dialog.DevicesListGroup.OfType<CheckableListItemModel>().First();
+            zone1.Checked = true;
+            dialog.AddCommand();
+            Wait(() => partition.ConnectedDevicesViewModels.Count > 0);
+            var saved = SaveAndOpen();
+
+            var id = partition.Partition.Id;
+            Assert.Contains(saved.Partitions, p => p.Id == id);
+            Assert.True(saved.WiredInputs.Single(i => i.Id == 0).Partitions[id]);
+        }
+
+        private string AdminCode => _context.ObservableDevice.Users.Single(u => u.Category == UserCategoryType.Administrator).Code;
+
+        [Fact]
+        public async System.Threading.Tasks.Task UsersPageStaysClosedOnAWrongAdminCode()
+        {
+            NewConfiguration(DeviceType.CPX200NB);
+            var page = Click<UsersViewModel>();
+
+            var check = Dialog<AccessToModifyUsersDialogViewModel>();
+            check.Value = AdminCode == "1234" ? "4321" : "1234";
+            check.OpenCommand();
+
+            Assert.True(check.ErrorVisible);
+            Assert.DoesNotContain(page, _setup.Shown);
+            await check.CloseCommand();
+            Assert.DoesNotContain(page, _setup.Shown);
+        }
+
+        [Fact]
+        public void UserAddedWithItsCodeIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX200NB);
+            var page = Click<UsersViewModel>();
+            var check = Dialog<AccessToModifyUsersDialogViewModel>();
+            check.Value = AdminCode;
+            check.OpenCommand();
+            Opened(page);
+
+            page.AddUserCommand();
+            var user = page.UserViewModels.Last();
+            user.GeneralOptionsGroup.Items.OfType<PasswordTextListItemModel>().Single().Value = "2580";
+            var saved = SaveAndOpen();
+
+            Assert.Equal("2580", saved.Users.Single(u => u.Id == user.User.Id).Code);
         }
     }
 }
