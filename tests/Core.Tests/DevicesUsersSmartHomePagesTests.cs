@@ -17,6 +17,7 @@ using MvvmCross;
 using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels;
+using VALNOTEC.Config.Two.Desktop.ViewModels.LeftMenuViewModels.CpxViewModels.HardwareViewModels.SmartHomeViewModels;
 using Xunit;
 
 namespace Core.Tests
@@ -45,9 +46,7 @@ namespace Core.Tests
         {
             _setup = HeadlessSetup.StartApp(panel);
             _main = (MainViewModel)_setup.Shown.Single();
-            Mvx.IoCProvider.Resolve<MvvmCross.Plugin.Messenger.IMvxMessenger>().Subscribe<BrabeTia.MvvmApp.Messages.SnackBarMessage>(x => System.Console.WriteLine("SNACK " + x.SnackBarMessageModel?.Message), MvvmCross.Plugin.Messenger.MvxReference.Strong);
             var dialog = Mvx.IoCProvider.IoCConstruct<NewConfigurationViewModel>();
-            System.AppDomain.CurrentDomain.FirstChanceException += (s, e) => System.Console.WriteLine("FCE " + e.Exception.GetType() + e.Exception.Message + e.Exception.StackTrace);
             dialog.NewConfigurationCommand(dialog.ControlPanels.First(d => d.Type == type));
             _context = Mvx.IoCProvider.Resolve<IDataContext>();
             return (ICpxDevice)_context.CurrentContext;
@@ -167,6 +166,42 @@ namespace Core.Tests
             var saved = SaveAndOpen();
 
             Assert.Equal("2580", saved.Users.Single(u => u.Id == user.User.Id).Code);
+        }
+    
+        [Fact]
+        public void SmartHomeRuleWithATimetableTriggerIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            var rules = Open<SmartHomeDesktopViewModel>().SmartHomeRulesViewModel;
+
+            rules.AddRuleCommand();
+            var rule = rules.SmartHomeRuleViewModels.Single();
+            rule.GeneralOptionsGroup.Items.OfType<TextListItemModel>().First().Value = "Evening";
+            rule.EditTriggersCommand();
+            var triggers = Dialog<SmartHomeEditTriggersViewModel>();
+            triggers.AddTimetableCommand();
+            var timetable = triggers.TimetableViewModels.Single();
+            timetable.Time.Time = new System.DateTime(2026, 1, 1, 19, 30, 0);
+            timetable.DaysOfWeekListItem.DaysOfWeek.First(d => d.DayOfWeek == System.DayOfWeek.Friday).IsSelected = true;
+            triggers.SaveCommand();
+            Wait(() => rule.Triggers.Count == 1);
+            var saved = SaveAndOpen();
+
+            var savedRule = Assert.Single(saved.SmartHomeConfiguration.Rules);
+            Assert.Equal("Evening", savedRule.Name);
+            Assert.Single(savedRule.Events);
+        }
+
+        [Fact]
+        public void SmartHomeRulesStopAtThePanelsSectorCount()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            var rules = Open<SmartHomeDesktopViewModel>().SmartHomeRulesViewModel;
+
+            for (var i = 0; i <= _context.CurrentContext.Counts.SmartHomeAvailableSectors; i++)
+                rules.AddRuleCommand();
+
+            Assert.Equal(_context.CurrentContext.Counts.SmartHomeAvailableSectors, rules.SmartHomeRuleViewModels.Count);
         }
     }
 }
