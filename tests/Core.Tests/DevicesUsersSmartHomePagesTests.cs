@@ -111,6 +111,47 @@ namespace Core.Tests
             Assert.Equal("Hall", saved.WiredInputs.Single(i => i.Id == 0).Name);
         }
     
+        // The add dialog's wireless tab with a serial number typed in.
+        private AddZoneOrDeviceDialogBaseViewModel AddWireless(ZonesAndDevicesViewModel page, string serialNumber)
+        {
+            page.AddZoneOrDeviceCommand();
+            var dialog = Assert.IsAssignableFrom<AddZoneOrDeviceDialogBaseViewModel>(_setup.Shown.Last());
+            dialog.WirelessDeviceSelectedCommand();
+            dialog.SerialNumberGroup.Items.OfType<SerialTextListItemModel>().Single().Value = serialNumber;
+            return dialog;
+        }
+
+        [Fact]
+        public void WirelessDetectorAddedByItsSerialNumberIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+
+            var dialog = AddWireless(page, "1111111");
+            Assert.True(dialog.IsCorrectDevice);
+            dialog.DeviceLineGroup.Items.OfType<TextListItemModel>().Single(t => t.IsVisible).Value = "Hall";
+            dialog.AddCommand();
+            var saved = SaveAndOpen();
+
+            var detector = Assert.Single(saved.WirelessInputs);
+            Assert.Equal(0x1111111u, detector.WirelessDevice.SerialNumber);
+            Assert.Equal("Hall", detector.Name);
+        }
+
+        [Fact]
+        public async System.Threading.Tasks.Task WirelessDeviceAlreadyInTheConfigurationIsRefused()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+            AddWireless(page, "1111111").AddCommand();
+
+            var again = AddWireless(page, "1111111");
+
+            Assert.False(again.IsCorrectDevice);
+            Assert.Equal(GaltaLio.Resources.Resource.WirelessDeviceWithThisSerialNumberAlreadyExists, again.ZonesInfo);
+            await again.CloseCommand();
+        }
+
         [Fact]
         public void PartitionAddedWithAZoneAssignedIsInTheSavedFile()
         {

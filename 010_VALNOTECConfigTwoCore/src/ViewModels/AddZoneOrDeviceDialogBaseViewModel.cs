@@ -625,7 +625,77 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 SerialNumberString = _serialNumberControl.Value;
                 _serialType.Text = WirelessType;
+                OnSerialNumberChanged();
             };
+        }
+
+        /// <summary>
+        /// Shows the fields the entered wireless device needs once its serial number is complete and
+        /// valid, and picks the line type, the first free number and the count info for its kind.
+        /// </summary>
+        private void OnSerialNumberChanged()
+        {
+            _deviceZoneName.IsVisible = _inputZoneNumber.IsVisible = _outputZoneNumber.IsVisible = _user.IsVisible = _partition.IsVisible = false;
+            IsCorrectDevice = false;
+            if (string.IsNullOrEmpty(SerialNumberString))
+            {
+                return;
+            }
+
+            var validation = ValidateSerialNumber();
+            ZonesInfo = validation.ErrorMessage ?? string.Empty;
+            var device = _wirelessDeviceService.GetDeviceInstance(WirelessSerialNumber);
+            if (validation.ErrorMessage != null || device == null)
+            {
+                return;
+            }
+
+            try
+            {
+                if (_wirelessDeviceService.IsInput(device))
+                {
+                    var isKeypad = _wirelessDeviceService.IsKeypad(device);
+                    CurrentDeviceLineType = DeviceLineType.WirelessInput;
+                    _deviceZoneName.IsVisible = _inputZoneNumber.IsVisible = true;
+                    _inputZoneNumber.SelectedItem = _inputZones.First();
+                    _partition.IsVisible = isKeypad && !((device as Keypad)?.SupportMultiPartitions ?? false);
+                    _partition.SelectedItem = _defaultKeyboardPartition > 0 ? _defaultKeyboardPartition : _keyboardPartitions.First();
+                    ZonesInfo = isKeypad ? KeypadsInfo : DetectorsInfo;
+                }
+                else if (_wirelessDeviceService.IsOutput(device))
+                {
+                    CurrentDeviceLineType = DeviceLineType.WirelessOutput;
+                    _deviceZoneName.IsVisible = _outputZoneNumber.IsVisible = true;
+                    _inputZoneNumber.IsVisible = Support.WirelessSirenWithZones;
+                    _outputZoneNumber.SelectedItem = _outputZones.First();
+                    _inputZoneNumber.SelectedItem = Support.WirelessSirenWithZones ? _inputZones.First() : null;
+                    ZonesInfo = SirensInfo;
+                }
+                else if (_wirelessDeviceService.IsRemoteController(device))
+                {
+                    CurrentDeviceLineType = DeviceLineType.WirelessRemote;
+                    RemoteIndex = _remoteControllerService.GetFirstIndex();
+                    _user.IsVisible = true;
+                    _user.SelectedItem = _users.First();
+                    ZonesInfo = RemoteControllersInfo;
+                }
+                else
+                {
+                    CurrentDeviceLineType = DeviceLineType.WirelessSmart;
+                    SmartTagIndex = _smartTagService.GetFirstIndex();
+                    _user.IsVisible = true;
+                    _user.SelectedItem = _users.First();
+                    ZonesInfo = SmartTagsInfo;
+                }
+            }
+            catch (Exception e) when (e is MissingFieldException || e is InvalidOperationException)
+            {
+                // No free line, output or slot is left for this kind of device.
+                ZonesInfo = e is MissingFieldException ? e.Message : Resource.AllZonesAreOccupied;
+                return;
+            }
+
+            IsCorrectDevice = true;
         }
 
         /// <summary>

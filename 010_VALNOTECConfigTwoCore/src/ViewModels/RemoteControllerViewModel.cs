@@ -39,6 +39,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly IUser _unassignedUserObservable;
         private bool _noActions;
 
+        public RemoteControllerViewModel(IDataContext context, IMemoryMapService memoryMapService)
+        {
+            _context = context;
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.Details };
+            _buttonFunctionsGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.ButtonsFunctions };
+            _user = new ComboBoxListItemModel { Text = GaltaLio.Resources.Resource.User };
+            _unassignedUserObservable = new UserObservable(UserFactory.GetUnassignedUser(), 0, context.ObservableDevice.Support.A1D8UserIds);
+            Group = new ModelGroup { GroupId = (long)GroupType.Remote, GroupTitle = Functions.EnumDescriptionToString(GroupType.Remote) };
+            AddActions();
+        }
+
         public GroupListItemModel GeneralOptionsGroup
         {
             get => _generalOptionsGroup;

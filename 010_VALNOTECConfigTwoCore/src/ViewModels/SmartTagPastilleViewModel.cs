@@ -32,6 +32,17 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly IDataContext _context;
         private readonly IUser _unassignedUserObservable;
 
+        public SmartTagPastilleViewModel(IDataContext context)
+        {
+            _context = context;
+            _generalOptionsGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.Details };
+            _user = new ComboBoxListItemModel { Text = GaltaLio.Resources.Resource.User };
+            _unassignedUserObservable = new UserObservable(UserFactory.GetUnassignedUser(), 0, context.ObservableDevice.Support.A1D8UserIds);
+            Group = new ModelGroup { GroupId = (long)GroupType.SmartTag, GroupTitle = Functions.EnumDescriptionToString(GroupType.SmartTag) };
+            InitializeGroups();
+            AddActions();
+        }
+
         public GroupListItemModel GeneralOptionsGroup
         {
             get => _generalOptionsGroup;

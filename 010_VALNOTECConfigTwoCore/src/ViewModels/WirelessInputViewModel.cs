@@ -67,6 +67,40 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public event Action Reorder;
 
+        public WirelessInputViewModel(IMemoryMapService memoryMapService, GaltaLio.DataContext.IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _interlockinGroup = new GroupListItemModel { Text = Resource.Interlocking };
+            _type = new LabelListItemModel { Text = Resource.Type };
+            _name = new TextListItemModel(31) { Text = Resource.Name };
+            _zoneNumber = new ComboBoxListItemModel { Text = Resource.ZoneNumber };
+            _mode = new ComboBoxListItemModel { Text = Resource.ZoneMode, ComboBoxItems = Enum.GetValues(typeof(InputMode)).Cast<object>().ToList() };
+            _responseType = new ComboBoxListItemModel { Text = Resource.ResponseTypeZone, ComboBoxItems = Enum.GetValues(typeof(InputResponseType)).Cast<object>().ToList() };
+            _isLocked = new CheckableListItemModel { Text = Resource.Locked, IsVisible = false };
+            _isInterlocking = new CheckableListItemModel { Text = Resource.Interlocking };
+            _interlockingDisruptionsSlider = new SliderListItemModel { Text = Resource.AfterNumberOfViolations, Min = 1, Max = byte.MaxValue };
+            _isInterlockingAfterTimeForExit = new CheckableListItemModel { Text = Resource.AfterTimeForExit };
+            _delay = new ComboBoxTimeItemModel
+            {
+                Text = Resource.Delay,
+                ComboBoxItems = TimeElementFactory.DeviceDelayTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel { Text = Resource.Delay, Min = 1, Max = 900, Sufix = Resource.UnitSecondSufix },
+                CustomValueType = TimeType.SEC
+            };
+            _isAlarmUsingLED = new CheckableListItemModel { Text = Resource.UseLEDWhenSignalingViolation };
+            _externalWiredDetector = new CheckableListItemModel { Text = Resource.ExternalWiredDetectorConnected };
+            _veryFrequentAlarms = new CheckableListItemModel { Text = Resource.VeryFrequentViolationsSignalling };
+            _isAlarmAfterTimeForExit = new CheckableListItemModel { Text = Resource.AlarmAfterTimeForExit };
+            _isIgnoreDuringArming = new CheckableListItemModel { Text = Resource.IgnoreDuringArming };
+            _isChime = new CheckableListItemModel { Text = Resource.Chime };
+            Group = new ModelGroup { GroupId = (long)GroupType.DevicesWithZones, GroupTitle = Functions.EnumDescriptionToString(GroupType.DevicesWithZones) };
+
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+        }
+
         #region Override
 
         public override IDictionary<short, bool> Partitions => Input.Partitions;
