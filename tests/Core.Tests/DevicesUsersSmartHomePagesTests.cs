@@ -139,6 +139,26 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void RemoteAndSmartTagGivenToAUserAreInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            var page = Open<ZonesAndDevicesViewModel>();
+            var admin = _context.ObservableDevice.Users.Single(u => u.Category == UserCategoryType.Administrator);
+
+            foreach (var serialNumber in new[] { "820000001", "810000001" })
+            {
+                var dialog = AddWireless(page, serialNumber);
+                Assert.True(dialog.IsCorrectDevice);
+                dialog.DeviceLineGroup.Items.OfType<ComboBoxListItemModel>().Single(c => c.IsVisible).SelectedItem = admin;
+                dialog.AddCommand();
+            }
+            var saved = SaveAndOpen();
+
+            Assert.Equal(admin.Id, Assert.Single(saved.RemoteControllers).User.Id);
+            Assert.Equal(admin.Id, Assert.Single(saved.SmartTags).User.Id);
+        }
+
+        [Fact]
         public async System.Threading.Tasks.Task WirelessDeviceAlreadyInTheConfigurationIsRefused()
         {
             NewConfiguration(DeviceType.CPX230NWB);

@@ -32,7 +32,7 @@ using MvvmCross;
 
 namespace VALNOTEC.Config.Two.Core.ViewModels
 {
-    public class WirelessKeypadViewModel : DeviceWithPartitionsViewModel, IOrderedViewModel<uint>, IInitializableViewModel<WirelessKeypadObservable>, ISmartRuleConnector<IInput>, ISearchViewModel, IContextUpdater
+    public class WirelessKeypadViewModel : DeviceWithPartitionsViewModel, IOrderedViewModel<uint>, IGroupedModel, IInitializableViewModel<WirelessKeypadObservable>, ISmartRuleConnector<IInput>, ISearchViewModel, IContextUpdater
     {
         #region Properties
         private GroupListItemModel _generalOptionsGroup;
@@ -76,6 +76,22 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         #region Services
         private readonly IMemoryMapService _memoryMapService;
         #endregion
+
+        public WirelessKeypadViewModel(IMemoryMapService memoryMapService, GaltaLio.DataContext.IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _name = new TextListItemModel(31) { Text = Resource.Name };
+            _zoneNumber = new ComboBoxListItemModel { Text = Resource.ZoneNumber };
+            _responseType = new ComboBoxListItemModel { Text = Resource.ResponseTypeZone, ComboBoxItems = Enum.GetValues(typeof(InputResponseType)).Cast<object>().ToList() };
+            _isLocked = new CheckableListItemModel { Text = Resource.Locked, IsVisible = false };
+            _partition = new ComboBoxListItemModel { Text = Resource.Partition };
+            Group = new ModelGroup { GroupId = (long)GroupType.DevicesWithZones, GroupTitle = Functions.EnumDescriptionToString(GroupType.DevicesWithZones) };
+
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+        }
 
 
         public uint OrderKey => (uint)Input.WirelessDevice.Number;

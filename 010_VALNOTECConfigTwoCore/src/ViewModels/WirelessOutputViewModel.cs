@@ -143,6 +143,36 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private int _noActions;
 
+        public WirelessOutputViewModel(IMemoryMapService memoryMapService, IDataContext context) : base(context)
+        {
+            _memoryMapService = memoryMapService;
+            _zonesAvailable = context.CurrentContext.Properties.Support.WirelessSirenWithZones;
+            _generalOptionsGroup = new GroupListItemModel { Text = Resource.Details };
+            _emergencyButtonsGroup = new GroupListItemModel { Text = Resource.EmergencyButtons };
+            _name = new TextListItemModel(31) { Text = Resource.Name };
+            _zoneNumber = new ComboBoxListItemModel { Text = Resource.ZoneNumber };
+            _outputNumber = new ComboBoxListItemModel { Text = Resource.OutputNumber };
+            _type = new ComboBoxListItemModel
+            {
+                Text = Resource.Type,
+                ComboBoxItems = Enum.GetValues(typeof(OutputType)).Cast<OutputType>().Where(t => t <= OutputType.Remote).Cast<object>().ToList()
+            };
+            _duration = new ComboBoxTimeItemModel
+            {
+                Text = Resource.Duration,
+                CustomValueSelector = new NumericListItemModel { Text = Resource.Duration, Min = 1, Max = 86400, Sufix = Resource.UnitSecondSufix },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _isEmergencyButtonFire = new CheckableWithIconListItemModel { Text = Resource.MonitorEventEvent_KEYPAD_ALARM_FIRE };
+            _isEmergencyButtonHelp = new CheckableWithIconListItemModel { Text = Resource.MonitorEventEvent_KEYPAD_ALARM_HELP };
+            _isEmergencyButtonPanic = new CheckableWithIconListItemModel { Text = Resource.EmergencyButton };
+            Group = new ModelGroup { GroupId = (long)GroupType.DevicesWithZones, GroupTitle = Functions.EnumDescriptionToString(GroupType.DevicesWithZones) };
+
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+        }
+
         public event Action Reorder;
         public IOutput Connector => Output;
         public DeviceSupportedProperties Support { get; set; }
