@@ -60,13 +60,14 @@ namespace Core.Tests
             return page;
         }
 
-        // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened.
+        // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened
+        // (MainViewModel may replace its queue when the channel tabs change, so it is read each time).
         private T Opened<T>(T page) where T : BaseViewModel
         {
-            var queue = (Queue<IContextUpdater>)typeof(MainViewModel)
-                .GetField("_updateQueue", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(_main);
+            var field = typeof(MainViewModel).GetField("_updateQueue", BindingFlags.NonPublic | BindingFlags.Instance);
             var updater = page as IContextUpdater;
-            Wait(() => _setup.Shown.Contains(page) && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
+            Wait(() => _setup.Shown.Contains(page) && field.GetValue(_main) is Queue<IContextUpdater> queue
+                && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
             return page;
         }
 
@@ -111,6 +112,22 @@ namespace Core.Tests
             Assert.Equal("Hall", saved.WiredInputs.Single(i => i.Id == 0).Name);
         }
     
+        [Fact]
+        public async System.Threading.Tasks.Task WiredZoneCannotBeAddedWhenEveryWiredLineIsTaken()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+
+            page.AddZoneOrDeviceCommand();
+            var dialog = Assert.IsAssignableFrom<AddZoneOrDeviceDialogBaseViewModel>(_setup.Shown.Last());
+            dialog.WiredInputSelectedCommand();
+
+            Assert.False(dialog.IsValid);
+            Assert.False(dialog.IsCorrectDevice);
+            Assert.Equal(GaltaLio.Resources.Resource.AllInputZonesOccupied, dialog.ZonesInfo);
+            await dialog.CloseCommand();
+        }
+
         // The add dialog's wireless tab with a serial number typed in.
         private AddZoneOrDeviceDialogBaseViewModel AddWireless(ZonesAndDevicesViewModel page, string serialNumber)
         {
@@ -173,13 +190,18 @@ namespace Core.Tests
         }
 
         [Fact]
-        public void PartitionAddedWithAZoneAssignedIsInTheSavedFile()
+        public void PartitionRemovedAndAddedBackWithAZoneAssignedIsInTheSavedFile()
         {
             NewConfiguration(DeviceType.CPX300W);
             var page = Open<PartitionsViewModel>();
+            var last = page.PartitionViewModels.OrderBy(p => p.Partition.Id).Last();
 
+            page.RemovePartitionsCommand(new[] { last });
+            Dialog<RemoveItemsDialogViewModel>().OpenCommand();
+            Wait(() => !page.PartitionViewModels.Contains(last));
             page.AddPartitionCommand();
-            var partition = page.PartitionViewModels.OrderBy(p => p.Partition.Id).Last();
+            var partition = page.PartitionViewModels.Single(p => p.Partition.Id == last.Partition.Id);
+            Assert.NotSame(last, partition);
             partition.AddDeviceCommand();
             var dialog = Dialog<AddDeviceToPartitionViewModel>();
             var zone1 = dialog.DevicesListGroup.OfType<CheckableListItemModel>().First();
