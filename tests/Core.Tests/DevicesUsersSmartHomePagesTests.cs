@@ -156,6 +156,24 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void WirelessKeypadAddedToAPartitionIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+
+            var dialog = AddWireless(page, "9100001");
+            Assert.True(dialog.IsCorrectDevice);
+            var partition = dialog.DeviceLineGroup.Items.OfType<ComboBoxListItemModel>().Last(c => c.IsVisible);
+            partition.SelectedItem = 2;
+            dialog.AddCommand();
+            var saved = SaveAndOpen();
+
+            var keypad = Assert.Single(saved.WirelessInputs);
+            Assert.Equal(0x9100001u, keypad.WirelessDevice.SerialNumber);
+            Assert.True(keypad.Partitions[1]);
+        }
+
+        [Fact]
         public void RemoteAndSmartTagGivenToAUserAreInTheSavedFile()
         {
             NewConfiguration(DeviceType.CPX300W);
