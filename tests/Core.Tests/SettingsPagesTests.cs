@@ -164,6 +164,7 @@ namespace Core.Tests
         [InlineData(DeviceType.CPX300W, typeof(CellularNetworkViewModel), nameof(Resource.CellularNetwork), "LinkControlGroup", "GPRS watchdog", null)]
         [InlineData(DeviceType.WX2NB, typeof(TransmitterSettingsViewModel), null, "CommunicationStabilityGroup", nameof(Resource.ReportPowerFailureLongerThan), null)]
         [InlineData(DeviceType.WX2NB, typeof(TransmitterTcpIpMonitoringViewModel), null, "DualPathGroup", nameof(Resource.ConnectivityTestPeriodBackupChannel), null)]
+        [InlineData(DeviceType.LX2NB, typeof(SmsSettingsTransmitterViewModel), null, "LimitsGroup", nameof(Resource.Active), null)]
         public void PageChangeIsInTheSavedFile(DeviceType type, Type pageType, string channel, string group, string text, string value)
         {
             NewConfiguration(type);

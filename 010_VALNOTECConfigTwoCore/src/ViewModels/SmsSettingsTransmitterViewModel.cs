@@ -176,6 +176,64 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         #region ViewModel
 
+        public SmsSettingsTransmitterViewModel(IMemoryMapService memoryMapService, IDataContext context)
+        {
+            _memoryMapService = memoryMapService;
+            _context = context;
+            _comboBoxesWithActions = new List<ComboBoxListItemModel>();
+
+            OptionsGroup = new GroupListItemModel { Text = Resource.SmsSettings };
+            StatusMessagesGroup = new GroupListItemModel { Text = Resource.Status };
+            ValidityPeriodGroup = new GroupListItemModel { Text = Resource.ValidityPeriodOfOutgoingSmsMessages };
+            LimitsGroup = new GroupListItemModel { Text = Resource.Limits };
+
+            _restrictionKind = new ComboBoxListItemModel
+            {
+                Text = Resource.AcceptSMSCommands,
+                ComboBoxItems = Enum.GetValues(typeof(RestrictionKind)).Cast<object>().ToList()
+            };
+            var periods = Enum.GetValues(typeof(SmsPeriodType)).Cast<object>().ToList();
+            _testsSentToServerPeriodically = new ComboBoxListItemModel { Text = Resource.TestsSentToServerPeriodically, ComboBoxItems = periods };
+            _eventsSentToServerPeriod = new ComboBoxListItemModel { Text = Resource.EventsSentToServer, ComboBoxItems = periods };
+            _eventsSentToUserPeriod = new ComboBoxListItemModel { Text = Resource.EventsSentToUser, ComboBoxItems = periods };
+            _answersForSMSCommandsPeriod = new ComboBoxListItemModel { Text = Resource.AnswersForSMSCommands, ComboBoxItems = periods };
+
+            _isLimits = new CheckableListItemModel { Text = Resource.Active };
+            _maxQuantity = new SliderListItemModel { Text = Resource.MaximumQuantity, Min = 1, Max = 100 };
+            _counterReset = new ComboBoxTimeItemModel
+            {
+                Text = Resource.CounterReset,
+                ComboBoxItems = new List<object>
+                {
+                    TimeElement.HOUR_1,
+                    TimeElement.HOUR_2,
+                    TimeElement.HOUR_3,
+                    TimeElement.HOUR_6,
+                    TimeElement.HOUR_12,
+                    TimeElement.HOUR_24,
+                    TimeElement.CUSTOM
+                },
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = Resource.CounterReset,
+                    Min = 1,
+                    Max = ushort.MaxValue,
+                    Sufix = Resource.UnitMinuteSufix
+                },
+                CustomValueType = TimeValue.TimeType.MIN
+            };
+            _isCyclicTestsSendToServer = new CheckableListItemModel { Text = Resource.TestsSentToServerPeriodically };
+            _isEventsSentToServer = new CheckableListItemModel { Text = Resource.EventsSentToServer };
+            _isEventsSentToUser = new CheckableListItemModel { Text = Resource.EventsSentToUser };
+            _isAnswersForSMSCommands = new CheckableListItemModel { Text = Resource.AnswersForSMSCommands };
+
+            InitializeCollections();
+            InitializeGroups();
+            _subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
+            _subscriptionTokens.Add(_messenger.Subscribe<BrabeTia.MvvmApp.Messages.SearchMessage>(Search));
+            _subscriptionTokens.Add(_messenger.Subscribe<TransmitterLinesChangedMessage>(TransmitterLinesChanged));
+        }
+
         private void AddActions()
         {
             _restrictionKind.ChangeStateAction = new Action(() =>
