@@ -521,6 +521,10 @@ namespace PanelStandIn
                 case 'x':
                     var scene = Text(p, 2);
                     result = Sectors.Values.Any(x => x.Valid && Encoding.UTF8.GetString(x.Data.ToArray()).Contains(scene)) ? "1" : "0";
+                    if (result == "1")
+                    {
+                        ScenesRun.Add(scene);
+                    }
                     break;
                 default:
                     Send("Z");
@@ -532,7 +536,7 @@ namespace PanelStandIn
         /// <summary>
         /// SnapL device database: LW writes a line ("id:sections"), LL lists line ids of a group after a given id
         /// (ending with 0), LR reads a line back with its serial section first ("id:N<serial>"), LG erases a
-        /// group, LD erases the listed lines, La/Lp/Lu/Ld/Ln/LF switch the mode. Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
+        /// group, LD erases the listed lines, La/Lp/Lu/Ld/Ln/LF switch the mode, Lr reports a Z-Wave device (AlarmPanel.Smart.cs). Groups: 'A' and 'o' all lines, 'R' lines with a line in or out
         /// section (wireless inputs and outputs), 'Z' and 'h' lines with a Z-Wave section, 'U' the others.
         /// </summary>
         private void AnswerDatabase(string name, string text)
@@ -579,6 +583,9 @@ namespace PanelStandIn
                         Lines.Remove(uint.TryParse(item, out var number) ? number : 0);
                     }
                     Send(name, Ascii(":1"));
+                    break;
+                case "Lr":
+                    AnswerDetect(type);
                     break;
                 case "La":
                 case "Lp":

@@ -64,10 +64,11 @@ namespace GaltaLio.Domain.Snap.Packets
 
         EndOfData = 0xFF,
 
-        // Sections the services add themselves, and section codes named by their decimal value.
+        // Sections the services add themselves; Ninetyone is the smart device's serial section ("N"),
+        // which a device line starts with and SmartDeviceService reads and writes under that name.
         atcABaseDiagnostic = 0x2E,
         atcCBaseDiagnostic = 0x2F,
         atcHBaseDiagnostic = 0x30,
-        Ninetyone = 91
+        Ninetyone = SerialNumber
     }
 }

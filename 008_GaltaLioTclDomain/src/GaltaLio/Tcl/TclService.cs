@@ -44,16 +44,16 @@ namespace GaltaLio.Tcl
         }
 
         /// <summary>
-        /// Only the first rule is converted, at sector 0, and the rule itself is serialized rather
-        /// than a wrapping configuration. Returns null when there are no rules.
+        /// Only the first scene (the scene to test) is converted, at sector 0, and the scene itself
+        /// is serialized rather than a wrapping configuration. Returns null when there are no scenes.
         /// </summary>
         public MultiData ConvertTestConfiguration(SmartHomeConfigurationInputModel inputModel)
         {
             byte currentSectorId = 0;
-            foreach (var rule in inputModel.Configuration.Rules)
+            foreach (var scene in inputModel.Configuration.Scenes)
             {
-                var ruleTcl = GetTcl(currentSectorId, rule);
-                return CreateMultiData(currentSectorId, rule.Name, rule.Events, inputModel.HashFunction, rule, ruleTcl);
+                var sceneTcl = GetTcl(currentSectorId, scene);
+                return CreateMultiData(currentSectorId, scene.Name, null, inputModel.HashFunction, scene, sceneTcl);
             }
             return null;
         }
