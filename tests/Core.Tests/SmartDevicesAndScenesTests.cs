@@ -18,6 +18,8 @@ using GaltaLio.Resources;
 using GaltaLio.Services;
 using GaltaLio.Tcl.Domain.Actions.Types.ZWave;
 using MvvmCross;
+using MvvmCross.Plugin.Messenger;
+using BrabeTia.MvvmApp.Messages;
 using PanelStandIn;
 using VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels;
 using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
@@ -86,10 +88,13 @@ namespace Core.Tests
         public void DevicePairedAtThePanelIsOnThePageAndInTheSavedFile()
         {
             var devices = Devices();
+            string snack = null;
+            using var token = Mvx.IoCProvider.Resolve<IMvxMessenger>().Subscribe<SnackBarMessage>(m => snack = m.SnackBarMessageModel.Message, MvxReference.Strong);
 
             _panel.PressButton(Plug);
             devices.PairDeviceCommand();
-            Wait(() => devices.SmartDeviceViewModels.Count == 1);
+            Wait(() => snack != null);
+            Assert.Equal(Resource.CorrectlyPairedDevice, snack);
             var saved = SaveAndOpen();
 
             var plug = Assert.Single(saved.SmartDevices);
