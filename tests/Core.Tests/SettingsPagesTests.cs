@@ -210,6 +210,30 @@ namespace Core.Tests
             Assert.Equal(6, Item<NumericListItemModel>(opened, Resource.AccessCodeLength).Value);
         }
 
+        // The SMS settings page's Add notification: the dialog takes a number and the chosen events, the page lists the
+        // notification, and the saved file carries it.
+        [Fact]
+        public void SmsNotificationAddedOnTheSmsPageIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<SmsSettingsViewModel>();
+
+            page.AddSmsNotificationCommand();
+            var dialog = _setup.Shown.OfType<AddSmsNotificationDialogViewModel>().Single();
+            Assert.False(dialog.IsValid);
+            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup.Single()).Value = "+48600100200";
+            Assert.True(dialog.IsValid);
+            dialog.EventsGroup.OfType<MonitoringGroupListItemModel>().First().CheckedObservable = true;
+            dialog.AddCommand();
+            WindowHelper.WaitUntil(() => page.SmsNotifications.Count == 1, 10);
+
+            Assert.True(Save());
+
+            var notification = Assert.Single(Reopen<SmsSettingsViewModel>().SmsNotifications);
+            Assert.Equal("+48600100200", notification.PhoneNumber);
+            Assert.Contains(true, notification.EventsState.Values);
+        }
+
         // The search box: each page adds what matches, the search view lists it, and choosing a result opens its page.
         [Fact]
         public void SearchFindsAnItemOnASettingsPageAndOpensThePage()

@@ -52,6 +52,16 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public string AddButtonText { get; set; } = "";
 
+        public AddSmsNotificationDialogViewModel(IDataContext context)
+        {
+            _context = context;
+            _phoneNumber = new PhoneNumberListItemModel(15)
+            {
+                Text = Resource.PhoneNumber,
+                ErrorMessage = Resource.InvalidDataFormat
+            };
+        }
+
         /// <summary>
         /// The passed entry is not used here; editing goes through InitWith, which must run before
         /// Prepare so the tree is built with the existing selection.
