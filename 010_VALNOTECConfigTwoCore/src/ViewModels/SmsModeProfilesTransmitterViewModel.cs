@@ -137,6 +137,53 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
         }
 
+        public SmsModeProfilesTransmitterViewModel(IConnectionChannelProfileService connectionChannelService, IMemoryMapService memoryMapService, IDataContext context)
+        {
+            _connectionChannelService = connectionChannelService;
+            _memoryMapService = memoryMapService;
+            _context = context;
+            ConnectionGroup = new GroupListItemModel { Text = Resource.Connection };
+            _smsModeAfterFailedConnectionAttempts = new SliderListItemModel
+            {
+                Text = Resource.SmsModeAfterFailedConnectionAttempts,
+                Min = 1,
+                Max = 100
+            };
+            _testEventsPeriod = new ComboBoxTimeItemModel
+            {
+                Text = Resource.TestEventsPeriod,
+                ComboBoxItems = new List<object>
+                {
+                    TimeElement.INACTIVE,
+                    TimeElement.MIN_10,
+                    TimeElement.MIN_30,
+                    TimeElement.HOUR_1,
+                    TimeElement.HOUR_2,
+                    TimeElement.HOUR_4,
+                    TimeElement.HOUR_8,
+                    TimeElement.HOUR_12,
+                    TimeElement.HOUR_24,
+                    TimeElement.DAY_7,
+                    TimeElement.CUSTOM
+                },
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = Resource.Period,
+                    Min = 1,
+                    Max = ushort.MaxValue,
+                    Sufix = Resource.UnitMinuteSufix
+                },
+                CustomValueType = TimeValue.TimeType.MIN
+            };
+            _isFastEventMode = new CheckableListItemModel { Text = Resource.FastEventMode };
+
+            CreateObservableCollections();
+            InitializeGroups();
+            _subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
+            _subscriptionTokens.Add(_messenger.Subscribe<SearchMessage>(Search));
+            _subscriptionTokens.Add(_messenger.Subscribe<ConnectionProfilesChangedMessage>(ProfilesChanged));
+        }
+
         private void Initialize(NewConfigurationMessage message)
         {
             Clear();
