@@ -52,6 +52,45 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		private Observable.TransmitterSmsNotificationModel _basedOn;
 		private MonitoringHelper _monitoringHelper;
 
+		public AddTransmitterSmsNotificationDialogViewModel(IDataContext context)
+		{
+			_context = context;
+			_phoneNumber = new PhoneNumberListItemModel(15)
+			{
+				Text = Resource.PhoneNumber,
+				ErrorMessage = Resource.InvalidDataFormat
+			};
+			_notificationTestMessage = new ComboBoxListItemModel { Text = Resource.TestMessage };
+			_smsMessageDelay = new ComboBoxTimeItemModel
+			{
+				Text = Resource.TestMessagePeriod,
+				ComboBoxItems = new List<object>
+				{
+					GaltaLio.Models.TimeElement.INACTIVE,
+					GaltaLio.Models.TimeElement.MIN_10,
+					GaltaLio.Models.TimeElement.MIN_30,
+					GaltaLio.Models.TimeElement.HOUR_1,
+					GaltaLio.Models.TimeElement.HOUR_2,
+					GaltaLio.Models.TimeElement.HOUR_4,
+					GaltaLio.Models.TimeElement.HOUR_8,
+					GaltaLio.Models.TimeElement.HOUR_12,
+					GaltaLio.Models.TimeElement.HOUR_24,
+					GaltaLio.Models.TimeElement.DAY_7,
+					GaltaLio.Models.TimeElement.CUSTOM
+				},
+				CustomValueSelector = new NumericListItemModel
+				{
+					Text = Resource.TestMessagePeriod,
+					Min = 1,
+					Max = 8640000,
+					Sufix = Resource.UnitSecondSufix
+				},
+				CustomValueType = TimeType.SEC
+			};
+			_comboBoxesWithActions = new List<ComboBoxListItemModel>();
+			AddButtonText = Resource.Add;
+		}
+
 		public override void Prepare(IList<SmsCustomMessageModel> messages)
 		{
 			_monitoringHelper = new MonitoringHelper(_context.ObservableDevice);

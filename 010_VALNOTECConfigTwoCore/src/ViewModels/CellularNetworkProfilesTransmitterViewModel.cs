@@ -155,6 +155,99 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private readonly IMemoryMapService _memoryMapService;
         private readonly IDataContext _context;
 
+        public CellularNetworkProfilesTransmitterViewModel(IConnectionChannelProfileService connectionChannelService, IMemoryMapService memoryMapService, IDataContext context)
+        {
+            _connectionChannelService = connectionChannelService;
+            _memoryMapService = memoryMapService;
+            _context = context;
+
+            ConnectionGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.Connection };
+            LinkControlGroup = new GroupListItemModel { Text = GaltaLio.Resources.Resource.CommunicationStability };
+            _testEventsPeriod = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.TestEventsPeriod,
+                ComboBoxItems = TimeElementFactory.DualPathFrequencyOfSendingDeviceStatusReports.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = GaltaLio.Resources.Resource.TestEventsPeriod,
+                    Min = 20,
+                    Max = 259200,
+                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
+                },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _connectionPrimaryServerGroup = new HeaderListItemModel { Text = GaltaLio.Resources.Resource.PrimaryServer };
+            _primaryIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+                ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalCellularElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+                    Min = 70,
+                    Max = 1275,
+                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
+                },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _primaryNumberOfConnectionAttempts = new SliderListItemModel
+            {
+                Text = GaltaLio.Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToBackupServer,
+                Min = 1,
+                Max = 100
+            };
+            _primaryAlwaysTryToConnectToPrimaryServer = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.AlwaysTryToConnectToPrimaryServerAtFirst };
+            _connectionBackupServerGroup = new HeaderListItemModel { Text = GaltaLio.Resources.Resource.BackupServer };
+            _backupIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+                ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalCellularElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+                    Min = 70,
+                    Max = 1275,
+                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
+                },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _backupNumberOfConnectionAttempts = new SliderListItemModel
+            {
+                Text = GaltaLio.Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToPrimaryServer,
+                Min = 1,
+                Max = 100
+            };
+            _backupDisconnectAfter = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.DisconnectAfter,
+                ComboBoxItems = TimeElementFactory.BackupServerDisconnectTimeElements.Cast<object>().ToList(),
+                CustomValueSelector = new NumericListItemModel
+                {
+                    Text = GaltaLio.Resources.Resource.DisconnectAfter,
+                    Min = 15,
+                    Max = 86400,
+                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
+                },
+                CustomValueType = TimeValue.TimeType.SEC
+            };
+            _isGprsWatchdog = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.MonitorEventState__StateGeneral__GPRS_WATCHDOG };
+            _gprsReactAfterInactivityTime = new ComboBoxTimeItemModel
+            {
+                Text = GaltaLio.Resources.Resource.AfterTime,
+                ComboBoxItems = TimeElementFactory.WatchdogElements.Cast<object>().ToList(),
+                CustomValueType = TimeValue.TimeType.MIN
+            };
+            _resetDevice = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.DeviceReset };
+
+            CreateObservableCollections();
+            InitializeGroups();
+            AddActions();
+            _subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
+            _subscriptionTokens.Add(_messenger.Subscribe<SearchMessage>(Search));
+            _subscriptionTokens.Add(_messenger.Subscribe<ConnectionProfilesChangedMessage>(ProfilesChanged));
+            _subscriptionTokens.Add(_messenger.Subscribe<DualPathChangedMessage>(DualPathChanged));
+        }
+
         public void ChangeSelectedItem(BaseViewModel viewModel)
         {
             switch (viewModel)
