@@ -26,7 +26,7 @@ namespace Core.Tests
     // the left menu, a value changed on it, the configuration saved as a .cmi file through the Save menu entry,
     // and the file opened again: the page built for the opened file shows the changed value.
     [Collection("Process container")]
-    public class SettingsPagesTests : IDisposable
+    public partial class SettingsPagesTests : IDisposable
     {
         private readonly string _file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cmi");
         private MainViewModel _main;

@@ -30,6 +30,7 @@ namespace GaltaLio.Domain.MemoryMap.Parameters.Transmitter.DtaParams
         public TransmitterOutputsAdvancedControl(int length)
             : base(32, length)
         {
+            Events = new List<OutputsAdvancedControl>();
         }
 
         //---------------------------------------------------------------------

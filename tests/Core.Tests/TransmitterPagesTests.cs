@@ -1,0 +1,45 @@
+using System;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Utils;
+using GaltaLio.Domain.Device;
+using GaltaLio.Resources;
+using VALNOTEC.Config.Two.Core.ViewModels;
+using Xunit;
+
+namespace Core.Tests
+{
+    // The transmitters' own pages, through the same left menu, Save entry and reopening as the panels' pages.
+    public partial class SettingsPagesTests
+    {
+        [Theory]
+        [InlineData(DeviceType.EPX400, typeof(PhoneLineViewModel), "PhoneLineSettingsGroup", nameof(Resource.UseExternalPhoneLine))]
+        [InlineData(DeviceType.PX200NB, typeof(PhoneLineViewModel), "PhoneLineSettingsGroup", nameof(Resource.UseExternalPhoneLine))]
+        [InlineData(DeviceType.PX200NB, typeof(TransmitterEventsModifiersViewModel), "SendWithAllTestsGroup", nameof(Resource.SignalQuality))]
+        public void TransmitterPageChangeIsInTheSavedFile(DeviceType type, Type pageType, string group, string text)
+            => PageChangeIsInTheSavedFile(type, pageType, null, group, text, null);
+
+        // The cellular network channel of a PX200NB: its connection settings, kept beside the profiles, saved and reopened.
+        [Fact]
+        public void CellularProfilesPageChangeIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.PX200NB);
+            SelectChannels(Resource.CellularNetwork);
+            var page = Open<CellularNetworkProfilesTransmitterViewModel>();
+            // The channel is saved only with the default profile's primary server filled in.
+            var profile = Assert.Single(page.DefaultProfileViewModels);
+            Appear(profile);
+            Change(Item<ListItemModel>(profile, Resource.Address), "127.0.0.2");
+            Change(Item<ListItemModel>(profile, Resource.Port), "4711");
+            var period = Item<ComboBoxTimeItemModel>(page, Resource.TestEventsPeriod, "ConnectionGroup");
+            Change(period, null);
+            var changed = Shown(period);
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            var opened = Reopen<CellularNetworkProfilesTransmitterViewModel>();
+            Appear(opened);
+            Assert.Equal(changed, Shown(Item<ComboBoxTimeItemModel>(opened, Resource.TestEventsPeriod, "ConnectionGroup")));
+            Assert.Equal("127.0.0.2", Shown(Item<ListItemModel>(Assert.Single(opened.DefaultProfileViewModels), Resource.Address)));
+        }
+    }
+}
