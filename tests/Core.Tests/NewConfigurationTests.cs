@@ -109,6 +109,17 @@ namespace Core.Tests
         [InlineData(DeviceType.CPX300W)]
         [InlineData(DeviceType.CPX230NWB)]
         [InlineData(DeviceType.CPX200NB)]
+        [InlineData(DeviceType.LX20B)]
+        [InlineData(DeviceType.LX30B)]
+        [InlineData(DeviceType.LX2NB)]
+        [InlineData(DeviceType.LX3NB)]
+        [InlineData(DeviceType.LX2M)]
+        [InlineData(DeviceType.LX400XC)]
+        [InlineData(DeviceType.WX2NB)]
+        [InlineData(DeviceType.PX200NB)]
+        [InlineData(DeviceType.EPX400)]
+        [InlineData(DeviceType.EPX400XC)]
+        [InlineData(DeviceType.EPX400A20CU)]
         public void NewConfigurationBuildsTheLeftMenuOfItsType(DeviceType type)
         {
             var main = Start(true);
