@@ -1,8 +1,10 @@
 using System;
+using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using GaltaLio.Domain.Device;
 using GaltaLio.Resources;
+using VALNOTEC.Config.Two.Core.Utils;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using Xunit;
 
@@ -40,6 +42,27 @@ namespace Core.Tests
             Appear(opened);
             Assert.Equal(changed, Shown(Item<ComboBoxTimeItemModel>(opened, Resource.TestEventsPeriod, "ConnectionGroup")));
             Assert.Equal("127.0.0.2", Shown(Item<ListItemModel>(Assert.Single(opened.DefaultProfileViewModels), Resource.Address)));
+        }
+
+        // The transmitter SMS page's Add notification: the dialog takes a number, the page lists the notification,
+        // and the reopened file carries it.
+        [Fact]
+        public void TransmitterSmsNotificationAddedOnTheSmsPageIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.LX2NB);
+            var page = Open<SmsSettingsTransmitterViewModel>();
+
+            page.AddSmsNotificationCommand();
+            var dialog = _setup.Shown.OfType<AddTransmitterSmsNotificationDialogViewModel>().Single();
+            Assert.False(dialog.IsValid);
+            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup[0]).Value = "+48600100200";
+            Assert.True(dialog.IsValid);
+            dialog.AddCommand();
+            WindowHelper.WaitUntil(() => page.SmsNotifications.Count == 1, 10);
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            Assert.Equal("+48600100200", Assert.Single(Reopen<SmsSettingsTransmitterViewModel>().SmsNotifications).PhoneNumber);
         }
     }
 }
