@@ -21,13 +21,6 @@ namespace Core.Tests
     [Collection("Application data")]
     public class DesktopTests
     {
-        /// <summary>The desktop settings with the main window's placement left out (WPF does not run here).</summary>
-        internal class HeadlessSettings : AppConfigurationDesktopService
-        {
-            public HeadlessSettings() : base(new FileDesktopService(), new JsonSerializeService()) { }
-            public override void PrepareConfiguration() { }
-        }
-
         [Fact]
         public void ApplicationSettingsAreSavedToSettingsSetAndReadAtTheNextStart()
         {

@@ -31,15 +31,7 @@ namespace Core.Tests
     [Collection("Process container")]
     public class FirmwareHistoryMonitorTests
     {
-        /// <summary>The file dialogs answer with the path the test picked.</summary>
-        private class PickedFile : IWindowsDialogService
-        {
-            public string Path;
-            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
-            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
-        }
-
-        private readonly PickedFile picked = new PickedFile();
+        private readonly ChosenFile picked = new ChosenFile();
         private readonly string folder = Directory.CreateTempSubdirectory().FullName;
 
         /// <summary>A CPX230NWB with room for its history ring.</summary>

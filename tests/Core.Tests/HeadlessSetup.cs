@@ -142,4 +142,20 @@ namespace Core.Tests
             return new VALNOTEC.Config.Two.Core.App();
         }
     }
+
+    /// <summary>The file dialogs: the test's choice of file.</summary>
+    internal class ChosenFile : IWindowsDialogService
+    {
+        public string Path;
+        public int Asked;
+        public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
+        public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
+    }
+
+    /// <summary>The desktop settings with the main window's placement left out (WPF does not run here).</summary>
+    internal class HeadlessSettings : AppConfigurationDesktopService
+    {
+        public HeadlessSettings() : base(new FileDesktopService(), new JsonSerializeService()) { }
+        public override void PrepareConfiguration() { }
+    }
 }

@@ -31,15 +31,6 @@ using Xunit;
 
 namespace Core.Tests
 {
-    /// <summary>The file dialogs: the test's choice of file.</summary>
-    internal class ChosenFile : IWindowsDialogService
-    {
-        public string Path;
-        public int Asked;
-        public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
-        public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
-    }
-
     // New, save, open and migration through the view models the desktop joins. The menu pages' own jobs are
     // another issue's: where a test needs no page, it closes the main view model, so no page listens to the load.
     [Collection("Process container")]

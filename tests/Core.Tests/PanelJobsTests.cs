@@ -49,13 +49,6 @@ namespace Core.Tests
             public bool PairDevice(SystemPort device) => false;
         }
 
-        /// <summary>The desktop settings without the main window's placement, which WPF gives (it does not run here).</summary>
-        private class HeadlessSettings : AppConfigurationDesktopService
-        {
-            public HeadlessSettings() : base(new FileDesktopService(), new JsonSerializeService()) { }
-            public override void PrepareConfiguration() { }
-        }
-
         private const uint Serial = 0x00A1B2C3;
 
         // CPX230NWB (as in SnapServiceTests) with the program's default service code.

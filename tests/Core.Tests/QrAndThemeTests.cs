@@ -70,7 +70,7 @@ namespace Core.Tests
         public void LanguageAndThemeChosenInTheSettingsDialogAreThereAtTheNextStart()
         {
             HeadlessSetup.StartApp();
-            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new HeadlessSettings());
             var settings = (ApplicationSettingsDesktopViewModel)Mvx.IoCProvider.Resolve<IApplicationSettingsViewModel>();
             var language = (ComboBoxListItemModel)settings.SettingsGroup.Items[0];
             var theme = (ComboBoxListItemModel)settings.SettingsGroup.Items[1];
@@ -80,10 +80,10 @@ namespace Core.Tests
             settings.SaveConfigurationCommand();
 
             Assert.Equal("Light", Mvx.IoCProvider.Resolve<IThemeService>().LastUsedTheme);
-            var next = (AppConfigurationDesktop)new DesktopTests.HeadlessSettings().GetConfiguration();
+            var next = (AppConfigurationDesktop)new HeadlessSettings().GetConfiguration();
             Assert.Equal("it", next.LanguageShortcut);
             Assert.Equal(ThemeColor.Light, next.Theme);
-            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new HeadlessSettings());
             var reopened = (ApplicationSettingsDesktopViewModel)Mvx.IoCProvider.Resolve<IApplicationSettingsViewModel>();
             Assert.Equal("it", reopened.StartingLanguage.Shortcut);
             Assert.Equal(ThemeColor.Light, ((ComboBoxListItemModel)reopened.SettingsGroup.Items[1]).SelectedItem);

@@ -70,14 +70,6 @@ namespace Core.Tests
             return dialog;
         }
 
-        /// <summary>The file dialog answers with the path the test picked.</summary>
-        private class PickedFile : BrabeTia.Desktop.Services.IWindowsDialogService
-        {
-            public string Path;
-            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
-            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => Path;
-        }
-
         private static T Menu<T>(HeadlessSetup setup) => setup.Shown.OfType<MainViewModel>().Single().RightMenuModelsDevice
             .OfType<MenuItemModel>().Select(m => m.Content).OfType<T>().Single();
 
@@ -87,7 +79,7 @@ namespace Core.Tests
             // The window's start view is up (its presenter sets this on showing it).
             setup.Shown.OfType<MainViewModel>().Single().InStartView = true;
             // The settings as the desktop keeps them, less the main window's placement (WPF does not run here).
-            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new HeadlessSettings());
             return setup;
         }
 
@@ -166,7 +158,7 @@ namespace Core.Tests
             var setup = HeadlessSetup.StartApp();
             // The desktop's App logs its arguments on activation, so the session's log file is there.
             NLog.LogManager.GetLogger("App").Info("Arguments: ");
-            var picked = new PickedFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "notes.txt") };
+            var picked = new ChosenFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "notes.txt") };
             File.WriteAllText(picked.Path, "siren sounds twice");
             Mvx.IoCProvider.RegisterSingleton<BrabeTia.Desktop.Services.IWindowsDialogService>(picked);
             // A configuration in memory, as a read or a new configuration leaves it.
@@ -224,7 +216,7 @@ namespace Core.Tests
         {
             var setup = HeadlessSetup.StartApp();
             NLog.LogManager.GetLogger("App").Info("Arguments: ");
-            var picked = new PickedFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "dump.bin") };
+            var picked = new ChosenFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "dump.bin") };
             File.WriteAllBytes(picked.Path, new byte[1048577]);
             Mvx.IoCProvider.RegisterSingleton<BrabeTia.Desktop.Services.IWindowsDialogService>(picked);
             var info = Menu<InfoViewModel>(setup);
@@ -245,7 +237,7 @@ namespace Core.Tests
         private static void SettingsIn(string folder)
         {
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder);
-            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new DesktopTests.HeadlessSettings());
+            Mvx.IoCProvider.RegisterSingleton<IAppConfigurationService>(new HeadlessSettings());
             Mvx.IoCProvider.LazyConstructAndRegisterSingleton<IUpdateService, UpdateDesktopService>();
         }
 

@@ -47,19 +47,11 @@ namespace Core.Tests
         }
 
         // The save dialog: the user picks the test's file.
-        private class SaveTo : IWindowsDialogService
-        {
-            private readonly string _path;
-            public SaveTo(string path) { _path = path; }
-            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => _path;
-            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => _path;
-        }
-
         // StartViewModel's New: NewConfigurationViewModel.NewConfigurationCommand with the chosen device.
         private void NewConfiguration(DeviceType type)
         {
             _setup = HeadlessSetup.StartApp();
-            Mvx.IoCProvider.RegisterSingleton<IWindowsDialogService>(new SaveTo(_file));
+            Mvx.IoCProvider.RegisterSingleton<IWindowsDialogService>(new ChosenFile { Path = _file });
             _main = (MainViewModel)_setup.Shown.Single();
             var newConfiguration = _main.RightMenuModelsDevice.OfType<MenuItemModel>().Select(m => m.Content).OfType<NewConfigurationViewModel>().Single();
             newConfiguration.NewConfigurationCommand(newConfiguration.ControlPanels.Concat(newConfiguration.Transmitters).First(d => d.Type == type));

@@ -42,13 +42,6 @@ namespace Core.Tests
         private MainViewModel _main;
         private IDataContext _context;
 
-        private class SaveTo : IWindowsDialogService
-        {
-            public readonly string File = Path.Combine(Directory.CreateTempSubdirectory().FullName, "saved.emi");
-            public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => null;
-            public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => File;
-        }
-
         private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 15000));
 
         // The app as the desktop starts it, NewConfigurationCommand, then the smart-home page's devices tab.
@@ -74,11 +67,11 @@ namespace Core.Tests
         private ICpxDevice SaveAndOpen()
         {
             Open<SummaryViewModel>();
-            var picker = new SaveTo();
+            var picker = new ChosenFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "saved.emi") };
             var save = new SaveConfigurationDesktopViewModel(Mvx.IoCProvider.Resolve<IConfigurationService>(), picker,
                 new FileDesktopService(), Mvx.IoCProvider.Resolve<IDeviceService>(), _context);
             Assert.True((bool)save.RenavigateAction().Result);
-            var emi = Mvx.IoCProvider.Resolve<IEmiService>().Deserialize(File.ReadAllBytes(picker.File));
+            var emi = Mvx.IoCProvider.Resolve<IEmiService>().Deserialize(File.ReadAllBytes(picker.Path));
             var code = Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxInstallerCode>(_context.CurrentContext.Config).Value;
             var access = Mvx.IoCProvider.Resolve<IConfigurationService>().AccessToEmiFromCode(code, emi);
             return (ICpxDevice)Mvx.IoCProvider.Resolve<IDeviceService>().CreateNewDevice(emi, access.AuthorizationType, true);
