@@ -54,6 +54,9 @@ Public Class GatewayFixture
                 uiThread.Start()
             End Using
             ready.WaitOne()
+            ' Six seconds after the start the program sorts the tree once, with DoEvents between
+            ' the steps and no node selected meanwhile: the tests begin after it.
+            WaitFor(Function() mainWindow.sorted, 15)
         Else
             Ui(Sub() mainWindow.Show())
         End If

@@ -97,10 +97,10 @@ Module Program
             End Try
             If data.Length < 10 OrElse Encoding.ASCII.GetString(data, 0, 8) <> "Art-Net" & ChrW(0) Then Continue Do
             If Gateways.Any(Function(g) g.Ip.Equals(from.Address)) Then Continue Do
-            ' Like a device on the wire, answer a poll a moment later: the program polls from
-            ' short-lived sockets bound to its own listening address and port, and on Linux the
-            ' last bound of them takes the unicast replies that arrive before it is closed.
-            If data(9) = &H20 AndAlso data(8) = 0 Then Thread.Sleep(30)
+            ' Like a device on the wire, answer a request a moment later: the program polls and
+            ' asks from short-lived sockets bound to its own listening address and port, and on
+            ' Linux the last bound of them takes the unicast replies that arrive before it is closed.
+            If data(9) <> &H50 Then Thread.Sleep(30)
             SyncLock Gate
                 Try
                     If target IsNot Nothing Then
