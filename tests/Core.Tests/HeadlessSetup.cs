@@ -82,11 +82,16 @@ namespace Core.Tests
         this.informationPort = informationPort ?? new ClosedPort();
     }
 
+    private static HeadlessSetup last;
+
     /// <summary>Starts the core app on a new container, as the desktop's App does.</summary>
     public static HeadlessSetup StartApp(ISerialPortAdapter port = null, IInformationSerialPortAdapter informationPort = null)
     {
+        // The previous test's window closes: its main view model and pages leave the messenger, as the desktop's do.
+        foreach (var shown in last?.Shown.OfType<System.IDisposable>().ToList() ?? new List<System.IDisposable>())
+            shown.Dispose();
         MvxIoCProvider.Initialize();
-        var setup = new HeadlessSetup(port, informationPort);
+        var setup = last = new HeadlessSetup(port, informationPort);
         setup.InitializePrimary();
         setup.InitializeSecondary();
         setup.Start();

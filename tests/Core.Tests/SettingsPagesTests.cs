@@ -33,11 +33,7 @@ namespace Core.Tests
         private HeadlessSetup _setup;
 
         // The pages of this test leave the messenger with their main view model, before the next test starts the app.
-        public void Dispose()
-        {
-            _main?.Dispose();
-            File.Delete(_file);
-        }
+        public void Dispose() => File.Delete(_file);
 
         // The connection channels dialog of the left menu: the chosen channels ticked and saved.
         private void SelectChannels(params string[] channels)
