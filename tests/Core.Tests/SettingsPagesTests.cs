@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using BrabeTia.Desktop.Services;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Models.MenuModels;
@@ -73,9 +74,10 @@ namespace Core.Tests
         {
             var item = _main.LeftMenuTabs.OfType<MenuItemModel>().First(m => pageType.IsInstanceOfType(m.Content));
             _main.LeftMenuSelectedItem = item;
-            var queue = (Queue<IContextUpdater>)typeof(MainViewModel).GetField("_updateQueue", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(_main);
+            // MainViewModel may replace its queue when the channel tabs change, so it is read each time.
+            var queue = typeof(MainViewModel).GetField("_updateQueue", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
             if (item.Content is IContextUpdater updater)
-                WindowHelper.WaitUntil(() => queue.Contains(updater), 10);
+                SpinWait.SpinUntil(() => ((Queue<IContextUpdater>)queue.GetValue(_main)).Contains(updater), 10000);
             Appear(item.Content);
             return item.Content;
         }
