@@ -25,7 +25,7 @@ Public Class GatewayFixture
     Public Sub New()
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", ProgramIp)
         Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrSubn", "255.0.0.0")
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GatewayStandIn.exe")
+        Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(GatewayFixture).Assembly.Location), "GatewayStandIn.exe")
         standIn = Process.Start(New ProcessStartInfo("mono", """" & exe & """ --base " & Ip(2)) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         standIn.StandardOutput.ReadLine()   ' "gateway stand-in: ..." once its sockets are bound
