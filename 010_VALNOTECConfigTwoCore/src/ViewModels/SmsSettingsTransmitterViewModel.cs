@@ -200,28 +200,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             _isLimits = new CheckableListItemModel { Text = Resource.Active };
             _maxQuantity = new SliderListItemModel { Text = Resource.MaximumQuantity, Min = 1, Max = 100 };
-            _counterReset = new ComboBoxTimeItemModel
-            {
-                Text = Resource.CounterReset,
-                ComboBoxItems = new List<object>
-                {
-                    TimeElement.HOUR_1,
-                    TimeElement.HOUR_2,
-                    TimeElement.HOUR_3,
-                    TimeElement.HOUR_6,
-                    TimeElement.HOUR_12,
-                    TimeElement.HOUR_24,
-                    TimeElement.CUSTOM
-                },
-                CustomValueSelector = new NumericListItemModel
-                {
-                    Text = Resource.CounterReset,
-                    Min = 1,
-                    Max = ushort.MaxValue,
-                    Sufix = Resource.UnitMinuteSufix
-                },
-                CustomValueType = TimeValue.TimeType.MIN
-            };
+            _counterReset = SmsSettingsViewModel.NewCounterReset();
             _isCyclicTestsSendToServer = new CheckableListItemModel { Text = Resource.TestsSentToServerPeriodically };
             _isEventsSentToServer = new CheckableListItemModel { Text = Resource.EventsSentToServer };
             _isEventsSentToUser = new CheckableListItemModel { Text = Resource.EventsSentToUser };

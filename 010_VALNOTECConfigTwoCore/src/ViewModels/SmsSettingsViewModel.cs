@@ -259,7 +259,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
 			_isLimits = new CheckableListItemModel { Text = Resource.Active };
 			_maxQuantity = new SliderListItemModel { Text = Resource.MaximumQuantity, Min = 1, Max = 100 };
-			_counterReset = new ComboBoxTimeItemModel
+			_counterReset = NewCounterReset();
+			_isCyclicTestsSendToServer = new CheckableListItemModel { Text = Resource.TestsSentToServerPeriodically };
+			_isEventsSentToServer = new CheckableListItemModel { Text = Resource.EventsSentToServer };
+			_isEventsSentToUser = new CheckableListItemModel { Text = Resource.EventsSentToUser };
+			_isAnswersForSMSCommands = new CheckableListItemModel { Text = Resource.AnswersForSMSCommands };
+
+			InitializeGroups();
+			_subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
+			_subscriptionTokens.Add(_messenger.Subscribe<SearchMessage>(Search));
+		}
+
+		/// <summary>The SMS counter reset choice, in hours or custom minutes (the panel and transmitter SMS pages).</summary>
+		internal static ComboBoxTimeItemModel NewCounterReset()
+		{
+			return new ComboBoxTimeItemModel
 			{
 				Text = Resource.CounterReset,
 				ComboBoxItems = new List<object>
@@ -281,14 +295,6 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 				},
 				CustomValueType = TimeValue.TimeType.MIN
 			};
-			_isCyclicTestsSendToServer = new CheckableListItemModel { Text = Resource.TestsSentToServerPeriodically };
-			_isEventsSentToServer = new CheckableListItemModel { Text = Resource.EventsSentToServer };
-			_isEventsSentToUser = new CheckableListItemModel { Text = Resource.EventsSentToUser };
-			_isAnswersForSMSCommands = new CheckableListItemModel { Text = Resource.AnswersForSMSCommands };
-
-			InitializeGroups();
-			_subscriptionTokens.Add(_messenger.Subscribe<NewConfigurationMessage>(Initialize));
-			_subscriptionTokens.Add(_messenger.Subscribe<SearchMessage>(Search));
 		}
 
 		private void InitializeCollections()
