@@ -3,6 +3,7 @@ using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using GaltaLio.Domain.Device;
+using GaltaLio.Domain.Inputs;
 using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.Utils;
 using VALNOTEC.Config.Two.Core.ViewModels;
@@ -42,6 +43,24 @@ namespace Core.Tests
             Appear(opened);
             Assert.Equal(changed, Shown(Item<ComboBoxTimeItemModel>(opened, Resource.TestEventsPeriod, "ConnectionGroup")));
             Assert.Equal("127.0.0.2", Shown(Item<ListItemModel>(Assert.Single(opened.DefaultProfileViewModels), Resource.Address)));
+        }
+
+        // The inputs/outputs page of an EPX400: an input's response type changed on its page is in the reopened file (the
+        // template's inputs are instant, which the page offers beside locked and delayed).
+        [Fact]
+        public void TransmitterInputResponseTypeIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.EPX400);
+            var input = Open<InputsOutputsTransmitterViewModel>().InputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().First();
+            Appear(input);
+            var responseType = Item<ComboBoxListItemModel>(input, Resource.ResponseType);
+            Assert.Equal(InputResponseType.Instant, responseType.SelectedItem);
+            responseType.SelectedItem = InputResponseType.Delayed;
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            var opened = Reopen<InputsOutputsTransmitterViewModel>().InputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().First();
+            Assert.Equal(InputResponseType.Delayed, Item<ComboBoxListItemModel>(opened, Resource.ResponseType).SelectedItem);
         }
 
         // The transmitter SMS page's Add notification: the dialog takes a number, the page lists the notification,

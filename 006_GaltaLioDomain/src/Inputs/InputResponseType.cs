@@ -62,7 +62,6 @@ namespace GaltaLio.Domain.Inputs
         InputResponseCold24Hour = 22,
         InputResponseWaterValve = 23,
         InputResponseTotalDuress = 24,
-        RandomInput = 25,
         Alarm = 26,
         Alarm1 = 27,
         Ignore = 28,

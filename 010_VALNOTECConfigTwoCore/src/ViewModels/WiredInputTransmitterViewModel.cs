@@ -58,13 +58,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// Lists of response types containing LockedInput definition.
         /// </summary>
         private static readonly List<object> _armedResponseTypes = new List<object>()
-        { InputResponseType.Locked, InputResponseType.RandomInput };
+        { InputResponseType.Locked, InputResponseType.Instant };
 
         /// <summary>
         /// Same as the armed list, with DelayedInput added.
         /// </summary>
         private static readonly List<object> _unarmedResponseTypes = new List<object>()
-        { InputResponseType.Locked, InputResponseType.RandomInput, InputResponseType.Delayed };
+        { InputResponseType.Locked, InputResponseType.Instant, InputResponseType.Delayed };
 
         private readonly IMemoryMapService _memoryMapService;
 
