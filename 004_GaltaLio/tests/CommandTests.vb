@@ -72,6 +72,9 @@ Public Class CommandTests
         fx.ContextMenu(GatewayFixture.Key(3))
         fx.Ui(Sub() fx.Member(Of ToolStripButton)("btn_langname").PerformClick())
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "long").StartsWith("MasterGate v1.11 Rev.1 ")))
+        ' A selected device's node takes a poll's reply once a click on it has asked for its data.
+        Dim r As Drawing.Rectangle = fx.Ui(Function() fx.Node(GatewayFixture.Key(3)).Bounds)
+        fx.Handler("TreeView1_MouseDown", fx.Form.TreeView1, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
         Assert.True(fx.WaitFor(Function() CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")))
     End Sub
 

@@ -131,6 +131,10 @@ Public Class GatewayFixture
     ''' <summary>Selects the device as a click does; the selection sets the target of the commands.</summary>
     Public Sub Choose(key As String)
         Assert.True(WaitFor(Function() Node(key) IsNot Nothing))
+        ' After a message the program enables its controls again and puts back the selection it had: a user chooses
+        ' once that is done.
+        Dim lockflag As FieldInfo = GetType(GaltaLio.Mainform).GetField("lockflag", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.True(WaitFor(Function() mainWindow.messagelock = 0 AndAlso Not CBool(lockflag.GetValue(mainWindow))))
         Ui(Sub() mainWindow.TreeView1.SelectedNode = Node(key))
     End Sub
 
