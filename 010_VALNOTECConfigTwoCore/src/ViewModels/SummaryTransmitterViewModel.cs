@@ -322,6 +322,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// </summary>
         private void RefreshSummary(RefreshSummaryMessage message)
         {
+            // A page may ask for a refresh (e.g. while a configuration is loaded) before this page has appeared.
+            DeviceProperties = _context.CurrentContext.Properties;
             //for transmitters only
             HasCustomProfiles = AllProfiles.Where(p => p.IsDisplayed).Any(p => !p.IsDefault);
             HasDefaultProfiles = AllProfiles.Where(p => p.IsDisplayed).Any(p => p.IsDefault);
