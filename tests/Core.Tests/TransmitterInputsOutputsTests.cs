@@ -13,9 +13,10 @@ namespace Core.Tests
     // The transmitters' inputs/outputs and partitions pages, through the left menu, the Save entry and the reopened file.
     public partial class SettingsPagesTests
     {
-        // The LX3NB's lines page: a line added on the page as an input, its response type changed, is in the reopened file.
+        // The LX3NB's lines page: a line added as an input and turned into an output on the page, with an action on an event
+        // (8 outputs fill the 2 bytes of an event in the outputs' control table), is in the reopened file.
         [Fact]
-        public void LineInputChangeIsInTheSavedFile()
+        public void LineTurnedIntoAnOutputIsInTheSavedFile()
         {
             NewConfiguration(DeviceType.LX3NB);
             var page = Open<InputsOutputsDynamicViewModel>();
@@ -24,12 +25,17 @@ namespace Core.Tests
             WindowHelper.WaitUntil(() => page.InputsOutputsViewModels.Count == 1, 10);
             var line = (WiredInputOutputTransmitterViewModel)page.InputsOutputsViewModels.Single();
             Appear(line);
-            Item<ComboBoxListItemModel>(line.WiredInputViewModel, Resource.ResponseType).SelectedItem = InputResponseType.Delayed;
+            Item<ComboBoxListItemModel>(line, Resource.Role).SelectedItem = Resource.Output;
+            Assert.True(line.LineRoleIsOutput);
+            Appear(line);
+            var action = All(line.WiredOutputViewModel.EventsControlGroup.Items).OfType<ComboBoxListItemModel>().First(i => i.IsVisible);
+            Change(action, null);
 
             Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
 
-            var opened = Reopen<InputsOutputsDynamicViewModel>().InputsOutputsViewModels.OfType<WiredInputOutputTransmitterViewModel>().First();
-            Assert.Equal(InputResponseType.Delayed, Item<ComboBoxListItemModel>(opened.WiredInputViewModel, Resource.ResponseType).SelectedItem);
+            var opened = (WiredInputOutputTransmitterViewModel)Reopen<InputsOutputsDynamicViewModel>().InputsOutputsViewModels.Single();
+            Assert.True(opened.LineRoleIsOutput);
+            Assert.Equal(Shown(action), Shown(All(opened.WiredOutputViewModel.EventsControlGroup.Items).OfType<ComboBoxListItemModel>().First(i => i.ExtraData.ToString() == action.ExtraData.ToString())));
         }
 
         // An output's action on an event (its events control group) is written to the outputs' control table and read back.

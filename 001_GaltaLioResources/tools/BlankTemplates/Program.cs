@@ -81,9 +81,9 @@ class Program
         Pool<TransmitterOutputsReactionTime>(Each(counts.WiredOutputs, i => OutputFactory.GetTransmitterWiredOutput((ushort)i).ReactionTime));
         Pool<TransmitterActiveOutputByInputAndNetworkAvailable>(Each(counts.WiredOutputs, i => 0));
         Pool<TransmitterActivationOutputByInputAndNetworkNotAvailable>(Each(counts.WiredOutputs, i => 0));
-        // The outputs' control table per event holds no event yet; its header gives the slots the outputs page writes
-        // per event (WiredOutputs + 1) and the 2 bits of an AdvancedOutputControlAction.
-        var control = new TransmitterOutputsAdvancedControl(0) { NumberOfOutputs = (byte)(counts.WiredOutputs + 1), BitsPerOutput = 2 };
+        // The outputs' control table per event holds no event yet; its header gives the outputs (at most 8: an event's
+        // field is read and written in 1 or 2 bytes) and the 2 bits of an AdvancedOutputControlAction.
+        var control = new TransmitterOutputsAdvancedControl(0) { NumberOfOutputs = (byte)counts.WiredOutputs, BitsPerOutput = 2 };
         config.DtaParams.Add(new DtaParam(control.Index));
         memoryMap.SetDtaParam(config, control);
     }
