@@ -235,6 +235,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// </summary>
         private void RefreshSummary(Messages.RefreshSummaryMessage message)
         {
+            // A page may ask for a refresh (e.g. while a configuration is loaded) before this page has appeared.
+            DeviceProperties = _context.CurrentContext.Properties;
             if (message.RefreshMain)
             {
                 RefreshMain();
