@@ -1,0 +1,46 @@
+using System;
+using System.Linq;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Models.MenuModels;
+using BrabeTia.MvvmApp.Utils;
+using GaltaLio.Domain.Device;
+using GaltaLio.Resources;
+using VALNOTEC.Config.Two.Core.ViewModels;
+using Xunit;
+
+namespace Core.Tests
+{
+    // The connection channels dialog, the transmitters' channel pages and their serial port page, through the same left
+    // menu, Save entry and reopening as the other settings pages.
+    public partial class SettingsPagesTests
+    {
+        [Theory]
+        [InlineData(DeviceType.EPX400, typeof(Rs232ViewModel), null, "AdvancedPortSettingsGroup", nameof(Resource.DisableDataReceiving), null)]
+        [InlineData(DeviceType.EPX400, typeof(EthernetTransmitterViewModel), nameof(Resource.Ethernet), "ConnectionGroup", nameof(Resource.TestEventsPeriod), null)]
+        [InlineData(DeviceType.WX2NB, typeof(WifiTransmitterViewModel), nameof(Resource.Wifi), "NetworkParametersGroup", nameof(Resource.NetworkName), "home")]
+        [InlineData(DeviceType.LX2NB, typeof(CellularNetworkTransmitterViewModel), nameof(Resource.CellularNetwork), "ServersGroup", "APN", "internet.example")]
+        public void ChannelPageChangeIsInTheSavedFile(DeviceType type, Type pageType, string channel, string group, string text, string value)
+            => PageChangeIsInTheSavedFile(type, pageType, channel, group, text, value);
+
+        // The channel ticked in the connection channels dialog is ticked in the dialog of the reopened file, the others not.
+        [Theory]
+        [InlineData(DeviceType.CPX300W, typeof(WifiViewModel), nameof(Resource.Wifi))]
+        [InlineData(DeviceType.EPX400, typeof(CellularNetworkTransmitterViewModel), nameof(Resource.CellularNetwork))]
+        public void ChannelTickedInTheDialogIsInTheSavedFile(DeviceType type, Type pageType, string channel)
+        {
+            NewConfiguration(type);
+            SelectChannels(Text(channel));
+            var page = Open(pageType);
+            Change(Item<ListItemModel>(page, Resource.Address, "ServersGroup"), "127.0.0.2");
+            Change(Item<ListItemModel>(page, Resource.Port, "ServersGroup"), "4711");
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            Reopen(pageType);
+            var dialog = (ConnectionChannelsBaseViewModel)_main.LeftMenuTabs.OfType<MenuNodeModel>().Single(m => m.Content is ConnectionChannelsBaseViewModel).Content;
+            Appear(dialog);
+            var ticked = dialog.ChannelsGroup.Items.OfType<CheckableListItemModel>().Where(i => i.Checked).Select(i => i.Text);
+            Assert.Equal(new[] { Text(channel) }, ticked);
+        }
+    }
+}
