@@ -3,6 +3,7 @@ using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Models.MenuModels;
 using BrabeTia.MvvmApp.Utils;
+using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Domain.Device;
 using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.ViewModels;
@@ -41,6 +42,40 @@ namespace Core.Tests
             Appear(dialog);
             var ticked = dialog.ChannelsGroup.Items.OfType<CheckableListItemModel>().Where(i => i.Checked).Select(i => i.Text);
             Assert.Equal(new[] { Text(channel) }, ticked);
+        }
+    
+
+        // The SMS mode channel ticked in the dialog: its page, with the server's number entered, saved and reopened.
+        [Theory]
+        [InlineData(DeviceType.CPX230NWB, typeof(SmsModeViewModel))]
+        [InlineData(DeviceType.EPX400, typeof(SmsModeTransmitterViewModel))]
+        [InlineData(DeviceType.EPX400XC, typeof(SmsModeProfilesTransmitterViewModel))]
+        public void SmsModePageChangeIsInTheSavedFile(DeviceType type, Type pageType)
+        {
+            NewConfiguration(type);
+            SelectChannels(Resource.SmsMode);
+            var page = Open(pageType);
+            Change(Item<ListItemModel>(Server(page), Resource.PhoneNumber, "ServerGroup"), "+48600100200");
+            var period = Item<ComboBoxTimeItemModel>(page, Resource.TestEventsPeriod, "ConnectionGroup");
+            Change(period, null);
+            var changed = Shown(period);
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            var opened = Reopen(pageType);
+            Appear(opened);
+            Assert.Equal(changed, Shown(Item<ComboBoxTimeItemModel>(opened, Resource.TestEventsPeriod, "ConnectionGroup")));
+            Assert.Equal("+48600100200", Shown(Item<ListItemModel>(Server(opened), Resource.PhoneNumber, "ServerGroup")));
+        }
+
+        // The page that holds the SMS server's number: a profiles page holds it in its default profile.
+        private static BaseViewModel Server(BaseViewModel page)
+        {
+            if (!(page is SmsModeProfilesTransmitterViewModel profiles))
+                return page;
+            var profile = Assert.Single(profiles.DefaultProfileViewModels);
+            Appear(profile);
+            return profile;
         }
     }
 }

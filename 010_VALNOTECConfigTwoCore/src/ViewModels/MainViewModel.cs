@@ -725,6 +725,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             AddConnectionChannel(MenuItemType.WiFi);
             AddConnectionChannel(MenuItemType.CellularNetwork);
             AddConnectionChannel(MenuItemType.ConnectionChannelRtc);
+            AddConnectionChannel(MenuItemType.SmsMode);
         }
 
         private void AddConnectionChannel(MenuItemType type)
