@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Models.MenuModels;
@@ -44,6 +45,27 @@ namespace Core.Tests
             Assert.Equal(new[] { Text(channel) }, ticked);
         }
     
+
+        // The Rs232 page's check of the tests sent by the connected device, ticked in one file and unticked in the next:
+        // each reopened file shows it as it was saved.
+        [Fact]
+        public void Rs232TestCheckTurnedOffIsOffInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.EPX400);
+            Item<CheckableListItemModel>(Open<Rs232ViewModel>(), Resource.CheckTestsSendByDeviceConnectedToThePort).Checked = true;
+            Assert.True(Save());
+            var check = Item<CheckableListItemModel>(Reopen<Rs232ViewModel>(), Resource.CheckTestsSendByDeviceConnectedToThePort);
+            Assert.True(check.Checked);
+            // The window shows the page chosen for the opened file; the file is saved anew.
+            Appear((BaseViewModel)((MenuItemModel)_main.LeftMenuSelectedItem).Content);
+            File.Delete(_file);
+            Open<Rs232ViewModel>();
+            check.Checked = false;
+
+            Assert.True(Save());
+
+            Assert.False(Item<CheckableListItemModel>(Reopen<Rs232ViewModel>(), Resource.CheckTestsSendByDeviceConnectedToThePort).Checked);
+        }
 
         // The SMS mode channel ticked in the dialog: its page, with the server's number entered, saved and reopened.
         [Theory]

@@ -282,10 +282,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             rs232Options.IsHalfDuplexMode = _isHalfDuplexMode.Checked;
             rs232Options.IsRetransmitTestMessageToServer = _isRetransmitTestMessageToTheServer.Checked;
 
-            // With presence testing unchecked the interval is still written as 1000, not zero; on
-            // reload InitializeAdvancedPortSettings treats any positive interval as checked, so an
-            // unchecked setting comes back checked after a save and reload.
-            var presenceEvery = (uint)((_isCheckTestsSendByDeviceConnectedToThePort.Checked) ? Converters.SecondsToTenMiliseconds(_testPresenceEvery.SelectedValueInCustomValueType.Value) : 1000);
+            // With presence testing unchecked the interval is written as zero, which
+            // InitializeAdvancedPortSettings reads as unchecked.
+            var presenceEvery = (uint)((_isCheckTestsSendByDeviceConnectedToThePort.Checked) ? Converters.SecondsToTenMiliseconds(_testPresenceEvery.SelectedValueInCustomValueType.Value) : 0);
             _memoryMapService.SetParam<TransmitterRs232TestPresenceEvery>(config, presenceEvery);
 
             var testMessageParam = _memoryMapService.GetDtaParam<TransmitterRs232TestMessage>(config, false);
