@@ -12,8 +12,8 @@ using Xunit;
 
 namespace Core.Tests
 {
-    // The connection channels dialog, the SMS mode pages, the transmitters' channel pages and their serial port page, through the same left
-    // menu, Save entry and reopening as the other settings pages.
+    // The connection channels dialog, the SMS mode pages, the transmitters' channel pages and their serial port page,
+    // through the same left menu, Save entry and reopening as the other settings pages.
     public partial class SettingsPagesTests
     {
         [Theory]
