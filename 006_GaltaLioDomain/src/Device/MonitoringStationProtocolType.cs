@@ -12,9 +12,5 @@ namespace GaltaLio.Domain.Device
         ValnotecOsm = 1,
         [Description("SiaIpDc09")]
         SiaIpDc09 = 2,
-
-        // Members that no name above stands for.
-        Sms = 3,
-        ModBusRtu = 4
     }
 }

@@ -365,8 +365,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 ChannelsGroup.Items.Add(_isGprsUmtsLte);
             }
 
-            // SMS is offered only with the ModBusRtu protocol, even when the device supports it.
-            if (s.SmsMode&&_context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.ModBusRtu)
+            // SMS is offered only with the Valnotec OSM protocol, even when the device supports it.
+            if (s.SmsMode&&_context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
             {
                 ++_channelsCount;
                 ChannelsGroup.Items.Add(_isSms);

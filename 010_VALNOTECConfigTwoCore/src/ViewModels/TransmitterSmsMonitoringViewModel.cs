@@ -61,9 +61,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         public override void ViewAppearing()
         {
             base.ViewAppearing();
-            // The screen is shown only when the station protocol is SMS and at least one SMS
+            // The screen is shown only with the Valnotec OSM protocol and at least one SMS
             // channel exists.
-            IsVisible = _context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.Sms &&
+            IsVisible = _context.ObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm &&
                                 _context.ObservableDevice.MonitoringChannels.Any(e => e.Type == ChannelType.Sms);
         }
 

@@ -1,0 +1,43 @@
+using System;
+using BrabeTia.MvvmApp.Models.ListModels;
+using BrabeTia.MvvmApp.Utils;
+using GaltaLio.Domain.Device;
+using GaltaLio.Resources;
+using VALNOTEC.Config.Two.Core.ViewModels;
+using Xunit;
+
+namespace Core.Tests
+{
+    // The transmitters' monitoring pages, through the same left menu, Save entry and reopening as the other pages.
+    public partial class SettingsPagesTests
+    {
+        [Theory]
+        [InlineData(DeviceType.LX3NB, typeof(DescriptionOfEventsViewModel), "DescriptionsGroup", nameof(Resource.MonitorEventEvent_INPUT_ON), "Entrance door")]
+        [InlineData(DeviceType.EPX400, typeof(MonitoringAdvancedViewModel), "SkipInitialStatesGroup", nameof(Resource.MonitorEventEvent_INPUT_ON), null)]
+        public void MonitoringPageChangeIsInTheSavedFile(DeviceType type, Type pageType, string group, string text, string value)
+            => PageChangeIsInTheSavedFile(type, pageType, null, group, text, value);
+
+        // The SMS monitoring page is shown under the transmitter's default protocol once the SMS channel is chosen; an event
+        // left out of SMS monitoring stays out in the reopened file.
+        [Fact]
+        public void TransmitterSmsMonitoringChangeIsInTheSavedFile()
+        {
+            NewConfiguration(DeviceType.EPX400);
+            SelectChannels(Resource.SmsMode);
+            // The SMS channel is saved only with its primary phone number filled in.
+            Change(Item<ListItemModel>(Open<SmsModeTransmitterViewModel>(), Resource.PhoneNumber, "ServerGroup"), "+48600100200");
+            var page = Open<TransmitterSmsMonitoringViewModel>();
+            Assert.True(page.IsVisible);
+            var inputOff = Item<CheckableListItemModel>(page, Resource.MonitorEventEvent_INPUT_OFF, "EventsGroup");
+            Assert.True(inputOff.Checked);
+            inputOff.Checked = false;
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            var opened = Reopen<TransmitterSmsMonitoringViewModel>();
+            Appear(opened);
+            Assert.True(opened.IsVisible);
+            Assert.False(Item<CheckableListItemModel>(opened, Resource.MonitorEventEvent_INPUT_OFF, "EventsGroup").Checked);
+        }
+    }
+}
