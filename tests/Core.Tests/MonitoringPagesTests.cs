@@ -12,8 +12,8 @@ namespace Core.Tests
     public partial class SettingsPagesTests
     {
         [Theory]
-        [InlineData(DeviceType.LX3NB, typeof(DescriptionOfEventsViewModel), "DescriptionsGroup", nameof(Resource.MonitorEventEvent_INPUT_ON), "Entrance door")]
-        [InlineData(DeviceType.EPX400, typeof(MonitoringAdvancedViewModel), "SkipInitialStatesGroup", nameof(Resource.MonitorEventEvent_INPUT_ON), null)]
+        [InlineData(DeviceType.LX3NB, typeof(DescriptionOfEventsViewModel), "DescriptionsGroup", "Input 1 on", "Entrance door")]
+        [InlineData(DeviceType.EPX400, typeof(MonitoringAdvancedViewModel), "SkipInitialStatesGroup", "Input 1 on", null)]
         public void MonitoringPageChangeIsInTheSavedFile(DeviceType type, Type pageType, string group, string text, string value)
             => PageChangeIsInTheSavedFile(type, pageType, null, group, text, value);
 
@@ -28,7 +28,7 @@ namespace Core.Tests
             Change(Item<ListItemModel>(Open<SmsModeTransmitterViewModel>(), Resource.PhoneNumber, "ServerGroup"), "+48600100200");
             var page = Open<TransmitterSmsMonitoringViewModel>();
             Assert.True(page.IsVisible);
-            var inputOff = Item<CheckableListItemModel>(page, Resource.MonitorEventEvent_INPUT_OFF, "EventsGroup");
+            var inputOff = Item<CheckableListItemModel>(page, "Input 1 off", "EventsGroup");
             Assert.True(inputOff.Checked);
             inputOff.Checked = false;
 
@@ -37,7 +37,7 @@ namespace Core.Tests
             var opened = Reopen<TransmitterSmsMonitoringViewModel>();
             Appear(opened);
             Assert.True(opened.IsVisible);
-            Assert.False(Item<CheckableListItemModel>(opened, Resource.MonitorEventEvent_INPUT_OFF, "EventsGroup").Checked);
+            Assert.False(Item<CheckableListItemModel>(opened, "Input 1 off", "EventsGroup").Checked);
         }
     }
 }

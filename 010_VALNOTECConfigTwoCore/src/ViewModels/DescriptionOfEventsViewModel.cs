@@ -5,6 +5,7 @@ using GaltaLio.Models;
 using GaltaLio.Models.MonitoringEvent;
 using GaltaLio.Resources;
 using VALNOTEC.Config.Two.Core.Messages;
+using VALNOTEC.Config.Two.Core.Utils;
 using MvvmCross.Plugin.Messenger;
 using System.Linq;
 
@@ -25,6 +26,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         }
 
         private readonly IDataContext _context;
+        private MonitoringHelper _monitoringHelper;
 
         public override string Title => Resource.DescriptionsOfEvents;
 
@@ -39,6 +41,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void Initialize(NewConfigurationMessage message)
         {
             DescriptionsGroup.Items.Clear();
+            _monitoringHelper = new MonitoringHelper(_context.ObservableDevice);
             foreach (var monitoringEventGroup in _context.ObservableDevice.MonitoringEventGroups)
                 AddEvents(monitoringEventGroup);
         }
@@ -51,7 +54,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 DescriptionsGroup.Items.Add(new TextListItemModel(31)
                 {
                     Id = (int)transmitterEvent.DeviceEvent.Id,
-                    Text = transmitterEvent.Name,
+                    // Named as on the other monitoring pages, with the control in place of "{1}".
+                    Text = _monitoringHelper.GetMonitoringEventControlName(transmitterEvent, false, out _),
                     ExtraData = transmitterEvent,
                     Value = transmitterEvent.SiaDc09DescriptionOnEvent
                 });
