@@ -413,14 +413,14 @@ Partial Public Class Mainform
             myArt.OEM = OEM.OemGlobal Or _
             myArt.OEM = OEM.OemMasterDmxV Then
 
-            ' The firmware text is cut at the first "(", so "2.05(7)" gives "2.05"; without a "("
+            ' The firmware text is cut at the first "(", so "2.05 (Build 7)" gives "2.05"; without a "("
             ' the whole text stays. These OEMs get no " Rev." part.
-            myArt.Longname = CCoreHelper.TypString(myArt.OEM) & " v" & myArt.FirmwareVersion.ToString.Split("("c)(0) & _
+            myArt.Longname = CCoreHelper.TypString(myArt.OEM) & " v" & myArt.FirmwareVersion.ToString.Split("("c)(0).TrimEnd & _
                              " " & myDaldarel.Software.SW_Date_Time
         Else
             ' Same as above plus the revision, for example "v2.05 Rev.3" followed by SW_Date_Time.
             myArt.Longname = CCoreHelper.TypString(myArt.OEM) & _
-                             " v" & myArt.FirmwareVersion.ToString.Split("("c)(0) & " Rev." & myArt.Revision.ToString & " " & myDaldarel.Software.SW_Date_Time
+                             " v" & myArt.FirmwareVersion.ToString.Split("("c)(0).TrimEnd & " Rev." & myArt.Revision.ToString & " " & myDaldarel.Software.SW_Date_Time
 
         End If
 
