@@ -96,20 +96,9 @@ namespace PanelStandIn
             }
         }
 
-        /// <summary>
-        /// Sends a monitor event frame on the information port: CRC8 of the bytes after it, length, seconds since
-        /// 2000-01-02 and hundredths by the panel's clock, signal, BER, event class, data; after the 0x5A 0xA5 mark.
-        /// </summary>
+        /// <summary>Sends a monitor event frame (as the history stores it) on the information port, after the 0x5A 0xA5 mark.</summary>
         public void Report(byte eventClass, byte[] data, byte signal = 0, byte ber = 0)
-        {
-            var time = Time - new DateTime(2000, 1, 2);
-            var frame = new List<byte> { 0, (byte)(10 + data.Length) };
-            frame.AddRange(BitConverter.GetBytes((uint)time.TotalSeconds));
-            frame.AddRange(new[] { (byte)(time.Milliseconds / 10), signal, ber, eventClass });
-            frame.AddRange(data);
-            frame[0] = Crc8(frame.Skip(1));
-            InformationPort.Send(new byte[] { 0x5A, 0xA5 }.Concat(frame).ToArray());
-        }
+            => InformationPort.Send(new byte[] { 0x5A, 0xA5 }.Concat(Frame(eventClass, data, signal, ber)).ToArray());
 
         #region ISerialPortAdapter
 
