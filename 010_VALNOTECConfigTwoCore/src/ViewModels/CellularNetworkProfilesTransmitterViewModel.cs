@@ -177,19 +177,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 CustomValueType = TimeValue.TimeType.SEC
             };
             _connectionPrimaryServerGroup = new HeaderListItemModel { Text = GaltaLio.Resources.Resource.PrimaryServer };
-            _primaryIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel
-            {
-                Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
-                ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalCellularElements.Cast<object>().ToList(),
-                CustomValueSelector = new NumericListItemModel
-                {
-                    Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
-                    Min = 70,
-                    Max = 1275,
-                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
-                },
-                CustomValueType = TimeValue.TimeType.SEC
-            };
+            _primaryIntervalBetweenSubsequentConnectionAttempts = NewConnectionAttemptsInterval();
             _primaryNumberOfConnectionAttempts = new SliderListItemModel
             {
                 Text = GaltaLio.Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToBackupServer,
@@ -198,19 +186,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             };
             _primaryAlwaysTryToConnectToPrimaryServer = new CheckableListItemModel { Text = GaltaLio.Resources.Resource.AlwaysTryToConnectToPrimaryServerAtFirst };
             _connectionBackupServerGroup = new HeaderListItemModel { Text = GaltaLio.Resources.Resource.BackupServer };
-            _backupIntervalBetweenSubsequentConnectionAttempts = new ComboBoxTimeItemModel
-            {
-                Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
-                ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalCellularElements.Cast<object>().ToList(),
-                CustomValueSelector = new NumericListItemModel
-                {
-                    Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
-                    Min = 70,
-                    Max = 1275,
-                    Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
-                },
-                CustomValueType = TimeValue.TimeType.SEC
-            };
+            _backupIntervalBetweenSubsequentConnectionAttempts = NewConnectionAttemptsInterval();
             _backupNumberOfConnectionAttempts = new SliderListItemModel
             {
                 Text = GaltaLio.Resources.Resource.NumberOfConnectionAttemptsBeforeSwitchingToPrimaryServer,
@@ -247,6 +223,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _subscriptionTokens.Add(_messenger.Subscribe<ConnectionProfilesChangedMessage>(ProfilesChanged));
             _subscriptionTokens.Add(_messenger.Subscribe<DualPathChangedMessage>(DualPathChanged));
         }
+
+        /// <summary>The interval between connection attempts to the primary or the backup server.</summary>
+        private static ComboBoxTimeItemModel NewConnectionAttemptsInterval() => new ComboBoxTimeItemModel
+        {
+            Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+            ComboBoxItems = TimeElementFactory.SubsequentConnectionsIntervalCellularElements.Cast<object>().ToList(),
+            CustomValueSelector = new NumericListItemModel
+            {
+                Text = GaltaLio.Resources.Resource.IntervalBetweenSubsequentConnectionAttempts,
+                Min = 70,
+                Max = 1275,
+                Sufix = GaltaLio.Resources.Resource.UnitSecondSufix
+            },
+            CustomValueType = TimeValue.TimeType.SEC
+        };
 
         public void ChangeSelectedItem(BaseViewModel viewModel)
         {

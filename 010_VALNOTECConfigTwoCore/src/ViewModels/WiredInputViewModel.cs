@@ -150,13 +150,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _isInterlocking = new CheckableListItemModel { Text = Resource.Interlocking };
             _interlockingDisruptionsSlider = new SliderListItemModel { Text = Resource.AfterNumberOfViolations, Min = 1, Max = byte.MaxValue };
             _isInterlockingAfterTimeForExit = new CheckableListItemModel { Text = Resource.AfterTimeForExit };
-            _delay = new ComboBoxTimeItemModel
-            {
-                Text = Resource.Delay,
-                ComboBoxItems = TimeElementFactory.DeviceDelayTimeElements.Cast<object>().ToList(),
-                CustomValueSelector = new NumericListItemModel { Text = Resource.Delay, Min = 1, Max = 900, Sufix = Resource.UnitSecondSufix },
-                CustomValueType = TimeValue.TimeType.SEC
-            };
+            _delay = NewDelay();
             _sensitivity = new ComboBoxTimeItemModel
             {
                 Text = Resource.Sensitivity,
@@ -173,6 +167,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             AddActions();
             _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
         }
+
+        /// <summary>An input's delay choice, in seconds (the wired and wireless input pages).</summary>
+        internal static ComboBoxTimeItemModel NewDelay() => new ComboBoxTimeItemModel
+        {
+            Text = Resource.Delay,
+            ComboBoxItems = TimeElementFactory.DeviceDelayTimeElements.Cast<object>().ToList(),
+            CustomValueSelector = new NumericListItemModel { Text = Resource.Delay, Min = 1, Max = 900, Sufix = Resource.UnitSecondSufix },
+            CustomValueType = TimeValue.TimeType.SEC
+        };
 
         public void Remove()
         {

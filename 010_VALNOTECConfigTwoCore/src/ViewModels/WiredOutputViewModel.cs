@@ -58,11 +58,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _emergencyButtonsGroup = new GroupListItemModel { Text = Resource.EmergencyButtons };
             _name = new TextListItemModel(31) { Text = Resource.Name };
             _outputNumber = new ComboBoxListItemModel { Text = Resource.OutputNumber };
-            _type = new ComboBoxListItemModel
-            {
-                Text = Resource.Type,
-                ComboBoxItems = Enum.GetValues(typeof(OutputType)).Cast<OutputType>().Where(t => t <= OutputType.Remote).Cast<object>().ToList()
-            };
+            _type = NewType();
             _reactionTime = new ComboBoxTimeItemModel
             {
                 Text = Resource.OutputReactionTime,
@@ -86,6 +82,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             AddActions();
             _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
         }
+
+        /// <summary>An output's type choice, the types up to Remote (the wired and wireless output pages).</summary>
+        internal static ComboBoxListItemModel NewType() => new ComboBoxListItemModel
+        {
+            Text = Resource.Type,
+            ComboBoxItems = Enum.GetValues(typeof(OutputType)).Cast<OutputType>().Where(t => t <= OutputType.Remote).Cast<object>().ToList()
+        };
 
         public override IDictionary<short, bool> Partitions => Output.Partitions;
 

@@ -81,13 +81,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _isInterlocking = new CheckableListItemModel { Text = Resource.Interlocking };
             _interlockingDisruptionsSlider = new SliderListItemModel { Text = Resource.AfterNumberOfViolations, Min = 1, Max = byte.MaxValue };
             _isInterlockingAfterTimeForExit = new CheckableListItemModel { Text = Resource.AfterTimeForExit };
-            _delay = new ComboBoxTimeItemModel
-            {
-                Text = Resource.Delay,
-                ComboBoxItems = TimeElementFactory.DeviceDelayTimeElements.Cast<object>().ToList(),
-                CustomValueSelector = new NumericListItemModel { Text = Resource.Delay, Min = 1, Max = 900, Sufix = Resource.UnitSecondSufix },
-                CustomValueType = TimeType.SEC
-            };
+            _delay = WiredInputViewModel.NewDelay();
             _isAlarmUsingLED = new CheckableListItemModel { Text = Resource.UseLEDWhenSignalingViolation };
             _externalWiredDetector = new CheckableListItemModel { Text = Resource.ExternalWiredDetectorConnected };
             _veryFrequentAlarms = new CheckableListItemModel { Text = Resource.VeryFrequentViolationsSignalling };

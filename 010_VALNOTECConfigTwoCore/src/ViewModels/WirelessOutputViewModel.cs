@@ -152,11 +152,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _name = new TextListItemModel(31) { Text = Resource.Name };
             _zoneNumber = new ComboBoxListItemModel { Text = Resource.ZoneNumber };
             _outputNumber = new ComboBoxListItemModel { Text = Resource.OutputNumber };
-            _type = new ComboBoxListItemModel
-            {
-                Text = Resource.Type,
-                ComboBoxItems = Enum.GetValues(typeof(OutputType)).Cast<OutputType>().Where(t => t <= OutputType.Remote).Cast<object>().ToList()
-            };
+            _type = WiredOutputViewModel.NewType();
             _duration = new ComboBoxTimeItemModel
             {
                 Text = Resource.Duration,
