@@ -54,6 +54,18 @@ Public Class GatewayFixture
                 uiThread.Start()
             End Using
             ready.WaitOne()
+            ' When the test domain unloads, the window closes on its own thread (its teardown closes the
+            ' sockets) and the thread ends, so that no WinForms work is cut off by the unload, whose
+            ' finalizers then wait on the X11 driver. Its Disposed handler, which ends the process, is taken off.
+            AddHandler AppDomain.CurrentDomain.DomainUnload,
+                Sub()
+                    Ui(Sub()
+                           RemoveHandler mainWindow.Disposed, CType([Delegate].CreateDelegate(GetType(EventHandler), mainWindow, "Mainform_Disposed"), EventHandler)
+                           mainWindow.Close()
+                           Application.ExitThread()
+                       End Sub)
+                    uiThread.Join(10000)
+                End Sub
             ' Six seconds after the start the program sorts the tree once, with DoEvents between
             ' the steps and no node selected meanwhile: the tests begin after it.
             WaitFor(Function() mainWindow.sorted, 15)
