@@ -465,7 +465,7 @@ Partial Public Class Lichtsenden
         Key8_Euro = Glyph("€", 8, 7)
         Key8_gleich = Glyph("=", 8, 6)
         Key8_Binde = Glyph("-", 8, 6)
-        Key8_Leer = Glyph("""""", 8, 6)
+        Key8_Leer = Glyph(" ", 8, 6)
     End Sub
 
     Private Shared Function Glyph(ByVal ch As String, ByVal rows As Integer, ByVal width As Integer) As Byte(,)

@@ -143,6 +143,10 @@ Partial Public Class Mainform
             btn_save.BackColor = SystemColors.Control
             btn_restore.BackColor = SystemColors.Control
             btn_langname.BackColor = SystemColors.Control
+            ' Mono shows an item moved to a new submenu only in its old one: each leaves the old one first.
+            For Each item As ToolStripItem In {btn_save, btn_restore, btn_langname}
+                item.Owner?.Items.Remove(item)
+            Next
             tsmi_property.DropDownItems.Add(btn_save)
             tsmi_property.DropDownItems.Add(btn_restore)
             ' AddHandler runs on every opening and nothing here removes it, so a button can hold
@@ -193,6 +197,9 @@ Partial Public Class Mainform
 
         btn_Geraeteliste_einlesen.BackColor = SystemColors.Control
         btn_Geraeteliste_speichern.BackColor = SystemColors.Control
+        For Each item As ToolStripItem In {btn_Geraeteliste_einlesen, btn_Geraeteliste_speichern}
+            item.Owner?.Items.Remove(item)
+        Next
 
         tsmi_clist.DropDownItems.Add(btn_Geraeteliste_einlesen)
         tsmi_clist.DropDownItems.Add(btn_Geraeteliste_speichern)

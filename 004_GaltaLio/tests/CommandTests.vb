@@ -79,6 +79,34 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub SubmenusShowTheirButtonsAtEveryOpening()
+        fx.Choose(GatewayFixture.Key(3))
+        For opening As Integer = 1 To 2
+            ' The device's settings (save, restore, long name), then the general menu's device list (read, save).
+            Dim menu As ContextMenuStrip = fx.ContextMenu(GatewayFixture.Key(3))
+            Assert.Equal({"btn_save", "btn_restore", "btn_langname"}.Select(Function(n) fx.Member(Of ToolStripItem)(n)), Shown(menu, "Einstellungen"))
+            fx.Ui(Sub() menu.Close())
+            menu = fx.Ui(Function()
+                             fx.Handler("TreeView1_MouseDown", fx.Form.TreeView1, New MouseEventArgs(MouseButtons.Right, 1, 2, fx.Form.TreeView1.Height - 3, 0))
+                             Dim general As ContextMenuStrip = fx.Member(Of ContextMenuStrip)("CMenu")
+                             general.Show(fx.Form.TreeView1, New Drawing.Point(2, fx.Form.TreeView1.Height - 3))
+                             Return general
+                         End Function)
+            Assert.Equal({"btn_Geraeteliste_einlesen", "btn_Geraeteliste_speichern"}.Select(Function(n) fx.Member(Of ToolStripItem)(n)), Shown(menu, "Geraeteliste"))
+            fx.Ui(Sub() menu.Close())
+        Next
+    End Sub
+
+    ''' <summary>Opens the menu's submenu of this text as the mouse does; the items it shows.</summary>
+    Private Function Shown(menu As ContextMenuStrip, text As String) As ToolStripItem()
+        Return fx.Ui(Function()
+                         Dim submenu As ToolStripMenuItem = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = text)
+                         submenu.ShowDropDown()
+                         Return submenu.DropDownItems.Cast(Of ToolStripItem)().Where(Function(i) i.Visible).ToArray()
+                     End Function)
+    End Function
+
+    <Fact>
     Public Sub MessageFromTheContextMenuReachesTheDevice()
         fx.Choose(GatewayFixture.Key(2))
         fx.ContextMenu(GatewayFixture.Key(2))

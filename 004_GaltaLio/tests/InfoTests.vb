@@ -201,7 +201,7 @@ Public Class InfoTests
             shown.Add(fx.Ui(Function() f.DateiToolStripMenuItem.Text & "|" & f.PollingAusToolStripMenuItem.Text & "|" & f.SpracheToolStripMenuItem.Text))
         Next
         Assert.Contains("File|Polling off|Deutsch", shown)
-        Assert.Contains("Datei Menuitem|Polling aus|English", shown)
+        Assert.Contains("Datei|Polling aus|English", shown)
     End Sub
 
     ''' <summary>Clicks from the window's message loop, as a user does: code run through Invoke

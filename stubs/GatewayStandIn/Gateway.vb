@@ -221,7 +221,7 @@ Public Class Gateway
         Else
             Str(p, 24, New String(" "c, 32), 32)
             For n As Integer = 0 To 511   ' one to one
-                p(64 + 2 * n) = CByte(n >> 8) : p(65 + 2 * n) = CByte(n And &HFF)
+                p(64 + 2 * n) = CByte((n + 1) >> 8) : p(65 + 2 * n) = CByte((n + 1) And &HFF)
             Next
         End If
         Head(p, &H4C5B) : p(11) = 14 : Put16(p, 14, Oem) : Put16(p, 18, Oem) : p(56) = slot
