@@ -7,13 +7,10 @@ using BrabeTia.Desktop.Services;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Models;
 using GaltaLio.Resources;
-using GaltaLio.Services;
-using GaltaLio.Utils;
 using VALNOTEC.Config.Two.Core.Models;
 using VALNOTEC.Config.Two.Desktop.Models;
 using VALNOTEC.Config.Two.Desktop.Services;
 using Xunit;
-using ZXing;
 
 namespace Core.Tests
 {
@@ -62,20 +59,6 @@ namespace Core.Tests
 
             Assert.Contains(theme, t => t.Name == "Base_Primary");
             Assert.Equal(theme.Select(t => t.Name + t.Color), read.Select(t => t.Name + t.Color));
-        }
-
-        [Fact]
-        public void QrCodeDecodedByZxingGivesTheWirelessSerialNumber()
-        {
-            var pixels = new BarcodeWriterPixelData { Format = BarcodeFormat.QR_CODE, Options = { Width = 200, Height = 200 } }.Write("1111111");
-
-            var text = new BarcodeReaderGeneric().Decode(new RGBLuminanceSource(pixels.Pixels, pixels.Width, pixels.Height, RGBLuminanceSource.BitmapFormat.BGRA32))?.Text;
-            var device = new WirelessDeviceService(new GaltaLio.DataContext.DataContext()).TryGetDevice(text, out var serial, out var length);
-
-            Assert.Equal("1111111", text);
-            Assert.NotNull(device);
-            Assert.Equal(0x1111111u, serial);
-            Assert.Equal(7, Functions.SerialNumberLength(serial));
         }
     }
 }

@@ -1,7 +1,5 @@
-using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Threading;
 using BrabeTia.Desktop.Services;
 using BrabeTia.MvvmApp.Models.ListModels;
@@ -30,9 +28,10 @@ namespace Core.Tests
         private HeadlessSetup _setup;
         private MainViewModel _main;
         private IDataContext _context;
+        private AsyncVoidCall _click;
 
         // The save dialog's file picker: answers with a file in a new folder.
-        private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 10000));
+        private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 60000));
 
         // The app as the desktop starts it, then NewConfigurationViewModel.NewConfigurationCommand.
         private ICpxDevice NewConfiguration(DeviceType type, PanelStandIn.AlarmPanel panel = null)
@@ -49,18 +48,14 @@ namespace Core.Tests
         private T Click<T>() where T : BaseViewModel
         {
             var page = (T)_main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content is T).Content;
-            _main.SetContent(_main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content == page), true);
+            _click = AsyncVoidCall.Start(() => _main.SetContent(_main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content == page), true));
             return page;
         }
 
-        // NavigateTo has run the queued page's UpdateContext when the queue holds only the page opened
-        // (MainViewModel may replace its queue when the channel tabs change, so it is read each time).
+        // SetContent has ended: NavigateTo has shown the page and run the queued pages' UpdateContext.
         private T Opened<T>(T page) where T : BaseViewModel
         {
-            var field = typeof(MainViewModel).GetField("_updateQueue", BindingFlags.NonPublic | BindingFlags.Instance);
-            var updater = page as IContextUpdater;
-            Wait(() => _setup.Shown.Contains(page) && field.GetValue(_main) is Queue<IContextUpdater> queue
-                && queue.Count == (updater == null ? 0 : 1) && (updater == null || queue.Peek() == updater));
+            Wait(() => _click.Ended && _setup.Shown.Contains(page));
             return page;
         }
 

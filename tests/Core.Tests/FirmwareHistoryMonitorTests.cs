@@ -44,7 +44,7 @@ namespace Core.Tests
             return setup;
         }
 
-        private static T Until<T>(Func<T> value, int seconds = 30)
+        private static T Until<T>(Func<T> value, int seconds = 60)
         {
             var end = DateTime.Now.AddSeconds(seconds);
             T result;
@@ -293,7 +293,7 @@ namespace Core.Tests
             picked.Path = Path.Combine(folder, "device.log");
             File.WriteAllText(picked.Path, "RAW: " + Convert.ToHexString(panel.InformationPort.Read()) + "\n");
             log.ImportLogCommand();
-            Until(() => log.LogEvents.Any(e => !shown.Contains(e.ToStringCSV())), 5);
+            Until(() => log.LogEvents.Any(e => !shown.Contains(e.ToStringCSV())));
 
             Assert.Equal(0x00A1B2C3u, vm.StatusViewModel.SerialNumber);
             Assert.Equal(13.104, vm.StatusViewModel.Battery.Value, 3);

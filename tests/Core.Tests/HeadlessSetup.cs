@@ -1,6 +1,7 @@
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
+using System.Threading;
 using System.Threading.Tasks;
 using BrabeTia.Desktop.Converters;
 using BrabeTia.Desktop.Services;
@@ -155,6 +156,29 @@ namespace Core.Tests
         public int Asked;
         public string GetPathToFileOpen(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
         public string GetPathToFileSave(IEnumerable<string> filters, string defaultExt, string filePath = null) => ++Asked > 0 ? Path : null;
+    }
+
+    /// <summary>
+    /// The context an async void method of the program (MainViewModel.SetContent) is called on: the method reports its
+    /// start and its end to it, as to the window's. Its continuations run on the test's context.
+    /// </summary>
+    internal class AsyncVoidCall : SynchronizationContext
+    {
+        private readonly SynchronizationContext test = Current;
+        private int running;
+
+        public bool Ended => Volatile.Read(ref running) == 0;
+        public override void OperationStarted() => Interlocked.Increment(ref running);
+        public override void OperationCompleted() => Interlocked.Decrement(ref running);
+        public override void Post(SendOrPostCallback d, object state) => test.Post(d, state);
+
+        public static AsyncVoidCall Start(System.Action call)
+        {
+            var started = new AsyncVoidCall();
+            SetSynchronizationContext(started);
+            try { call(); } finally { SetSynchronizationContext(started.test); }
+            return started;
+        }
     }
 
     /// <summary>The desktop settings with the main window's placement left out (WPF does not run here).</summary>

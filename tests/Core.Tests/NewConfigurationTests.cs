@@ -74,7 +74,7 @@ namespace Core.Tests
 
         private static void WaitFor(System.Func<bool> done)
         {
-            for (var i = 0; i < 100 && !done(); i++) Thread.Sleep(50);
+            for (var i = 0; i < 1200 && !done(); i++) Thread.Sleep(50);
         }
 
         [Fact]

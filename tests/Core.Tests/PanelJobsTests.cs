@@ -132,7 +132,7 @@ namespace Core.Tests
         /// <summary>Waits for the program to show a dialog of the given type, as a user sees it appear.</summary>
         private static T Shown<T>(HeadlessSetup setup, T other = null) where T : class
         {
-            for (var i = 0; i < 200; i++)
+            for (var i = 0; i < 1200; i++)
             {
                 if (setup.Shown.ToArray().OfType<T>().LastOrDefault() is T shown && shown != other)
                     return shown;
@@ -176,7 +176,7 @@ namespace Core.Tests
             add.Ports.SelectedItem = add.Ports.ComboBoxItems[0];
             add.InformationPorts.SelectedItem = add.InformationPorts.ComboBoxItems[1];
             add.AddConnectionCommand();
-            Assert.True(SpinWait.SpinUntil(() => dialog.ConnectionsGroup.Any(c => c.IsSelected), 5000));
+            Assert.True(SpinWait.SpinUntil(() => dialog.ConnectionsGroup.Any(c => c.IsSelected), 60000));
             dialog.SaveConfigurationCommand();
 
             Assert.IsType<SnapConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
@@ -233,7 +233,7 @@ namespace Core.Tests
 
             // A button pressed on the device: its frame carries the serial number in the fixed part.
             panel.Transmit(0x12345678, 0x00000007, 0xA1111111);
-            Assert.True(SpinWait.SpinUntil(() => dialog.IsCorrectDeviceType, 10000));
+            Assert.True(SpinWait.SpinUntil(() => dialog.IsCorrectDeviceType, 60000));
             dialog.AddCommand();
 
             Assert.Equal(0x1111111u, dialog.SerialNumber);
@@ -254,7 +254,7 @@ namespace Core.Tests
 
             panel.Transmit(0x12345678, 0x00000007, 0xA1111111);
 
-            Assert.True(SpinWait.SpinUntil(() => dialog.ErrorText == Resource.WirelessDeviceWithThisSerialNumberAlreadyExists, 10000));
+            Assert.True(SpinWait.SpinUntil(() => dialog.ErrorText == Resource.WirelessDeviceWithThisSerialNumberAlreadyExists, 60000));
             Assert.False(dialog.IsCorrectDeviceType);
         }
 

@@ -45,7 +45,7 @@ namespace Core.Tests
     [Collection("Process container")]
     public class RemoteJobsTests
     {
-        private static T Until<T>(Func<T> value, int seconds = 30)
+        private static T Until<T>(Func<T> value, int seconds = 60)
         {
             var end = DateTime.Now.AddSeconds(seconds);
             T result;

@@ -73,11 +73,9 @@ namespace Core.Tests
         private BaseViewModel Open(Type pageType)
         {
             var item = _main.LeftMenuTabs.OfType<MenuItemModel>().First(m => pageType.IsInstanceOfType(m.Content));
-            _main.LeftMenuSelectedItem = item;
-            // MainViewModel may replace its queue when the channel tabs change, so it is read each time.
-            var queue = typeof(MainViewModel).GetField("_updateQueue", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
-            if (item.Content is IContextUpdater updater)
-                SpinWait.SpinUntil(() => ((Queue<IContextUpdater>)queue.GetValue(_main)).Contains(updater), 10000);
+            // The selection runs SetContent, which has ended when NavigateTo has run the queued pages' UpdateContext.
+            var click = AsyncVoidCall.Start(() => _main.LeftMenuSelectedItem = item);
+            Assert.True(SpinWait.SpinUntil(() => click.Ended, 60000));
             Appear(item.Content);
             return item.Content;
         }

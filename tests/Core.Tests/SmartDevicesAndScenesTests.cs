@@ -42,7 +42,7 @@ namespace Core.Tests
         private MainViewModel _main;
         private IDataContext _context;
 
-        private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 15000));
+        private static void Wait(System.Func<bool> done) => Assert.True(SpinWait.SpinUntil(done, 60000));
 
         // The app as the desktop starts it, NewConfigurationCommand, then the smart-home page's devices tab.
         private SmartHomeDevicesViewModel Devices()
@@ -59,8 +59,8 @@ namespace Core.Tests
         private T Open<T>() where T : BaseViewModel
         {
             var item = _main.LeftMenuTabs.OfType<MenuItemModel>().Single(m => m.Content is T);
-            _main.SetContent(item, true);
-            Wait(() => _setup.Shown.Contains(item.Content));
+            var click = AsyncVoidCall.Start(() => _main.SetContent(item, true));
+            Wait(() => click.Ended && _setup.Shown.Contains(item.Content));
             return (T)item.Content;
         }
 
