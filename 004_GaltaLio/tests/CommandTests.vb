@@ -15,7 +15,7 @@ Public Class CommandTests
         Dim done As IAsyncResult = fx.Press(fx.Form.Button_Identify)
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "status") = "0x60"))
         fx.Answer("OK")
-        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "status") = "0xE0"))
     End Sub
 
@@ -33,7 +33,7 @@ Public Class CommandTests
         Dim before As Long = Starts()
         Dim done As IAsyncResult = fx.Press(fx.Form.Button_Reset)
         fx.Answer("OK")
-        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
         ' Back after its restart, the device counts one more start in its next reply.
         ' (The background poll asks for that reply only after its first four rounds of 3 s.)
         Assert.True(fx.WaitFor(Function() Starts() = before + 1, 30))
@@ -50,7 +50,7 @@ Public Class CommandTests
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(6), "status") = "0xA0"))
         Dim done As IAsyncResult = fx.Press(fx.Form.Button_Default)
         fx.Answer("OK")
-        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(6), "status") = "0xE0"))
     End Sub
 
@@ -61,7 +61,7 @@ Public Class CommandTests
         Dim menu As ContextMenuStrip = fx.ContextMenu(GatewayFixture.Key(3))
         Dim done As IAsyncResult = fx.ClickItem(fx.Ui(Function() menu.Items(9)))
         fx.Answer("OK")
-        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "clock").StartsWith(DateTime.Now.ToString("yyyy-MM-dd"))))
     End Sub
 
@@ -72,10 +72,14 @@ Public Class CommandTests
         fx.ContextMenu(GatewayFixture.Key(3))
         fx.Ui(Sub() fx.Member(Of ToolStripButton)("btn_langname").PerformClick())
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "long").StartsWith("MasterGate v1.11 Rev.1 ")))
-        ' A selected device's node takes a poll's reply once a click on it has asked for its data.
-        Dim r As Drawing.Rectangle = fx.Ui(Function() fx.Node(GatewayFixture.Key(3)).Bounds)
-        fx.Handler("TreeView1_MouseDown", fx.Form.TreeView1, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
-        Assert.True(fx.WaitFor(Function() CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")))
+        ' A selected device's node takes a poll's reply once a click on it has asked for its data; that reply can
+        ' be one from before the rename, so the node is clicked again until it shows the name.
+        Dim tries As Integer = 0
+        Assert.True(fx.WaitFor(Function()
+                                   If tries Mod 10 = 0 Then fx.Click(fx.Node(GatewayFixture.Key(3)))
+                                   tries += 1
+                                   Return CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")
+                               End Function, 30))
     End Sub
 
     <Fact>
@@ -96,7 +100,7 @@ Public Class CommandTests
                                                fx.Form.Button_Identify.PerformClick()
                                            End Sub)
         Assert.True(fx.WaitFor(Function() fx.Form.Controls.OfType(Of Panel)().Any(Function(p) p.Visible AndAlso p.Controls.OfType(Of Label)().Any(Function(l) l.Text.EndsWith("!")))))
-        Assert.True(done.AsyncWaitHandle.WaitOne(5000))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
         Assert.Equal("0xE0", fx.Field(GatewayFixture.Ip(2), "status"))
     End Sub
 

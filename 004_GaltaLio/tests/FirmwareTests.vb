@@ -55,17 +55,23 @@ Public Class FirmwareTests
         Return line
     End Function
 
-    ''' <summary>The firmware version in the device's next poll reply.</summary>
-    Private Function Reported() As String
-        fx.Ui(Sub() fx.Form.AktualisierenToolStripMenuItem.PerformClick())
-        Return fx.Ui(Function() CType(fx.Node(Device).Tag, GaltaLio.Protocol.ArtReply).FirmwareVersion)
+    ''' <summary>The firmware version in the device's poll reply after a refresh, refreshed again until it
+    ''' starts with the expected text (a reply from before can come first).</summary>
+    Private Function Reported(Optional expected As String = "") As String
+        Dim version As String = Nothing
+        fx.WaitFor(Function()
+                       fx.Form.AktualisierenToolStripMenuItem.PerformClick()
+                       version = CType(fx.Node(Device)?.Tag, GaltaLio.Protocol.ArtReply)?.FirmwareVersion
+                       Return version IsNot Nothing AndAlso version.StartsWith(expected)
+                   End Function, 30)
+        Return version
     End Function
 
     <Fact>
     Public Sub UpdateSendsTheFileAndTheDeviceThenReportsItsVersion()
         Dim file As String = FirmwareFile("1.20", 5000)
         Assert.Contains("(1.20)", fx.Ui(Function() DropOnDevice(file)))
-        Assert.StartsWith("1.20", Reported())
+        Assert.StartsWith("1.20", Reported("1.20"))
     End Sub
 
     <Fact>

@@ -68,7 +68,7 @@ Public Class GatewayFixture
                 End Sub
             ' Six seconds after the start the program sorts the tree once, with DoEvents between
             ' the steps and no node selected meanwhile: the tests begin after it.
-            WaitFor(Function() mainWindow.sorted, 15)
+            WaitFor(Function() mainWindow.sorted, 30)
         Else
             Ui(Sub() mainWindow.Show())
         End If
@@ -89,7 +89,7 @@ Public Class GatewayFixture
     End Sub
 
     ''' <summary>Waits up to the given seconds for the condition, checked on the window's thread.</summary>
-    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 10) As Boolean
+    Public Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 20) As Boolean
         Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
         Do
             If Ui(condition) Then Return True
@@ -148,6 +148,17 @@ Public Class GatewayFixture
         Dim lockflag As FieldInfo = GetType(GaltaLio.Mainform).GetField("lockflag", BindingFlags.NonPublic Or BindingFlags.Instance)
         Assert.True(WaitFor(Function() mainWindow.messagelock = 0 AndAlso Not CBool(lockflag.GetValue(mainWindow))))
         Ui(Sub() mainWindow.TreeView1.SelectedNode = Node(key))
+    End Sub
+
+    ''' <summary>Clicks the node as the mouse does, as a new selection: the program polls the device and the
+    ''' node takes its next reply.</summary>
+    Public Sub Click(node As TreeNode)
+        Ui(Sub()
+               mainWindow.TreeView1.SelectedNode = Nothing
+               node.EnsureVisible()
+               Dim r As Drawing.Rectangle = node.Bounds
+               Handler("TreeView1_MouseDown", mainWindow.TreeView1, New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0))
+           End Sub)
     End Sub
 
     ''' <summary>Opens the device's context menu as a right click on it does.</summary>

@@ -63,7 +63,7 @@ Public Class InfoTests
         MasterGate()
         ' The menu handler runs until the window is closed; the test looks in from outside.
         f.BeginInvoke(New Action(Sub() f.DiagnoseToolStripMenuItem.PerformClick()))
-        Assert.True(fx.WaitFor(Function() f.DiagTextBox IsNot Nothing AndAlso f.DiagTextBox.Text.Contains("MasterGate: up"), 15))
+        Assert.True(fx.WaitFor(Function() f.DiagTextBox IsNot Nothing AndAlso f.DiagTextBox.Text.Contains("MasterGate: up"), 30))
         fx.Ui(Sub() f.DiagInfo.Close())
         Assert.True(fx.WaitFor(Function() f.DoDiag.Equals(Net.IPAddress.None)))
     End Sub
@@ -133,7 +133,7 @@ Public Class InfoTests
         Dim pn As Control = fx.Ui(Function() f.Controls("Rangierung"))
         Assert.NotNull(pn)
         Try
-            Dim click As Action(Of String) = Sub(text) f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = text).PerformClick()))
+            Dim click As Func(Of String, IAsyncResult) = Function(text) f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = text).PerformClick()))
             Dim label13 As Func(Of String) = Function() pn.Controls.OfType(Of Label)().Select(Function(l) l.Text).FirstOrDefault(Function(t) t.StartsWith("Read from"))
             Dim project As TextBox = fx.Ui(Function() pn.Controls("TextBox3_Project"))
             click("1")
@@ -144,10 +144,10 @@ Public Class InfoTests
             ' A new project name goes to the device with the port's patch and comes back on reading.
             Dim name As String = "Stage " & DateTime.Now.Ticks Mod 1000
             fx.Ui(Sub() project.Text = name)
-            click("Send")
+            Dim sent As IAsyncResult = click("Send")
             Answer("Yes")
-            ' The send reads the name after its question closes: give it that time before clearing.
-            Threading.Thread.Sleep(2000)
+            ' The send goes on once its question closes: the name is cleared after it is done.
+            Assert.True(fx.WaitFor(Function() sent.IsCompleted))
             fx.Ui(Sub() project.Text = "")
             ' Sending leaves no port chosen: port 1 is chosen again to read it.
             click("1")

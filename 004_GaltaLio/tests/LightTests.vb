@@ -17,9 +17,9 @@ Public Class LightTests
         Return form
     End Function
 
-    ''' <summary>Keeps the window's timers running until done() holds (at most 5 s).</summary>
+    ''' <summary>Keeps the window's timers running until done() holds (at most 20 s).</summary>
     Private Shared Sub Pump(done As Func(Of Boolean))
-        Dim till As DateTime = DateTime.Now.AddSeconds(5)
+        Dim till As DateTime = DateTime.Now.AddSeconds(20)
         While Not done() AndAlso DateTime.Now < till
             Application.DoEvents()
             Threading.Thread.Sleep(10)

@@ -55,7 +55,7 @@ Public Class SettingsTests
     End Function
 
     ''' <summary>Sets a grid row (of the selected object, or of its row owner), sends it (Update),
-    ''' waits for the device's answer to replace the node's reply and reads the row again.</summary>
+    ''' waits until a reply of the device has replaced the node's one and shows the value, and reads the row again.</summary>
     Private Function SendAndRefresh(node As TreeNode, name As String, v As Object, Optional owner As String = Nothing) As Object
         Dim old As Object = node.Tag
         fx.Ui(Sub()
@@ -64,12 +64,23 @@ Public Class SettingsTests
                   Row(obj, name).SetValue(obj, v)
                   fx.Form.UpdateToolStripMenuItem.PerformClick()
               End Sub)
-        Assert.True(fx.WaitFor(Function() node.Tag IsNot old, 20))
-        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = Nothing)
-        fx.Ui(Sub() fx.Form.TreeView1.SelectedNode = node)
-        If owner Is Nothing Then Return Value(name)
-        Dim o As Object = Value(owner)
-        Return fx.Ui(Function() Row(o, name).GetValue(o))
+        Dim shown As Func(Of Object) = Function()
+                                           If owner Is Nothing Then Return Value(name)
+                                           Dim o As Object = Value(owner)
+                                           Return Row(o, name).GetValue(o)
+                                       End Function
+        ' The first new reply can be one the device built before the update: until a reply shows the
+        ' value, the node is clicked again, which asks the device again.
+        Dim tries As Integer = 0
+        Assert.True(fx.WaitFor(Function()
+                                tries += 1
+                                If tries Mod 5 > 0 Then Return False
+                                fx.Form.TreeView1.SelectedNode = Nothing : fx.Form.TreeView1.SelectedNode = node
+                                If node.Tag IsNot old AndAlso shown() = v Then Return True
+                                fx.Click(node)
+                                Return False
+                            End Function, 30))
+        Return fx.Ui(shown)
     End Function
 
     ''' <summary>Answers the next file dialog with this file (Mono's dialog: name box, then its OK button).</summary>
@@ -130,7 +141,17 @@ Public Class SettingsTests
         root = Open(GatewayFixture.Key(3), -1)
         Answer(file)
         Handler("Btn_Restore_Click", root)
-        Dim ok As Boolean = fx.WaitFor(Function() root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout, 20)
+        ' The restore takes the device off the tree with the reply it took meanwhile (which can be one from before);
+        ' the next poll lists it again, and it is clicked, which asks for its data, until it shows the file's settings.
+        Dim tries As Integer = 0
+        Dim ok As Boolean = fx.WaitFor(Function()
+                                           tries += 1
+                                           If tries Mod 5 > 0 OrElse fx.Node(GatewayFixture.Key(3)) Is Nothing Then Return False
+                                           root = fx.Node(GatewayFixture.Key(3))
+                                           If root.Nodes.Count > 0 AndAlso root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout Then Return True
+                                           fx.Click(root)
+                                           Return False
+                                       End Function, 30)
         Assert.True(ok, fx.Ui(Function() root.Tag.Standort & "/" & place & " " & root.Nodes(0).Tag.Net_Timeout_MGRC & "/" & timeout & " " & (root.TreeView IsNot Nothing)))
     End Sub
 
