@@ -40,7 +40,8 @@ Public Class DiscoveryTests
         Assert.True(fx.WaitFor(Function() fx.Listed() = "6"))
         fx.Ui(Sub() f.Dev_Choice.SelectedIndex = 0)
         fx.Ui(Sub() f.CB_Dev_Ort.SelectedItem = "Hall B")
-        Assert.True(fx.WaitFor(Function() fx.Listed() = "5 6"))
+        ' Listed in the order their replies came.
+        Assert.True(fx.WaitFor(Function() fx.Listed() = "5 6" OrElse fx.Listed() = "6 5"))
         fx.Ui(Sub() f.CB_Dev_Ort.SelectedIndex = 0)
         Assert.True(fx.WaitFor(Function() fx.Listed().Length = 9))
     End Sub
