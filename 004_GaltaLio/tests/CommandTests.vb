@@ -74,12 +74,7 @@ Public Class CommandTests
         Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(3), "long").StartsWith("MasterGate v1.11 Rev.1 ")))
         ' A selected device's node takes a poll's reply once a click on it has asked for its data; that reply can
         ' be one from before the rename, so the node is clicked again until it shows the name.
-        Dim tries As Integer = 0
-        Assert.True(fx.WaitFor(Function()
-                                   If tries Mod 10 = 0 Then fx.Click(fx.Node(GatewayFixture.Key(3)))
-                                   tries += 1
-                                   Return CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")
-                               End Function, 30))
+        Assert.True(fx.WaitAsking(Function() fx.Node(GatewayFixture.Key(3)), Function() CType(fx.Node(GatewayFixture.Key(3)).Tag, GaltaLio.Protocol.ArtReply).Longname.StartsWith("MasterGate v1.11")))
     End Sub
 
     <Fact>

@@ -161,6 +161,19 @@ Public Class GatewayFixture
            End Sub)
     End Sub
 
+    ''' <summary>Waits up to the given seconds for the condition, checked every half second; each time it does not
+    ''' hold, the node (looked up again: the program may have replaced it) is clicked, which asks the device again.</summary>
+    Public Function WaitAsking(node As Func(Of TreeNode), condition As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
+        Dim tries As Integer = 0
+        Return WaitFor(Function()
+                           tries += 1
+                           If tries Mod 5 > 0 Then Return False
+                           If condition() Then Return True
+                           If node() IsNot Nothing Then Click(node())
+                           Return False
+                       End Function, seconds)
+    End Function
+
     ''' <summary>Opens the device's context menu as a right click on it does.</summary>
     Public Function ContextMenu(key As String) As ContextMenuStrip
         Return Ui(Function()

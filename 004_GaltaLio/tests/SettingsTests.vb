@@ -71,15 +71,10 @@ Public Class SettingsTests
                                        End Function
         ' The first new reply can be one the device built before the update: until a reply shows the
         ' value, the node is clicked again, which asks the device again.
-        Dim tries As Integer = 0
-        Assert.True(fx.WaitFor(Function()
-                                tries += 1
-                                If tries Mod 5 > 0 Then Return False
-                                fx.Form.TreeView1.SelectedNode = Nothing : fx.Form.TreeView1.SelectedNode = node
-                                If node.Tag IsNot old AndAlso shown() = v Then Return True
-                                fx.Click(node)
-                                Return False
-                            End Function, 30))
+        Assert.True(fx.WaitAsking(Function() node, Function()
+                                                     fx.Form.TreeView1.SelectedNode = Nothing : fx.Form.TreeView1.SelectedNode = node
+                                                     Return node.Tag IsNot old AndAlso shown() = v
+                                                 End Function))
         Return fx.Ui(shown)
     End Function
 
@@ -143,15 +138,10 @@ Public Class SettingsTests
         Handler("Btn_Restore_Click", root)
         ' The restore takes the device off the tree with the reply it took meanwhile (which can be one from before);
         ' the next poll lists it again, and it is clicked, which asks for its data, until it shows the file's settings.
-        Dim tries As Integer = 0
-        Dim ok As Boolean = fx.WaitFor(Function()
-                                           tries += 1
-                                           If tries Mod 5 > 0 OrElse fx.Node(GatewayFixture.Key(3)) Is Nothing Then Return False
-                                           root = fx.Node(GatewayFixture.Key(3))
-                                           If root.Nodes.Count > 0 AndAlso root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout Then Return True
-                                           fx.Click(root)
-                                           Return False
-                                       End Function, 30)
+        Dim ok As Boolean = fx.WaitAsking(Function() fx.Node(GatewayFixture.Key(3)), Function()
+                                                                                         root = If(fx.Node(GatewayFixture.Key(3)), root)
+                                                                                         Return root.TreeView IsNot Nothing AndAlso root.Nodes.Count > 0 AndAlso root.Tag.Standort = place AndAlso root.Nodes(0).Tag.Net_Timeout_MGRC = timeout
+                                                                                     End Function)
         Assert.True(ok, fx.Ui(Function() root.Tag.Standort & "/" & place & " " & root.Nodes(0).Tag.Net_Timeout_MGRC & "/" & timeout & " " & (root.TreeView IsNot Nothing)))
     End Sub
 
