@@ -237,18 +237,18 @@ namespace BrabeTia.Desktop.Behaviors
 
 						if (exactClass)
 						{
-							if (frameworkElement.GetType() != typeof(T))
+							if (name != null || frameworkElement.GetType() != typeof(T))
 								frameworkElement = VisualDownwardSearch<T>(frameworkElement, exactClass, name);
 
-							if (frameworkElement.GetType() == typeof(T))
+							if (name != null ? frameworkElement.Name.Equals(name, StringComparison.Ordinal) : frameworkElement.GetType() == typeof(T))
 								return frameworkElement;
 						}
 						else
 						{
-							if (!IsSameOrSubclass(typeof(T), frameworkElement.GetType()))
+							if (name != null || !IsSameOrSubclass(typeof(T), frameworkElement.GetType()))
 								frameworkElement = VisualDownwardSearch<T>(frameworkElement, exactClass, name);
 
-							if (IsSameOrSubclass(typeof(T), frameworkElement.GetType()))
+							if (name != null ? frameworkElement.Name.Equals(name, StringComparison.Ordinal) : IsSameOrSubclass(typeof(T), frameworkElement.GetType()))
 								return frameworkElement;
 						}
 					}
