@@ -131,6 +131,12 @@ namespace BrabeTia.Desktop.Behaviors
                 Context = listItem.ShallowCopy();
             }
 
+            // Controls are already wired from an earlier Loaded event.
+            if (AssociatedControls.Count > 0)
+            {
+                return;
+            }
+
             if (IsListViewItem)
             {
                 if (sender is Controls.TextItemPassword)
@@ -158,7 +164,7 @@ namespace BrabeTia.Desktop.Behaviors
 
                 if (AssociatedObject.DataContext is SerialTextListItemModel)
                 {
-                    HexOnly = true;
+                    SerialOnly = true;
                 }
 
                 if (AssociatedObject.DataContext is TextNumericListItemModel)
@@ -228,8 +234,8 @@ namespace BrabeTia.Desktop.Behaviors
                 if (!portTextModel.ValueRegexAction(portTextModel.Value))
                 {
                     // Port value failing its check is clamped: above MaxValue gives MaxValue,
-                    // anything else gives MinValue; int.Parse throws on text that is not a number.
-                    portTextModel.Value = int.Parse(portTextModel.Value) > portTextModel.MaxValue
+                    // anything else gives MinValue; text that does not parse as an int counts as above MaxValue.
+                    portTextModel.Value = !int.TryParse(portTextModel.Value, out var port) || port > portTextModel.MaxValue
                         ? $"{portTextModel.MaxValue}"
                         : $"{portTextModel.MinValue}";
 
