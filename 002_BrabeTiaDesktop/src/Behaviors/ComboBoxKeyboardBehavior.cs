@@ -162,9 +162,9 @@ namespace BrabeTia.Desktop.Behaviors
                         {
                             RoutedEvent = UIElement.MouseWheelEvent, Source = source
                         };
-                        // parent is null when the ComboBox is not inside a ListViewItem, and this
-                        // call then throws.
-                        parent.RaiseEvent(ev);
+                        // parent is null when the ComboBox is not inside a ListViewItem, and the
+                        // event is then not passed on.
+                        parent?.RaiseEvent(ev);
                     }
                 }
             };
