@@ -29,22 +29,22 @@ namespace BrabeTia.Desktop.Behaviors
 
             // Tab passes in both key phases so focus can still move past the read-only picker.
             // Every other key is swallowed before the inner controls see it.
-            namedGrid.PreviewKeyDown += (s, e) =>
-            {
-                if (e.Key != Key.Tab)
-                    e.Handled = true;
-            };
+            namedGrid.PreviewKeyDown -= OnPreviewKey;
+            namedGrid.PreviewKeyDown += OnPreviewKey;
 
-            namedGrid.PreviewKeyUp += (s, e) =>
-            {
-                if (e.Key != Key.Tab)
-                    e.Handled = true;
-            };
+            namedGrid.PreviewKeyUp -= OnPreviewKey;
+            namedGrid.PreviewKeyUp += OnPreviewKey;
 
             // The grid ignores mouse hits while Enabled is true.
             namedGrid.IsHitTestVisible = !(bool)dependencyObject.GetValue(EnabledProperty);
             namedGrid.Cursor = Cursors.Arrow;
-            namedGrid.Opacity = 0.7;
+            namedGrid.Opacity = GetEnabled(namedGrid) ? 0.7 : 1.0;
+        }
+
+        private static void OnPreviewKey(object sender, KeyEventArgs e)
+        {
+            if (e.Key != Key.Tab && sender is DependencyObject d && GetEnabled(d))
+                e.Handled = true;
         }
     }
 }
