@@ -44,13 +44,13 @@ namespace BrabeTia.Desktop.Behaviors
             {
                 // On ordinary buttons every non-Tab key is blocked. On movable-item buttons, keys
                 // are blocked only when they start on an element bound to the movable model.
-                if (e.Key != Key.Tab)
+                if (e.Key != Key.Tab && GetEnabled(dependentButtonBase))
                     e.Handled = !isMovableCheckBox || BlockEventBySource(e);
             };
 
             dependentButtonBase.PreviewKeyUp += (s, e) =>
             {
-                if (e.Key != Key.Tab)
+                if (e.Key != Key.Tab && GetEnabled(dependentButtonBase))
                     e.Handled = !isMovableCheckBox || BlockEventBySource(e);
             };
 
@@ -61,7 +61,8 @@ namespace BrabeTia.Desktop.Behaviors
                 // model are swallowed.
                 dependentButtonBase.PreviewMouseDown += (s, e) =>
                 {
-                    e.Handled = BlockEventBySource(e);
+                    if (GetEnabled(dependentButtonBase))
+                        e.Handled = BlockEventBySource(e);
                 };
             }
             else
