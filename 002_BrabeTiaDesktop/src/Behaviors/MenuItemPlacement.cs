@@ -11,8 +11,8 @@ namespace BrabeTia.Desktop.Behaviors
     public class MenuItemPlacement : DependencyObject
     {
         /// <summary>
-        /// Only the last MenuItem whose placement changed is kept, and MenuItem_Loaded always acts
-        /// on it rather than on the sender.
+        /// Only the last MenuItem whose placement changed is kept; MenuItem_Loaded acts on the
+        /// sender.
         /// </summary>
         private static MenuItem _menuItem;
         public static readonly DependencyProperty MenuPlacementProperty =
@@ -41,7 +41,8 @@ namespace BrabeTia.Desktop.Behaviors
 
         private static void MenuItem_Loaded(object sender, RoutedEventArgs e)
         {
-            var window = Window.GetWindow(_menuItem);
+            var menuItem = (MenuItem)sender;
+            var window = Window.GetWindow(menuItem);
 
             // After 500 ms, and only while the application is active, a Return key press is raised
             // on the item to open its menu.
@@ -50,16 +51,16 @@ namespace BrabeTia.Desktop.Behaviors
                 Thread.Sleep(500);
                 if (MainWindowHelper.IsApplicationActive)
                 {
-                    _menuItem.Dispatcher.Invoke(() =>
+                    menuItem.Dispatcher.Invoke(() =>
                         {
                             PresentationSource source = Keyboard.PrimaryDevice.ActiveSource ??
-                                                        PresentationSource.FromDependencyObject(_menuItem);
+                                                        PresentationSource.FromDependencyObject(menuItem);
                             KeyEventArgs newEvent = new KeyEventArgs(Keyboard.PrimaryDevice, source, 0, Key.Return)
                             {
                                 RoutedEvent = UIElement.KeyDownEvent,
-                                Source = _menuItem
+                                Source = menuItem
                             };
-                            _menuItem.RaiseEvent(newEvent);
+                            menuItem.RaiseEvent(newEvent);
                         });
                 }
             });
