@@ -108,7 +108,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             {
                 SetProperty(ref _isVisible, value);
                 //Wyswietlanie w zaleznosci od parenta
-                if (Items != null && _checked == value)
+                if (Items != null && (_checked || !value))
                 {
                     foreach (var e in Items)
                         e.IsVisible = value;
