@@ -189,7 +189,10 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             // Seeds the dialog with the current time in CustomValueType, e.g. 120 seconds with
             // Minutes gives 2.
-            CustomValueSelector.Value = (long) SelectedValue.AsTimeType(CustomValueType).Value;
+            if (CustomValueSelector != null && SelectedValue != null)
+            {
+                CustomValueSelector.Value = (long) SelectedValue.AsTimeType(CustomValueType).Value;
+            }
             var customValueDialogViewModel = Mvx.IoCProvider.IoCConstruct<CustomValueDialogViewModel>();
             // long.MinValue stands for no result from the dialog.
             var value = CustomValueSelector == null
@@ -201,7 +204,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             {
                 SetSelectedValueTo(_lastSelectedItem);
             }
-            else
+            else if (CustomValueSelector != null)
             {
                 CustomValue = new TimeValue(CustomValueType, CustomValueSelector.ObservableValue);
             }
@@ -256,8 +259,9 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 SetSelectedValueTo(displayWrongValue ? nearestTimeElement : CustomListItem);
                 if (CustomValueSelector is IValuedBorderedListItem<long> customValueSelector)
                 {
-                    // Clamps to the selector's bounds in the caller's unit before converting, e.g.
+                    // Converts to CustomValueType before clamping to the selector's bounds, e.g.
                     // 500 with Max 300 becomes 300.
+                    value = new TimeValue(timeType, value).AsTimeType(CustomValueType).Value;
                     if (value < customValueSelector.Min)
                     {
                         value = customValueSelector.Min;
@@ -268,7 +272,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                         value = customValueSelector.Max;
                     }
 
-                    CustomValue = new TimeValue(timeType, value).AsTimeType(CustomValueType);
+                    CustomValue = new TimeValue(CustomValueType, value);
                 }
 
                 UnknownValue = displayWrongValue;
