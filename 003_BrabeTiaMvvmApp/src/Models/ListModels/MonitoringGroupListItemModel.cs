@@ -233,7 +233,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 if (sender.Parent is MonitoringGroupListItemModel mgs)
                 {
                     mgs.UpdateToggleText();
-                    UpdateParentInfo(mgs.Parent);
+                    UpdateParentInfo(mgs);
                 }
                 else if (sender is MonitoringGroupListItemModel ssender)
                 {
