@@ -35,16 +35,16 @@ namespace BrabeTia.MvvmApp.ViewModels
             if (parameter == 1)
             {
                 Title = Resource.RemovalConfirmationSingle;
-                // The backing field is set directly, so no change notification is raised for the
-                // message.
-                _confirmationMessage = null;
+                // The message is set through the property, so a change notification is raised for
+                // the message.
+                ConfirmationMessage = null;
             }
             else
             {
                 Title = Resource.RemovalConfirmation;
                 // A count of 3 turns the "{0}" placeholder into "3"; zero and negatives other than
                 // -1 take this branch as well.
-                _confirmationMessage = Resource.RemoveElementsConfirmation.Replace("{0}", string.Format("{0}", parameter));
+                ConfirmationMessage = Resource.RemoveElementsConfirmation.Replace("{0}", string.Format("{0}", parameter));
             }
         }
 
