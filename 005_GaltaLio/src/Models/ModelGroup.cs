@@ -52,7 +52,7 @@ namespace GaltaLio.Models
         
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return GroupId.GetHashCode();
         }
     }
 }
