@@ -71,7 +71,7 @@ namespace GaltaLio.Models
 
 		public bool Equals(TimeValue other)
 		{
-			return ValueInMS.Equals(other.ValueInMS);
+			return !ReferenceEquals(other, null) && ValueInMS.Equals(other.ValueInMS);
 		}
 
 		/// <summary>
@@ -90,7 +90,7 @@ namespace GaltaLio.Models
 			else if (otherName.StartsWith("MIN_"))
 				toComp = this.AsTimeType(TimeType.MIN);
 			else if (otherName.StartsWith("HOUR_"))
-				toComp = this.AsTimeType(TimeType.MIN);
+				toComp = this.AsTimeType(TimeType.HOUR);
 			else if (otherName.StartsWith("DAY_"))
 				toComp = this.AsTimeType(TimeType.DAY);
 
@@ -100,6 +100,8 @@ namespace GaltaLio.Models
 
 		public static bool operator ==(TimeValue elem1, TimeValue elem2)
 		{
+			if (ReferenceEquals(elem1, null) || ReferenceEquals(elem2, null))
+				return ReferenceEquals(elem1, elem2);
 			double elem1Val = elem1.ValueInMS;
 			double elem2Val = elem2.ValueInMS;
 			return elem1Val == elem2Val;
@@ -107,6 +109,8 @@ namespace GaltaLio.Models
 
 		public static bool operator !=(TimeValue elem1, TimeValue elem2)
 		{
+			if (ReferenceEquals(elem1, null) || ReferenceEquals(elem2, null))
+				return !ReferenceEquals(elem1, elem2);
 			double elem1Val = elem1.ValueInMS;
 			double elem2Val = elem2.ValueInMS;
 			return elem1Val != elem2Val;
