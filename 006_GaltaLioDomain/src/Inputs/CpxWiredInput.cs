@@ -24,7 +24,7 @@ namespace GaltaLio.Domain.Inputs
         {
             var source = (ICpxInput) this;
 
-            // Name.StringClone and the Partitions copy are called with no null checks.
+            // Name.StringClone is called with no null check.
             return new CpxWiredInput()
             {
                 Delay = source.Delay,
@@ -40,7 +40,7 @@ namespace GaltaLio.Domain.Inputs
                 Name = source.Name.StringClone(), //свойства - типа значения, клонировать не нужно
                 ResponseType = source.ResponseType,
                 Sensitivity = source.Sensitivity,
-                Partitions = new Dictionary<short, bool>(source.Partitions),
+                Partitions = source.Partitions == null ? null : new Dictionary<short, bool>(source.Partitions),
                 SnapLSections = SnapLSections.Select(e => e.Clone() as SectionValue).ToList(),
             };
         }
