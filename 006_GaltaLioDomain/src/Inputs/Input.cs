@@ -37,12 +37,12 @@ namespace GaltaLio.Domain.Inputs
 
             // Only enabled partitions count, sorted by key, so entries set to false and the order
             // of insertion do not matter.
-            var sourcePartitions = this.Partitions
+            var sourcePartitions = (this.Partitions ?? new Dictionary<short, bool>())
                                        .Where(e => e.Value)
                                        .OrderBy(kv => kv.Key)
                                        .ToList();
 
-            var secondPartitions = second.Partitions
+            var secondPartitions = (second.Partitions ?? new Dictionary<short, bool>())
                                        .Where(e => e.Value)
                                        .OrderBy(kv => kv.Key)
                                        .ToList();
