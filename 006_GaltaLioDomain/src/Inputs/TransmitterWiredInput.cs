@@ -82,9 +82,8 @@ namespace GaltaLio.Domain.Inputs
         }
 
         /// <summary>
-        /// The clone copies only Id, Mode, ResponseType, IsLocked, Name and Partitions;
-        /// Sensitivity, IsInterlocking, InterlockingViolations and InterlockingDuration take
-        /// default values.
+        /// The clone copies Id, Mode, ResponseType, IsLocked, Name, Partitions,
+        /// Sensitivity, IsInterlocking, InterlockingViolations and InterlockingDuration.
         /// </summary>
         public object Clone()
         {
@@ -96,6 +95,10 @@ namespace GaltaLio.Domain.Inputs
                 Mode = source.Mode,
                 ResponseType = source.ResponseType,
                 IsLocked = source.IsLocked,
+                Sensitivity = source.Sensitivity,
+                IsInterlocking = source.IsInterlocking,
+                InterlockingViolations = source.InterlockingViolations,
+                InterlockingDuration = source.InterlockingDuration,
                 Name = source.Name.StringClone(), //свойства - типа значения, клонировать не нужно
                 Partitions = new Dictionary<short, bool>(source.Partitions),
             };
