@@ -61,9 +61,9 @@ namespace GaltaLio.Domain.MemoryMap.Parameters.Transmitter
             {
                 writer.Write(initialSizeOfData);
 
-                // Offsets advance by a fixed 5 bytes, so they match the written data only when
-                // every entry has exactly one output id.
-                initialSizeOfData += PhoneNumberOptions.PhoneNumberBinarySize;
+                // Offsets advance by the written size of each entry: four header bytes plus
+                // Count output ids.
+                initialSizeOfData += 4 + item.Count;
             }
 
             foreach (var item in PhoneNumbers)
