@@ -41,7 +41,10 @@ namespace GaltaLio.Domain.Monitor
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            unchecked
+            {
+                return (Date.GetHashCode() * 397) ^ GroupId.GetHashCode();
+            }
         }
     }
     
