@@ -115,7 +115,7 @@ namespace GaltaLio.Domain.SmartDevices
 				ProductId = ProductId,
 				Rule = Rule,
 				TypeId = TypeId,
-				AdvancedParameters = AdvancedParameters
+				AdvancedParameters = AdvancedParameters == null ? null : new List<uint>(AdvancedParameters)
 			};
 		}
 	}
