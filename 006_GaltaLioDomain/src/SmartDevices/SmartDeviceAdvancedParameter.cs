@@ -123,19 +123,20 @@ namespace GaltaLio.Domain.SmartDevices
 
 		public object Clone()
 		{
-			return new SmartDeviceAdvancedParameter(this.KnownType)
-			{
-				Class = Class,
-				DefaultValue = DefaultValue,
-				Id = Id,
-				Info = Functions.StringClone(Info, false),
-				IsReadOnly = IsReadOnly,
-				Length = Length,
-				Manufacturer = Manufacturer,
-				Name = Functions.StringClone(_name, false),
-				Type = Type,
-				Value = Value
-			};
+			SmartDeviceAdvancedParameter clone = this.KnownType == null
+				? new SmartDeviceAdvancedParameter()
+				: new SmartDeviceAdvancedParameter(this.KnownType);
+			clone.Class = Class;
+			clone.DefaultValue = DefaultValue;
+			clone.Id = Id;
+			clone.Info = Functions.StringClone(Info, false);
+			clone.IsReadOnly = IsReadOnly;
+			clone.Length = Length;
+			clone.Manufacturer = Manufacturer;
+			clone.Name = Functions.StringClone(_name, false);
+			clone.Type = Type;
+			clone.Value = Value;
+			return clone;
 		}
 		#endregion
 
