@@ -42,7 +42,7 @@ namespace GaltaLio.Domain.SmartDevices
 
 		public override object Clone()
 		{
-			// AdvancedParameters is not carried over, so the clone has a null list.
+			// AdvancedParameters is copied into a new list for the clone.
 			return new SmartDeviceDoorWindow(SerialNumber)
 			{
 				Class = Class,
@@ -53,7 +53,8 @@ namespace GaltaLio.Domain.SmartDevices
 				TypeId = TypeId,
 				BasicState = BasicState,
 				AlarmState = AlarmState,
-				LineIn = LineIn
+				LineIn = LineIn,
+				AdvancedParameters = AdvancedParameters == null ? null : new List<uint>(AdvancedParameters)
 			};
 		}
 
