@@ -83,7 +83,8 @@ namespace GaltaLio.Domain.SmartDevices
 				TypeId = TypeId,
 				BasicState = BasicState,
 				AlarmState = AlarmState,
-				LineIn = LineIn
+				LineIn = LineIn,
+				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
 			};
 		}
 
@@ -213,7 +214,8 @@ namespace GaltaLio.Domain.SmartDevices
 				TypeId = TypeId,
 				TemperatureCurrent = TemperatureCurrent,
 				TemperatureSet = TemperatureSet,
-				PowerLevel = PowerLevel
+				PowerLevel = PowerLevel,
+				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
 			};
 		}
 
@@ -319,7 +321,6 @@ namespace GaltaLio.Domain.SmartDevices
 
 		public override object Clone()
 		{
-			// AdvancedParameters is not copied, so the clone's list is null.
 			return new SmartDeviceWallplug(SerialNumber)
 			{
 				Class = Class,
@@ -329,7 +330,8 @@ namespace GaltaLio.Domain.SmartDevices
 				Rule = Rule,
 				TypeId = TypeId,
 				BasicState = BasicState,
-				LineOut = LineOut
+				LineOut = LineOut,
+				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
 			};
 		}
 
