@@ -24,21 +24,21 @@ namespace GaltaLio.Domain.SmartTag
 				return false;
 			}
 
-			// Throws if this tag's WirelessDevice or User is null, unlike the null check on the
+			// A null WirelessDevice or User on this tag equals only a null one on the
 			// other object.
 			return Id == other.Id &&
-				   WirelessDevice.Equals(other.WirelessDevice) &&
-					User.Equals(other.User);
+				   object.Equals(WirelessDevice, other.WirelessDevice) &&
+					object.Equals(User, other.User);
 		}
 
 
 		/// <summary>
-		/// Uses the reference hash while Equals compares values, so equal tags can land in
-		/// different hash buckets.
+		/// Hashes on Id, which Equals also compares, so equal tags land in the same
+		/// hash bucket.
 		/// </summary>
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			return Id.GetHashCode();
 		}
 
 		public object Clone()
@@ -48,8 +48,8 @@ namespace GaltaLio.Domain.SmartTag
 			return new SmartTag
 			{
 				Id = tag.Id,
-				User = tag.User.Clone() as IUser,
-				WirelessDevice = tag.WirelessDevice.Clone() as WirelessDevice,
+				User = tag.User?.Clone() as IUser,
+				WirelessDevice = tag.WirelessDevice?.Clone() as WirelessDevice,
 
 				SnapLSections = SnapLSections.Select(e => e.Clone() as SectionValue).ToList()
 			};
