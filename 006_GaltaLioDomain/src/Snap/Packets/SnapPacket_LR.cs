@@ -34,14 +34,15 @@ namespace GaltaLio.Domain.Snap.Packets
         {
             base.Serialize(writer);
 
+            var index = 0;
             foreach (var singleId in this.DevicesToReadIds)
             {
                 // Each id gets ":<Mode>" when Mode is set, so ids [1,2] with Mode 3 give
                 // "1:3,2:3".
                 writer.Write($"{singleId}{(this.Mode != null ? $":{this.Mode.Value}" : $"")}");
-                // The comma is left out by value comparison with the last id. An earlier id equal
-                // to the last one stops the list there, so [4,7,4] gives only "4".
-                if (singleId == this.DevicesToReadIds[this.DevicesToReadIds.Length - 1]) break;
+                // The comma is left out after the id in the last position, so [4,7,4] gives
+                // "4,7,4".
+                if (index++ == this.DevicesToReadIds.Length - 1) break;
 
                 writer.Write($",");
             }
