@@ -75,7 +75,7 @@ namespace GaltaLio.Domain.Users
          if (!userNotActive)
          {
             int end = Array.IndexOf(codeBuffer, (byte)0);
-            Code = Encoding.UTF8.GetString(codeBuffer, 0, end);
+            Code = Encoding.UTF8.GetString(codeBuffer, 0, end >= 0 ? end : codeBuffer.Length);
          }
          else
          {
