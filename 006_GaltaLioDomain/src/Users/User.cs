@@ -33,6 +33,8 @@ namespace GaltaLio.Domain.Users
       {
          SupportsName = device.Properties.Support.UserName;
          SupportsUserNameInMemoryMap = device.Properties.Support.UserNameInMemoryMap;
+
+         Name = string.Empty;
       }
 
       public virtual void Deserialize(System.IO.BinaryReader reader)
@@ -43,7 +45,7 @@ namespace GaltaLio.Domain.Users
 
          var codeBuffer = reader.ReadBytes(CodeSize);
          int end = Array.IndexOf(codeBuffer, (byte)0);
-         Code = Encoding.UTF8.GetString(codeBuffer, 0, end);
+         Code = Encoding.UTF8.GetString(codeBuffer, 0, end < 0 ? codeBuffer.Length : end);
 
          // The name field is present in the record only when the device keeps user names in its
          // memory map.
@@ -51,7 +53,7 @@ namespace GaltaLio.Domain.Users
          {
             byte[] nameBuffer = reader.ReadBytes(NameSize);
             end = Array.IndexOf(nameBuffer, (byte)0);
-            Name = Encoding.UTF8.GetString(nameBuffer, 0, end);
+            Name = Encoding.UTF8.GetString(nameBuffer, 0, end < 0 ? nameBuffer.Length : end);
          }
       }
 
@@ -96,13 +98,19 @@ namespace GaltaLio.Domain.Users
 
       public void SetPartitionArmAccess(int number, bool value)
       {
-         // Bits are only ever added here; passing false leaves an existing bit set.
-         _partitionArmAccess |= (byte)(value ? 257 << number : 0);
+         // Passing true sets the bit; passing false clears it.
+         if (value)
+            _partitionArmAccess |= (byte)(1 << number);
+         else
+            _partitionArmAccess &= (byte)~(1 << number);
       }
 
       public void SetPartitionDisarmAccess(int number, bool value)
       {
-         _partitionDisarmAccess |= (byte)(value ? 1 << number : 0);
+         if (value)
+            _partitionDisarmAccess |= (byte)(1 << number);
+         else
+            _partitionDisarmAccess &= (byte)~(1 << number);
       }
 
       public IDictionary<int, byte> Partitions
@@ -210,7 +218,7 @@ namespace GaltaLio.Domain.Users
          if (Encoding.UTF8.GetBytes(value).Length > NameSize)
          {
             // First cut and sequentially remove one character from the end until the name is shorter than the maximum
-            value = value.Substring(0, NameSize);
+            value = value.Substring(0, Math.Min(NameSize, value.Length));
             while (Encoding.UTF8.GetBytes(value).Length > NameSize)
             {
                // Trimming after each cut keeps a trailing space from being left at the new end.
