@@ -82,7 +82,7 @@ namespace GaltaLio.Services
         {
             var rm = new RijndaelManaged
             {
-                Padding = PaddingMode.None,
+                Padding = PaddingMode.PKCS7,
                 Mode = CipherMode.CBC
             };
 
@@ -92,7 +92,12 @@ namespace GaltaLio.Services
             {
                 using (var csDecrypt = new CryptoStream(msDecrypt, decryptor, CryptoStreamMode.Read))
                 {
-                    csDecrypt.Read(decodedData, 0, decodedData.Length);
+                    int read, total = 0;
+                    while ((read = csDecrypt.Read(decodedData, total, decodedData.Length - total)) > 0)
+                    {
+                        total += read;
+                    }
+                    Array.Resize(ref decodedData, total);
                 }
             }
 
