@@ -82,6 +82,7 @@ namespace GaltaLio.Services.DeviceBuilder
             _wirelessDeviceService = wirelessDeviceService;
             _smartDeviceService = smartDeviceService;
             _device = createdDevice;
+            _logger = NLog.LogManager.GetCurrentClassLogger();
         }
 
         #endregion Constructors
@@ -440,8 +441,6 @@ namespace GaltaLio.Services.DeviceBuilder
                     }
                 }
 
-                wirelessOutput.Type = (OutputType)(int)_memoryMapService.GetParam<CpxWirelessOutputType>(config, id).Value;
-                wirelessOutput.Name = _memoryMapService.GetParam<CpxWirelessOutputName>(config, id).Value;
                 _device.WirelessOutputs.Add(wirelessOutput);
             }
             return this;
