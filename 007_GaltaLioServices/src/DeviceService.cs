@@ -97,7 +97,8 @@ namespace GaltaLio.Services
     public IDevice CreateNewDevice(Config config, bool allowUnsupported = false)
     {
       var deviceType = GetDeviceType(config);
-      var device = DeviceFactory.CreateDevice(GetDeviceBuilderBasicInputData(), config, deviceType);
+      var device = DeviceFactory.CreateDevice(GetDeviceBuilderBasicInputData(), config, deviceType,
+        allowUnsupported: allowUnsupported);
 
 
       // A CPX device built from a bare config starts with an administrator user sized to its
@@ -504,9 +505,9 @@ namespace GaltaLio.Services
           }
 
 
-          // Only one entry is added here, which is enough when the monitoring list is at most one
-          // shorter than the event list; the other parallel lists are padded with loops.
-          if (transmitterEventMonitoring.MonitoringEvents.Count <= index)
+          // Pads with empty monitoring entries until the index exists, like the other parallel
+          // lists below.
+          while (transmitterEventMonitoring.MonitoringEvents.Count <= index)
           {
             transmitterEventMonitoring.MonitoringEvents.Add(
               new TransmitterEventMonitoring.TransmitterEventMonitoringEvent());

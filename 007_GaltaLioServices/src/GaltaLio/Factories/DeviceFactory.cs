@@ -100,9 +100,9 @@ namespace GaltaLio.Factories
         /// Builds a device from config alone; panels get no keypads, users or other attached
         /// devices.
         /// </summary>
-        public static IDevice CreateDevice(DeviceBuilderBasicInputData input, Config config, DeviceType type)
+        public static IDevice CreateDevice(DeviceBuilderBasicInputData input, Config config, DeviceType type, bool allowUnsupported = false)
         {
-            IDevice baseDevice = GetBlankDevice(type);
+            IDevice baseDevice = GetBlankDevice(type, allowUnsupported);
             IDevice result = null;
 
             // Only transmitter and Cpx devices are built; any other type, or an unknown or
