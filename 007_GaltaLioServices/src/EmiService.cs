@@ -196,7 +196,7 @@ namespace GaltaLio.Services
                 // In basic-user mode each user is passed through UserFactory.GetBasicUser before
                 // writing. The stored users in the config are not changed.
                 users = emiConfigExtraData.Users
-                .Select(u => UserFactory.GetBasicUser(u))
+                ?.Select(u => UserFactory.GetBasicUser(u))
                 .ToArray();
             }
 
