@@ -177,14 +177,17 @@ namespace GaltaLio.Services.LogService
                         if (currentTypeEvents.Count > 1)
                         {
                             var currentDevice = System.Enum.GetName(typeof(DeviceType), _currentDeviceType);
-                            // In groups where several entries share a number, picks those with no
-                            // device or a device list that leaves out the current one; these are
-                            // removed only if something else remains.
+                            // In groups where several entries share a number, picks those with a
+                            // device list that leaves out the current one, and those with no device
+                            // when an entry for the current one exists; these are removed only if
+                            // something else remains.
                             var filtered =
                                 currentTypeEvents.GroupBy(et => et.Number)
                                     .Where(g => g.Count() > 1)
                                     .SelectMany(grp =>
-                                        grp.Where(et => et.Device == null || !et.Device.Contains(currentDevice)));
+                                        grp.Where(et => et.Device != null
+                                            ? !et.Device.Contains(currentDevice)
+                                            : grp.Any(o => o.Device != null && o.Device.Contains(currentDevice))));
                             if (filtered.Count() < currentTypeEvents.Count)
                             {
                                 currentTypeEvents = currentTypeEvents.Except(filtered).ToList();
