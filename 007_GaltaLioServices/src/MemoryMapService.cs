@@ -294,7 +294,7 @@ namespace GaltaLio.Services
                     }
 
                     offsets[n] = (int)memoryMap.PoolAddressEnd;
-                    Array.Sort(offsets);
+                    Array.Sort(offsets, 0, n + 1);
 
                     // The sorted addresses give each block's room. For example, blocks at 100 and
                     // 140 give 40 bytes, of which 8 are the allocated and used counts, so up to 32
@@ -457,6 +457,7 @@ namespace GaltaLio.Services
                 case ParamType.Str32:
                 case ParamType.Str64:
                 case ParamType.Str128:
+                case ParamType.Str256:
                     changed = t == typeof(string);
                     if (changed)
                     {
