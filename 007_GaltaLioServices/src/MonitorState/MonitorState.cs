@@ -103,7 +103,7 @@ namespace GaltaLio.Services.MonitorState
             {
                 if (data.Length <= 1) break;
                 byte length = data[1];
-                if (data.Length < length) break;
+                if (length == 0 || data.Length < length) break;
                 MonitorEventBase monitorEvent = DeserializeEventFrame(data);
                 result.Add(monitorEvent);
                 data = data.Skip(length).ToArray();
@@ -147,10 +147,10 @@ namespace GaltaLio.Services.MonitorState
 
                     // Stops when the length byte, or the whole frame, has not arrived yet. The
                     // buffer is left untouched so a later Feed can finish the frame.
-                    if (_buffer.Count <= index + LengthOffset) break;
+                    if (_buffer.Count <= index + LengthOffset) return;
                     byte length = _buffer[index + LengthOffset];
 
-                    if (_buffer.Count - index < length) break;
+                    if (_buffer.Count - index < length) return;
 
                     // Drops the mark and any bytes before it, so the frame starts at offset 0.
                     _buffer = _buffer.Skip(index).ToList();
@@ -163,6 +163,11 @@ namespace GaltaLio.Services.MonitorState
                     // position where a mark can be checked against the new start of the buffer.
                     index = 0;
                 }
+            }
+            // No mark remains, so only the last byte can still begin one.
+            if (_buffer.Count > 1)
+            {
+                _buffer = _buffer.Skip(_buffer.Count - 1).ToList();
             }
         }
 
@@ -177,7 +182,7 @@ namespace GaltaLio.Services.MonitorState
             {
                 if (buffer.Length <= 1) break;
                 byte length = buffer[1];
-                if (buffer.Length < length) break;
+                if (length == 0 || buffer.Length < length) break;
 
                 MonitorEventBase monitorEvent = DeserializeEventFrame(buffer);
                 AddMonitorEventToQueue(monitorEvent);
