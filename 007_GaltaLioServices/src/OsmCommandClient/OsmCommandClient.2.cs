@@ -351,7 +351,7 @@ namespace GaltaLio.Services.OsmCommandClient
                 _transport.Open(_gprs);
 
                 // attach request responses analyzer
-                _threadAnswer = new Task(CommandAnalyzerThread, _threadAnswerToken.Token);
+                _threadAnswer = new Task(CommandAnalyzerThread);
                 // The parser must be listening before the first command is sent, or the reply
                 // could arrive with nothing to file it.
                 _threadAnswer.Start();
@@ -451,7 +451,7 @@ namespace GaltaLio.Services.OsmCommandClient
                 if ((_threadWorkingMode != OsmClientWorkingMode.Firmware) &&
                     (device == null || !device.Supported))
                 {
-                    throw new NotSupportedDeviceException(device.Type);
+                    throw new NotSupportedDeviceException(device?.Type ?? DeviceType.None);
                 }
                 OperationsInterface.DeviceAttributes = _deviceAttributes;
 
@@ -781,8 +781,6 @@ namespace GaltaLio.Services.OsmCommandClient
                 }
             }
 
-            _actions.Finished?.Invoke(false, null);
-
             return;
         }
 
@@ -885,7 +883,6 @@ namespace GaltaLio.Services.OsmCommandClient
             SendCommandAsync(resetDevicePacket, new OsmResponseActions());
 
             _actions.IsWritingConfiguration(false);
-            _actions.Finished(false, null);
         }
 
         private void UpdateFirmware(OsmCommandClientOperationInterface _operationsInterface)
@@ -1090,7 +1087,7 @@ namespace GaltaLio.Services.OsmCommandClient
                     if (!item.Value.Actions.AllActionsDone)
                     {
                         result.allProcessed = false;
-                        result.newAnswer = DoActionOnResponse(sq);
+                        result.newAnswer |= DoActionOnResponse(sq);
                     }
                 }
             }
