@@ -327,13 +327,13 @@ namespace GaltaLio.Services.OsmCommandClient
 
         /// <summary>
         /// Copies the delegate references, so both instances invoke the same callbacks.
-        /// UpdateDeviceSteps and the four lookup callbacks are not copied: UpdateDeviceSteps stays
-        /// null here, and the lookups stay null as well.
+        /// The four lookup callbacks are not copied and stay null.
         /// </summary>
         public OsmClientActions(OsmClientActions actions)
         {
             Alive = actions.Alive;
             UpdateStep = actions.UpdateStep;
+            UpdateDeviceSteps = actions.UpdateDeviceSteps;
             ChangeProgressValue = actions.ChangeProgressValue;
 
             OnDeviceAttributes = actions.OnDeviceAttributes;
