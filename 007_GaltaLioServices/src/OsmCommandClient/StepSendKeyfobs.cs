@@ -61,6 +61,8 @@ namespace GaltaLio.Services.OsmCommandClient
 					// Callbacks run here decrement queued, so this loop exits once four or fewer
 					// remain. At most five adds are ever outstanding.
 					OsmClient.ProcessResponses();
+					if (OsmClient.IsTerminated())
+						return;
 					Thread.Sleep(20);
 				}
 
@@ -89,6 +91,7 @@ namespace GaltaLio.Services.OsmCommandClient
 					{
 						OsmClient.Log.Error("Error adding remote: " + r.ErrorMessage);
 						OsmClient.SetTerminate();
+						queued--;
 					}
 				};
 				OsmClient.SendCommandAsync(msg, respActs);
