@@ -60,6 +60,8 @@ namespace GaltaLio.Services.OsmCommandClient
 					// Callbacks decrement queued here; the loop ends at four or fewer, capping
 					// outstanding adds at five.
 					OsmClient.ProcessResponses();
+					if (OsmClient.IsTerminated())
+						return;
 					Thread.Sleep(20);
 				}
 
@@ -86,6 +88,7 @@ namespace GaltaLio.Services.OsmCommandClient
 					{
 						OsmClient.Log.Error("Error adding siren: " + r.ErrorMessage);
 						OsmClient.SetTerminate();
+						queued--;
 					}
 				};
 				OsmClient.SendCommandAsync(msg, respActs);
