@@ -58,8 +58,8 @@ namespace GaltaLio.Services.OsmCommandClient
                     break;
                 }
                 // At most five adds are in flight at once; responses are pumped every 20 ms until
-                // a success handler lowers the count.
-                while (queued > 4)
+                // a success handler lowers the count or the operation is terminated.
+                while (queued > 4 && !OsmClient.IsTerminated.Invoke())
                 {
                     OsmClient.ProcessResponses.Invoke();
                     Thread.Sleep(20);
