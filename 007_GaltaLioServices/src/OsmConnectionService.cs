@@ -145,9 +145,9 @@ namespace GaltaLio.Services
                 {
                     if (!cancelled)
                     {
-                        // Configuration data is always deserialized as CPX, whatever deviceType
-                        // the attributes report.
-                        config = _memoryMapService.Deserialize(configData, false, DeviceType.CPX);
+                        // Configuration data is deserialized with the deviceType the attributes
+                        // report.
+                        config = _memoryMapService.Deserialize(configData, false, deviceType);
                     }
                 };
 
@@ -267,8 +267,8 @@ namespace GaltaLio.Services
                     }
                     catch (Exception ex)
                     {
-                        // Captured so it is rethrown outside TryDoingAction, which would otherwise
-                        // only log it.
+                        // Captured so it is rethrown outside TryDoingAction, after the connection
+                        // has ended.
                         exception = ex;
                     }
                 }
@@ -648,7 +648,7 @@ namespace GaltaLio.Services
         #region Communication flow
 
         /// <summary>
-        /// Runs the action, logs and swallows any exception, and always calls EndConnection; the
+        /// Runs the action, logs any exception and rethrows all but cancellation, and always calls EndConnection; the
         /// callers report failure through their captured exception and isCancelled variables, not
         /// through the return value.
         /// </summary>
@@ -668,6 +668,7 @@ namespace GaltaLio.Services
             catch (Exception ex)
             {
                 _logger.Error(ex.Message);
+                throw;
             }
             finally
             {
