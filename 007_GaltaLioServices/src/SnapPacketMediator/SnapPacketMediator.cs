@@ -327,7 +327,7 @@ namespace GaltaLio.Services.SnapPacketMediator
                     return new byte[0];
                 }
 
-                _serialPort.ReadTimeout = timeout.Milliseconds;
+                _serialPort.ReadTimeout = (int)timeout.TotalMilliseconds;
                 byte[] readBytes = _serialPort.Read(1);
 
                 if (readBytes == null || readBytes.Length == 0)
