@@ -17,8 +17,8 @@ namespace GaltaLio.Tcl.Domain.Events.Types
     }
 
     /// <summary>
-    /// The Description texts are what gets written into the script and must match the day
-    /// abbreviations printed by "clock format %a".
+    /// The Description texts name the days for display; the script takes the first three letters
+    /// of each name, which match the day abbreviations printed by "clock format %a".
     /// </summary>
     public enum TclDayOfWeek
     {

@@ -119,9 +119,9 @@ namespace GaltaLio.Tcl.Builder
                 AddCommand(dtCommand);
                 timeEventsScript = string.Join(" \r\n\t", timeEvents.Select(e =>
                     {
-                        // Day names come from the Description attributes read under the en-US
-                        // culture, and they have to equal what "clock format %a" gives.
-                        var daysOfWeekLocal = string.Join(" ", e.DaysOfWeek.Select(day => day.EnumDescriptionToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"))));
+                        // Day names are the first three letters of the enum names, which equal what
+                        // "clock format %a" gives.
+                        var daysOfWeekLocal = string.Join(" ", e.DaysOfWeek.Select(day => day.ToString().Substring(0, 3)));
                         // Compares hours and minutes only, so a rule fires on the minute tick
                         // matching Time on one of the listed days.
                         return $"[&& [eq $TIME_EVENT {{TIME-MINUTE_TICK}}] [in [clock format $dt -format %a] {{{daysOfWeekLocal}}}] " +
