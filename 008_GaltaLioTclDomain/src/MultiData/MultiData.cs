@@ -23,6 +23,8 @@ namespace GaltaLio.Tcl.Domain.MultiData
         {
             Header = new MultiDataHeader();
             Header.Deserialize(reader);
+            if (Header.PartsDesc == null)
+                return;
 
             Options = new MultiDataRulesOptions();
             Options.Deserialize(reader);
