@@ -69,10 +69,11 @@ namespace GaltaLio.Tcl.Domain.MultiData
             writer.Write(RightsToView);
             writer.Write(RightsToModify);
             writer.Write(RightsToExec);
-            writer.Write(Label.ToBytes());
-            // A label longer than 32 bytes is written whole with no padding, which shifts every
-            // field after it.
-            for (int index = 0; index < LabelSize - Label.ToBytes().Length; index++)
+            var labelBytes = Label.ToBytes();
+            var labelLength = Math.Min(labelBytes.Length, LabelSize);
+            writer.Write(labelBytes, 0, labelLength);
+            // A label longer than 32 bytes is cut to 32 bytes; a shorter one is padded with zeroes.
+            for (int index = 0; index < LabelSize - labelLength; index++)
             {
                 writer.Write((byte)0); // fill the array with remaining zeroes
             }
