@@ -181,7 +181,7 @@ namespace GaltaLio.Utils
 
             if (arrayPart < 0)
             {
-                arrayPart = data?.Length ?? 0;
+                arrayPart = (data?.Length ?? 0) - startIndex;
             }
             // A range running past the end yields an empty string rather than throwing.
             if ((data != null) && (data.Length > 0) && (startIndex + arrayPart <= data.Length))
@@ -393,9 +393,9 @@ namespace GaltaLio.Utils
 
         public static string GetString(this byte[] bytes)
         {
-            // An odd final byte is still copied by BlockCopy but has no whole char to land in.
+            // An odd final byte is not copied, as it has no whole char to land in.
             char[] chars = new char[bytes.Length / sizeof(char)];
-            System.Buffer.BlockCopy(bytes, 0, chars, 0, bytes.Length);
+            System.Buffer.BlockCopy(bytes, 0, chars, 0, chars.Length * sizeof(char));
             return new string(chars);
         }
 
@@ -466,7 +466,7 @@ namespace GaltaLio.Utils
             
              // True only when decoding then re-encoding reproduces the padded text, so invalid
              // UTF-8 or truncation makes it fail.
-             return Utf8ToHex(HexToUft8(hexString,maxSize), maxSize) == hexString;
+             return string.Equals(Utf8ToHex(HexToUft8(hexString,maxSize), maxSize), hexString, StringComparison.OrdinalIgnoreCase);
         }
 
         public static Boolean Test()
