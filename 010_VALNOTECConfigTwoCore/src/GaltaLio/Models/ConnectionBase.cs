@@ -53,12 +53,12 @@ namespace GaltaLio.Models
         }
 
         /// <summary>
-        /// Hashing stays on the reference, so two equal connections can still land in different
-        /// hash buckets.
+        /// Hashing uses the Id, so two equal connections land in the same
+        /// hash bucket.
         /// </summary>
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return Id.GetHashCode();
         }
 
         public abstract object Clone();
