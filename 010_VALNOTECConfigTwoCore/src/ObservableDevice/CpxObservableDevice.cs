@@ -171,7 +171,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice
         public ObservableCollection<ITclScene> SmartScenes { get; set; }
         public ObservableCollection<IRemoteController> RemoteControllers { get; set; }
         public MonitoringEventGroupsModel MonitoringEventGroups { get; set; }
-        public ObservableCollection<IConnectionChannelProfile> ConnectionChannelProfiles { get; set; }
+        public ObservableCollection<IConnectionChannelProfile> ConnectionChannelProfiles { get; set; } = new ObservableCollection<IConnectionChannelProfile>();
         public ISmartHomeConfiguration SmartHomeConfiguration { get; set; }
 
         /// <summary>
