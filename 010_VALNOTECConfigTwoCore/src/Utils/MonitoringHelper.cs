@@ -83,8 +83,8 @@ namespace VALNOTEC.Config.Two.Core.Utils
         private readonly IEnumerable<IInput> _deviceInputs;
         private readonly IEnumerable<IOutput> _deviceOutputs;
         /// <summary>
-        /// Stays null unless the device is an ICpxObservableDevice, so the output, wireless siren
-        /// and peripheral branches throw on other devices once they reach it.
+        /// Stays null unless the device is an ICpxObservableDevice, so the output and wireless siren
+        /// branches throw on other devices once they reach it.
         /// </summary>
         private readonly IEnumerable<CpxWirelessOutputObservable> _deviceOutputsWireless;
 
@@ -271,7 +271,7 @@ namespace VALNOTEC.Config.Two.Core.Utils
 
                         if (peripheralIndex >= 0)
                         {
-                            var wirelessKeypad = _deviceOutputsWireless.SingleOrDefault(e => e.Id == peripheralIndex);
+                            var wirelessKeypad = _deviceOutputsWireless?.SingleOrDefault(e => e.Id == peripheralIndex);
 
                             if (wirelessKeypad != null)
                             {
