@@ -148,9 +148,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		public override void Prepare(InputsOutputsDynamicViewModel parent)
 		{
 			CreateComboItems();
-			// First() throws when every number is already taken or the count is zero, since the
-			// list is then empty.
-			_currentLineNumber.SelectedItem = _currentLineNumber.ComboBoxItems.First();
+			// Nothing is selected when every number is already taken or the count is zero, since
+			// the list is then empty.
+			_currentLineNumber.SelectedItem = _currentLineNumber.ComboBoxItems.FirstOrDefault();
 			// Setting the input role last also sets CurrentLineType and the Info text, so the
 			// dialog opens as an input line.
 			IsWiredInput = true;
