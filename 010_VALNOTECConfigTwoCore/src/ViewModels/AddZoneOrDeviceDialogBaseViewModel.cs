@@ -718,10 +718,17 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     device,
                     SerialNumberString.Length == deviceSerialLength);
 
-                errorMsg = validateResult.ErrorMessage;
+                if (validateResult == null)
+                {
+                    errorMsg = Resource.WrongDeviceType;
+                }
+                else
+                {
+                    errorMsg = validateResult.ErrorMessage;
 
-                result.DeviceIsSupported = validateResult.DeviceIsSupported;
-                result.DeviceAlreadyExists = validateResult.DeviceAlreadyExists;
+                    result.DeviceIsSupported = validateResult.DeviceIsSupported;
+                    result.DeviceAlreadyExists = validateResult.DeviceAlreadyExists;
+                }
             }
 
             // Проверка длины
