@@ -100,7 +100,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _memoryMapService.SetParam<TransmitterDefaultProfileName>(config, _profileName.Value);
             // The primary server is written only when a standard cellular channel exists. Without
             // one, it is cleared in the map, and _channel is then likely null, so the backup
-            // writes below depend on it existing.
+            // writes below check that it exists.
             if (_context.ObservableDevice.MonitoringChannels.Count(e => e.Type == GaltaLio.Domain.Monitoring.ChannelType.CellularNetwork) > 0)
             {
                 // With validation off, the port is still parsed with long.Parse, so a value that
@@ -133,11 +133,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The active flag follows the checkbox even if the address or port fails validation
             // and is left unwritten.
-            _channel.BackupServer.IsActive = _backupServerGroup.Checked;
+            if (_channel != null)
+                _channel.BackupServer.IsActive = _backupServerGroup.Checked;
             if (!validates || ValidatorAssistant.FieldValidates(_backupAddress))
             {
                 _memoryMapService.SetParam<TransmitterGprsServerBackupAddress>(config, _backupAddress.Value);
-                _channel.BackupServer.Address = _backupAddress.Value;
+                if (_channel != null)
+                    _channel.BackupServer.Address = _backupAddress.Value;
             }
 
             if (!validates || ValidatorAssistant.FieldValidates(_backupPortNumber))
@@ -146,7 +148,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     string.IsNullOrEmpty(_backupPortNumber.Value)
                         ? ""
                         : long.Parse(_backupPortNumber.Value).ToString());
-                _channel.BackupServer.Port = _backupPortNumber.Value;
+                if (_channel != null)
+                    _channel.BackupServer.Port = _backupPortNumber.Value;
             }
 
             _logger.Info($"{this} updated context");
