@@ -268,8 +268,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             
             // Reapplied on every appearance so the backup rows and the channel's backup active
-            // flag match the checkbox state.
-            SetBackupServerParamsVisibility(_backupServerGroup.Checked);
+            // flag match the checkbox state, and stay off in dual path mode.
+            SetBackupServerParamsVisibility(_backupServerGroup.Checked && !_isDualPath);
         }
 
         /// <summary>
