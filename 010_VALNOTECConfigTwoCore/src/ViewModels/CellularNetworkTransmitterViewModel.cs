@@ -515,8 +515,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         /// <summary>
         /// Reloads _channel from the observable device each time the view appears, then re-applies
-        /// backup visibility. A channel that is missing from MonitoringChannels gives null here,
-        /// which the cast keeps as null.
+        /// backup visibility. A channel that is missing from MonitoringChannels is replaced by a
+        /// new placeholder channel.
         /// </summary>
         public override void ViewAppearing()
         {
@@ -551,7 +551,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _primaryAlwaysTryToConnectToPrimaryServer.Text = Resource.AlwaysTryToConnectToPrimaryServerAtFirst;
             }
 
-            _channel = (CellularNetworkChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.CellularNetwork);
+            _channel = (CellularNetworkChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) ?? new CellularNetworkChannel();
             SetBackupServerParamsVisibility(_backupServerGroup.Checked);
         }
 
@@ -691,7 +691,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 return;
             }
-            _channel = (CellularNetworkChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.CellularNetwork);
+            _channel = (CellularNetworkChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) ?? new CellularNetworkChannel();
             var map = device.Config;
             //  Primary
             if (_context.ObservableDevice.MonitoringChannels.Count(e => e.Type == ChannelType.CellularNetwork) > 0)
