@@ -152,7 +152,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 // Clones keep later priority edits away from the committed channels until
                 // SaveCommand runs.
-                _selectedChannels.Add((IChannel)channel1.Clone());
+                if (channel1.Priority > 0)
+                    _selectedChannels.Add((IChannel)channel1.Clone());
             }
 
             // Syncs each check box with the working list. Types missing from it are unchecked and
