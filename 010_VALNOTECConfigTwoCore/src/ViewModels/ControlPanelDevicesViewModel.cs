@@ -111,6 +111,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private void Update(ReceivedMonitorEventMessage message)
         {
+            // Until basic info has named the device there are no counts or support flags to
+            // read the event with.
+            if (_currentDevice == null)
+            {
+                return;
+            }
             var monitorEvent = message.MonitorEvent;
             if (monitorEvent is MultiStatusMonitorEvent monitorEventMultiStatus)
             {
