@@ -425,12 +425,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 res &= e.Text.ToLower().Contains(_filterText.ToLower());
             }
-            if (IsFilterDate)
+            if (IsFilterDate && FilterDateStart != null && FilterTimeStart != null &&
+                FilterDateEnd != null && FilterTimeEnd != null)
             {
                 // The range joins the date part of FilterDate* with the time-of-day part of
                 // FilterTime*. Example: start date 01.03 and start time 14:30 give a start of
-                // 01.03 14:30. Both ends are inclusive. The casts assume all four values are
-                // non-null while IsFilterDate is true.
+                // 01.03 14:30. Both ends are inclusive. The range applies only while all four
+                // values are set.
                 var start = ((DateTime)FilterDateStart).Date + ((DateTime)FilterTimeStart).TimeOfDay;
                 var end = ((DateTime)FilterDateEnd).Date + ((DateTime)FilterTimeEnd).TimeOfDay;
 
