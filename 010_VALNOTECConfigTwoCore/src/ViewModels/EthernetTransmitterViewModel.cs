@@ -56,6 +56,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 		private readonly CheckableListItemModel _resetDevice;
 		private EthernetChannel _channel;
 		private bool _isDualPath;
+		private bool _extendedValuesAdded;
 		private readonly IMemoryMapService _memoryMapService;
 		private readonly IDataContext _context;
 
@@ -448,10 +449,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			// the address fields are filled, since changing the selection shows or hides them.
 			_networkParameterIP.SelectedItem = IpUtils.GetIpType(networkParameterAddress);
 			
-			// These changes mutate the shared item lists and selector minimums in place, and they
-			// run on every new configuration message. The test-period list grows by one entry each
-			// time and the interval lists by six, so repeated loads produce duplicate entries.
-			if (_context.CurrentContext.Properties.Support.ExtendedEthernetValues) {
+			// These changes mutate the shared item lists and selector minimums in place, so they
+			// are applied only once, on the first new configuration message that reports support.
+			// The test-period list grows by one entry and the interval lists by six.
+			if (_context.CurrentContext.Properties.Support.ExtendedEthernetValues && !_extendedValuesAdded) {
+				_extendedValuesAdded = true;
 				(_testEventsPeriod.CustomValueSelector as NumericListItemModel).Min = 10;
 				_testEventsPeriod.ComboBoxItems.Insert(0, TimeElement.SEC_10);
 				var extendedValues = new [] {
