@@ -609,7 +609,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             catch (WrongOsmPaswordException exception)
             {
                 IsReadingHistory = false;
-                if (TokenSource.Token.IsCancellationRequested)
+                if (cancellationToken.Token.IsCancellationRequested)
                 {
                     return;
                 }
@@ -619,7 +619,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             catch (OsmConnectionDataException exception)
             {
                 IsReadingHistory = false;
-                if (TokenSource.Token.IsCancellationRequested)
+                if (cancellationToken.Token.IsCancellationRequested)
                 {
                     return;
                 }
@@ -715,7 +715,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                
                 // The current top row's group date seeds the comparison, so a new batch that
                 // continues the same day joins the existing group instead of starting a new one.
-                var lastDate = FilteredLogEvents.FirstOrDefault()?.GroupDate ?? DateTime.MinValue;
+                var previousTop = FilteredLogEvents.FirstOrDefault();
+                var lastDate = previousTop?.GroupDate ?? DateTime.MinValue;
                 for (var i = 0; i < eventsToAdd.Length; i++)
                 {
                     var le = eventsToAdd[i];
@@ -737,6 +738,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     le.Group.GroupId = _groupId;
 
                     FilteredLogEvents.Insert(0, le);
+                }
+
+                if (eventsToAdd.Length > 0)
+                {
+                    if (previousTop != null && previousTop.GroupDate == eventsToAdd[0].GroupDate)
+                    {
+                        previousTop.IsGroupStarter = false;
+                    }
+                    eventsToAdd[eventsToAdd.Length - 1].IsGroupStarter = true;
                 }
 
                 RaisePropertyChanged(() => FilteredLogEvents);
@@ -999,8 +1009,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // Start and end combine the date part of the date filters with the time of day of
                 // the time filters, e.g. 03.05 and 14:30 give 03.05 14:30. The range is inclusive
                 // at both ends.
-                var start = FilterDateStart.Value.Date.Add(FilterTimeStart.Value.TimeOfDay);
-                var end = FilterDateEnd.Value.Date.Add(FilterTimeEnd.Value.TimeOfDay);
+                var start = FilterDateStart.HasValue && FilterTimeStart.HasValue
+                    ? FilterDateStart.Value.Date.Add(FilterTimeStart.Value.TimeOfDay)
+                    : DateTime.MinValue;
+                var end = FilterDateEnd.HasValue && FilterTimeEnd.HasValue
+                    ? FilterDateEnd.Value.Date.Add(FilterTimeEnd.Value.TimeOfDay)
+                    : DateTime.MaxValue;
                 foundInDateRange &= e.DateTime >= start;
                 foundInDateRange &= e.DateTime <= end;
             }
