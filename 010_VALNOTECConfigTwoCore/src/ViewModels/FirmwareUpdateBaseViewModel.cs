@@ -298,6 +298,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             }, TokenSource.Token)
                         .ContinueWith(async t =>
                         {
+                            if (t.IsCanceled)
+                            {
+                                throw new TaskCanceledException(t);
+                            }
+
                             // Non-short-circuit OR. A step is marked failed only when the run was
                             // neither cancelled nor successful.
                             if (!(TokenSource.Token.IsCancellationRequested | firmwareUpdateResult))
@@ -311,7 +316,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                 closeAction?.Invoke();
                                 CorrectFinishAcion();
                             }
-                        }, TokenSource.Token);
+                        }, TokenSource.Token).Unwrap();
             }
             catch (TaskCanceledException)
             {
