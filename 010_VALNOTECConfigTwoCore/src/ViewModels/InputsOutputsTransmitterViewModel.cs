@@ -211,6 +211,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A new collection is assigned through the property so that SetProperty raises a
             // change notification and the view rebinds.
             InputsOutputsViewModels = new ObservableCollection<BaseViewModel>(_inputsOutputsViewModels);
+            _inputsOutputsViewModels.CollectionChanged += OnInputsOutputsChanged;
         }
 
         #endregion
