@@ -227,17 +227,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
     public async void MigrateCommand()
     {
       // Cleared first so that a failed migration leaves no earlier result. The dialog closes with
-      // true even when migration throws.
+      // false when migration throws.
       MigrationResultDialog = null;
 
       try
       {
         MigrationResultDialog = await _configurationService.MigrateConfiguration(FromDevice, FromEmiConfig, _targetDevice);
       }
-      finally
+      catch (Exception)
       {
-        await base.CloseCommand(true);
+        MigrationResultDialog = null;
+        await base.CloseCommand(false);
+        return;
       }
+
+      await base.CloseCommand(true);
     }
 
     private void SetAvailableDevices()
