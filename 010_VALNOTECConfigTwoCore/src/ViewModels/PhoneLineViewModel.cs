@@ -438,8 +438,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _isDisconnectExternalPhoneLine.Checked = transmistterPhoneLineSettings.IsDisconnectExternalPhoneLine;
 
                 // Inside this branch, the non-volatile flag is read only when the external line is
-                // also supported. Without external line support, the checkbox is never loaded
-                // here, even if it is shown.
+                // also supported. Without external line support, the checkbox is loaded after
+                // this branch instead.
                 if (_context.CurrentContext.Properties.Support.PhoneLineNonVolatileEvents)
                 {
                     _enableNonVolatileEvents.Checked = transmistterPhoneLineSettings.EnableNonVolatileEvents;
@@ -458,6 +458,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     _minimalTimeOfExternalPhoneLineVoltageAbsence.LoadValueFrom(minimalTimeOfExternalPhoneLineVoltageAbsence, false);
                 }
+            }
+
+            if (!_context.CurrentContext.Properties.Support.ExternalPhoneLine && _context.CurrentContext.Properties.Support.PhoneLineNonVolatileEvents)
+            {
+                _enableNonVolatileEvents.Checked = _memoryMapService.GetParam<TransmistterPhoneLineSettings>(config).EnableNonVolatileEvents;
             }
 
             var reportOffHookTimeLongerThan = Converters.TenMilisecondsToSeconds(_memoryMapService.GetParam<TransmitterReportOffHookTimeLongerThan>(config).Value);
@@ -579,6 +584,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // converted from seconds to 10 ms units, for example 2.5 s becomes 250.
                 var minimalTimeOfExternalPhoneLineVoltageAbsence = _minimalTimeOfExternalPhoneLineVoltageAbsence.SelectedValueInCustomValueType.Value;
                 _memoryMapService.SetParam<TransmitterMinimalTimeOfExternalPhoneLineVoltageAbsence>(config, (uint)Converters.SecondsToTenMiliseconds(minimalTimeOfExternalPhoneLineVoltageAbsence));
+            }
+
+            if (!_context.CurrentContext.Properties.Support.ExternalPhoneLine && _context.CurrentContext.Properties.Support.PhoneLineNonVolatileEvents)
+            {
+                var phoneLineSettings = _memoryMapService.GetParam<TransmistterPhoneLineSettings>(config);
+                phoneLineSettings.EnableNonVolatileEvents = _enableNonVolatileEvents.Checked;
+                _memoryMapService.SetParam(config, phoneLineSettings);
             }
 
             var reportOffHookTimeLongerThan = _reportOffHookTimeLongerThan.SelectedValueInCustomValueType.Value;
