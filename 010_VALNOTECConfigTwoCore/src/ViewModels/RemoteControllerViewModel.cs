@@ -309,7 +309,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             var param2 = _memoryMapService.GetParam<CpxRemoteControllerButtons>(device.Config, module);
 
-            for (var i = 0; i < _buttons.Length; i++)
+            for (var i = 0; i < _buttons.Length && i < CpxRemoteControllerButtons.MaxButtons; i++)
             {
                 UniversalValue buttonFunction = RemoteController.ButtonFunctions[i];
                 // Function values are truncated to a byte for the memory map.
