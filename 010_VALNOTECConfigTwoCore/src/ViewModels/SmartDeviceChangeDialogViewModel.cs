@@ -191,9 +191,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public void RetryCommand()
         {
-            // Reset clears NewSmartDevices and DevicesToRemove as well, so a retry of a remove run
-            // passes no device list unless it is set again.
+            // Reset clears NewSmartDevices and DevicesToRemove as well, so the device list to
+            // remove is kept across it for the retried run.
+            var devicesToRemove = DevicesToRemove;
             Reset();
+            DevicesToRemove = devicesToRemove;
             RetryAction?.Invoke();
         }
 
@@ -310,7 +312,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                               {
                                   result = await TryWriteCommand();
                               }, token)
-                          .ContinueWith(async t =>
+                          .ContinueWith(t => AsyncDispatcher.ExecuteOnMainThreadAsync(async () =>
                               {
                                   // A cancelled run closes the dialog like a successful one;
                                   // NewSmartDevices may then be null or partial.
@@ -327,8 +329,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                                       // pointing back at this same command.
                                       RetryAction = ChangeSmartRetryCommand;
                                   }
-                              },
-                              token);
+                              }, false),
+                              token).Unwrap();
             }
             catch (TaskCanceledException)
             {
