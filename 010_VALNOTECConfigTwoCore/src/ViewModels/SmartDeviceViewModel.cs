@@ -144,7 +144,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private void InitializeGroups()
         {
-            GeneralOptionsGroup.Items = new List<ListItemModel> { _name };
+            GeneralOptionsGroup.Items = new List<ListItemModel> { _name, _zoneNumber, _outputNumber };
             ParametersGroup.Items = new List<ListItemModel>();
             StatusOptionsGroup.Items = new List<ListItemModel>();
             AdvancedOptionsGroup.Items = new List<ListItemModel>();
@@ -196,12 +196,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         public virtual void Initialize(SmartDeviceObservable smartDevice)
         {
             SmartDevice = smartDevice;
-            // Zone and output are cleared on every Initialize, so the screen always opens with
-            // None selected until the user picks a number.
-            if (SmartDevice.BaseDevice is ISmartDeviceInput smartDeviceInput)
-                smartDeviceInput.LineIn = -1;
-            if (SmartDevice.BaseDevice is ISmartDeviceOutput smartDeviceOutput)
-                smartDeviceOutput.LineOut = -1;
+            // Zone and output keep their stored values, so the screen opens with the current
+            // assignment selected.
 
             _name.Value = smartDevice.Name;
             // The default display name is shown as a hint while no custom name is set.
