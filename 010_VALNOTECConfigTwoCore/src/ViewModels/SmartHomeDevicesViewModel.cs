@@ -109,9 +109,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private async void Remove(RemoveSmartDeviceMessage message)
         {
-            // If no view model matches, null is passed on and the cast in RemoveElementsCommand
-            // keeps it as a null entry.
+            // If no view model matches, nothing is removed.
             var model = SmartDeviceViewModels.SingleOrDefault(e => e.SmartDevice.Equals(message.SmartDevice));
+            if (model == null)
+                return;
             if (await RemoveElementsCommand(new object[] { model }))
                 message.RemovedAction.Invoke();
 
