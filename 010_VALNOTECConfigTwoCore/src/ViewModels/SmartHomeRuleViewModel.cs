@@ -242,9 +242,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         continue;
                     // The stored event is matched to the device's predefined trigger, and the
                     // shared observable is synced to the stored values. If no trigger on the
-                    // device equals the event, observableTrigger is null and the next line throws.
+                    // device equals the event, the event is skipped.
                     var observableTrigger = smartDevice.Triggers.FirstOrDefault(t =>
                         t.ZwEvent.Equals(zWaveEvent));
+                    if (observableTrigger == null)
+                        continue;
                     observableTrigger.ZwEvent.MatchTo(zWaveEvent);
                     observableTrigger.SyncModelToEvent(zWaveEvent);
                     Triggers.Add(observableTrigger);
@@ -445,12 +447,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// <summary>
         /// Turns the screen state into the stored rule form. Time triggers always become
         /// minute-tick events with their days and time. Any other trigger type maps to a null
-        /// event. Actions and Events are lazy LINQ sequences that read the collections when they
-        /// are enumerated, not when this runs.
+        /// event. Actions and Events are lists copied from the collections when this runs.
         /// </summary>
         private TclRule ToTclRule()
         {
-            var actions = Actions.Select(a => a.Action);
+            var actions = Actions.Select(a => a.Action).ToList();
             var events = Triggers.Select<object, TclEvent>(t =>
             {
                 if (t is TclEvent monitoringEvent) return monitoringEvent;
@@ -458,7 +459,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (t is SmartHomeTimeTriggerObservable timeTrigger) 
                     return new TimeEvent {Name = "MINUTE_TICK", DaysOfWeek = timeTrigger.DaysOfWeek, Time = timeTrigger.Time };
                 return null;
-            });
+            }).ToList();
             return new TclRule
             {
                 Name = Rule.Name,
