@@ -144,7 +144,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			foreach(SmartHomeActionObservable action in Actions)
 			{
 				// Falls back to DisplayName when the device has no name set.
-				string deviceName = string.IsNullOrEmpty(action.SmartDevice.Name) ? action.SmartDevice.DisplayName : action.SmartDevice.Name;
+				string deviceName = string.IsNullOrEmpty(action.SmartDevice?.Name) ? action.SmartDevice?.DisplayName : action.SmartDevice.Name;
 				SearchAssistant.AddSearchElement(sender, $"{Resource.Actions} [{deviceName}]", action.Action.GetActionText(), searchedElementGroup,
 					 message.SearchText, Scene.Name, this, action);
 			}
