@@ -331,6 +331,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             var profileViewModel = Mvx.IoCProvider.IoCConstruct<SmsModeProfileTransmitterViewModel>();
                             profileViewModel.IsShown = IsShown;
+                            profileViewModel.ParentView = this;
+                            profileViewModel.ListView = ProfilesViewModels;
+                            profileViewModel.ListViewIndex = profileObservable.Index;
                             profileViewModel.Initialize(profileObservable);
                             ProfilesViewModels.Add(profileViewModel);
                         }
