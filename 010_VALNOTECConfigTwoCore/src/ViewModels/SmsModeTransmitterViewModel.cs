@@ -244,15 +244,18 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
     private void AddActions()
     {
       // Edits are pushed to the current channel object immediately; these lambdas read _channel
-      // when they run, so they follow reassignments made in ViewAppearing and UpdateContext.
+      // when they run, so they follow reassignments made in ViewAppearing and UpdateContext, and
+      // skip the write while no SMS channel exists.
       _primaryServerPhoneNumber.ChangeStateAction = () =>
       {
-        _channel.PrimaryServer.PhoneNumber = _primaryServerPhoneNumber.Value;
+        if (_channel != null)
+          _channel.PrimaryServer.PhoneNumber = _primaryServerPhoneNumber.Value;
       };
 
       _backupServerPhoneNumber.ChangeStateAction = () =>
       {
-        _channel.BackupServer.PhoneNumber = _backupServerPhoneNumber.Value;
+        if (_channel != null)
+          _channel.BackupServer.PhoneNumber = _backupServerPhoneNumber.Value;
       };
     }
 
@@ -282,7 +285,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         return;
 
       // SingleOrDefault gives null when no SMS channel exists, and throws if more than one does;
-      // the writes to _channel.PrimaryServer and BackupServer below assume it is not null.
+      // the writes to _channel.PrimaryServer and BackupServer below are skipped when it is null.
       _channel = (ConnectionChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.Sms);
 
       GaltaLio.Domain.MemoryMap.Config config = device.Config;
@@ -304,7 +307,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         _memoryMapService.SetParam<GaltaLio.Domain.MemoryMap.TransmitterPrimaryServerPhoneNumber>(config,
           primaryServerPhoneNumber);
 
-        _channel.PrimaryServer.PhoneNumber = primaryServerPhoneNumber;
+        if (_channel != null)
+          _channel.PrimaryServer.PhoneNumber = primaryServerPhoneNumber;
       }
 
       string backupServerPhoneNumber = channelIsShown ?
@@ -326,7 +330,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         _memoryMapService.SetParam<GaltaLio.Domain.MemoryMap.TransmitterBackupServerPhoneNumber>(config,
           backupServerPhoneNumber);
 
-        _channel.BackupServer.PhoneNumber = backupServerPhoneNumber;
+        if (_channel != null)
+          _channel.BackupServer.PhoneNumber = backupServerPhoneNumber;
       }
 
       _primaryServerPhoneNumber.ValueRegexAction = Functions.IsPhoneNumberEmptyable;
