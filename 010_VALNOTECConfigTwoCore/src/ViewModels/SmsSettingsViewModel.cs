@@ -1297,10 +1297,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
 			// Each period is stored as the decimal text of the SmsPeriodType value. On load, this
 			// is matched back by comparing it with the enum value as uint.
-			_memoryMapService.SetParam<CpxSmsPeriodCyclicTestsSendToServer>(config, ((int)_testsSentToServerPeriodically.SelectedItem).ToString());
-			_memoryMapService.SetParam<CpxSmsPeriodEventsSentToServer>(config, ((int)_eventsSentToServerPeriod.SelectedItem).ToString());
-			_memoryMapService.SetParam<CpxSmsPeriodEventsSentToUser>(config, ((int)_eventsSentToUserPeriod.SelectedItem).ToString());
-			_memoryMapService.SetParam<CpxSmsPeriodCommandAnswers>(config, ((int)_answersForSMSCommandsPeriod.SelectedItem).ToString());
+			if (_testsSentToServerPeriodically.SelectedItem != null)
+				_memoryMapService.SetParam<CpxSmsPeriodCyclicTestsSendToServer>(config, ((int)_testsSentToServerPeriodically.SelectedItem).ToString());
+			if (_eventsSentToServerPeriod.SelectedItem != null)
+				_memoryMapService.SetParam<CpxSmsPeriodEventsSentToServer>(config, ((int)_eventsSentToServerPeriod.SelectedItem).ToString());
+			if (_eventsSentToUserPeriod.SelectedItem != null)
+				_memoryMapService.SetParam<CpxSmsPeriodEventsSentToUser>(config, ((int)_eventsSentToUserPeriod.SelectedItem).ToString());
+			if (_answersForSMSCommandsPeriod.SelectedItem != null)
+				_memoryMapService.SetParam<CpxSmsPeriodCommandAnswers>(config, ((int)_answersForSMSCommandsPeriod.SelectedItem).ToString());
 			_memoryMapService.SetParam<CpxSmsLimitsMaxQuantity>(config, (uint)_maxQuantity.Value);
 			var counter = _counterReset.SelectedValueInCustomValueType.Value;
 			// Converts minutes back to the tens of milliseconds the parameter stores, the inverse
@@ -1381,9 +1385,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 					// custom texts. So combo index k > 0 refers to SmsMessagesCustom[k - 1], and a
 					// stored SmsTextIndex of 0 means no custom text.
 					comboBox.ComboBoxItems = comboBox.ComboBoxItems.Take(1).Concat(SmsMessagesCustom.Select(m => m.Message)).ToList();
-					// Falls back to 0 ("none") when the shifted index is negative or past the
-					// rebuilt list.
-					var newSelectedIndex = prevSelectedIndex - removedCount >= 0 &&
+					// Falls back to 0 ("none") when the selected text was removed, or when the
+					// shifted index is negative or past the rebuilt list.
+					var newSelectedIndex = removedIndexes?.Contains(prevSelectedIndex) != true &&
+					                       prevSelectedIndex - removedCount >= 0 &&
 					                       prevSelectedIndex - removedCount < comboBox.ComboBoxItems.Count
 						? prevSelectedIndex - removedCount
 						: 0;
