@@ -416,16 +416,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 WiFiPrimaryActive = wifiChannel.PrimaryServer.IsActive;
                 if (WiFiPrimaryActive)
                 {
-                    // An active server with an empty address or port is shown as inactive. The
-                    // early return also skips the backup server, so its flag and text keep the
-                    // values from the previous refresh.
+                    // An active server with an empty address or port is shown as inactive.
                     if (string.IsNullOrEmpty(wifiChannel.PrimaryServer.Address) || string.IsNullOrEmpty(wifiChannel.PrimaryServer.Port))
                     {
                         WiFiPrimaryActive = false;
-                        return;
                     }
-
-                    WiFiPrimaryServer = $"{wifiChannel.PrimaryServer.Address}: {wifiChannel.PrimaryServer.Port}";
+                    else
+                        WiFiPrimaryServer = $"{wifiChannel.PrimaryServer.Address}: {wifiChannel.PrimaryServer.Port}";
                 }
 
                 WiFiBackupActive = wifiChannel.BackupServer.IsActive;
@@ -454,15 +451,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 EthernetPrimaryActive = ethernetChannel.PrimaryServer.IsActive;
                 if (EthernetPrimaryActive)
                 {
-                    // Same rule as Wi-Fi: an incomplete primary server turns the flag off and
-                    // leaves the backup server untouched for this refresh.
+                    // Same rule as Wi-Fi: an incomplete primary server turns the flag off.
                     if (string.IsNullOrEmpty(ethernetChannel.PrimaryServer.Address) || string.IsNullOrEmpty(ethernetChannel.PrimaryServer.Port))
                     {
                         EthernetPrimaryActive = false;
-                        return;
                     }
-
-                    EthernetPrimaryServer = $"{ethernetChannel.PrimaryServer.Address}: {ethernetChannel.PrimaryServer.Port}";
+                    else
+                        EthernetPrimaryServer = $"{ethernetChannel.PrimaryServer.Address}: {ethernetChannel.PrimaryServer.Port}";
                 }
 
                 EthernetBackupActive = ethernetChannel.BackupServer.IsActive;
@@ -489,15 +484,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 CellularPrimaryActive = cellularChannel.PrimaryServer.IsActive;
                 if (CellularPrimaryActive)
                 {
-                    // An incomplete primary cellular server ends the method before the backup
-                    // server is read.
+                    // An incomplete primary cellular server is shown as inactive.
                     if (string.IsNullOrEmpty(cellularChannel.PrimaryServer.Address) || string.IsNullOrEmpty(cellularChannel.PrimaryServer.Port))
                     {
                         CellularPrimaryActive = false;
-                        return;
                     }
-
-                    CellularPrimaryServer = $"{cellularChannel.PrimaryServer.Address}: {cellularChannel.PrimaryServer.Port}";
+                    else
+                        CellularPrimaryServer = $"{cellularChannel.PrimaryServer.Address}: {cellularChannel.PrimaryServer.Port}";
 
                 }
 
