@@ -92,6 +92,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 SetProperty(ref _isInstallerMode, value);
                 RaisePropertyChanged(() => ShouldDisplayLocks);
                 RaisePropertyChanged(() => ShouldDisplayAccess);
+                RaisePropertyChanged(() => ShouldDisplayCommunicationWithMonitoringStation);
             }
         }
 
@@ -135,6 +136,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 SetProperty(ref _support, value);
                 RaisePropertyChanged(() => ShouldDisplayLocks);
                 RaisePropertyChanged(() => ShouldDisplaySmartConnect);
+                RaisePropertyChanged(() => ShouldDisplayCommunicationWithMonitoringStation);
             }
         }
 
@@ -927,8 +929,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     _memoryMapService.SetParam<TransmitterSim2CardPin>(memoryMap, _simCard2Pin.Value);
                 }
-                // The period is written even when the test checkbox is unchecked, so unchecking
-                // alone does not store zero.
+                // The period slider is hidden while the test checkbox is unchecked, and a hidden
+                // slider reads 0, so unchecking stores zero, which the loader reads as off.
                 _memoryMapService.SetParam<TransmitterTimeOfTestInactiveSimCard>(memoryMap,
                     (uint) GaltaLio.Utils.Converters.HoursToTenMiliseconds(_testInactiveSimCardEveryPeriod.Value));
             }
