@@ -39,6 +39,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             InitializeGroups();
             AddActions();
             _subscriptionTokens.Add(_messenger.Subscribe<PartitionsChangedMessage>(PartitionsChanged, MvvmCross.Plugin.Messenger.MvxReference.Strong));
+            _subscriptionTokens.Add(_messenger.Subscribe<BrabeTia.MvvmApp.Messages.ValidateMessage>(Validate, MvvmCross.Plugin.Messenger.MvxReference.Strong));
         }
 
         /// <summary>
