@@ -84,8 +84,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private bool IsCorrectCode()
         {
-            // Exact, case-sensitive string comparison.
-            return _adminUser.Code == _adminCode.Value;
+            // Exact, case-sensitive string comparison. Without an administrator no code matches.
+            return _adminUser?.Code == _adminCode.Value;
         }
     }
 }

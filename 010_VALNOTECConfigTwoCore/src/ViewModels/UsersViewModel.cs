@@ -601,7 +601,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // A saved code that matches skips the prompt. Otherwise the dialog result decides
             // whether access is granted.
             var savedAdminCode = _appConfigurationService.GetAdminCode();
-            if (savedAdminCode != null && savedAdminCode == adminUser.Code)
+            if (savedAdminCode != null && savedAdminCode == adminUser?.Code)
             {
                 return true;
             }
@@ -634,11 +634,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (userViewModel != null)
                 {
                     // With validation on, a user whose code is invalid is left out of the list and
-                    // no placeholder takes its slot, so later entries shift forward.
+                    // an unassigned user takes its slot, so later entries keep their slots.
                     if (!validates || userViewModel.Validates)
                     {
                         var user = UserFactory.GetUser(cpxDevice, userViewModel.User);
                         cpxDevice.Users.Add(user);
+                    }
+                    else
+                    {
+                        cpxDevice.Users.Add(UserFactory.GetUnassignedUser(cpxDevice) as User);
                     }
                 }
                 else
