@@ -178,9 +178,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         protected override void PartitionsChanged(PartitionsChangedMessage obj)
         {
             base.PartitionsChanged(obj);
-            // Partition params for wireless outputs are indexed without the wired outputs, so the
-            // wired count is subtracted from Id.
-            var id = Output.Id - _context.CurrentContext.Counts.WiredOutputs;
+            // Partition params for wireless outputs are indexed without the wired outputs, as Id
+            // already is.
+            var id = (int)Output.Id;
             UpdatePartitionContext(_context.CurrentContext, id);
         }
 
