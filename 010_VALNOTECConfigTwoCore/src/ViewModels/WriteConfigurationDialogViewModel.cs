@@ -238,6 +238,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 UpdateCanWrite();
             };
 
+            _isSmartHomeWritten.ChangeStateAction += () =>
+            {
+                _isSmartHomeWritten.IsValid = true;
+                UpdateCanWrite();
+            };
+
             // Turning time writing on or off resets the shown date and time to now.
             _isTimeWritten.ChangeStateAction += () =>
             {
