@@ -114,11 +114,11 @@ namespace VALNOTEC.Config.Two.Desktop.Behaviors
                     scrollViewer.PageDown();
 
                 ListView parentIf = scrollViewer.TryFindParent<ListView>();
-                // Leaves the event unhandled unless it is a page key raised from the parent
-                // ListView, so other handlers still see it.
+                // Marks a page key handled once paged so the list does not page again; other
+                // keys stay unhandled so other handlers still see them.
                 if (e.OriginalSource != parentIf || (e.Key != Key.PageUp && e.Key != Key.PageDown))
                 {
-                    e.Handled = false;
+                    e.Handled = e.Key == Key.PageUp || e.Key == Key.PageDown;
                 }
             };
         }
