@@ -49,7 +49,8 @@ namespace VALNOTEC.Config.Two.Desktop.SerialPort
             }
 
             var data = new byte[bytesToRead];
-            Read(data, 0, bytesToRead);
+            var bytesRead = Read(data, 0, bytesToRead);
+            Array.Resize(ref data, bytesRead);
 
             _logger.Info("Read RAW: " + data.ToHexString(0, -1));
 
