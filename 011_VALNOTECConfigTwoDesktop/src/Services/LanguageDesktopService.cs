@@ -10,6 +10,7 @@ namespace VALNOTEC.Config.Two.Desktop.Services
 {
     public class LanguageDesktopService: LanguageServiceBase
     {
+        private static bool _languageMetadataOverridden;
         public override Language GetCurrentLanguage()
         {
             string currentLocale = Dispatcher.CurrentDispatcher.Thread.CurrentCulture.Name;
@@ -23,8 +24,20 @@ namespace VALNOTEC.Config.Two.Desktop.Services
             // threads.
             Dispatcher.CurrentDispatcher.Thread.CurrentCulture = Dispatcher.CurrentDispatcher.Thread.CurrentUICulture = CultureInfo.DefaultThreadCurrentCulture = cultureInfo;
             // OverrideMetadata may be called only once per type; a second call throws.
-            FrameworkElement.LanguageProperty.OverrideMetadata(typeof(FrameworkElement),
-                new FrameworkPropertyMetadata(XmlLanguage.GetLanguage(CultureInfo.CurrentCulture.IetfLanguageTag)));
+            XmlLanguage xmlLanguage = XmlLanguage.GetLanguage(CultureInfo.CurrentCulture.IetfLanguageTag);
+            if (!_languageMetadataOverridden)
+            {
+                FrameworkElement.LanguageProperty.OverrideMetadata(typeof(FrameworkElement),
+                    new FrameworkPropertyMetadata(xmlLanguage));
+                _languageMetadataOverridden = true;
+            }
+            else if (Application.Current != null)
+            {
+                foreach (Window window in Application.Current.Windows)
+                {
+                    window.Language = xmlLanguage;
+                }
+            }
         }
     }
 }
