@@ -141,6 +141,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.Control
                         return;
                     }
 
+                    _selectedFileExtension = new FileInfo(_fileLogPath).Extension;
                     // OpenOrCreate plus the seek to the end appends to an existing file;
                     // FileShare.Read lets other programs read it while it is being written.
                     _fileLogStream = File.Open(_fileLogPath, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read);
