@@ -27,7 +27,7 @@ namespace VALNOTEC.Config.Two.Desktop.Views
         private readonly IAppConfigurationService _appConfigurationService;
 
         /// <summary>
-        /// Runs off the UI thread, started from OnClosing. Only a No result closes the window; any
+        /// Runs on the UI thread, queued from OnClosing. Only a No result closes the window; any
         /// other result leaves it open.
         /// </summary>
         private async Task AskStopEventListening(CancelEventArgs e)
@@ -175,7 +175,7 @@ namespace VALNOTEC.Config.Two.Desktop.Views
                 // The close is cancelled now and the question is asked asynchronously, since its
                 // answer cannot arrive inside OnClosing.
                 e.Cancel = true;
-                Task.Run(() => AskStopEventListening(e));
+                Dispatcher.BeginInvoke(new Action(async () => await AskStopEventListening(e)));
             }
         }
 
