@@ -248,6 +248,12 @@ namespace VALNOTEC.Config.Two.Desktop.Views
             
             while (!closingDialogToken.IsCancellationRequested)
             {
+                if (!_dialogsOpened.Contains(awaitedDialogView) || !_dialogsClosed.Contains(awaitedDialogView))
+                {
+                    _dialogsClosed.Remove(awaitedDialogView);
+                    break;
+                }
+
                 await AsyncDispatcher.ExecuteOnMainThreadAsync(() =>
                 {
                     // DialogContent must be read on the UI thread.
