@@ -13,5 +13,12 @@ namespace Core.Tests
             Assert.Equal("54503A00FF", hex);
             Assert.Equal(frame, ("0x" + hex).HexToByteArray(omit0x: true));
         }
+
+        [Fact]
+        public void EncryptionKeyTypedInLowerCaseHexIsAccepted()
+        {
+            Assert.True(Converters.IsCorrectHexUtf8String("6b6579", 32));
+            Assert.True(Converters.IsCorrectHexUtf8String("6B6579", 32));
+        }
     }
 }
