@@ -9,6 +9,7 @@ using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Domain.Monitor;
 using GaltaLio.Models;
+using GaltaLio.Resources;
 using MvvmCross;
 using MvvmCross.Navigation;
 using MvvmCross.Plugin.Messenger;
@@ -71,6 +72,41 @@ namespace Core.Tests
                 search.ClearFilterTextCommand();
                 Assert.Null(search.SearchedElementsGroups);
             }
+        }
+
+        [Fact]
+        public void HidingACheckedOptionHidesTheSettingsUnderIt()
+        {
+            var group = new GroupListItemModel { Text = "Link control" };
+            var watchdog = new CheckableListItemModel { Text = "Watchdog", Checked = true };
+            var resetDevice = new CheckableListItemModel { Text = "Device reset" };
+            watchdog.Items.Add(resetDevice);
+            group.Items.Add(watchdog);
+
+            group.IsVisible = false;
+            Assert.False(resetDevice.IsVisible);
+
+            group.IsVisible = true;
+            Assert.True(resetDevice.IsVisible);
+        }
+
+        [Fact]
+        public void CheckingAnEventUpdatesEveryMonitoringGroupAboveIt()
+        {
+            var all = new MonitoringGroupListItemModel { Text = "All events" };
+            var alarms = new MonitoringGroupListItemModel { Text = "Alarms", Parent = all };
+            var zones = new MonitoringGroupListItemModel { Text = "Zone alarms", Parent = alarms };
+            var zone1 = new CheckableListItemModel { Text = "Zone 1", Parent = zones };
+            zones.Items.Add(zone1);
+            zones.Items.Add(new CheckableListItemModel { Text = "Zone 2", Parent = zones });
+            alarms.Items.Add(zones);
+            all.Items.Add(alarms);
+            all.CreateSubItemsActions();
+
+            zone1.CheckedObservable = true;
+
+            Assert.All(new[] { zones, alarms, all }, g => Assert.True(g.CheckedObservable));
+            Assert.All(new[] { zones, alarms, all }, g => Assert.Equal(Resource.Selected, g.ToggleButtonText));
         }
 
         [Fact]
