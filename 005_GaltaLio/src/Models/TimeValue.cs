@@ -53,7 +53,7 @@ namespace GaltaLio.Models
 
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			return ValueInMS.GetHashCode();
 		}
 
 		public override string ToString()
