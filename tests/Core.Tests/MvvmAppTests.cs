@@ -8,6 +8,7 @@ using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Domain.Monitor;
+using GaltaLio.Factories;
 using GaltaLio.Models;
 using GaltaLio.Resources;
 using MvvmCross;
@@ -120,6 +121,18 @@ namespace Core.Tests
             Assert.Equal(MvxVisibility.Collapsed, converter.Convert(joinable, null, null, CultureInfo.InvariantCulture));
             Assert.Equal(MvxVisibility.Visible, converter.Convert(other, null, null, CultureInfo.InvariantCulture));
             Assert.Equal(MvxVisibility.Collapsed, converter.Convert(logDay, null, null, CultureInfo.InvariantCulture));
+        }
+
+        [Fact]
+        public void TimeChoiceEqualsItsDurationInAnyUnitAndDiffersFromNoTime()
+        {
+            var hour = TimeElementFactory.TimeValues[TimeElement.HOUR_1];
+            TimeValue none = null;
+
+            Assert.True(hour == new TimeValue(TimeValue.TimeType.MIN, 60));
+            Assert.True(hour != none);
+            Assert.False(none == hour);
+            Assert.False(hour.Equals(none));
         }
 
         [Fact]
