@@ -47,10 +47,10 @@ namespace GaltaLio.Domain.Inputs
 
             // Unlike Input, these lists are not sorted, so the same enabled partitions added in a
             // different order compare unequal.
-            var sourcePartitions = this.Partitions
+            var sourcePartitions = (this.Partitions ?? new Dictionary<short, bool>())
                     .Where(e => e.Value).ToList();
 
-            var secondPartitions = second.Partitions
+            var secondPartitions = (second.Partitions ?? new Dictionary<short, bool>())
                     .Where(e => e.Value).ToList();
 
             if (sourcePartitions.Count() != secondPartitions.Count())
@@ -100,7 +100,7 @@ namespace GaltaLio.Domain.Inputs
                 InterlockingViolations = source.InterlockingViolations,
                 InterlockingDuration = source.InterlockingDuration,
                 Name = source.Name.StringClone(), //свойства - типа значения, клонировать не нужно
-                Partitions = new Dictionary<short, bool>(source.Partitions),
+                Partitions = source.Partitions == null ? null : new Dictionary<short, bool>(source.Partitions),
             };
         }
     }
