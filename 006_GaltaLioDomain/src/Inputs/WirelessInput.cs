@@ -66,7 +66,7 @@ namespace GaltaLio.Domain.Inputs
                 ResponseType = ResponseType,
                 Sensitivity = Sensitivity,
                 WirelessDevice = WirelessDevice.Clone() as WirelessDevice,
-                Partitions = new Dictionary<short, bool>(Partitions),
+                Partitions = Partitions == null ? null : new Dictionary<short, bool>(Partitions),
                 // from WirelessInput
                 SignalAlarmWithLED = SignalAlarmWithLED,
                 SnapLSections = SnapLSections.Select(e => e.Clone() as SectionValue).ToList(),
