@@ -39,7 +39,7 @@ namespace GaltaLio.Domain.Inputs
                 IsAlarmAfterTimeForExit = false,
                 IsIgnoreDuringArming = false,
                 IsChime = false,
-                Partitions = new Dictionary<short, bool>(Partitions),
+                Partitions = Partitions == null ? null : new Dictionary<short, bool>(Partitions),
                 SignalAlarmWithLED = false
             };
             return wirelessKeypadClone;
