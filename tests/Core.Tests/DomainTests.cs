@@ -12,6 +12,7 @@ using GaltaLio.Tcl.Domain.Actions.Types.ZWave;
 using GaltaLio.Tcl.Domain.Configuration;
 using GaltaLio.Tcl.Domain.Events;
 using GaltaLio.Tcl.Domain.Events.Types;
+using GaltaLio.Tcl.Domain.MultiData;
 using GaltaLio.Tcl.Domain.Rules;
 using GaltaLio.Utils.BinaryReadersWriters;
 using Xunit;
@@ -109,6 +110,53 @@ namespace Core.Tests
                 using (var writer = new BinaryWriter(stream))
                     sector.Serialize(writer);
                 Assert.Equal(parts[2].FlashOffset + parts[2].Length, stream.ToArray().Length);
+            }
+        }
+
+        private static MultiData ConvertRule(TclRule rule)
+        {
+            var input = new SmartHomeConfigurationInputModel
+            {
+                Configuration = new SmartHomeConfiguration { Rules = new List<ITclRule> { rule } },
+                HashFunction = (data, offset, count) => (uint)data.Length
+            };
+            return new TclService().Convert(input).Single();
+        }
+
+        [Fact]
+        public void TimetableTriggerNamesItsDaysAsTheClockFormatsThem()
+        {
+            var sector = ConvertRule(new TclRule
+            {
+                Name = "Evening",
+                Events = new List<TclEvent>
+                {
+                    new TimeEvent { Name = "MINUTE_TICK", DaysOfWeek = new List<TclDayOfWeek> { TclDayOfWeek.Friday, TclDayOfWeek.Sunday }, Time = new System.DateTime(2026, 1, 1, 19, 30, 0) }
+                },
+                Actions = new List<TclAction> { new ZWaveActionSwitch { Node = 5, TurnOn = true } }
+            });
+
+            Assert.Contains("[in [clock format $dt -format %a] {Fri Sun}]", sector.Tcl);
+        }
+
+        [Fact]
+        public void RuleNameLongerThanTheLabelKeepsTheSectorLayout()
+        {
+            var sector = ConvertRule(new TclRule
+            {
+                Name = "Garden lights in the evening and at night",
+                Events = new List<TclEvent> { new ZoneEvent { Name = "ALARM", Detail = "1" } },
+                Actions = new List<TclAction> { new ZWaveActionSwitch { Node = 5, TurnOn = true } }
+            });
+            var parts = sector.Header.PartsDesc.ToList();
+
+            using (var stream = new MemoryStream())
+            {
+                using (var writer = new BinaryWriter(stream))
+                    sector.Serialize(writer);
+                var bytes = stream.ToArray();
+                Assert.Equal(parts[2].FlashOffset + parts[2].Length, bytes.Length);
+                Assert.Equal(sector.Tcl, System.Text.Encoding.UTF8.GetString(bytes, parts[1].FlashOffset, parts[1].Length));
             }
         }
     }
