@@ -98,6 +98,23 @@ namespace Core.Tests
             Assert.Equal('n', _panel.DatabaseMode);
         }
 
+        // A wall plug of a known type gets its advanced parameters' defaults on the page; the saved file keeps them.
+        [Fact]
+        public void AdvancedParametersOfAPairedDeviceAreInTheSavedFile()
+        {
+            var devices = Devices();
+            string snack = null;
+            using var token = Mvx.IoCProvider.Resolve<IMvxMessenger>().Subscribe<SnackBarMessage>(m => snack = m.SnackBarMessageModel.Message, MvxReference.Strong);
+
+            _panel.PressButton("CW,h1M271,h1T1538,h1D1,n\"Plug\"");
+            devices.PairDeviceCommand();
+            Wait(() => snack != null);
+            var onPage = devices.SmartDeviceViewModels.Single().SmartDevice.BaseDevice.AdvancedParameters;
+            Assert.Equal(new uint[] { 1, 1, 0 }, onPage);
+
+            Assert.Equal(onPage, Assert.Single(SaveAndOpen().SmartDevices).AdvancedParameters);
+        }
+
         [Fact]
         public void DeviceUnpairedAtThePanelLeavesThePage()
         {
