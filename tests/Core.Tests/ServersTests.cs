@@ -8,7 +8,6 @@ using System.Threading.Tasks;
 using BrabeTia.Desktop.Services;
 using GaltaLio.Domain.Connection;
 using GaltaLio.Domain.Device;
-using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Exceptions;
 using GaltaLio.Models;
 using GaltaLio.Resources;
@@ -94,8 +93,7 @@ namespace Core.Tests
 
             Assert.Equal(DeviceType.CPX230NWB, device.Type);
             Assert.Equal(0x00A1B2C3u, device.SerialNumber);
-            // The read gives the family's type word (OnConfigRead deserializes as CPX); all else is the panel's.
-            blank.Config.SetParam(new WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
+            // The configuration is the panel's, with the type word of the detected model.
             Assert.Equal(blank.Config, device.Config);
         }
 
@@ -114,7 +112,6 @@ namespace Core.Tests
             var device = osm.ReadConfiguration(new ReadMemoryInputModel { Token = CancellationToken.None, ServiceCode = "1234", ConnectionFeedback = Feedback() });
 
             Assert.Equal(1, communicator.ConfigurationsCompleted);
-            blank.Config.SetParam(new WordParam(Device.ConstIndex.Type) { Value = (ushort)DeviceType.CPX });
             Assert.Equal(blank.Config, device.Config);
         }
 
