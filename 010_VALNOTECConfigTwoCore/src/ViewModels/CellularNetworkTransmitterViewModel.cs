@@ -552,7 +552,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             _channel = (CellularNetworkChannel)_context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) ?? new CellularNetworkChannel();
-            SetBackupServerParamsVisibility(_backupServerGroup.Checked);
+            SetBackupServerParamsVisibility(_backupServerGroup.Checked && !_isDualPath);
         }
 
         /// <summary>
