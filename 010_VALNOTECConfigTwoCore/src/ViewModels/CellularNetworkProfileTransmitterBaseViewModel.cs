@@ -308,7 +308,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // The checkbox state is mirrored into the channel, so hiding the backup rows also
             // turns the backup server off in the saved data.
-            _channel.BackupServer.IsActive = isBackupServer;
+            if (_channel != null)
+                _channel.BackupServer.IsActive = isBackupServer;
             _backupAddress.IsVisible = isBackupServer;
             _backupPortNumber.IsVisible = isBackupServer;
         }
