@@ -103,15 +103,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // writes below check that it exists.
             if (_context.ObservableDevice.MonitoringChannels.Count(e => e.Type == GaltaLio.Domain.Monitoring.ChannelType.CellularNetwork) > 0)
             {
-                // With validation off, the port is still parsed with long.Parse, so a value that
-                // is not a number throws here.
+                // With validation off, a port that is not a number is written as entered.
                 if (!validates || ValidatorAssistant.AllFieldsValidates(_primaryAddress, _primaryPortNumber))
                 {
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerAddress>(config, _primaryAddress.Value);
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerPortNumber>(config,
                         string.IsNullOrEmpty(_primaryPortNumber.Value)
                             ? ""
-                            : long.Parse(_primaryPortNumber.Value).ToString());
+                            : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value);
 
                     _channel.PrimaryServer.Address = _primaryAddress.Value;
                     _channel.PrimaryServer.Port = _primaryPortNumber.Value;
@@ -147,7 +146,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _memoryMapService.SetParam<TransmitterGprsServerBackupPortNumber>(config,
                     string.IsNullOrEmpty(_backupPortNumber.Value)
                         ? ""
-                        : long.Parse(_backupPortNumber.Value).ToString());
+                        : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value);
                 if (_channel != null)
                     _channel.BackupServer.Port = _backupPortNumber.Value;
             }
