@@ -703,12 +703,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         })))
                 {
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerAddress>(map, _primaryAddress.Value);
-                    // Validation has already accepted the port at this point, so long.Parse gets
-                    // either an empty string (written as an empty string) or digits, which are
-                    // saved without leading zeros.
+                    // An empty port is written as an empty string and digits without leading zeros;
+                    // with validation off, a port that is not a number is written as entered.
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerPortNumber>(map, string.IsNullOrEmpty(_primaryPortNumber.Value)
                         ? ""
-                        : long.Parse(_primaryPortNumber.Value).ToString());
+                        : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value);
                     _channel.PrimaryServer.Address = _primaryAddress.Value;
                     _channel.PrimaryServer.Port = _primaryPortNumber.Value;
                 }
@@ -737,7 +736,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if ((!validates || ValidatorAssistant.FieldValidates(_backupPortNumber)))
             {
                 _memoryMapService.SetParam<TransmitterGprsServerBackupPortNumber>(map,
-                    string.IsNullOrEmpty(_backupPortNumber.Value) ? "" : long.Parse(_backupPortNumber.Value).ToString());
+                    string.IsNullOrEmpty(_backupPortNumber.Value) ? "" : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value);
                 _channel.BackupServer.Port = _backupPortNumber.Value;
             }
             if (_context.CurrentContext.Properties.Support.DualSim)
