@@ -542,11 +542,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 			}
 
 			if (!validates || _primaryServerPortNumber.FieldValidates()) {
-				// An empty port is stored as an empty string. Any other value is expected to parse
-				// as a number, because long.Parse throws on non-numeric text, which can happen
-				// when validates is false.
+				// An empty port is stored as an empty string. A value that does not parse as a
+				// number, which can happen when validates is false, is stored as entered.
 				_memoryMapService.SetParam<TransmitterEthernetPrimaryServerPortNumber>(config,
-					string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.Parse(_primaryServerPortNumber.Value).ToString());
+					string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.TryParse(_primaryServerPortNumber.Value, out long primaryServerPort) ? primaryServerPort.ToString() : _primaryServerPortNumber.Value);
 				_channel.PrimaryServer.Port = _primaryServerPortNumber.Value;
 			}
 
@@ -558,7 +557,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			if (!validates || _backupServerPortNumber.FieldValidates()) {
 				_memoryMapService.SetParam<TransmitterEthernetBackupServerPortNumber>(config,
-					string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.Parse(_backupServerPortNumber.Value).ToString());
+					string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.TryParse(_backupServerPortNumber.Value, out long backupServerPort) ? backupServerPort.ToString() : _backupServerPortNumber.Value);
 				_channel.BackupServer.Port = _backupServerPortNumber.Value;
 			}
 
