@@ -1025,9 +1025,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (!validates || _ethernetPhotoServerPortNumber.FieldValidates())
                 {
                     // A port that is empty is written as empty. Otherwise it is normalised through
-                    // long.Parse, which can throw when validates is false and the text is not
-                    // numeric.
-                    _memoryMapService.SetParam<CpxEthernetPhotoServerPort>(config, string.IsNullOrEmpty(_ethernetPhotoServerPortNumber.Value) ? "" : long.Parse(_ethernetPhotoServerPortNumber.Value).ToString());
+                    // long.TryParse; text that is not numeric, possible when validates is false, is
+                    // written as entered.
+                    _memoryMapService.SetParam<CpxEthernetPhotoServerPort>(config, string.IsNullOrEmpty(_ethernetPhotoServerPortNumber.Value) ? "" : long.TryParse(_ethernetPhotoServerPortNumber.Value, out long ethernetPhotoServerPort) ? ethernetPhotoServerPort.ToString() : _ethernetPhotoServerPortNumber.Value);
                 }
                 if (!validates || _sim1PhotoServerAddress.FieldValidates())
                 {
@@ -1035,7 +1035,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 if (!validates || _sim1PhotoServerPortNumber.FieldValidates())
                 {
-                    _memoryMapService.SetParam<CpxSim1PhotoServerPort>(config, string.IsNullOrEmpty(_sim1PhotoServerPortNumber.Value) ? "" : long.Parse(_sim1PhotoServerPortNumber.Value).ToString());
+                    _memoryMapService.SetParam<CpxSim1PhotoServerPort>(config, string.IsNullOrEmpty(_sim1PhotoServerPortNumber.Value) ? "" : long.TryParse(_sim1PhotoServerPortNumber.Value, out long sim1PhotoServerPort) ? sim1PhotoServerPort.ToString() : _sim1PhotoServerPortNumber.Value);
                 }
                 if (!validates || _sim2PhotoServerAddress.FieldValidates())
                 {
@@ -1045,7 +1045,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 if (!validates || _sim2PhotoServerPortNumber.FieldValidates())
                 {
-                    _memoryMapService.SetParam<CpxSim2PhotoServerPort>(config, string.IsNullOrEmpty(_sim2PhotoServerPortNumber.Value) ? "" : long.Parse(_sim2PhotoServerPortNumber.Value).ToString());
+                    _memoryMapService.SetParam<CpxSim2PhotoServerPort>(config, string.IsNullOrEmpty(_sim2PhotoServerPortNumber.Value) ? "" : long.TryParse(_sim2PhotoServerPortNumber.Value, out long sim2PhotoServerPort) ? sim2PhotoServerPort.ToString() : _sim2PhotoServerPortNumber.Value);
                 }
                 // With DHCP selected, all static network fields are cleared. Load derives Fixed or
                 // DHCP from the stored address, so an empty address reads back as DHCP.
