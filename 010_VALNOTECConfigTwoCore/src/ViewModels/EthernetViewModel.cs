@@ -333,9 +333,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (!validates || _primaryServerPortNumber.FieldValidates())
             {
                 // An empty port is written as an empty string. Otherwise the value is normalised
-                // through long.Parse, so this relies on the field having validated as numeric when
-                // validates is true; with validates false, a non-numeric entry throws here.
-                _memoryMapService.SetParam<CpxEthernetPrimaryServerPortNumber>(config, string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.Parse(_primaryServerPortNumber.Value).ToString());
+                // through long.TryParse; with validates false, a non-numeric entry is written as
+                // entered.
+                _memoryMapService.SetParam<CpxEthernetPrimaryServerPortNumber>(config, string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.TryParse(_primaryServerPortNumber.Value, out long primaryServerPort) ? primaryServerPort.ToString() : _primaryServerPortNumber.Value);
                 _channel.PrimaryServer.Port = _primaryServerPortNumber.Value;
             }
 
@@ -349,9 +349,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             if (!validates || _backupServerPortNumber.FieldValidates())
             {
-                // Same port normalisation as the primary server, with the same dependence on prior
-                // validation.
-                _memoryMapService.SetParam<CpxEthernetBackupServerPortNumber>(config, string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.Parse(_backupServerPortNumber.Value).ToString());
+                // Same port normalisation as the primary server.
+                _memoryMapService.SetParam<CpxEthernetBackupServerPortNumber>(config, string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.TryParse(_backupServerPortNumber.Value, out long backupServerPort) ? backupServerPort.ToString() : _backupServerPortNumber.Value);
                 _channel.BackupServer.Port = _backupServerPortNumber.Value;
             }
 
