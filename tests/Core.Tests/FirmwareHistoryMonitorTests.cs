@@ -187,6 +187,20 @@ namespace Core.Tests
             Assert.Equal(vm.SerialNumber, elg.SerialNumber);
         }
 
+        // The events read page by page stand under one date header a day: the one over the day's newest event.
+        [Fact]
+        public async Task HistoryEventsStandUnderOneDateHeaderADayOverItsNewest()
+        {
+            var panel = Panel();
+            LogPowerFailures(panel, 200);
+            Start(panel);
+
+            var vm = await ReadHistory(200);
+
+            var shown = vm.FilteredLogEvents;
+            Assert.Equal(shown.Where((e, i) => i == 0 || e.GroupDate != shown[i - 1].GroupDate), shown.Where(e => e.IsGroupStarter));
+        }
+
         [Fact]
         public async Task HistoryReadStopsAtAPageWithABadCrc()
         {
