@@ -201,6 +201,21 @@ namespace Core.Tests
             Assert.Equal(shown.Where((e, i) => i == 0 || e.GroupDate != shown[i - 1].GroupDate), shown.Where(e => e.IsGroupStarter));
         }
 
+        // With the date filter on, the start date cleared leaves the range open at its start.
+        [Fact]
+        public async Task HistoryDateFilterWithTheStartDateClearedKeepsTheEventsUpToTheEnd()
+        {
+            var panel = Panel();
+            LogPowerFailures(panel, 3);
+            Start(panel);
+            var vm = await ReadHistory(3);
+
+            vm.IsFilterDate = true;
+            vm.FilterDateStart = null;
+
+            Assert.Equal(3, vm.FilteredLogEvents.Count);
+        }
+
         [Fact]
         public async Task HistoryReadStopsAtAPageWithABadCrc()
         {
