@@ -11,6 +11,7 @@ using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.ViewModels;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.History;
+using GaltaLio.Domain.Monitor;
 using GaltaLio.Domain.Monitor.MonitorEvents;
 using GaltaLio.Exceptions;
 using GaltaLio.Resources;
@@ -19,7 +20,9 @@ using GaltaLio.Services.HistoryService;
 using GaltaLio.Services.MonitorState;
 using MvvmCross;
 using MvvmCross.Navigation;
+using MvvmCross.Plugin.Messenger;
 using PanelStandIn;
+using VALNOTEC.Config.Two.Core.Messages;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels.CommunicationViewModels.ControlPanelStatusViewModels;
@@ -329,6 +332,23 @@ namespace Core.Tests
             Assert.Equal(2, vm.DevicesViewModel.Partitions.Count);
             Assert.Equal(shown, saved);
             Assert.Equal("Output 7 power failure", Assert.Single(log.LogEvents).Text);
+        }
+
+        [Fact]
+        public void EventsStreamedToALogFileAreWrittenAsText()
+        {
+            Start(Panel());
+            var log = (ControlPanelLogDesktopViewModel)Mvx.IoCProvider.Resolve<IControlPanelLogViewModel>();
+            picked.Path = Path.Combine(folder, "stream.log");
+            log.IsFileLogging = true;
+            var received = new LogEvent(DateTime.Now, LogEvent.GetMonitorEventFromClass(MonitorEventClass.Event))
+            {
+                EventClass = MonitorEventClass.Event, Text = "Output 7 power failure", ShowOnLog = true, SaveToFile = true
+            };
+            Mvx.IoCProvider.Resolve<IMvxMessenger>().Publish(new ReceivedSingleEventMessage(this, received));
+            log.IsFileLogging = false;
+
+            Assert.Equal(new[] { received.ToString() }, File.ReadAllLines(picked.Path));
         }
 
         [Fact]
