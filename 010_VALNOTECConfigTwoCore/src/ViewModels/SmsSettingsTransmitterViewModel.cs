@@ -1707,11 +1707,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             var config = device.Config;
 
-            // SelectedItem is unboxed to int, so a null selection throws here.
-            _memoryMapService.SetParam<TransmitterSmsPeriodCyclicTestsSendToServer>(config, ((int) _testsSentToServerPeriodically.SelectedItem).ToString());
-            _memoryMapService.SetParam<TransmitterSmsPeriodEventsSentToServer>(config, ((int)_eventsSentToServerPeriod.SelectedItem).ToString());
-            _memoryMapService.SetParam<TransmitterSmsPeriodEventsSentToUser>(config, ((int)_eventsSentToUserPeriod.SelectedItem).ToString());
-            _memoryMapService.SetParam<TransmitterSmsPeriodCommandAnswers>(config, ((int)_answersForSMSCommandsPeriod.SelectedItem).ToString());
+            // SelectedItem is unboxed to int, so a null selection leaves the stored period as it is.
+            if (_testsSentToServerPeriodically.SelectedItem != null)
+                _memoryMapService.SetParam<TransmitterSmsPeriodCyclicTestsSendToServer>(config, ((int) _testsSentToServerPeriodically.SelectedItem).ToString());
+            if (_eventsSentToServerPeriod.SelectedItem != null)
+                _memoryMapService.SetParam<TransmitterSmsPeriodEventsSentToServer>(config, ((int)_eventsSentToServerPeriod.SelectedItem).ToString());
+            if (_eventsSentToUserPeriod.SelectedItem != null)
+                _memoryMapService.SetParam<TransmitterSmsPeriodEventsSentToUser>(config, ((int)_eventsSentToUserPeriod.SelectedItem).ToString());
+            if (_answersForSMSCommandsPeriod.SelectedItem != null)
+                _memoryMapService.SetParam<TransmitterSmsPeriodCommandAnswers>(config, ((int)_answersForSMSCommandsPeriod.SelectedItem).ToString());
         }
 
         private void UpdateContextLimitsGroups(IDevice device, bool validates)
@@ -1721,8 +1725,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _memoryMapService.SetParam<TransmitterSmsLimitsMaxQuantity>(config, (uint)_maxQuantity.Value);
 
             var counterReset = _counterReset.SelectedValueInCustomValueType.Value;
-            // Written back in 10 ms units, as it is read. Limits being turned off is not written
-            // as 0 here.
+            // Written back in 10 ms units, as it is read. The picker is hidden while limits are
+            // off and then reads 0, so limits being turned off are written as 0.
             _memoryMapService.SetParam<TransmitterSmsLimitsCounterReset>(config, (uint)counterReset.MinutesToTenMiliseconds());
 
             var globalSmsOptions = ((TransmitterGlobalOptions)_memoryMapService.GetParam<TransmitterGlobalOptions>(config));
@@ -1809,8 +1813,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// Rebuilds every status combo box from the current custom messages, keeping index 0 (the
         /// "none" entry) and the user's selection. When removedIndexes is given (1-based positions
         /// of deleted messages), the selection is shifted down by the number of deleted entries at
-        /// or before it. Example: selected index 4, removed {2, 3} gives new index 2. An
-        /// out-of-range result falls back to 0.
+        /// or before it. Example: selected index 4, removed {2, 3} gives new index 2. A removed
+        /// selection or an out-of-range result falls back to 0.
         /// </summary>
         private void UpdateComboBoxItems(IEnumerable<int> removedIndexes = null)
         {
@@ -1826,7 +1830,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // Only the first entry is kept, so combo box positions always match the
                     // 1-based message indices that are written back to StatusMessageIndex.
                     comboBoxListItemModel.ComboBoxItems = comboBoxListItemModel.ComboBoxItems.Take(1).Concat(SmsMessagesCustom).ToList();
-                    var newItem = (selectedIndex - numberOfDeleted) >= 0 &&
+                    var newItem = removedIndexes?.Contains(selectedIndex) != true &&
+                                  (selectedIndex - numberOfDeleted) >= 0 &&
                                   (selectedIndex - numberOfDeleted) < comboBoxListItemModel.ComboBoxItems.Count
                         ? selectedIndex - numberOfDeleted
                         : 0;
