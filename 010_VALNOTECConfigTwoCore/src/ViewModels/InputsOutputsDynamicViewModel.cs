@@ -227,8 +227,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         /// <summary>
         /// Every item gets a new ModelGroup carrying the distinct group ids of its own list, so
         /// group headers reflect the current contents. The public properties are then replaced with
-        /// new collection instances, which raises change notification for the whole list. Those new
-        /// instances carry no CollectionChanged handler from this class.
+        /// new collection instances, which raises change notification for the whole list, and the
+        /// CollectionChanged handler is hooked on the new instances.
         /// </summary>
         private void UpdateFilteredCollection()
         {
@@ -249,6 +249,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             InputsOutputsViewModels = new ObservableCollection<BaseViewModel>(_inputsOutputsViewModels);
+            _inputsOutputsViewModels.CollectionChanged += OnInputsOutputsChanged;
 
             IEnumerable<long> groupIdsStatic = _inputsOutputsViewModelsStatic
                 .Cast<IGroupedModel>()
@@ -267,6 +268,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             InputsOutputsViewModelsStatic = new ObservableCollection<BaseViewModel>(_inputsOutputsViewModelsStatic);
+            _inputsOutputsViewModelsStatic.CollectionChanged += OnInputsOutputsChanged;
         }
 
         private void OnReorder()
