@@ -257,6 +257,30 @@ namespace Core.Tests
             Assert.Equal("2580", saved.Users.Single(u => u.Id == user.User.Id).Code);
         }
     
+        // A user's code shorter than the panel's code length is checked like the other pages' fields: the save stops.
+        [Fact]
+        public void UserWithAShortCodeStopsTheSave()
+        {
+            NewConfiguration(DeviceType.CPX200NB);
+            var page = Click<UsersViewModel>();
+            var check = Dialog<AccessToModifyUsersDialogViewModel>();
+            check.Value = AdminCode;
+            check.OpenCommand();
+            Opened(page);
+
+            page.AddUserCommand();
+            var code = page.UserViewModels.Last().GeneralOptionsGroup.Items.OfType<PasswordTextListItemModel>().Single();
+            // Text typed in the box is kept as it is and checked at the save.
+            code.SetAnyValue("25");
+            Open<SummaryViewModel>();
+            var picker = new ChosenFile { Path = Path.Combine(Directory.CreateTempSubdirectory().FullName, "saved.emi") };
+            var save = new SaveConfigurationDesktopViewModel(Mvx.IoCProvider.Resolve<IConfigurationService>(), picker,
+                new FileDesktopService(), Mvx.IoCProvider.Resolve<IDeviceService>(), _context);
+
+            Assert.False((bool)save.RenavigateAction().Result);
+            Assert.False(File.Exists(picker.Path));
+        }
+
         [Fact]
         public void SmartHomeRuleWithATimetableTriggerIsInTheSavedFile()
         {
