@@ -115,6 +115,23 @@ namespace Core.Tests
             Assert.Equal(onPage, Assert.Single(SaveAndOpen().SmartDevices).AdvancedParameters);
         }
 
+        // The output chosen on a paired device's page is in the saved file.
+        [Fact]
+        public void OutputChosenForAPairedDeviceIsInTheSavedFile()
+        {
+            var devices = Devices();
+            _panel.PressButton(Plug);
+            devices.PairDeviceCommand();
+            Wait(() => devices.SmartDeviceViewModels.Count == 1);
+            var device = devices.SmartDeviceViewModels.Single();
+            device.ViewAppearing();
+            var output = device.GeneralOptionsGroup.Items.OfType<ComboBoxListItemModel>().Single(i => i.Text == Resource.Output);
+            output.SelectedItem = 2;
+            var saved = SaveAndOpen();
+
+            Assert.Equal(1, ((ISmartDeviceOutput)Assert.Single(saved.SmartDevices)).LineOut);
+        }
+
         [Fact]
         public void DeviceUnpairedAtThePanelLeavesThePage()
         {
