@@ -239,8 +239,7 @@ namespace Core.Tests
             Assert.DoesNotContain(page, _setup.Shown);
         }
 
-        [Fact]
-        public void UserAddedWithItsCodeIsInTheSavedFile()
+        private UsersViewModel OpenUsersPage()
         {
             NewConfiguration(DeviceType.CPX200NB);
             var page = Click<UsersViewModel>();
@@ -248,6 +247,13 @@ namespace Core.Tests
             check.Value = AdminCode;
             check.OpenCommand();
             Opened(page);
+            return page;
+        }
+
+        [Fact]
+        public void UserAddedWithItsCodeIsInTheSavedFile()
+        {
+            var page = OpenUsersPage();
 
             page.AddUserCommand();
             var user = page.UserViewModels.Last();
@@ -261,12 +267,7 @@ namespace Core.Tests
         [Fact]
         public void UserWithAShortCodeStopsTheSave()
         {
-            NewConfiguration(DeviceType.CPX200NB);
-            var page = Click<UsersViewModel>();
-            var check = Dialog<AccessToModifyUsersDialogViewModel>();
-            check.Value = AdminCode;
-            check.OpenCommand();
-            Opened(page);
+            var page = OpenUsersPage();
 
             page.AddUserCommand();
             var code = page.UserViewModels.Last().GeneralOptionsGroup.Items.OfType<PasswordTextListItemModel>().Single();
