@@ -14,7 +14,7 @@ Partial Public Class DALDARELDimReply
         Public datei As String
     End Structure
 
-    ' Second half of Descriptor_OptionRelay (first half in DALDARELDimReply.8.vb).
+    ' Second half of Descriptor_OptionRelay (first half in DALDARELDimReply.ChannelDescriptors.vb).
     Partial Class Descriptor_OptionRelay
         Public Overrides ReadOnly Property IsReadOnly() As Boolean
             Get

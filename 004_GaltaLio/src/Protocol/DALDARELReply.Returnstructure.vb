@@ -15,7 +15,7 @@ Partial Public Class DALDARELReply
         Public datei As String
     End Structure
 
-    ' Second halves of the descriptors whose first half stands in DALDARELReply.17.vb and .20.vb.
+    ' Second halves of the descriptors whose first half stands in DALDARELReply.OutputDescriptors.vb and DALDARELReply.SlxDescriptors.vb.
     Partial Class Descriptor_DMX_Out_2_Puffer
         Overrides Function CanResetValue(ByVal component As Object) As Boolean
             Return False
