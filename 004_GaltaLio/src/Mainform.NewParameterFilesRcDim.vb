@@ -125,10 +125,7 @@ Partial Public Class Mainform
             Return
         End If
         
-        Dim ok As Boolean = True
-        ' ok is always True, so this branch is taken exactly when the selected node's Tag is an
-        ' ArtReply.
-        If ok = (TypeOf TreeView1.SelectedNode.Tag Is ArtReply) Then
+        If TypeOf TreeView1.SelectedNode.Tag Is ArtReply Then
             ' The save routine depends on the child count: more than one child uses XMLSave_2,
             ' exactly one uses XMLSave_1, and none saves the tag alone. The sets built above have
             ' two children each, so they go to XMLSave_2.
