@@ -1,6 +1,6 @@
 ' Stand-in for one lighting gateway of part 004 (see Program.vb): its state, what it does with the
 ' packets it is sent, and its replies in the byte layouts that the program's parse code reads
-' (ArtReply.vb, DALDARELReply.3.vb, DALDARELDimReply.vb, LSSMPRMReply.vb, DALDARELState.vb,
+' (ArtReply.vb, DALDARELReply.Parse.vb, DALDARELDimReply.vb, LSSMPRMReply.vb, DALDARELState.vb,
 ' EthMedia.vb, ArtDiagData.vb). Settings arrive in the layouts of the program's Send methods and
 ' are stored into the reply blob of their family at the offsets the parse code reads them from.
 Public Enum Family
