@@ -366,7 +366,7 @@ namespace GaltaLio.Domain.Snap
 
       public virtual void Serialize(BinaryWriter writer)
       {
-         // BinaryWriter writes a string with a length prefix before its bytes.
+         // Callers hand in a BinaryWriterString, which writes the name's bytes with no length prefix.
          writer.Write(Name);
       }
 

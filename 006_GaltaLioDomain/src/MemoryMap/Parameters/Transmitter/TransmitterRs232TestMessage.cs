@@ -25,8 +25,8 @@ namespace GaltaLio.Domain.MemoryMap.Parameters.Transmitter
 
         public override void Serialize(BinaryWriter writer)
         {
-            // BinaryWriter.Write(string) writes a length prefix before the UTF-8 bytes, which is
-            // not the layout Deserialize reads.
+            // Callers hand in a BinaryWriterString, which writes the UTF-8 bytes with no length
+            // prefix: the layout Deserialize reads.
             writer.Write(Message);
         }
     }
