@@ -1,441 +1,1250 @@
 using System;
+using GaltaLio.Services.OsmCommandClient.RemoteCommands;
+using System.Threading.Tasks;
+using System.Xml;
+using GaltaLio.Domain.Connection;
+using GaltaLio.Domain.Device;
+using GaltaLio.Exceptions;
+using GaltaLio.Models;
+using GaltaLio.Utils;
+using GaltaLio.Domain.Device.Hardware;
+using System.Security.Cryptography;
+using NLog;
+using GaltaLio.Core.Exceptions;
+using System.Threading;
+using GaltaLio.Domain.Predefined;
+using GaltaLio.Domain.Snap.Packets;
+using GaltaLio.Domain.MemoryMap;
 using System.Collections.Generic;
 using System.Linq;
-using GaltaLio.Domain.History;
-using GaltaLio.Domain.Device;
-using GaltaLio.Domain.Tcl;
-using GaltaLio.Domain.Snap.Variables;
-using GaltaLio.Utils;
-using System.Threading;
-using GaltaLio.Tcl;
-using GaltaLio.Domain.Firmware;
-using GaltaLio.Models;
-using GaltaLio.Domain.Snap.Packets;
-using NLog;
+using GaltaLio.Enum;
+using GaltaLio.Domain.MemoryMap.Params;
+using GaltaLio.Resources;
 
 namespace GaltaLio.Services.OsmCommandClient
 {
     /// <summary>
-    /// One unit attribute as returned by the unit. ValueRaw keeps the full reply, ValueStr the hex
-    /// part without "0x", and Value its numeric form.
+    /// Runs one session against a panel through the relay. ThreadTask drives the requests on the
+    /// calling thread, while CommandAnalyzerThread parses replies on a task and files them in
+    /// _communicationPool by sequence number. Callbacks fire only when the request side calls
+    /// DoActionOnResponse.
     /// </summary>
-    public class DeviceAttribute
+    public class OsmCommandClient : IOsmCommandClient
     {
-        public DeviceInfo Name { get; set; }
-        public string ValueRaw;
-        public string ValueStr;
-        public uint Value;
-
-        public string Default;
-
-        public bool IsSet;
-
-        public DeviceAttribute(DeviceInfo name)
-        {
-            Initialize(name);
-        }
-
         /// <summary>
-        /// A call with only a name resolves to the single-argument constructor. This overload is
-        /// picked only when a default is passed, which marks the attribute as optional for
-        /// HasValue.
+        /// Milliseconds, so 50 s. SendCommandBlocking measures it from the send.
+        /// WaitForAllProcessed measures it from the last new answer.
         /// </summary>
-        public DeviceAttribute(DeviceInfo name, string defaultValue = null)
-        {
-            Initialize(name, defaultValue);
-        }
-
+        public const int SERVER_ANSWER_TIMEOUT = 50000;
+        // number of read memory parts in one command
+        public const int ReadMultiPackets = 8;
         /// <summary>
-        /// This constructor leaves Name unset and IsSet false, so the set lookups by name never
-        /// match it.
+        /// Number of memory parts requested in one command when reading event history, instead of
+        /// ReadMultiPackets.
         /// </summary>
-        public DeviceAttribute(string valueRaw)
-        {
-            ValueRaw = valueRaw;
-            SetValueStr(valueRaw);
-        }
+        public const int HistoryReadMultiPackets = 12;
 
-        void Initialize(DeviceInfo name, string defaultValue = null)
-        {
-            Name = name;
-            ValueRaw = "";
-            ValueStr = "";
-            Value = 0;
-            Default = defaultValue;
-        }
+        public static int WriteDataBufferSize = 64;
+        #region  members
 
-        public void SetValue(string text)
-        {
-            IsSet = true;
-            ValueRaw = text;
-            // Only the text after the first colon becomes ValueStr, so "X:0x1A" gives ValueStr
-            // "1A" and Value 26. With no colon, ValueStr and Value keep their previous contents
-            // even though IsSet becomes true.
-            var offset = text.IndexOf(":");
-            if (offset > -1)
-            {
-                SetValueStr(text.Substring(offset + 1));
-            }
-        }
+        private Task _threadAnswer;
+        private bool _bTerminate;
+        private readonly CancellationTokenSource _threadAnswerToken;
+        private readonly OsmDeviceConnection _gprs;
+        private readonly IDevice _device;
 
-        void SetValueStr(string str)
+        private INetConnection _transport;
+        private OsmResponseParser _parser;
+
+        private byte[] _bytesFirmware = null;
+        private readonly OsmClientWorkingMode _threadWorkingMode;
+
+        private bool _bIsFinishedRequestThread;
+        private bool _bIsTerminateFunctionRun;
+        private bool _bIsTerminateFunctionMessageShown;
+
+        // OSM device
+        private DeviceAttributesSet _deviceAttributes;
+
+        // write
+        private readonly DeviceWriteParams _writeParams;
+        private readonly OsmClientActions _actions;
+        private readonly Logger _log;
+
+        // Snap services
+        private readonly ISnapService _snapService;
+        private readonly IMemoryMapService _memoryMapService;
+
+        private OsmRemoteCommandBuilder _remoteCommandsBuilder;
+
+
+        #endregion
+        /// <summary>
+        /// Runs on _threadAnswer until the stream ends or the parser is stopped. Parsed packets
+        /// reach OnResponseReceived from this task, not from the request thread.
+        /// </summary>
+        private void CommandAnalyzerThread()
         {
-            ValueStr = str;
-            // A leading "0x" is stripped before conversion, so "0x00" and "00" both yield Value 0.
-            if (ValueStr.StartsWith("0x"))
-                ValueStr = ValueStr.Substring(2);
+            Exception parserException = null;
             try
             {
-                Value = Utils.Converters.HexToUInt(ValueStr);
+                // request response analyzer
+                _parser = new OsmResponseParser(_transport);
+                // attach response
+                _parser.OnResponseReceivedEvent = OnResponseReceived;
+                // do parsing
+                _parser.Parse();
             }
-            catch (Exception)
+            catch (XmlException excXml)
             {
-                Value = 0;
+                // Closing the transport during a normal shutdown also makes the parser fail. The
+                // error is kept and rethrown only when the session was neither terminating nor
+                // finished, so an orderly close stays silent.
+                if (!_bTerminate && !_bIsFinishedRequestThread)
+                {
+                    excXml.Source = @"XML Parser";
+                    Terminate();
+                    parserException = excXml;
+                }
+            }
+            catch (Exception exc)
+            {
+                if (!_bTerminate && !_bIsFinishedRequestThread)
+                {
+                    exc.Source = @"XML Parser";
+                    Terminate();
+                    parserException = exc;
+                }
+            }
+            finally
+            {
+                // Clears the field so ThreadTaskStop does not wait on a parser that has already
+                // stopped.
+                ParserToNull();
+            }
+
+            if (parserException != null)
+            {
+                throw parserException;
             }
         }
 
         /// <summary>
-        /// Attributes without a default count as answered even if never set. Those with a default
-        /// count only once the raw reply begins with "ATTRIBUTE", so a missing or differently
-        /// shaped reply keeps them pending.
+        /// A packet may carry several messages. Each one is matched to its request on its own
+        /// through its Sq value.
         /// </summary>
-        public bool HasValue()
+        protected void OnResponseReceived(OsmPacket packet)
         {
-            if (Default == null)
-                return true;
-            return ValueRaw.StartsWith("ATTRIBUTE");
+            int packetsCount = packet.MessageList.Count;
+            for (int i = 0; i < packetsCount; i++)
+            {
+                OnMsgReceived(packet.MessageList[i]);
+            }
         }
-    }
-
-    /// <summary>
-    /// The attributes queried from a unit for one working mode. Lookups are by name and return the
-    /// first match, so each name appears once per mode.
-    /// </summary>
-    public class DeviceAttributesSet
-    {
-        public List<DeviceAttribute> attributes;
 
         /// <summary>
-        /// SmartRead and SmartWrite need only identity fields, and the OCS modes need only their
-        /// own fields. Every other mode starts from the full base list and then adds mode-specific
-        /// entries. The OCS entries carry "0x00" defaults so that AllHaveValues waits for their
-        /// replies.
+        /// Turns one reply into a result. Any error code gives CommandError. Otherwise the status
+        /// text decides. A message with neither counts as Send, which DoActionOnResponse treats as
+        /// success.
         /// </summary>
-        public DeviceAttributesSet(OsmClientWorkingMode mode)
+        protected void OnMsgReceived(OsmMessage msg)
         {
-            if (mode == OsmClientWorkingMode.SmartRead ||
-                mode == OsmClientWorkingMode.SmartWrite)
+            int sq = msg.Sq;
+            OsmALCommandResult commandResult = OsmALCommandResult.None;
+            if (!String.IsNullOrEmpty(msg.ErrorCode))
             {
-                attributes = new List<DeviceAttribute>() {
-                    new DeviceAttribute(DeviceInfo.ScmdIdProdId),
-                    new DeviceAttribute(DeviceInfo.ScmdIdProdVer),
-                    new DeviceAttribute(DeviceInfo.ScmdIdSnapSoftModules),
-                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
-                };
-            }
-            else if(mode == OsmClientWorkingMode.WriteViaOcs)
-            {
-                attributes = new List<DeviceAttribute>()
+                commandResult = OsmALCommandResult.CommandError;
+                OsmCommandError e = OsmCommandError.None;
+                int currCode = 0;
+                // If the code is not numeric, currCode stays 0 and the message shows code 0.
+                Int32.TryParse(msg.ErrorCode, out currCode);
+                try
                 {
-                    new DeviceAttribute(DeviceInfo.OCS_W, "0x00"),
-                };
-            }
-            else if(mode == OsmClientWorkingMode.FirmwareViaOcs)
-            {
-                attributes = new List<DeviceAttribute>()
+                    e = (OsmCommandError)currCode;
+                }
+                catch { }
+                try
                 {
-                    new DeviceAttribute(DeviceInfo.DOWNLOAD_MODE),
-                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
-                    new DeviceAttribute(DeviceInfo.PHONE_NUMBER),
-                    new DeviceAttribute(DeviceInfo.PRODUCTION_DATE)
-                };
+                    msg.ErrorMessage = String.Format(Resource.OsmCommandResultCommandErrorTemplate, currCode.ToString(), e.ToString(), msg.ErrorDesc);
+                }
+                catch
+                {
+                    msg.ErrorMessage = "(error creating descriptive message)";
+                }
+            }
+            else if (!string.IsNullOrEmpty(msg.Status))
+            {
+                // Spaces are removed and case is ignored, so a status such as "queue full" maps to
+                // QueueFull. An unknown status leaves None, which is then reported through
+                // OnError.
+                System.Enum.TryParse(msg.Status.Replace(" ", ""), true, out commandResult);
+                msg.ErrorMessage = GenerateCommandResultErrorMessage(commandResult);
             }
             else
             {
-                attributes = new List<DeviceAttribute>() {
-                    new DeviceAttribute(DeviceInfo.ScmdIdProdId),
-                    new DeviceAttribute(DeviceInfo.ScmdIdProdVer),
-                    new DeviceAttribute(DeviceInfo.ScmdIdSnapSoftModules),
-                    new DeviceAttribute(DeviceInfo.DOWNLOAD_MODE),
-                    new DeviceAttribute(DeviceInfo.OPERATIONAL_MEMORY),
-                    new DeviceAttribute(DeviceInfo.OPERATIONAL_MEMORY_FREE),
-                    new DeviceAttribute(DeviceInfo.PHONE_NUMBER),
-                    new DeviceAttribute(DeviceInfo.ScmdIdSerial),
-                    new DeviceAttribute(DeviceInfo.PRODUCTION_DATE),
-                    new DeviceAttribute(DeviceInfo.ScmdIdBootVersion)
-                };
-                // Read, Write and History each append to the base list. A mode not named here
-                // keeps just the base ten attributes.
-                if (mode == OsmClientWorkingMode.Read)
+                commandResult = OsmALCommandResult.Send;
+            }
+            CommandStatusProcessResponse(sq, commandResult, msg);
+        }
+
+        private string GenerateCommandResultErrorMessage(OsmALCommandResult value)
+        {
+            var ret = "";
+            switch (value)
+            {
+                case OsmALCommandResult.None:
+                    ret = Resource.None;
+                    break;
+                case OsmALCommandResult.NotSend:
+                    ret = Resource.OsmCommandResultNotSend;
+                    break;
+                case OsmALCommandResult.NotSendMsgTooLong:
+                    ret = Resource.OsmCommandResultNotSendMsgTooLong;
+                    break;
+                case OsmALCommandResult.QueueFull:
+                    ret = Resource.OsmCommandResultQueueFull;
+                    break;
+                case OsmALCommandResult.SendNoAck:
+                    ret = Resource.OsmCommandResultSendNoAck;
+                    break;
+            }
+            return ret;
+        }
+
+        public uint SmartDeviceSingleRead { get; set; }
+        public int? Mode { get; set; }
+        public ICollection<SectionValue> SmartDeviceSingleWrite { get; set; }
+        public bool AskForOsmData { get; set; }
+
+        /// <summary>
+        /// The calls to ThreadTaskStop, ResetTransport and ParserToNull act on fields that are
+        /// still unset here, so they change nothing. The connection is copied, so later edits to
+        /// the caller's object do not affect this session.
+        /// </summary>
+        public OsmCommandClient(OsmClientActions actions, OsmDeviceConnection gprs, DeviceWriteParams writeParams, IDevice device, byte[] bytesFirmware, OsmClientWorkingMode threadWorkingMode, ISnapService snapService, IMemoryMapService memoryMapService, CancellationTokenSource cancellationToken)
+        {
+            ThreadTaskStop();
+            ResetTransport();
+            ResetTerminate();
+            ParserToNull();
+
+            _snapService = snapService;
+            _memoryMapService = memoryMapService;
+
+            _gprs = new OsmDeviceConnection(gprs);
+            _actions = actions;
+            _device = device;
+
+            _bytesFirmware = bytesFirmware;
+            _threadWorkingMode = threadWorkingMode;
+
+            _bIsFinishedRequestThread = false;
+            _bIsTerminateFunctionRun = false;
+            _bIsTerminateFunctionMessageShown = false;
+            _writeParams = writeParams;
+
+            _threadAnswerToken = cancellationToken;
+            _log = NLog.LogManager.GetCurrentClassLogger();
+        }
+
+        private void SetTerminate()
+        {
+            _bTerminate = true;
+        }
+        private bool IsTerminated()
+        {
+            if (_bTerminate)
+            {
+                return true;
+            }
+
+            // Cancellation requested through the actions' token counts as termination, just like
+            // the local flag.
+            return _actions?.CancelToken.IsCancellationRequested ?? false;
+        }
+
+        private void ResetTerminate()
+        {
+            _bTerminate = false;
+            _bIsTerminateFunctionMessageShown = false;
+        }
+
+        private void ResetTransport()
+        {
+            _transport?.Close();
+            _transport = null;
+        }
+
+        private void ParserToNull()
+        {
+            _parser = null;
+        }
+
+        /// <summary>
+        /// Cancels the analyzer task and then blocks, polling every 10 ms, until the parser reports
+        /// it has stopped. It must not be called from the parser's own callback, or it would wait
+        /// on itself.
+        /// </summary>
+        public void ThreadTaskStop()
+        {
+            _threadAnswerToken?.Cancel();
+
+            if (_parser != null)
+            {
+                _parser.Terminate = true;
+
+                // _parser is read again on each pass because the analyzer task nulls it when it
+                // exits.
+                while (_parser?.IsWorking == true)
                 {
-                    attributes.AddRange(new List<DeviceAttribute>() {
-                        new DeviceAttribute(DeviceInfo.OCS_EX, "0x00"),
-                        new DeviceAttribute(DeviceInfo.OCS_EX2, "0x00"),
-                        new DeviceAttribute(DeviceInfo.OCS_EX3, "0x00"),
-                    });
-                }
-                if (mode == OsmClientWorkingMode.Write)
-                {
-                    attributes.Add(
-                    new DeviceAttribute(DeviceInfo.OCS_W, "0x00"));
-                }
-                if (mode == OsmClientWorkingMode.History)
-                {
-                    attributes.AddRange(new List<DeviceAttribute>
-                    {
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_SIZE_EX),
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_SIZE),
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_START_INDEX_EX),
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_START_INDEX),
-                        new DeviceAttribute(DeviceInfo.EFIFO_ARCHIVE_WRITE_INDEX),
-                        new DeviceAttribute(DeviceInfo.ScmdIdEfifoVersion)
-                    });
+                    Thread.Sleep(10);
                 }
             }
         }
 
-        /// <summary>
-        /// Returns null when the name is not in the set, and callers map that to "" or 0.
-        /// </summary>
-        DeviceAttribute Get(DeviceInfo deviceInfo)
+        List<OsmConnector> _connectors = new List<OsmConnector>();
+        private string _strLastAuthPassUsed = "";
+
+        private OsmCommandClientOperationInterface GetCommandsInterface(OsmRemoteCommandBuilder _remoteCommandsBuilder)
         {
-            DeviceAttribute attribute = default;
+            return new OsmCommandClientOperationInterface()
+            {
+                CommandBuilder = _remoteCommandsBuilder,
+                Actions = _actions,
+                Log = _log,
+                ClearCommandAnswerWaitingPool = ClearCommandAnswerWaitingPool,
+                WaitForAllProcessed = () => WaitForAllProcessed(),
+                SendCommandAsync = SendCommandAsync,
+                SendCommandBlocking = SendCommandBlocking,
+                ProcessResponses = () => ProcessResponses(),
+                SetTerminate = SetTerminate,
+                IsTerminated = IsTerminated,
+            };
+        }
+
+        private OsmCommunicationPool _communicationPool = new OsmCommunicationPool();
+
+        /// <summary>
+        /// The whole session runs in order: open the stream, list connectors, authorize if asked,
+        /// query devices, read attributes, then run the chosen mode and close. Any exception is
+        /// passed to Finished, and only the two kinds listed at the end are rethrown.
+        /// </summary>
+        public void ThreadTask(object state)
+        {
+            Exception threadException = null;
 
             try
             {
-                attribute = attributes.Find(e => e.Name == deviceInfo);
+                // reset terminate
+                ResetTerminate();
+
+                // reset vars
+                _bIsFinishedRequestThread = false;
+                // Cleared so a password from an earlier run of this instance is not taken as
+                // already used.
+                _strLastAuthPassUsed = "";
+
+                _remoteCommandsBuilder = new OsmRemoteCommandBuilder(_gprs.AnalyzerName, _gprs.SerialNumber, _gprs.DeviceType, 1);
+                OsmCommandClientOperationInterface OperationsInterface = GetCommandsInterface(_remoteCommandsBuilder);
+
+                _transport = new NetConnectionTcp();
+                _transport.Open(_gprs);
+
+                // attach request responses analyzer
+                _threadAnswer = new Task(CommandAnalyzerThread);
+                // The parser must be listening before the first command is sent, or the reply
+                // could arrive with nothing to file it.
+                _threadAnswer.Start();
+
+                _actions.UpdateStep(ConnectionStep.Connecting);
+
+                // Opens the root element that wraps every command in the session. The matching
+                // "</xml_al>" is sent before closing.
+                _transport.Send("<?xml version=\"1.0\" encoding=\"UTF-8\"?><xml_al>");
+
+                bool passwordAuthorizationRequired = false;
+                // get connectors
+                var packet = _remoteCommandsBuilder.GetConnectorsState();
+                var responseActions = new OsmResponseActions()
+                {
+                    OnSuccess = (msg, data) =>
+                    {
+                        _log.Debug("Got connectors");
+                        _connectors = msg.Connectors;
+                    },
+                    OnError = (msg, data) =>
+                    {
+                        // Error code "010" means the relay wants a challenge sign-in before it
+                        // will list connectors. Any other error is only logged and the session
+                        // goes on.
+                        if (msg.ErrorCode == "010")
+                        {
+                            passwordAuthorizationRequired = true;
+                        }
+                        else
+                        {
+                            _log.Debug("Error getting connectors: " + msg.ErrorMessage);
+                        }
+                    },
+
+                };
+                SendCommandBlocking(packet, responseActions);
+                if (passwordAuthorizationRequired)
+                {
+                    Authorize();
+                }
+
+                // QUERY DEVICES
+                {
+                    string deviceSrc = "";
+
+                    var queyDevicesPacket = _remoteCommandsBuilder.QueryDevices(AskForOsmData);
+                    var queryDevicesAction = new OsmResponseActions()
+                    {
+                        OnSuccess = (msg, data) =>
+                        {
+                            try
+                            {
+                                // Returns the source identifier that later packets must carry. If
+                                // it is null, DeviceSrc stays unset and the check below ends the
+                                // session.
+                                deviceSrc = RemoteCommand_QueryDevices.GetResponse(msg, _gprs, _gprs.AccessCode, _threadWorkingMode, _connectors);
+                                if (deviceSrc != null)
+                                {
+                                    _remoteCommandsBuilder.DeviceSrc = deviceSrc;
+                                }
+                            }
+                            catch (OsmConnectionDataException e)
+                            {
+                                _actions.OnGetOsmData(e.InnerException);
+                                SetTerminate();
+                                throw;
+                            }
+                        },
+                        OnError = (msg, data) =>
+                        {
+                            _actions.OnGetOsmData(new ConnectionException());
+                            SetTerminate();
+                            throw new OsmConnectionDataException("Device cannot connect to OSM (SERIAL)", new ConnectionException());
+                        },
+                    };
+                    SendCommandBlocking(queyDevicesPacket, queryDevicesAction);
+                }
+
+                // check that it is possible to connect
+                if (String.IsNullOrEmpty(_remoteCommandsBuilder.DeviceSrc))
+                {
+                    throw new OsmClientException("ERR: no connection");
+                }
+
+                IDevice device = null;
+                // get device attributes
+                _deviceAttributes = new StepGetAttributes().Run(OperationsInterface, _threadWorkingMode);
+
+                if (_actions.OnDeviceAttributes != null)
+                {
+                    device = _actions.OnDeviceAttributes(_deviceAttributes);
+                }
+
+                // In firmware mode the session continues even for an unknown or unsupported
+                // device, because only the update is sent.
+                if ((_threadWorkingMode != OsmClientWorkingMode.Firmware) &&
+                    (device == null || !device.Supported))
+                {
+                    throw new NotSupportedDeviceException(device?.Type ?? DeviceType.None);
+                }
+                OperationsInterface.DeviceAttributes = _deviceAttributes;
+
+                // Drops the replies from setup commands so the mode steps start with an empty
+                // pool.
+                ClearCommandAnswerWaitingPool();
+
+                switch (_threadWorkingMode)
+                {
+                    case OsmClientWorkingMode.Read:
+                        ReadConfiguration(OperationsInterface, device);
+                        break;
+                    case OsmClientWorkingMode.Write:
+                        WriteConfiguration(OperationsInterface, device);
+                        break;
+                    case OsmClientWorkingMode.Firmware:
+                        UpdateFirmware(OperationsInterface);
+                        break;
+                    case OsmClientWorkingMode.History:
+                        ReadHistory(OperationsInterface, device);
+                        break;
+                    case OsmClientWorkingMode.SmartRead:
+                        ReadSmartDevice(OperationsInterface, SmartDeviceSingleRead, Mode);
+                        break;
+                    case OsmClientWorkingMode.SmartWrite:
+                        WriteSmartDevice(OperationsInterface, SmartDeviceSingleWrite);
+                        break;
+                    case OsmClientWorkingMode.SmartRefresh:
+                        ReadSmartDevices(OperationsInterface);
+                        break;
+                }
+
+                _transport.Send("</xml_al>");
+                _transport.Close();
+
+                _bIsFinishedRequestThread = true;
+            }
+            catch (Exception exc)
+            {
+                if (!_bTerminate && !_bIsFinishedRequestThread)
+                {
+                    SetTerminate();
+                    exc.Source = "TCP Server";
+                }
+
+                // A device the server does not give ends the session with the error the OSM data prompt was
+                // shown for (serial number or access code), which the caller's retry handles.
+                threadException = (exc as OsmConnectionDataException)?.InnerException ?? exc;
+            }
+            finally
+            {
+                try
+                {
+                    ResetTransport();
+                    // stop thread
+                    ThreadTaskStop();
+                    // memory free
+                    ParserToNull();
+                    if (_actions.Finished != null)
+                    {
+                        _actions.Finished(_bTerminate, threadException);
+                    }
+                }
+                catch { }
+
+                // Propagate these specific exceptions up to the view level to be handled
+                if (threadException is LockConfigException || ((threadException as FirmwareUpdateException)?.IsWrongCode == true))
+                {
+                    throw threadException;
+                }
+            }
+        }
+
+        /// <summary>
+        /// Challenge sign-in. The server sends a challenge. The client returns MD5 of
+        /// "name:password:challengeBytes". It then reads the connectors again, because the first
+        /// attempt failed before sign-in.
+        /// </summary>
+        private void Authorize()
+        {
+            // With no password stored, the user is asked for one and the session stops before
+            // anything is sent.
+            if (_gprs.OsmPassword == null || _gprs.OsmPassword.Length == 0)
+            {
+                _actions.OnGetOsmPassword();
+                throw new WrongOsmPaswordException();
+            }
+
+            bool authorizationOk = false;
+            string challenge = "";
+            // Init de authentication
+            var packet = _remoteCommandsBuilder.InitAuth();
+            var responseActions = new OsmResponseActions()
+            {
+                OnSuccess = (msg, data) =>
+                {
+                    _log.Debug("Init auth OK");
+                    challenge = msg.Challenge;
+                },
+                OnError = (msg, data) =>
+                {
+                    _log.Debug("Init auth Error");
+                    SetTerminate();
+                },
+
+            };
+            // The sign-in packets go out without type, source and serial attributes. ToXML is
+            // called again after clearing them.
+            packet.msg.Type = null;
+            packet.msg.Src = null;
+            packet.msg.Sn = null;
+            packet.ToXML();
+            SendCommandBlocking(packet, responseActions);
+
+            // The first two characters of the challenge are skipped before hex decoding. For
+            // example, a 34-character challenge gives 32 hex digits, which is 16 bytes.
+            var challengeBytes = Converters.HexToByteArray(challenge.Substring(2), false);
+            var psw = Converters.ToBytes(_gprs.OsmPassword);
+            var src = Converters.ToBytes(_gprs.AnalyzerName);
+
+            // The two extra bytes are the ':' separators. For example, a 5-byte name, an 8-byte
+            // password and a 16-byte challenge give 5+1+8+1+16 = 31 bytes.
+            byte[] chapPasswd = new byte[challengeBytes.Length + psw.Length + src.Length + 2];
+            Array.Copy(src, 0, chapPasswd, 0, src.Length);
+            chapPasswd[src.Length] = (byte)':';
+            Array.Copy(psw, 0, chapPasswd, src.Length + 1, psw.Length);
+            chapPasswd[src.Length + 1 + psw.Length] = (byte)':';
+            Array.Copy(challengeBytes, 0, chapPasswd, src.Length + 1 + psw.Length + 1, challengeBytes.Length);
+            var md5Provider = new MD5CryptoServiceProvider();
+            var hash = md5Provider.ComputeHash(chapPasswd);
+            // Records which password was tried, so it can be checked after a failed sign-in.
+            _strLastAuthPassUsed = _gprs.OsmPassword;
+            // Init de authentication
+            packet = _remoteCommandsBuilder.Auth(hash);
+            responseActions = new OsmResponseActions()
+            {
+                OnSuccess = (msg, data) =>
+                {
+                    _log.Debug("Auth send OK");
+                    var result = msg.ChallengeResult;
+                    // Only the exact text "OK" counts as signed in. Anything else, including an
+                    // error reply, leads to WrongOsmPaswordException.
+                    authorizationOk = result == "OK";
+                },
+                OnError = (msg, data) =>
+                {
+                    _log.Debug("Auth send error");
+                },
+
+            };
+            packet.msg.Type = null;
+            packet.msg.Src = null;
+            packet.msg.Sn = null;
+            packet.ToXML();
+            SendCommandBlocking(packet, responseActions);
+
+            if (!authorizationOk)
+            {
+                _log.Debug("Auth OSM:not authorized!");
+                _actions.OnGetOsmPassword();
+                throw new WrongOsmPaswordException();
+            }
+            else
+            {
+                _log.Debug("Auth OSM:authorized ok");
+                // get connectors
+                packet = _remoteCommandsBuilder.GetConnectorsState();
+                responseActions = new OsmResponseActions()
+                {
+                    OnSuccess = (msg, data) =>
+                    {
+                        _log.Debug("Got connectors");
+                        _connectors = msg.Connectors;
+                    },
+                    OnError = (msg, data) =>
+                    {
+                        _log.Debug("Error getting connectors: " + msg.ErrorMessage);
+                        SetTerminate();
+                    },
+
+                };
+                SendCommandBlocking(packet, responseActions);
+            }
+        }
+
+        private void ReadSmartDevice(OsmCommandClientOperationInterface _operationsInterface, uint id, int? mode)
+        {
+            // do not read full configuration
+            _actions.UpdateStep(ConnectionStep.ReadingSmartDevice);
+            var step = new StepGetSmartDevice(_snapService, _operationsInterface);
+            var resultData = step.Run(id, mode);
+
+            if (!_bTerminate)
+            {
+                _actions.OnGetSmartDevice?.Invoke(resultData);
+            }
+        }
+
+        private void ReadSmartDevices(OsmCommandClientOperationInterface _operationsInterface)
+        {
+            // do not read full configuration
+            _actions.UpdateStep(ConnectionStep.ReadingDevices);
+
+            var step = new StepGetDevices(_snapService, _operationsInterface);
+            var resultData = step.Run(true, null);
+
+            if (!_bTerminate)
+            {
+                _actions.OnGetDevices?.Invoke(resultData);
+            }
+        }
+
+        private void WriteSmartDevice(OsmCommandClientOperationInterface _operationsInterface, ICollection<SectionValue> deviceSections)
+        {
+            _actions.UpdateStep(ConnectionStep.WritingSmartDevice);
+
+            var step = new StepSendSmartDevice(_snapService, _operationsInterface);
+            step.Run(deviceSections);
+        }
+
+        /// <summary>
+        /// Reads the configuration first, then the wireless devices (SNAP list, or classic devices
+        /// and key fobs), then the users. Each result is passed on only while the session has not
+        /// terminated.
+        /// </summary>
+        private void ReadConfiguration(OsmCommandClientOperationInterface _operationsInterface, IDevice device)
+        {
+            // get parse and set parameters
+            DeviceSupportedProperties support = device.Properties.Support;
+
+            uint accesCode = _operationsInterface.DeviceAttributes.Value(DeviceInfo.Code);
+
+            // UNLOCK ACCESS TO READ CONFIG
+            var serviceCode = _actions.OnGetServiceCode();
+            if (!string.IsNullOrEmpty(serviceCode))
+            {
+                var unlockConfigPacket = _remoteCommandsBuilder.UnlockConfig(serviceCode);
+                SendCommandBlocking(unlockConfigPacket, new OsmResponseActions()
+                {
+                    OnSuccess = (msg, data) =>
+                    {
+                        // The server can accept the unlock command but refuse it in its result
+                        // text. That case is treated the same as an error reply.
+                        if (msg.SendAnyCommandResult == "TMPUNLOCKCFG:EPERMISIONS")
+                        {
+                            SetTerminate();
+                            throw new LockConfigException();
+                        }
+                    },
+                    OnError = (msg, data) =>
+                    {
+                        SetTerminate();
+                        throw new LockConfigException();
+                    }
+                });
+            }
+
+            _actions.UpdateDeviceSteps(device);
+
+            DeviceModules modules = null;
+            if (support.ExtensionModules)
+            {
+                modules = new StepGetHWModules().Run(_operationsInterface);
+                _actions.OnGetHWModules?.Invoke(modules);
+            }
+
+            _actions.UpdateStep(ConnectionStep.ReadingConfiguration);
+            var configStep = new StepGetConfiguration(_operationsInterface);
+            var resultData = configStep.Run(device.Properties.Hardware.RecvBufferSize, ReadMultiPackets);
+
+            if (!_bTerminate)
+            {
+                _actions.OnConfigRead?.Invoke(resultData, false);
+            }
+
+            if (support.AnyWirelessDevices)
+            {
+                if (support.SnapL) // wireless devices in config or SNAP (FOXL, FOXLG...)
+                {
+                    _actions.UpdateStep(ConnectionStep.ReadingDevices);
+
+                    var step = new StepGetDevices(_snapService, _operationsInterface);
+                    var devicesResult = step.Run(false, modules);
+
+                    if (!_bTerminate)
+                    {
+                        _actions.OnGetDevices?.Invoke(devicesResult);
+                    }
+                }
+                else // classic OSM unit - read devices from service
+                {
+                    // DEVICES
+                    StepGetDevicesClassic devicesClassicStep = new StepGetDevicesClassic();
+                    string resultDataDevices = devicesClassicStep.Run(_operationsInterface);
+                    if (!_bTerminate)
+                    {
+                        _actions.OnGetWirelessDevices?.Invoke(resultDataDevices);
+                    }
+                    // 2nd part
+                    if (resultDataDevices.EndsWith(";"))
+                    {
+                        string resultDataDevices2nd = new StepGetDevicesClassic() { IsSecondPart = true }.Run(_operationsInterface);
+                        if (!_bTerminate)
+                        {
+                            _actions.OnGetWirelessDevices?.Invoke(resultDataDevices2nd);
+                        }
+                    }
+
+                    StepGetKeyfobs keyfobs = new StepGetKeyfobs();
+                    var resultDataKeyfobs = keyfobs.Run(_operationsInterface);
+                    if (!_bTerminate)
+                    {
+                        _actions.OnGetKeyfobs?.Invoke(resultDataKeyfobs);
+                    }
+                }
+            }
+
+            if (support.Users)
+            {
+                _actions.UpdateStep(ConnectionStep.ReadingUsers);
+                var usersStep = new StepGetUsers();
+                var resultDataUsers = usersStep.Run(_operationsInterface, accesCode, device.Properties.Hardware.RecvBufferSize, ReadMultiPackets);
+
+                if (!_bTerminate)
+                {
+                    _actions.OnGetUsers?.Invoke(resultDataUsers);
+                }
+            }
+
+            return;
+        }
+
+        private void WriteConfiguration(OsmCommandClientOperationInterface _operationsInterface, IDevice device)
+        {
+            // UNLOCK ACCESS TO WRITE CONFIG
+            var serviceCode = _actions.OnGetServiceCode();
+            if (!string.IsNullOrEmpty(serviceCode))
+            {
+                var unlockConfigPacket = _remoteCommandsBuilder.UnlockConfig(serviceCode);
+                SendCommandBlocking(unlockConfigPacket, new OsmResponseActions()
+                {
+                    OnSuccess = (msg, data) =>
+                    {
+                        if (msg.SendAnyCommandResult == "TMPUNLOCKCFG:EPERMISIONS")
+                        {
+                            SetTerminate();
+                            throw new LockConfigException();
+                        }
+                    },
+                    OnError = (msg, data) =>
+                    {
+                        SetTerminate();
+                        throw new LockConfigException();
+                    }
+                });
+            }
+
+            if (device.Properties.Support.ExtensionModules)
+            {
+                DeviceModules modules = new StepGetHWModules().Run(_operationsInterface);
+                _actions.OnGetHWModules?.Invoke(modules);
+            }
+
+            // Starts from the in-memory configuration. When only one of configuration or wireless
+            // devices is written, the panel's current configuration is read first, so the part not
+            // being written keeps the panel's values.
+            Config mmConfig = _device.Config;
+            // Puede ser que se haya designado no reeleer o reeleido de forma conjunta leer y (write/wirelessD)
+            if (!_writeParams.configurationReReadSkip)
+            {
+                if (!_writeParams.writeConfiguration || !_writeParams.writeWirelessDevices)
+                {
+                    // get and parse device config
+                    _actions.UpdateStep(ConnectionStep.ReadingConfiguration);
+                    var stepGetConfiguration = new StepGetConfiguration(_operationsInterface);
+                    var configData = stepGetConfiguration.Run(_device.Properties.Hardware.RecvBufferSize, ReadMultiPackets);
+                    mmConfig = _memoryMapService.Deserialize(configData, false, DeviceType.None);
+                }
+            }
+
+            if (_writeParams.writeConfiguration)
+            {
+                _snapService.UpdateConfigPart(mmConfig, ParamGroup.Settings, _device.Config);
+            }
+
+            _actions.IsWritingConfiguration(true);
+
+            if (_device.Properties.Support.SnapL)
+            {
+                if (_writeParams.writeWirelessDevices)
+                {
+                    _actions.UpdateStep(ConnectionStep.WritingDevices);
+
+                    var stepGetDevices = new StepSendDevices(_snapService, _operationsInterface, _device);
+                    // Key fobs are removed before the new ones are sent, so the panel ends up
+                    // holding only the sent set.
+                    stepGetDevices.RunRemove(SnapL_DeviceType.DEVICE_U);
+                    stepGetDevices.RunSend(SnapL_DeviceType.DEVICE_U);
+
+                    _snapService.UpdateConfigPart(mmConfig, ParamGroup.DevicesWithZone, _device.Config);
+                }
+            }
+            else
+            {
+                if (_writeParams.writeWirelessDevices)
+                {
+                    _actions.UpdateStep(ConnectionStep.WritingDevices);
+                    var stepSendWirelessDetectors = new StepSendWirelessDetectors();
+                    stepSendWirelessDetectors.Run(_operationsInterface, _device);
+
+                    var stepSendSirens = new StepSendSirens();
+                    stepSendSirens.Run(_operationsInterface, _device);
+                }
+            }
+
+            _actions.UpdateStep(ConnectionStep.WritingConfiguration);
+            // write configuration
+            var stepSend = new StepSendConfiguration(_operationsInterface, _gprs, mmConfig);
+            stepSend.Run();
+
+            // reset device
+            var editDevicePacket = _remoteCommandsBuilder.EditDevice(_gprs.AccessCode, _gprs.KeyGPRS, _gprs.KeySMS);
+            // Sends the access code and keys before the reset, blocking until the panel answers.
+            SendCommandBlocking(editDevicePacket, new OsmResponseActions());
+
+            // reset packet
+            var resetDevicePacket = _remoteCommandsBuilder.ResetDevice();
+            // Sent without waiting, because the panel restarts and may not answer.
+            SendCommandAsync(resetDevicePacket, new OsmResponseActions());
+
+            _actions.IsWritingConfiguration(false);
+        }
+
+        private void UpdateFirmware(OsmCommandClientOperationInterface _operationsInterface)
+        {
+            // UNLOCK ACCESS TO WRITE CONFIG
+            var firmwareCode = _actions.OnGetFirmwareUpdateCode();
+            if (!string.IsNullOrEmpty(firmwareCode))
+            {
+                var unlockConfigPacket = _remoteCommandsBuilder.UnlockFirmwareUpdate(firmwareCode);
+                SendCommandBlocking(unlockConfigPacket, new OsmResponseActions()
+                {
+                    OnSuccess = (msg, data) =>
+                    {
+                        if (msg.SendAnyCommandResult == "TMPUNLOCKFRMW:EPERMISIONS")
+                        {
+                            SetTerminate();
+                            throw new FirmwareUpdateException(true, false);
+                        }
+                    },
+                    OnError = (msg, data) =>
+                    {
+                        SetTerminate();
+                        throw new FirmwareUpdateException(true, false);
+                    }
+                });
+            }
+
+            // The firmware image is taken at this point, after the unlock, so any bytes given to
+            // the constructor are replaced.
+            _bytesFirmware = _actions.OnGetFirmwareUpdateData();
+
+            _actions.UpdateStep(ConnectionStep.SendingFirmware);
+            StepSendFirmware stepSend = new StepSendFirmware();
+            var success = stepSend.Run(_operationsInterface, _bytesFirmware);
+            if (!success)
+            {
+                throw new FirmwareUpdateException();
+            }
+
+            // reset packet
+            var resetDevicePacket = _remoteCommandsBuilder.ResetDevice();
+            SendCommandAsync(resetDevicePacket, new OsmResponseActions());
+
+            _actions.Finished(false, null);
+        }
+
+        private void ReadHistory(OsmCommandClientOperationInterface _operationsInterface, IDevice device)
+        {
+            _actions.UpdateStep(ConnectionStep.ReadingEventHistory);
+            StepGetHistory stepGet = new StepGetHistory();
+            try
+            {
+                stepGet.Run(_operationsInterface, device, HistoryReadMultiPackets);
             }
             catch (Exception)
             {
-
+                // Lets replies already queued run their callbacks and signals activity before the
+                // session is marked terminated and the error is passed up.
+                _operationsInterface.WaitForAllProcessed();
+                _operationsInterface.Actions.Alive();
+                _operationsInterface.SetTerminate();
+                throw;
             }
-            return attribute;
         }
 
-        public string GetStr(DeviceInfo deviceInfo)
+        private void SendCommandXml(OsmPacket packet)
         {
-            var attr = Get(deviceInfo);
-            if (attr == null)
-                return "";
-            return attr.ValueStr;
+            string xmlRequest = packet.ToXML();
+            _transport.Send(xmlRequest);
         }
 
         /// <summary>
-        /// Returns 0 both for an absent attribute and for one whose value failed to parse or was
-        /// never set.
+        /// Throws if cancelled. Nothing is sent or queued when the transport cannot send, so a
+        /// blocking caller then waits until the timeout.
         /// </summary>
-        public uint Value(DeviceInfo deviceInfo)
+        private void SendCommandAsync(OsmPacket command, OsmResponseActions actions)
         {
-            var attr = Get(deviceInfo);
-            if (attr == null)
-                return 0;
-            return attr.Value;
-        }
+            _actions.CancelToken.ThrowIfCancellationRequested();
 
-        /// <summary>
-        /// Returns false and changes nothing when the set has no attribute with this name, so
-        /// replies for unrequested attributes are ignored.
-        /// </summary>
-        public bool Set(DeviceInfo deviceInfo, string value)
-        {
-            var attr = Get(deviceInfo);
-            bool processed = attr != null;
-            if (attr != null)
+            if (_transport.CanSend)
             {
-                attr.SetValue(value);
+                // The request is queued before it is sent, so a fast reply always finds its entry
+                // by sequence number.
+                AddCommandToPool(command, actions);
+                SendCommandXml(command);
             }
-            return processed;
         }
-
-        /// <summary>
-        /// Stops at the first attribute still pending. An empty set counts as complete.
-        /// </summary>
-        public bool AllHaveValues()
+        private bool SendCommandBlocking(OsmPacket packet, OsmResponseActions onResponse, bool throwException = true)
         {
-            var allHaveValues = true;
-            foreach (var attr in attributes)
+            // session terminated
+            if (_transport == null)
             {
-                if (!attr.HasValue())
+                // Once the transport is gone, nothing is sent and no callback runs. The result
+                // only reports whether the session was terminated.
+                return !_bTerminate;
+            }
+
+            int terminateAfterNoAnswerForMiliSeconds = SERVER_ANSWER_TIMEOUT; //wait timeout
+
+            // send and wait for answer
+            SendCommandAsync(packet, onResponse); // wait for response
+
+            bool waitTimeout = false;
+            long lastSend = DateTime.UtcNow.Ticks / TimeSpan.TicksPerMillisecond;
+            // answer wait
+            while (!onResponse.Answered && !_bTerminate && !waitTimeout)
+            {
+                long now = DateTime.UtcNow.Ticks / TimeSpan.TicksPerMillisecond;
+
+                // time out occured
+                if (now - lastSend > terminateAfterNoAnswerForMiliSeconds)
                 {
-                    allHaveValues = false;
+                    SetTerminate();
+                    waitTimeout = true;
                     break;
                 }
+
+                Thread.Sleep(20); // wait shortly
             }
-            return allHaveValues;
+
+            if (waitTimeout)
+            {
+                throw new OsmClientException("Timeout waiting for response");
+            }
+
+            // manage every response from server in its turn
+            DoActionOnResponse(packet.sq);
+
+            // A callback can call SetTerminate, so the result reflects what the reply handler
+            // decided, not only the transport state.
+            bool isOk = !_bTerminate;
+            if (!isOk && throwException)
+            {
+                throw new OsmClientException("Error in: " + packet.msg.Command);
+            }
+            return isOk;
         }
 
-        public int Count => attributes.Count;
-    }
-
-    /// <summary>
-    /// Options for one write to a unit. The operation stays None until the caller chooses one.
-    /// </summary>
-    public class DeviceWriteParams
-    {
-        public ReadWriteOperation operation;
-        public string strConnectionName;
-        public string strPIN;
-        public string strSerialNumberOrPhone;
-        public DateTime? dateTimeValue;
-        public Boolean writeDateTime;
-        public Boolean writeUsers;
-        public Boolean writeWirelessDevices;
-        public Boolean writeConfiguration;
-        public Boolean configurationReReadSkip;
-
-        public DeviceWriteParams()
+        private void ClearCommandAnswerWaitingPool()
         {
-            operation = ReadWriteOperation.None;
+            lock (_communicationPool)
+            {
+                if (_communicationPool != null)
+                {
+                    _communicationPool.Clear();
+                }
+                else
+                {
+                    _communicationPool = new OsmCommunicationPool();
+                }
+            }
         }
-    }
 
-    /// <summary>
-    /// Callbacks the client uses to report progress and results. The default constructor fills each
-    /// slot with a no-op or a neutral result, so the client can invoke them without null checks.
-    /// The lookup callbacks OnGetOsmData, OnGetOsmPassword, OnGetFirmwareUpdateCode and
-    /// OnGetServiceCode stay null.
-    /// </summary>
-    public class OsmClientActions
-    {
-        public OsmClientActions()
+        private void AddCommandToPool(OsmPacket packet, OsmResponseActions actions)
         {
-            Alive = () => { };
-            UpdateStep = step => { };
-            UpdateDeviceSteps = device => { };
-            ChangeProgressValue = value => { };
-            // The default returns no device, and GetEfifoSyslogPageSize below returns 0.
-            OnDeviceAttributes = deviceAttributes => null;
-            OnConfigRead = (config, cancelled) => { };
-            GetEfifoSyslogPageSize = version => 0;
-            OnGetHWModules = modules => { };
-            OnGetWirelessDevices = info => { };
-            OnGetDevices = info => { };
-            OnGetKeyfobs = info => { };
-            OnGetKeypads = info => { };
-            OnGetTags = info => { };
-            OnGetUsers = mvTableData => { };
-            OnHistoryInfoReceived = info => { };
-            // The default returns false for every history sector.
-            OnHistorySectorReceived = historyLogicalSector => false;
-            Finished = (cancelled, ex) => { };
-            OnGetSmartDevice = sections => { };
-            // The default token can never be cancelled.
-            CancelToken = new CancellationToken();
-            IsWritingConfiguration = e => { };
-            OnGetFirmwareUpdateData = () => null;
+            _communicationPool.Add(packet.sq, packet, actions);
         }
 
         /// <summary>
-        /// Copies the delegate references, so both instances invoke the same callbacks.
-        /// The four lookup callbacks are not copied and stay null.
+        /// Called from the parser task. Replies whose sequence number is not in the pool are
+        /// dropped.
         /// </summary>
-        public OsmClientActions(OsmClientActions actions)
+        private void CommandStatusProcessResponse(int sq, OsmALCommandResult commandResult, OsmMessage msg)
         {
-            Alive = actions.Alive;
-            UpdateStep = actions.UpdateStep;
-            UpdateDeviceSteps = actions.UpdateDeviceSteps;
-            ChangeProgressValue = actions.ChangeProgressValue;
-
-            OnDeviceAttributes = actions.OnDeviceAttributes;
-            GetEfifoSyslogPageSize = actions.GetEfifoSyslogPageSize;
-
-            OnConfigRead = actions.OnConfigRead;
-
-            OnGetHWModules = actions.OnGetHWModules;
-
-            OnGetWirelessDevices = actions.OnGetWirelessDevices;
-
-            OnGetDevices = actions.OnGetDevices;
-
-            OnGetKeyfobs = actions.OnGetKeyfobs;
-
-            OnGetKeypads = actions.OnGetKeypads;
-
-
-            OnGetTags = actions.OnGetTags;
-
-            OnGetUsers = actions.OnGetUsers;
-
-            OnHistoryInfoReceived = actions.OnHistoryInfoReceived;
-
-            OnHistorySectorReceived = actions.OnHistorySectorReceived;
-
-            OnGetSmartDevice = actions.OnGetSmartDevice;
-
-            Finished = actions.Finished;
-
-            CancelToken = actions.CancelToken;
-
-            IsWritingConfiguration = actions.IsWritingConfiguration;
-            OnGetFirmwareUpdateData = actions.OnGetFirmwareUpdateData;
+            if (_communicationPool != null)
+            {
+                lock (_communicationPool)
+                {
+                    if (_communicationPool.ContainsKey(sq))
+                    {
+                        _communicationPool[sq].Actions.Responses.Add(new OsmResponseStatus()
+                        {
+                            msg = msg,
+                            result = commandResult
+                        });
+                    }
+                }
+            }
         }
 
-        public Action Alive { get; set; }
-
-        public Action<UniversalValue> UpdateStep { get; set; }
-
-        public Action<IDevice> UpdateDeviceSteps { get; set; }
-
-        public Action<int> ChangeProgressValue { get; set; }
-
-
-        public Func<DeviceAttributesSet, IDevice> OnDeviceAttributes { get; set; }
-       
-        public Func<Exception, OsmDataModel> OnGetOsmData { get; set; }
-     
-        public Func<string> OnGetOsmPassword { get; set; }
-
-        public Func<string> OnGetFirmwareUpdateCode { get; set; }
-        public Func<string> OnGetServiceCode { get; set; }
+        struct QueueStatus
+        {
+            public bool allProcessed;
+            public bool newAnswer;
+        }
 
         /// <summary>
-        /// Provides the firmware update data to be sent to the unit
+        /// Goes through every unfinished request and runs any replies that are waiting for it.
         /// </summary>
-        public Func<byte[]> OnGetFirmwareUpdateData { get; set; }
+        private QueueStatus CommandsAllProcessed()
+        {
+            QueueStatus result = new QueueStatus
+            {
+                allProcessed = true,
+                newAnswer = false
+            };
+            if (_communicationPool != null)
+            {
+                foreach (KeyValuePair<int, OsmCommunicationItem> item in _communicationPool)
+                {
+                    int sq = item.Key;
+                    if (!item.Value.Actions.AllActionsDone)
+                    {
+                        result.allProcessed = false;
+                        result.newAnswer |= DoActionOnResponse(sq);
+                    }
+                }
+            }
+
+            return result;
+        }
+
+        // returns true if any answer was processed, otherwise false
+        private bool DoActionOnResponse(int sq)
+        {
+            _actions.CancelToken.ThrowIfCancellationRequested();
+            bool answerProcessed = false;
+            OsmResponseActions responses;
+            List<int> toActions = new List<int>();
+            if (!_bTerminate)
+            {
+                lock (_communicationPool)
+                {
+                    responses = _communicationPool[sq].Actions;
+                    int countRests = responses.Responses.Count;
+                    for (int i = 0; i < countRests; i++)
+                    {
+                        if (!responses.Responses[i].actionDone)
+                        {
+                            if (!_bTerminate)
+                            {
+                                toActions.Add(i);
+                            }
+
+                            _communicationPool[sq].Actions.Responses[i].actionDone = true; // correct. for loop above
+                        }
+                    }
+                }
+            }
+
+            // manage answers and errors
+            if (toActions.Count > 0)
+            {
+                responses = _communicationPool[sq].Actions;
+                for (int i = 0; i < toActions.Count; i++)
+                {
+                    int n = toActions[i];
+                    if (responses.Responses[n].result == OsmALCommandResult.Send)
+                    {
+                        responses.OnSuccess?.Invoke(responses.Responses[n].msg, responses.Data);
+                    }
+                    else
+                    {
+                        responses.OnError?.Invoke(responses.Responses[n].msg, responses.Data);
+                    }
+                    answerProcessed = true;
+                }
+            }
+
+            return answerProcessed;
+        }
 
         /// <summary>
-        /// Event triggered when configuration is read from unit.
-        /// 
-        /// bool cancelled = true when reading of configuration was canceled
+        /// timeout is not used here. This is one pass over the pool, with no waiting.
         /// </summary>
-        public Action<byte[], bool> OnConfigRead { get; set; }
-
-        public Func<uint, uint> GetEfifoSyslogPageSize { get; set; }
-
-        public Action<string> OnGetWirelessDevices { get; set; }
-
-        public Action<DevicesSet> OnGetDevices { get; set; }
-
-        public Action<string> OnGetKeyfobs { get; set; }
-
-        public Action<string> OnGetKeypads { get; set; }
-
-        public Action<string> OnGetTags { get; set; }
-
-        public Action<byte[]> OnGetUsers { get; set; }
-
-        public Action<DeviceModules> OnGetHWModules { get; set; }
-
-        public Func<HistoryLogicalSector, bool> OnHistorySectorReceived { get; set; }
-
-        public Action<HistoryInfo> OnHistoryInfoReceived { get; set; }
+        private bool ProcessResponses(int timeout = -1)
+        {
+            var status = CommandsAllProcessed();
+            return status.allProcessed;
+        }
 
         /// <summary>
-        /// Token used to cancel long running methods like FullReadFromUnit
+        /// The timeout restarts whenever a new answer is processed, so a long transfer that keeps
+        /// answering does not time out. It returns false only on timeout. It also ends early, with
+        /// true, once termination is set.
         /// </summary>
-        public CancellationToken CancelToken { get; set; }
+        private bool WaitForAllProcessed(int timeout = -1)
+        {
+            if (timeout == -1)
+            {
+                timeout = SERVER_ANSWER_TIMEOUT;
+            }
 
-        public Action<ICollection<SectionValue>> OnGetSmartDevice { get; set; }
+            bool result = true;
+            bool waitTimeout = false;
+            long lastAnswerReceivedTime = DateTime.UtcNow.Ticks / TimeSpan.TicksPerMillisecond;
+            while (result && !_bTerminate && !waitTimeout)
+            {
+                var status = CommandsAllProcessed();
+                if (status.allProcessed)
+                {
+                    waitTimeout = true;
+                }
+                else
+                {
+                    // test if time is lag from last answer
+                    long now = DateTime.UtcNow.Ticks / TimeSpan.TicksPerMillisecond;
+
+                    // reset last time of answer
+                    if (status.newAnswer)
+                    {
+                        lastAnswerReceivedTime = now;
+                    }
+
+                    // check time, if time is up, terminate
+                    if (now - lastAnswerReceivedTime > timeout)
+                    {
+                        SetTerminate();
+                        result = false;
+                    }
+                    else
+                    {
+                        // TIMEOUT WAIT
+                        Thread.Sleep(20); // wait shortly
+                    }
+                }
+            }
+
+            return result;
+        }
 
         /// <summary>
-        /// Finished invoked at the end of long-running methods  like FullReadFromUnit or FullWriteToUnit
-        /// bool cancelled = true when operation is stopped by user, otherwise = false
+        /// Guarded so that a nested call, such as one from the parser failing while the transport
+        /// closes here, only logs a warning. It does nothing once the request thread has finished.
         /// </summary>
-        public Action<bool, Exception> Finished { get; set; }
+        public void Terminate()
+        {
+            if (!_bIsTerminateFunctionRun && !_bIsFinishedRequestThread)
+            {
+                _bIsTerminateFunctionRun = true;
 
-        /// <summary>
-        /// Invoked to report whether configuration is being written
-        /// </summary>
-        public Action<bool> IsWritingConfiguration { get; set; }
+                // terminate
+                SetTerminate();
+                // disconnect
+                if (!_bIsTerminateFunctionMessageShown && !_bIsFinishedRequestThread)
+                {
+                    _bIsTerminateFunctionMessageShown = true;
+                }
+
+                // The closing tag is not sent in firmware mode. Send errors are ignored because
+                // the link may already be down.
+                if (_transport != null && _transport.Connected && _threadWorkingMode != OsmClientWorkingMode.Firmware)
+                {
+                    try
+                    {
+                        _transport?.Send("</xml_al>");
+                    }
+                    catch (Exception)
+                    {
+                    }
+                }
+                ResetTransport();
+
+                ThreadTaskStop();
+
+                _bIsTerminateFunctionRun = false;
+                ParserToNull();
+            }
+            else
+            {
+                _log.Warn("OSM Client already terminated");
+            }
+        }
     }
 }
