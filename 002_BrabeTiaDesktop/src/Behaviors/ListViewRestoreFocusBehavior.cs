@@ -77,7 +77,7 @@ namespace BrabeTia.Desktop.Behaviors
         private static void OnSelectionChanged(object sender, SelectionChangedEventArgs e)
         {
             isLoaded = true;
-            object source = (e as RoutedEventArgs)?.Source;
+            object source = e?.Source;
             if (!(source is ListView list))
             {
                 return;
@@ -137,7 +137,7 @@ namespace BrabeTia.Desktop.Behaviors
                             if (addRemoveModel.SavedIndex >= 0 &&
                                 addRemoveModel.SavedIndex < viewItems.Count)
                             {
-                                (viewItems as IList<ListViewItem>)[addRemoveModel.SavedIndex]?.RaiseEvent(clickEventArgs);
+                                viewItems[addRemoveModel.SavedIndex]?.RaiseEvent(clickEventArgs);
                             }
                         });
                     });
@@ -173,13 +173,13 @@ namespace BrabeTia.Desktop.Behaviors
                             if (addRemoveModel.SavedIndex >= 0 &&
                                 addRemoveModel.SavedIndex < viewItems.Count)
                             {
-                                uelement = (viewItems as IList<ListViewItem>)[addRemoveModel.SavedIndex];
+                                uelement = viewItems[addRemoveModel.SavedIndex];
                             }
                             else if (addRemoveModel.IsMultiList &&
                                         list.SelectedIndex >= 0 &&
                                         list.SelectedIndex < viewItems.Count)
                             {
-                                uelement = (viewItems as IList<ListViewItem>)[list.SelectedIndex];
+                                uelement = viewItems[list.SelectedIndex];
                             }
                             uelement?.RaiseEvent(clickEventArgs);
 
@@ -238,11 +238,11 @@ namespace BrabeTia.Desktop.Behaviors
                             IList<ListViewItem> viewItems = list.GetAllViewItems<ListViewItem>();
                             if (addRemoveModel.SavedIndex >= 0 && addRemoveModel.SavedIndex < viewItems.Count)
                             {
-                                (viewItems as IList<ListViewItem>)[addRemoveModel.SavedIndex]?.RaiseEvent(clickEventArgs);
+                                viewItems[addRemoveModel.SavedIndex]?.RaiseEvent(clickEventArgs);
                             }
                             else if (addRemoveModel.IsMultiList && list.SelectedIndex >= 0 && list.SelectedIndex < viewItems.Count)
                             {
-                                (viewItems as IList<ListViewItem>)[list.SelectedIndex]?.RaiseEvent(clickEventArgs);
+                                viewItems[list.SelectedIndex]?.RaiseEvent(clickEventArgs);
                             }
                         });
                     });

@@ -41,13 +41,13 @@ namespace BrabeTia.Desktop.Behaviors
             bool textChanged = true;
             TextBox textBox = e.Source as TextBox;
             PasswordBox passwordBox = e.Source as PasswordBox;
-            PasswordTextListItemModel textBoxModel = (textBox?.VisualParentSearch<TextItemPassword>() as TextItemPassword)?.DataContext as PasswordTextListItemModel;
-            PasswordTextListItemModel pwBoxModel = (passwordBox?.VisualParentSearch<TextItemPassword>() as TextItemPassword)?.DataContext as PasswordTextListItemModel;
+            PasswordTextListItemModel textBoxModel = (textBox?.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
+            PasswordTextListItemModel pwBoxModel = (passwordBox?.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
             FrameworkElement leaveElement = e.OldFocus as FrameworkElement;
             FrameworkElement enterElement = e.NewFocus as FrameworkElement;
             // When the new focus shares the old one's DataContext, as when moving between the text
             // and password box of one item, text is stored without checking the pattern.
-            if ((object)enterElement?.DataContext == (object)leaveElement?.DataContext)
+            if (enterElement?.DataContext == leaveElement?.DataContext)
             {
                 textChanged = false;
             }
@@ -55,8 +55,8 @@ namespace BrabeTia.Desktop.Behaviors
             {
                 textBox = leaveElement.Parent.VisualDownwardSearch<TextBox>();
                 passwordBox = leaveElement.Parent.VisualDownwardSearch<PasswordBox>();
-                textBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>() as TextItemPassword)?.DataContext as PasswordTextListItemModel;
-                pwBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>() as TextItemPassword)?.DataContext as PasswordTextListItemModel;
+                textBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
+                pwBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
             }
 
             bool textRestored = false;
