@@ -60,7 +60,6 @@ namespace BrabeTia.Desktop.Behaviors
             // Every key reaches the same empty break, so this handler changes no input.
             window.PreviewKeyDown += (s, e) =>
             {
-                IInputElement element = Keyboard.FocusedElement;
                 switch (e.Key)
                 {
                     case Key.Return:

@@ -341,10 +341,6 @@ namespace VALNOTEC.Config.Two.Desktop.Presenters
 
             if (frameworkElement.GetType().GetCustomAttributes(typeof(Core.Attributes.WindowAttribute), true).FirstOrDefault() is Core.Attributes.WindowAttribute)
             {
-                // These objects are created and thrown away at once and have no effect.
-                _ = new MvvmCross.Platforms.Wpf.Presenters.Attributes.MvxWindowPresentationAttribute();
-                _ = new MvxViewModelRequest();
-
                 //--- O ecrã será mostrado num ecrã normal, i.e., em modo não bloqueante e sem transparência.
                 messenger.Publish(new Messages.ShowWindowMessage(this, frameworkElement));
 
