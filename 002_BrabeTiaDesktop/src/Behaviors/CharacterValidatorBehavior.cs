@@ -205,11 +205,11 @@ namespace BrabeTia.Desktop.Behaviors
 
             if (sender is PasswordBox || context is PasswordTextListItemModel)
             {
-                var was = e.OldFocus as FrameworkElement;
-                var new_ = e.NewFocus as FrameworkElement;
+                var oldFocus = e.OldFocus as FrameworkElement;
+                var newFocus = e.NewFocus as FrameworkElement;
                 // Focus moving between two parts of the same password item is not treated as
                 // leaving that item.
-                if (new_?.DataContext == was?.DataContext)
+                if (newFocus?.DataContext == oldFocus?.DataContext)
                 {
                     return;
                 }
@@ -600,13 +600,12 @@ namespace BrabeTia.Desktop.Behaviors
             return Functions.IsFloatingNumber(newText, out result, (int) FloatingDecimals);
         }
 
-        private bool IsValidFloatingElement(string oldText, string newText, int caretStart, int caretEnd,
+        private bool IsValidFloatingElement(string oldText, string newText, int caretStart, int selectionLength,
             out string result)
         {
             result = null;
-            // The second argument is the selection length, despite the parameter name caretEnd;
-            // the selected text is replaced by the new input before the whole string is validated.
-            var validated = oldText.Remove(caretStart, caretEnd).Insert(caretStart, newText);
+            // The selected text is replaced by the new input before the whole string is validated.
+            var validated = oldText.Remove(caretStart, selectionLength).Insert(caretStart, newText);
             // A lone '.' is allowed while the resulting text contains exactly one decimal point,
             // even if the decimal count check would fail at that moment.
             if (newText.Length == 1 && newText[0] == '.')

@@ -61,7 +61,7 @@ namespace BrabeTia.Desktop.Controls
             layoutGrid.Background = Brushes.Transparent;
             stepsGrid.Background = Brushes.Transparent;
 
-            this.Loaded += CustomProgressBar_Loaded;
+            this.Loaded += SteppedProgressBar_Loaded;
 
             // The overlay covers the fraction (total - Value) / total from the right. Example:
             // total 100, Value 30, width 200 gives an overlay 140 wide.
@@ -122,7 +122,7 @@ namespace BrabeTia.Desktop.Controls
                 });
         }
 
-        private void CustomProgressBar_Loaded(object sender, RoutedEventArgs e)
+        private void SteppedProgressBar_Loaded(object sender, RoutedEventArgs e)
         {
             overlayGrid.Width = layoutGrid.ActualWidth;
         }

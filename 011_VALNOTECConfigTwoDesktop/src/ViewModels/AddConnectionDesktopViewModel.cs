@@ -39,7 +39,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels
                     SetProperty(ref _isGdProg, true);
                     // The controls are set up after the flag is true, because SetupControls and
                     // the port list depend on which type is selected.
-                    OsGpProgSelected();
+                    OnGdProgSelected();
                 }
                 else
                     SetProperty(ref _isGdProg, false);
@@ -367,7 +367,7 @@ namespace VALNOTEC.Config.Two.Desktop.ViewModels
             SetupControls(ConnectionType.SpProg);
         }
 
-        private void OsGpProgSelected()
+        private void OnGdProgSelected()
         {
             SetupControls(ConnectionType.GdProg);
         }

@@ -136,7 +136,7 @@ namespace VALNOTEC.Config.Two.Desktop.Views
             if (args.Length != 0)
             {
                 logger.Info("Loading configuration file");
-                var configPopfile = ((OpenConfigurationDesktopViewModel) Mvx.IoCProvider.Resolve<IOpenConfigurationViewModel>());
+                var openConfigurationViewModel = ((OpenConfigurationDesktopViewModel) Mvx.IoCProvider.Resolve<IOpenConfigurationViewModel>());
                 string pathToFile = args[0];
 
                 try
@@ -148,14 +148,14 @@ namespace VALNOTEC.Config.Two.Desktop.Views
                         var json = fileService.LoadTextFile(pathToFile);
 
                         var file = serializeService.Deserialize<TempFileModel>(json);
-                        await configPopfile.LoadEmiConfiguration(file.SerializedEmiFile,
+                        await openConfigurationViewModel.LoadEmiConfiguration(file.SerializedEmiFile,
                             pathToFile,
                             args.Length > 1 ? args[1] : null,
                             args.Length <= 1);
                         messenger.Publish(new InitializeTempFileMessage(this, file));
                     }
                     else
-                        await configPopfile.LoadConfiguration(pathToFile,
+                        await openConfigurationViewModel.LoadConfiguration(pathToFile,
                             args.Length > 1 ? args[1] : null,
                             args.Length <= 1);
                 }
