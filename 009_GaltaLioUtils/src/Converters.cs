@@ -419,7 +419,7 @@ namespace GaltaLio.Utils
                 " " + suffix;
         }
 
-        public static string HexToUft8(string hexString, int maxSize)
+        public static string HexToUtf8(string hexString, int maxSize)
         {
             // error prevention (from the label writing error)
             if (hexString.Length % 2 != 0)
@@ -466,7 +466,7 @@ namespace GaltaLio.Utils
             
              // True only when decoding then re-encoding reproduces the padded text, so invalid
              // UTF-8 or truncation makes it fail.
-             return string.Equals(Utf8ToHex(HexToUft8(hexString,maxSize), maxSize), hexString, StringComparison.OrdinalIgnoreCase);
+             return string.Equals(Utf8ToHex(HexToUtf8(hexString,maxSize), maxSize), hexString, StringComparison.OrdinalIgnoreCase);
         }
 
         public static Boolean Test()

@@ -64,7 +64,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 SetProperty(ref _isHexChecked, value);
                 // Switching mode converts the current key into the other form, so the text shown
                 // keeps the same meaning.
-                _encryptionKey = _isHexChecked ? Converters.Utf8ToHex(EncryptionKey, _hexMaxSize) : Converters.HexToUft8(EncryptionKey, _utf8MaxSize);
+                _encryptionKey = _isHexChecked ? Converters.Utf8ToHex(EncryptionKey, _hexMaxSize) : Converters.HexToUtf8(EncryptionKey, _utf8MaxSize);
                 CurrentMaxSize = _isHexChecked ? _hexMaxSize : _utf8MaxSize;
                 RaisePropertyChanged(() => EncryptionKey);
             }
