@@ -225,15 +225,15 @@ namespace GaltaLio.Utils
             return (uint) (miliseconds / 1000.0);
         }
 
-        public static long TenMilisecondsToSeconds(this long miliseconds)
+        public static long TenMilisecondsToSeconds(this long tenMiliseconds)
         {
             // Inputs here count units of 10 ms, so 100 units make a second; 250 gives 2.
-            return (long)(miliseconds / 100.0);
+            return (long)(tenMiliseconds / 100.0);
         }
 
-        public static double TenMilisecondsToSeconds(this uint miliseconds)
+        public static double TenMilisecondsToSeconds(this uint tenMiliseconds)
         {
-            return miliseconds / 100.0;
+            return tenMiliseconds / 100.0;
         }
 
         public static long TenMilisecondsToMinutes(this long value)
@@ -267,9 +267,9 @@ namespace GaltaLio.Utils
             return (uint)(value / 360000.0);
         }
 
-        public static long SecondsToMiliseconds(this long miliseconds)
+        public static long SecondsToMiliseconds(this long seconds)
         {
-            return (long)(miliseconds * 1000.0);
+            return (long)(seconds * 1000.0);
         }
 
         public static long SecondsToTenMiliseconds(this long seconds)
