@@ -430,7 +430,7 @@ namespace GaltaLio.Utils
 
             byte[] dataBytes = hexString.HexToBytes();
 
-            string result = System.Text.Encoding.UTF8.GetString(dataBytes.ToArray());
+            string result = System.Text.Encoding.UTF8.GetString(dataBytes);
 
             // Truncation counts UTF-16 chars, not bytes.
             if (result.Length > maxSize)

@@ -901,8 +901,7 @@ namespace GaltaLio.Utils
             {
                 return emptyIfNull ? string.Empty : null;
             }
-            string stringClone = string.Copy(baseString);
-            return stringClone;
+            return string.Copy(baseString);
         }
 
         public static T GetFirstAttributeOfType<T>(this Enum enumVal) where T : Attribute
