@@ -107,7 +107,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             // Resolved once and captured by the handler below, so every restore notice goes
             // through the same messenger.
-            var _messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
+            var messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
 
             ValueRestored += new Action<bool>(delegate (bool outOfRange)
             {
@@ -116,7 +116,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 string message = outOfRange ?
                     Resource.OutOfRangeValueProperSet :
                     Resource.WrongValueProperSet;
-                _messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
+                messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
             });
         }
 

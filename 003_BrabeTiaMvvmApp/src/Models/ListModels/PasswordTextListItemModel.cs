@@ -186,14 +186,14 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             MaxLength = maxLength;
             Hint = Resource.EnterCode;
         }
-        public PasswordTextListItemModel(int maxLength, IMvxMessenger _messenger) : this(maxLength)
+        public PasswordTextListItemModel(int maxLength, IMvxMessenger messenger) : this(maxLength)
         {
             // The messenger is captured for the life of the item. The message fills WrongCodeInfo
             // into RestoreValueMessage, both read at publish time, so later edits to either are
             // used.
             ValueRestored += new Action(delegate ()
             {
-                _messenger.Publish(new SnackBarMessage(this,
+                messenger.Publish(new SnackBarMessage(this,
                     SnackBarMessageFactory.AlertMessage(Functions.FormatTemplateWith(RestoreValueMessage, WrongCodeInfo))));
 
                 // Re-raises so the view redraws the current code and hint after the alert.

@@ -22,13 +22,13 @@ namespace BrabeTia.MvvmApp.Models.ListModels
 
         #region-- construction --
 
-        public ProfileOperatorTextListItemModel(int maxLength, IMvxMessenger _messenger) : base(maxLength)
+        public ProfileOperatorTextListItemModel(int maxLength, IMvxMessenger messenger) : base(maxLength)
         {
             ValueRestored += new Action(delegate ()
             {
                 // Assigning through Value notifies bindings and fires ChangeStateAction.
                 Value = LastProperValue;
-                _messenger.Publish(new SnackBarMessage(this,
+                messenger.Publish(new SnackBarMessage(this,
                     SnackBarMessageFactory.AlertMessage(Resource.WrongCodePreviousRestored)));
             });
             ValueChanged += new Action(delegate ()

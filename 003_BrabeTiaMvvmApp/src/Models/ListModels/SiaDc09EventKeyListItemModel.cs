@@ -36,7 +36,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         /// <summary>
         /// The length 12 is fixed here instead of being supplied by the caller.
         /// </summary>
-        public SiaDc09EventKeyListItemModel(IMvxMessenger _messenger) : base(12)
+        public SiaDc09EventKeyListItemModel(IMvxMessenger messenger) : base(12)
         {
             ValueRegexAction = Functions.IsDcCidCode;
             Hint = Resource.EnterCidCode;
@@ -44,7 +44,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
             {
                 // Reverts first, so the alert appears with the restored code already in place.
                 Value = LastProperValue;
-                _messenger.Publish(new SnackBarMessage(this,
+                messenger.Publish(new SnackBarMessage(this,
                     SnackBarMessageFactory.AlertMessage(
                         Functions.FormatTemplateWith(Resource.WrongCodePreviousRestored, Resource.WrongCidCodeInfo))));
             });

@@ -138,14 +138,14 @@ namespace BrabeTia.MvvmApp.Models.ListModels
 
         public SliderFloatingListItemModel()
         {
-            var _messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
+            var messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
             // true selects the out-of-range message, false the wrong-value message.
             ValueRestored += outOfRange =>
             {
                 var message = (outOfRange
                     ? Resource.OutOfRangeValueProperSet
                     : Resource.WrongValueProperSet);
-                _messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
+                messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
             };
         }
     }

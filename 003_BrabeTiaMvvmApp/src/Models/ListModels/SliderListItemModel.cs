@@ -129,14 +129,14 @@ namespace BrabeTia.MvvmApp.Models.ListModels
 
         public SliderListItemModel()
         {
-            var _messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
+            var messenger = Mvx.IoCProvider.Resolve<IMvxMessenger>();
             ValueRestored += outOfRange =>
             {
                 // true selects the out-of-range message, false the wrong-value message.
                 var message = (outOfRange
                     ? Resource.OutOfRangeValueProperSet
                     : Resource.WrongValueProperSet);
-                _messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
+                messenger.Publish(new SnackBarMessage(this, SnackBarMessageFactory.AlertMessage(message)));
             };
         }
 

@@ -121,7 +121,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             MaxLength = maxLength;
         }
-        public TextListItemModel(int maxLength, IMvxMessenger _messenger) : this(maxLength) { }
+        public TextListItemModel(int maxLength, IMvxMessenger messenger) : this(maxLength) { }
 
         #endregion construction
 

@@ -38,9 +38,9 @@ namespace BrabeTia.MvvmApp.Models.ListModels.Wrappers
 
         #endregion properties
 
-        public CheckableListItemWrapper(ListItemModel _listItemModel)
+        public CheckableListItemWrapper(ListItemModel listItemModel)
         {
-            ListItem = _listItemModel;
+            ListItem = listItemModel;
         }
     }
 }

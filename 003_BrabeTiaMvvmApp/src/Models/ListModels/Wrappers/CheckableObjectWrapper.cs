@@ -26,9 +26,9 @@ namespace BrabeTia.MvvmApp.Models.ListModels.Wrappers
 
         #endregion properties
 
-        public CheckableObjectWrapper(object _content)
+        public CheckableObjectWrapper(object content)
         {
-            Content = _content;
+            Content = content;
         }
     }
 }
