@@ -87,18 +87,18 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         /// </summary>
         public void UpdateButtonText()
         {
-            var x = false;
+            var allEnabled = false;
             if (Items != null)
             {
-                x = true;
+                allEnabled = true;
                 foreach (var item in Items)
                 {
                     if (!item.IsEnabled)
-                        x = false;
+                        allEnabled = false;
                 }
             }
 
-            ToggleButtonText = x ? "" : Resource.SelectedEvents;
+            ToggleButtonText = allEnabled ? "" : Resource.SelectedEvents;
         }
 
         public override bool IsVisible

@@ -283,8 +283,8 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             var itemText = base.ToSearchingString();
             var converter = new EnumDescriptionToStringConverter();
-            var pocetSekund = converter.Convert(SelectedValue, null, null, System.Globalization.CultureInfo.CurrentCulture);
-            return $"{itemText}: {pocetSekund}";
+            var valueText = converter.Convert(SelectedValue, null, null, System.Globalization.CultureInfo.CurrentCulture);
+            return $"{itemText}: {valueText}";
         }
     }
 }

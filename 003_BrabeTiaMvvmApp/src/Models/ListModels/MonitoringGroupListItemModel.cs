@@ -146,8 +146,8 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 results.AddRange(subL);
             }
 
-            var rr = Items.OfType<CheckableListItemModel>();
-            results.AddRange(rr);
+            var checkBoxes = Items.OfType<CheckableListItemModel>();
+            results.AddRange(checkBoxes);
 
             return results;
         }
@@ -178,24 +178,24 @@ namespace BrabeTia.MvvmApp.Models.ListModels
                 return;
 
             var cBoxes = GetAllCheckBoxes().Where(c => c.IsVisibleExpanded).ToList();
-            var anyE = cBoxes.Any(c => c.CheckedObservable);
-            var allE = cBoxes.All(c => c.CheckedObservable);
+            var anyBoxChecked = cBoxes.Any(c => c.CheckedObservable);
+            var allBoxesChecked = cBoxes.All(c => c.CheckedObservable);
 
             var subGs = GetAllSubGroups().Where(g => g.IsVisibleExpanded).ToList();
-            var any = subGs.Any(c => c.CheckedObservable);
-            var all = subGs.All(c => c.CheckedObservable);
+            var anyGroupChecked = subGs.Any(c => c.CheckedObservable);
+            var allGroupsChecked = subGs.All(c => c.CheckedObservable);
 
             // With no visible descendants, the checked value and label are left as they are.
             if (subGs.Any())
             {
-                _checked = any;
-                ToggleButtonText = any && !all ? Resource.Selected : string.Empty;
+                _checked = anyGroupChecked;
+                ToggleButtonText = anyGroupChecked && !allGroupsChecked ? Resource.Selected : string.Empty;
             }
 
             if (cBoxes.Any())
             {
-                _checked = anyE;
-                ToggleButtonText = anyE && !allE ? Resource.Selected : string.Empty;
+                _checked = anyBoxChecked;
+                ToggleButtonText = anyBoxChecked && !allBoxesChecked ? Resource.Selected : string.Empty;
             }
 
             RaisePropertyChanged(() => ToggleButtonText);
@@ -230,14 +230,14 @@ namespace BrabeTia.MvvmApp.Models.ListModels
         {
             if (sender != null)
             {
-                if (sender.Parent is MonitoringGroupListItemModel mgs)
+                if (sender.Parent is MonitoringGroupListItemModel parentGroup)
                 {
-                    mgs.UpdateToggleText();
-                    UpdateParentInfo(mgs);
+                    parentGroup.UpdateToggleText();
+                    UpdateParentInfo(parentGroup);
                 }
-                else if (sender is MonitoringGroupListItemModel ssender)
+                else if (sender is MonitoringGroupListItemModel senderGroup)
                 {
-                    ssender.UpdateToggleText();
+                    senderGroup.UpdateToggleText();
                 }
             }
         }
