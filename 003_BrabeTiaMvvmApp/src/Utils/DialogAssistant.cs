@@ -83,7 +83,7 @@ namespace BrabeTia.MvvmApp.Utils
 
                     vm.Title = Resource.ImportedConfigurationTemplate.Replace("{0}", strings[0]);
                     // A null second string means the import had no error, so no message is shown.
-                    vm.ConfirmationMessage = strings[1] != null ? (Resource.ImportedConfigurationNotLoaded + "\n\n" + strings[1]) : (string)null;
+                    vm.ConfirmationMessage = strings[1] != null ? (Resource.ImportedConfigurationNotLoaded + "\n\n" + strings[1]) : null;
 
                     vm.LabelCancel = Resource.Close;
 
