@@ -179,13 +179,13 @@ namespace GaltaLio.Services
                 actions.OnGetUsers = (nvTableData) =>
                 {
                     // The value read here is passed on as the maximum number of users.
-                    var nvUsersMax = deviceAttributes.Value(DeviceInfo.ScmdIdSerial);
+                    var serialNumber = deviceAttributes.Value(DeviceInfo.ScmdIdSerial);
 
                     if (nvTableData != null)
                     {
                         // Depends on OnDeviceAttributes having run first, since deviceAttributes
                         // and connectedDevice are set there.
-                        users = _userService.DeserializeUsersFromNVTable(nvTableData, deviceAttributes.Value(DeviceInfo.NvNumUsers), nvUsersMax, connectedDevice as ICpxDevice);
+                        users = _userService.DeserializeUsersFromNVTable(nvTableData, deviceAttributes.Value(DeviceInfo.NvNumUsers), serialNumber, connectedDevice as ICpxDevice);
                         _logger.Info("Deserialized users: " + users.Count);
                     }
                 };
@@ -454,10 +454,10 @@ namespace GaltaLio.Services
 
                     // Basic info is sent to the caller as soon as attributes arrive, before any
                     // history is read.
-                    var otb = GetDeviceBasicInfo(attributes);
-                    otb.Type = connectedDevice.Type;
+                    var deviceBasicInfo = GetDeviceBasicInfo(attributes);
+                    deviceBasicInfo.Type = connectedDevice.Type;
 
-                    inputModel.OnDeviceBasicInfoReceived?.Invoke(otb);
+                    inputModel.OnDeviceBasicInfoReceived?.Invoke(deviceBasicInfo);
 
                     return connectedDevice;
                 };

@@ -199,7 +199,7 @@ namespace GaltaLio.Services
                         // A length that is not a multiple of 44 is taken to mean each record
                         // carries a 2-character id prefix; 88 bytes means two records without
                         // prefixes.
-                        bool trueuser = ((stream.Length % reclen) != 0);
+                        bool recordsHaveIdPrefix = ((stream.Length % reclen) != 0);
 
                         using (var reader = new BinaryReader(stream))
                         {
@@ -208,7 +208,7 @@ namespace GaltaLio.Services
                                 User user = new User(device);
                                 // Without a prefix the id is the running record index, so skipped
                                 // inactive records still advance it.
-                                user.Id = trueuser ? Converters.UTF8ToByte(new string(reader.ReadChars(2))) : i;
+                                user.Id = recordsHaveIdPrefix ? Converters.UTF8ToByte(new string(reader.ReadChars(2))) : i;
                                 user.Deserialize(reader);
                                 if (user.IsActive)
                                     result.Add(user);

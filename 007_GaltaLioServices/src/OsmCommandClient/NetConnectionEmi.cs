@@ -186,8 +186,8 @@ namespace GaltaLio.Services.OsmCommandClient
 
             _logger.Log(LogLevel.Info, "Opening " + devicePath + @"/" + efifoFile);
 
-            string eifoFilePath = Path.Combine(_devicesFolder, devicePath, efifoFile);
-            string[] strings = _fileService.LoadTextFile(eifoFilePath).Split('\n');
+            string efifoFilePath = Path.Combine(_devicesFolder, devicePath, efifoFile);
+            string[] strings = _fileService.LoadTextFile(efifoFilePath).Split('\n');
             int cnt = 0;
             bool success = true;
             foreach (string s in strings)

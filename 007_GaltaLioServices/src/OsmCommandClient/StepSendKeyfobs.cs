@@ -106,8 +106,8 @@ namespace GaltaLio.Services.OsmCommandClient
 
 				OsmClient.Log.Info("Verify remotes");
 
-				var opg = new StepGetKeyfobs();
-				var keyFobsOnDevice = opg.Run(OsmClient);
+				var stepGetKeyfobs = new StepGetKeyfobs();
+				var keyFobsOnDevice = stepGetKeyfobs.Run(OsmClient);
 
 				// A mismatch is only logged; it does not terminate the client.
 				if (RemoteCommand_CpGetItems.ListsEqual(serialNumbers, keyFobsOnDevice))
