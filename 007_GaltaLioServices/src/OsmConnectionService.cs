@@ -178,7 +178,7 @@ namespace GaltaLio.Services
 
                 actions.OnGetUsers = (nvTableData) =>
                 {
-                    // The value read here is passed on as the maximum number of users.
+                    // The panel serial read here is the key the user table is decoded with.
                     var serialNumber = deviceAttributes.Value(DeviceInfo.ScmdIdSerial);
 
                     if (nvTableData != null)
