@@ -413,7 +413,7 @@ namespace GaltaLio.Services
             {
                 using (var writer = new BinaryWriterStringWithZero(stream))
                 {
-                    writer.Write((int)0);
+                    writer.Write(0);
                     resultHeader.Serialize(writer);
                 }
 
@@ -450,7 +450,7 @@ namespace GaltaLio.Services
             var configurationBytes = _cryptographyService.AES128Decode(encryptedConfiguration);
             // Anything before the first '<' in the decrypted bytes is dropped, so the XML parser
             // starts at markup.
-            configurationBytes = configurationBytes.Skip(configurationBytes.GetFirstOccurance((byte)60)).ToArray();  // Limiter '<'
+            configurationBytes = configurationBytes.Skip(configurationBytes.GetFirstOccurance(60)).ToArray();  // Limiter '<'
             var xmlConfiguration = configurationBytes.ToUTF8String();
             extraData.XmlConfiguration = DeserializeXml(xmlConfiguration);
 
@@ -598,7 +598,7 @@ namespace GaltaLio.Services
             {
                 var device = (WirelessDevice)Activator.CreateInstance(xmlType);
                 var name = device.GetXmlWirelessDevice().XmlName;
-                var type = ((WirelessDeviceBase)device).GetXmlWirelessDevice().GetType();
+                var type = device.GetXmlWirelessDevice().GetType();
                 var arrayItem = new XmlArrayItemAttribute(name, type);
                 xmlAttribute.XmlArrayItems.Add(arrayItem);
             }

@@ -115,7 +115,7 @@ namespace GaltaLio.Services
             // The device type is forced after the CRC check, so a corrected type never causes a
             // CRC failure. The change stays only in memory until the next Serialize.
             if (forceDeviceType != DeviceType.None)
-                CheckDeviceType((DeviceType) forceDeviceType, memoryMap);
+                CheckDeviceType(forceDeviceType, memoryMap);
 
             return memoryMap;
         }
@@ -222,7 +222,7 @@ namespace GaltaLio.Services
             foreach (var type in _paramBaseTypes)
             {
                 var p = Activator.CreateInstance(type, 0) as Param;
-                var paramType = (ParamType) p.Type;
+                var paramType = p.Type;
                 var paramSize = p.Length;
                 var range = ranges[(int) paramType];
                 var begin = range.Begin;
@@ -560,8 +560,8 @@ namespace GaltaLio.Services
             var result = new List<T>();
             var temp = (T) Activator.CreateInstance(typeof(T), 0);
             var sectionRanges = configHeader.SectionRanges.ElementAt((int) temp.Type);
-            var begin = (int) sectionRanges.Begin;
-            var end = (int) sectionRanges.End;
+            var begin = sectionRanges.Begin;
+            var end = sectionRanges.End;
             // Each entry is read at its offset, with its position in the section given as its
             // index. Skip copies the rest of the image for each entry, so the cost grows with the
             // section size.

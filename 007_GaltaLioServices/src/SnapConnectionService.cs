@@ -1778,7 +1778,7 @@ namespace GaltaLio.Services
                 var content = _binarySerializeService.Serialize(multiData);
                 UpdateMultiDataCrc(content);
 
-                if (!_snapService.WriteSector((byte)multiData.Header.SectorIndex, content))
+                if (!_snapService.WriteSector(multiData.Header.SectorIndex, content))
                 {
                     throw new InvalidOperationException();
                 }

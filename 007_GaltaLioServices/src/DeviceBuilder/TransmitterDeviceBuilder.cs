@@ -383,7 +383,7 @@ namespace GaltaLio.Services.DeviceBuilder
 
                 // The raw value is narrowed to its low byte before widening, so only the lowest 8
                 // bits count as the violation limit; zero means interlocking is off.
-                newLine.InterlockingViolations = (uint)(byte)interlockingViolations.Values[i];
+                newLine.InterlockingViolations = (byte)interlockingViolations.Values[i];
                 newLine.IsInterlocking = newLine.InterlockingViolations != 0;
                 newLine.InterlockingDuration = interlockingDurations.Values[i];
                 for (short j = 0; j < _device.Counts.Partitions; j++)

@@ -455,7 +455,7 @@ namespace GaltaLio.Services.SnapPacketMediator
 
             while (output.Count < dataSizeWithZeros)
             {
-                output.Add((Byte)0);
+                output.Add(0);
             }
 
             return output;

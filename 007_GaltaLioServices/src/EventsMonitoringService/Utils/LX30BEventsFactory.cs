@@ -55,7 +55,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_BEGIN,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceBegin, (byte)9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceBegin, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -65,7 +65,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_SERVICE_END,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceEnd, (byte)9),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.ServiceEnd, 9),
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,
                 IsSmsNotificationEvent = false
@@ -75,7 +75,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             states.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_NOTIFICATION__Notifications__MODEM_RESET,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, (byte)3),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.Notification, 3),
                 MonitoringGroupType = MonitoringGroupType.Information,
                 IsStatusEvent = false,
                 IsSkipInitialStateEvent = false,

@@ -649,7 +649,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_ON,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOn, i),
                     MonitoringGroupType = MonitoringGroupType.OutputsGroup,
                     IsOutputControlEvent = false
                 };
@@ -673,7 +673,7 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 MonitoringEventModelBase eventModel = new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_OUTPUT_OFF,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, (byte)i),
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.OutputOff, i),
                     MonitoringGroupType = MonitoringGroupType.OutputsGroup,
                     IsOutputControlEvent = false
                 };
