@@ -269,7 +269,7 @@ namespace GaltaLio.Services.SnapPacketMediator
         /// </summary>
         private void CheckCrc(byte[] readBuffer)
         {
-            byte generatedCrc = GetCrc(readBuffer.Take(readBuffer.Length - 1));
+            byte generatedCrc = GetCrc(readBuffer.Take(readBuffer.Length - CrcSize));
 
             byte receivedCrc = readBuffer[readBuffer.Length - 1];
 
@@ -516,7 +516,7 @@ namespace GaltaLio.Services.SnapPacketMediator
             var nameBuilder = new StringBuilder();
             int nameStart = HeaderSize;
             int charIndex = nameStart;
-            while (charIndex < buffer.Length - 1
+            while (charIndex < buffer.Length - CrcSize
                 && buffer[charIndex] < BasicAsciiChars
                 && char.IsLetter((char)buffer[charIndex]))
             {
