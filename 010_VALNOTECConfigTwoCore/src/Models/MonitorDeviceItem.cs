@@ -189,7 +189,7 @@ namespace VALNOTEC.Config.Two.Core.Models
         /// <summary>
         /// SignalStrength is cast to int before formatting as a percentage.
         /// </summary>
-        public string SignalStrengthText => HasAdditionalInfo ? Functions.ValueToPercentString((int)Package.SignalStrength, true) : string.Empty;
+        public string SignalStrengthText => HasAdditionalInfo ? Functions.ValueToPercentString(Package.SignalStrength, true) : string.Empty;
         public string DeviceType => IsWireless ? Resource.Wireless : Resource.Wired;
         public bool IsWirelessSiren => IsWireless && _wirelessDevice is Siren;
         public bool IsWirelessKeypad => IsWireless && _wirelessDevice is GaltaLio.Domain.WirelessDevices.Keypads.Keypad;

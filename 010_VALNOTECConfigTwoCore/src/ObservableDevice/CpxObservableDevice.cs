@@ -103,7 +103,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice
                 // Installer users get an AdminObservable; every other category gets a plain
                 // UserObservable. Both receive the partition count and the supported user ids.
                 var observable = user.Category == UserCategoryType.Installer
-                    ? (UserObservable) new AdminObservable(user, device.Partitions.Count, device.Properties.Support.A1D8UserIds)
+                    ? new AdminObservable(user, device.Partitions.Count, device.Properties.Support.A1D8UserIds)
                     : new UserObservable(user, device.Partitions.Count, device.Properties.Support.A1D8UserIds);
                 Users.Add(observable);
             }

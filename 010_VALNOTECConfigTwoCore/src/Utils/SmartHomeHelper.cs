@@ -77,7 +77,7 @@ namespace VALNOTEC.Config.Two.Core.Utils
             var missingNodesLocal = oldNodes.Except(newNodes);
             var rulesWithMissingNodes = allRules.Where(r =>
             {
-                var action = r.Actions.OfType<TclActionZWave>().Any(a => missingNodesLocal.Contains((int)a.Node));
+                var action = r.Actions.OfType<TclActionZWave>().Any(a => missingNodesLocal.Contains(a.Node));
                 // Every event detail is read as a node number, whatever the event kind.
                 var events = r.Events.Any(e => missingNodesLocal.Contains((int)e.Detail.ToUInt()));
 
@@ -94,7 +94,7 @@ namespace VALNOTEC.Config.Two.Core.Utils
         /// </summary>
         public static ITclRule RemoveConnectedNodesFromRule(ITclRule rule, IEnumerable<int> nodesToRemove)
         {
-            rule.Actions = rule.Actions.Except(rule.Actions.OfType<TclActionZWave>().Where(a => nodesToRemove.Contains((int)a.Node)));
+            rule.Actions = rule.Actions.Except(rule.Actions.OfType<TclActionZWave>().Where(a => nodesToRemove.Contains(a.Node)));
             rule.Events = rule.Events.Except(rule.Events.Where(e => nodesToRemove.Contains((int)e.Detail.ToUInt())));
 
             return rule;

@@ -81,7 +81,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var mainGroup = new MonitoringGroupListItemModel
                 {
-                    Id = (int) monitoringGroup.Id,
+                    Id = monitoringGroup.Id,
                     Text = monitoringGroup.Name,
                     Info = monitoringGroup.Description,
                 };
@@ -198,7 +198,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         var checkableSubGroup = new CheckableListItemModel
                         {
-                            Id = (int) subGroup.Id,
+                            Id = subGroup.Id,
                             Text = subGroup.Name,
                             Parent = mainGroup,
                             ExtraData = subGroup.GetDeviceEvents(),
@@ -219,7 +219,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         var groupModel = new MonitoringGroupListItemModel
                         {
-                            Id = (int) subGroup.Id,
+                            Id = subGroup.Id,
                             Text = subGroup.Name,
                             Parent = mainGroup,
                             ExtraData = subGroup.GetDeviceEvents()
@@ -248,7 +248,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     var eventId = monitoringEvent.DeviceEvent.Id;
                     var monitoringEventItemModel = new CheckableListItemModel
                     {
-                        Id = (int) eventId,
+                        Id = eventId,
                         Text = monitoringEvent.Name,
                         Parent = mainGroup,
                         ExtraData = new List<MonitoringEventBase>

@@ -103,7 +103,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			{
 				GroupExpanderListItemModel groupModel = new GroupExpanderListItemModel
 				{
-					Id = (int)monitoringEventGroup.Id,
+					Id = monitoringEventGroup.Id,
 					Text = monitoringEventGroup.Name,
 					Info = monitoringEventGroup.DescriptionForNotifications,
 				};
@@ -239,7 +239,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			{
 				GroupExpanderListItemModel groupModel = new GroupExpanderListItemModel
 				{
-					Id = (int)subGroup.Id,
+					Id = subGroup.Id,
 					Text = subGroup.Name,
 					IsVisible = true,
 					IsVisibleExpanded = true,
@@ -266,7 +266,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
 				ComboBoxMonitoringItemModel monitoringEventBox = new ComboBoxMonitoringItemModel
 				{
-					Id = (int)monitoringEvent.DeviceEvent.Id,
+					Id = monitoringEvent.DeviceEvent.Id,
 					Text = controlName,
 					ExtraData = monitoringEvent.DeviceEvent,
 					IsVisible = isDisplayed,

@@ -358,7 +358,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 .Value.TenMilisecondsToSeconds();
             _primaryIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(intervalBetweenSubsequentConnectionAttempts, false);
 
-            _primaryNumberOfConnectionAttempts.Value = (long)_memoryMapService.GetParam<TransmitterConectionAttemptsBeforeSwichingToServerBackup>(config)
+            _primaryNumberOfConnectionAttempts.Value = _memoryMapService.GetParam<TransmitterConectionAttemptsBeforeSwichingToServerBackup>(config)
                 .Value;
 
             var transmitterGlobalOptions2 = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
@@ -380,8 +380,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 .Value;
             // A stored attempt count of 0 is shown as the parameter's default. The value written
             // back is then that default and not 0.
-            _backupNumberOfConnectionAttempts.Value = (long)(backupNumberOfConnectionAttempts == 0 ?
-                TransmitterConectionAttemptsBeforeSwichingToServerPrimary.Default : backupNumberOfConnectionAttempts);
+            _backupNumberOfConnectionAttempts.Value = backupNumberOfConnectionAttempts == 0 ?
+                TransmitterConectionAttemptsBeforeSwichingToServerPrimary.Default : backupNumberOfConnectionAttempts;
 
             // Disconnect after
             var backupDisconnectAfter = _memoryMapService.GetParam<TransmitterDisconnectBackupServerAfterTime>(config)
@@ -427,10 +427,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             defaultProfileViewModel.ListViewIndex = 0;
 
             var newProfile = ConnectionChannelProfileFactory.GetDefaultProfile();
-            (newProfile as ConnectionChannelProfile).SmsChannel = new SmsModeChannel();
-            (newProfile as ConnectionChannelProfile).CellularNetworkChannel = new CellularNetworkChannel();
+            newProfile.SmsChannel = new SmsModeChannel();
+            newProfile.CellularNetworkChannel = new CellularNetworkChannel();
 
-            var profileObservable = new ConnectionChannelProfileObservable((ConnectionChannelProfile)newProfile);
+            var profileObservable = new ConnectionChannelProfileObservable(newProfile);
 
             defaultProfileViewModel.Initialize(profileObservable);
 

@@ -504,20 +504,20 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         public void Initialize(NewConfigurationMessage message)
         {
             var config = _context.CurrentContext.Config;
-            _primaryAddress.Value = ((CpxCellularNetworkPrimaryServerAddress)_memoryMapService
-                .GetParam<CpxCellularNetworkPrimaryServerAddress>(config)).Value;
+            _primaryAddress.Value = _memoryMapService
+                .GetParam<CpxCellularNetworkPrimaryServerAddress>(config).Value;
 
             // A stored port that does not parse as a number is shown as empty. A parsed value is
             // normalised, so "080" is shown as "80".
-            _primaryPortNumber.Value = long.TryParse(((CpxCellularNetworkPrimaryServerPortNumber)_memoryMapService
-                .GetParam<CpxCellularNetworkPrimaryServerPortNumber>(config)).Value, out long portNumber) 
+            _primaryPortNumber.Value = long.TryParse(_memoryMapService
+                .GetParam<CpxCellularNetworkPrimaryServerPortNumber>(config).Value, out long portNumber) 
                 ? portNumber.ToString() : string.Empty;
 
-            _backupAddress.Value = ((CpxGprsServerBackupAddress)_memoryMapService
-                .GetParam<CpxGprsServerBackupAddress>(config)).Value;
+            _backupAddress.Value = _memoryMapService
+                .GetParam<CpxGprsServerBackupAddress>(config).Value;
 
-            _backupPortNumber.Value = long.TryParse(((CpxGprsServerBackupPortNumber)_memoryMapService
-                .GetParam<CpxGprsServerBackupPortNumber>(config)).Value, out long backupPortNumber)
+            _backupPortNumber.Value = long.TryParse(_memoryMapService
+                .GetParam<CpxGprsServerBackupPortNumber>(config).Value, out long backupPortNumber)
                 ? backupPortNumber.ToString() : string.Empty;
 
             // The backup server counts as enabled exactly when a backup address is stored. No
@@ -526,17 +526,17 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The memory map stores times in 10 ms units. For example, a stored 6000 becomes 60 s
             // before it is matched against the list.
-            var testEvents = Converters.TenMilisecondsToSeconds(((CpxGprsTestPeriod)_memoryMapService
-                .GetParam<CpxGprsTestPeriod>(config)).Value);
+            var testEvents = Converters.TenMilisecondsToSeconds(_memoryMapService
+                .GetParam<CpxGprsTestPeriod>(config).Value);
 
             _testEventsPeriod.LoadValueFrom(testEvents);
 
-            var intervalBetweenAttempts = Converters.TenMilisecondsToSeconds(((CpxServerIntervalBetweenConnectionAttempts)_memoryMapService
-                .GetParam<CpxServerIntervalBetweenConnectionAttempts>(config)).Value);
+            var intervalBetweenAttempts = Converters.TenMilisecondsToSeconds(_memoryMapService
+                .GetParam<CpxServerIntervalBetweenConnectionAttempts>(config).Value);
             _primaryIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(intervalBetweenAttempts);
 
-            _primaryNumberOfConnectionAttempts.Value = ((CpxConectionAttemptsBeforeSwichingToServerBackup)_memoryMapService
-                .GetParam<CpxConectionAttemptsBeforeSwichingToServerBackup>(config)).Value;
+            _primaryNumberOfConnectionAttempts.Value = _memoryMapService
+                .GetParam<CpxConectionAttemptsBeforeSwichingToServerBackup>(config).Value;
 
             CpxGlobalOptions cpxGlobalOptions = _memoryMapService
                 .GetParam<CpxGlobalOptions>(config);
@@ -545,8 +545,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // check box shows its inverse.
             _primaryAlwaysTryToConnectToPrimaryServer.Checked = !cpxGlobalOptions.IsNotConnectPrimaryServerFirstGprs;
 
-            var backupInterval = Converters.TenMilisecondsToSeconds(((CpxServerBackupIntervalBetweenConnectionAttempts)_memoryMapService
-                .GetParam<CpxServerBackupIntervalBetweenConnectionAttempts>(config)).Value);
+            var backupInterval = Converters.TenMilisecondsToSeconds(_memoryMapService
+                .GetParam<CpxServerBackupIntervalBetweenConnectionAttempts>(config).Value);
 
             // A stored 0 selects a fixed list element instead of being loaded as a zero-second
             // value.
@@ -559,14 +559,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _backupIntervalBetweenSubsequentConnectionAttempts.LoadValueFrom(backupInterval);
             }
 
-            var number = ((CpxConectionAttemptsBeforeSwichingToServerPrimary)_memoryMapService
-                .GetParam<CpxConectionAttemptsBeforeSwichingToServerPrimary>(config)).Value;
+            var number = _memoryMapService
+                .GetParam<CpxConectionAttemptsBeforeSwichingToServerPrimary>(config).Value;
             // A stored 0 attempts is replaced by the parameter's default, since the slider's
             // minimum is 1.
             _backupNumberOfConnectionAttempts.Value = number == 0 ? CpxConectionAttemptsBeforeSwichingToServerPrimary.Default : number;
 
-            var value = Converters.TenMilisecondsToSeconds(((CpxDisconnectBackupServerAfterTime)_memoryMapService
-                .GetParam<CpxDisconnectBackupServerAfterTime>(config)).Value);
+            var value = Converters.TenMilisecondsToSeconds(_memoryMapService
+                .GetParam<CpxDisconnectBackupServerAfterTime>(config).Value);
 
             if (value == 0)
             {
@@ -595,26 +595,26 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         private void InitializeApnData(GaltaLio.Domain.MemoryMap.Config config)
         {
-            _primaryApnName.Value = ((CpxPrimaryNameApn)_memoryMapService
-                .GetParam<CpxPrimaryNameApn>(config)).Value;
-            _primaryApnUserId.Value = ((CpxPrimaryUseIdApn)_memoryMapService
-                .GetParam<CpxPrimaryUseIdApn>(config)).Value;
-            _primaryApnUserPassword.Value = ((CpxPrimaryUserPasswordApn)_memoryMapService
-                .GetParam<CpxPrimaryUserPasswordApn>(config)).Value;
-            _primaryNetworkParameterDns1.Value = ((CpxPrimaryCellularNetworkDns1)_memoryMapService
-                .GetParam<CpxPrimaryCellularNetworkDns1>(config)).Value;
-            _primaryNetworkParameterDns2.Value = ((CpxPrimaryCellularNetworkDns2)_memoryMapService
-                .GetParam<CpxPrimaryCellularNetworkDns2>(config)).Value;
+            _primaryApnName.Value = _memoryMapService
+                .GetParam<CpxPrimaryNameApn>(config).Value;
+            _primaryApnUserId.Value = _memoryMapService
+                .GetParam<CpxPrimaryUseIdApn>(config).Value;
+            _primaryApnUserPassword.Value = _memoryMapService
+                .GetParam<CpxPrimaryUserPasswordApn>(config).Value;
+            _primaryNetworkParameterDns1.Value = _memoryMapService
+                .GetParam<CpxPrimaryCellularNetworkDns1>(config).Value;
+            _primaryNetworkParameterDns2.Value = _memoryMapService
+                .GetParam<CpxPrimaryCellularNetworkDns2>(config).Value;
 
 
             if (_context.CurrentContext.Properties.Support.DualSim)
             {
-                _backupApnName.Value = ((CpxBackupNameApn)_memoryMapService
-                    .GetParam<CpxBackupNameApn>(config)).Value;
-                _backupApnUserId.Value = ((CpxBackupUseIdApn)_memoryMapService
-                    .GetParam<CpxBackupUseIdApn>(config)).Value;
-                _backupApnUserPassword.Value = ((CpxBackupUserPasswordApn)_memoryMapService
-                    .GetParam<CpxBackupUserPasswordApn>(config)).Value;
+                _backupApnName.Value = _memoryMapService
+                    .GetParam<CpxBackupNameApn>(config).Value;
+                _backupApnUserId.Value = _memoryMapService
+                    .GetParam<CpxBackupUseIdApn>(config).Value;
+                _backupApnUserPassword.Value = _memoryMapService
+                    .GetParam<CpxBackupUserPasswordApn>(config).Value;
             }
         }
 

@@ -106,7 +106,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             device.ChannelTypes = new ObservableCollection<IChannel>();
             foreach (var c in _context.ObservableDevice.MonitoringChannels)
             {
-                device.ChannelTypes.Add((IChannel)((ICloneable)c).Clone());
+                device.ChannelTypes.Add((IChannel)c.Clone());
             }
 
             _logger.Info($"{this} updated context");

@@ -444,7 +444,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // filter. SingleOrDefault throws if two types share one EventClass.
                 var eventLevel = FilteringEventTypes.SingleOrDefault(eventType
                     => eventType.EventClass == e.EventClass);
-                if ((object)eventLevel != null)
+                if (eventLevel != null)
                 {
                     res &= eventLevel.IsSelected;
                 }

@@ -53,7 +53,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 DescriptionsGroup.Items.Add(new TextListItemModel(31)
                 {
-                    Id = (int)transmitterEvent.DeviceEvent.Id,
+                    Id = transmitterEvent.DeviceEvent.Id,
                     // Named as on the other monitoring pages, with the control in place of "{1}".
                     Text = _monitoringHelper.GetMonitoringEventControlName(transmitterEvent, false, out _),
                     ExtraData = transmitterEvent,

@@ -86,7 +86,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // larger than all goes last.
                     while (!found && index < _partitionsGroup.Items.Count)
                     {
-                        if (PartitionsGroup.Items[index].Id > (int)partition.Id)
+                        if (PartitionsGroup.Items[index].Id > partition.Id)
                         {
                             found = true;
                         }
@@ -99,7 +99,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         IsVisible = true,
                         Text = partition.DisplayNameFull,
-                        Id = (int)partition.Id,
+                        Id = partition.Id,
                         Checked = Partitions.ContainsKey(partition.Id) ? Partitions[partition.Id] : partition.IsDefault,
                         ExtraData = partition
                     });

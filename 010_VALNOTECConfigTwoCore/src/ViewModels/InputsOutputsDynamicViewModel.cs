@@ -340,7 +340,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 else
                 {
-                    CreateInputOutput((short)input.Id, input, null, false);
+                    CreateInputOutput(input.Id, input, null, false);
                 }
             }
 
@@ -594,7 +594,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The new line starts without observables. AddToContext is expected to register it
             // with the device, and OnRoleChange re-sorts it into place before it is selected.
-            var input = CreateInputOutput((short)data.LineNumber, null, null, data.IsRoleOutput);
+            var input = CreateInputOutput(data.LineNumber, null, null, data.IsRoleOutput);
             input.AddToContext();
             OnRoleChange(input);
             SelectListItem(input);

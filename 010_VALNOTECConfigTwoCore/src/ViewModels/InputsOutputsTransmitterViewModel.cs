@@ -418,12 +418,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         // EC1 format tagged with the output Id and slot index. With exactly one
                         // number, it is written as entered.
                         messages.Messages.Add(device.Counts.WiredOutputPhoneNumbers > 1 ?
-                                        Functions.PhoneNumberToEC1Format(outputViewModel.Output.ActivatePhoneNumbers[i], (int)outputViewModel.Output.Id, i) : 
+                                        Functions.PhoneNumberToEC1Format(outputViewModel.Output.ActivatePhoneNumbers[i], outputViewModel.Output.Id, i) : 
                                         outputViewModel.Output.ActivatePhoneNumbers[i]);
 
                         outputs.PhoneNumbers.Add(new TransmitterWiredOutputActivePhoneNumbers.PhoneNumberOptions
                         {
-                            Something1 = (byte)0x00,
+                            Something1 = 0x00,
                             Count = 0x01,
                             Something3 = 0x00,
                             Something4 = 0x01,
@@ -465,14 +465,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (wiredInput != null)
             {
                 // Matching is done by reference to the observable instance, not by Id.
-                viewmodel = _inputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().FirstOrDefault(wi => (object)wi.Input == wiredInput);
+                viewmodel = _inputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().FirstOrDefault(wi => wi.Input == wiredInput);
             }
             else
             {
                 var wiredOutput = item as WiredOutputTransmitterObservable;
                 if (wiredOutput != null)
                 {
-                    viewmodel = _inputsOutputsViewModels.OfType<WiredOutputTransmitterViewModel>().FirstOrDefault(wi => (object)wi.Output == wiredOutput);
+                    viewmodel = _inputsOutputsViewModels.OfType<WiredOutputTransmitterViewModel>().FirstOrDefault(wi => wi.Output == wiredOutput);
                 }
             }
 

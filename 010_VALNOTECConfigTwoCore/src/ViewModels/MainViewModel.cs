@@ -657,7 +657,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // Pages flagged for renavigation run their own action instead of normal
                 // navigation. If the selection was cleared, for example by a search, it falls back
                 // to the summary tab unless the start view is shown.
-                result = await (Task<object>)viewModel.RenavigateAction();
+                result = await viewModel.RenavigateAction();
 	            if(LeftMenuSelectedItem == null && !InStartView)
 		            LeftMenuSelectedItem = _summaryMenuItem;
             }
@@ -668,7 +668,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         private void PrepareApplication(PrepareApplicationToNewConfigurationMessage message)
         {
 	        int accessCodeLength =
-		        ((ByteParam)Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxUserCodeLength>(_context.CurrentContext.Config)).Value;
+                Mvx.IoCProvider.Resolve<IMemoryMapService>().GetParam<CpxUserCodeLength>(_context.CurrentContext.Config).Value;
 	        // The code length is clamped to the range 4 to 7. For example, 3 becomes 4, 9 becomes
 	        // 7 and 5 stays 5. Devices without access-code-length support always get 7.
 	        _context.ObservableDevice.AccessCodeLength = _context.ObservableDevice.Support.AccessCodeLength ?

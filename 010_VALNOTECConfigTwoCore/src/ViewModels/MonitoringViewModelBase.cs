@@ -244,7 +244,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var monitoringGroupModel = new MonitoringGroupListItemModel
                 {
-                    Id = (int) group.Id,
+                    Id = group.Id,
                     Text = group.Name,
                     Info = group.Description
                 };
@@ -275,7 +275,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var newGroup = new MonitoringGroupListItemModel
                 {
-                    Id = (int) subMonitoringEventGroup.Id,
+                    Id = subMonitoringEventGroup.Id,
                     Text = subMonitoringEventGroup.Name,
                     Parent = mainGroup
                 };
@@ -302,7 +302,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                     var newMonitoringEvent = new CheckableListItemModel
                     {
-                        Id = (int) monitoringEvent.DeviceEvent.Id + 1,
+                        Id = monitoringEvent.DeviceEvent.Id + 1,
                         Text = monitoringEvent.Name,
                         Parent = mainGroup,
                         ExtraData = monitoringEvent,

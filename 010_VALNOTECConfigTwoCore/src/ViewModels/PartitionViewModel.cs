@@ -281,7 +281,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 // SortedList.Add throws on a duplicate key, so two inputs sharing an Id would
                 // abort the whole command.
-                inputs.Add((int)input.Id, input);
+                inputs.Add(input.Id, input);
             }
             foreach (var output in _outputDevices)
             {
@@ -297,14 +297,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         // Wireless outputs are keyed by Id plus their output-number offset so they
                         // sort after, and do not collide with, wired output ids in the same list.
-                        outputs.Add((int)((int)wo.Id + wo.OutputNumberOffset), output);
+                        outputs.Add(wo.Id + wo.OutputNumberOffset, output);
                     }
                 }
                 else
                 {
                     if (!(output is ICpxOutput o) || (o.Type != OutputType.DoorbellOutput && o.Type != OutputType.SimpleOutput))
                     {
-                        outputs.Add((int)output.Id, output);
+                        outputs.Add(output.Id, output);
                     }
                 }
             }

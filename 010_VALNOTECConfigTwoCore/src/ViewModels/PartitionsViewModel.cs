@@ -197,7 +197,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 SelectedIndexPartition = 0;
                 SelectedPartition = PartitionViewModels[0];
-                ((PartitionViewModel) SelectedPartition)?.ViewAppearing();
+                SelectedPartition?.ViewAppearing();
             }
             UpdatePartitionInfo();
         }
@@ -229,7 +229,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var freePartitionId = _partitionService.GetFirstIndex();
                 var cpxPartitionObservable =
-                    new CpxPartitionObservable((GaltaLio.Domain.Partitions.ICpxPartition) GaltaLio.Factories.PartitionFactory.GetPartition(freePartitionId));
+                    new CpxPartitionObservable(GaltaLio.Factories.PartitionFactory.GetPartition(freePartitionId));
                 var partitionViewModel = Mvx.IoCProvider.IoCConstruct<PartitionViewModel>();
                 partitionViewModel.Initialize(cpxPartitionObservable);
                 partitionViewModel.PartitionNumberUpdated += OnPartitionNumberUpdated;

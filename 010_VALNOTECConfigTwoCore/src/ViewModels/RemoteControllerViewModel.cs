@@ -202,7 +202,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             IEnumerable<object> users = new List<object> { _unassignedUserObservable }.Concat(_context.ObservableDevice.Users);
             _user.ComboBoxItems = users.ToList();
             _user.SelectedItem = selectedUser != null
-                ? ((IList<object>)_user.ComboBoxItems).SingleOrDefault(e => Equals(e, selectedUser))
+                ? _user.ComboBoxItems.SingleOrDefault(e => Equals(e, selectedUser))
                 : _unassignedUserObservable;
         }
 

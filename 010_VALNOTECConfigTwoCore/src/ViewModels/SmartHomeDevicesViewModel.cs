@@ -282,7 +282,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var smartDevice = item as SmartDeviceObservable;
                 SmartDeviceViewModel deviceViewModel;
-                switch ((SmartDeviceClass)item.Class)
+                switch (item.Class)
                 {
                     case SmartDeviceClass.Thermostat:
                         deviceViewModel = Mvx.IoCProvider.IoCConstruct<SmartDeviceThermostatViewModel>();
@@ -603,7 +603,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             // OSM server connections cannot run smart-home actions; callers treat true as "stop
             // here".
-            if ((ConnectionType)_appConfigurationService.GetConnectionType() == ConnectionType.
+            if (_appConfigurationService.GetConnectionType() == ConnectionType.
                 OsmServer)
             {
                 ShowErrorDialog(Resource.SmartActionOsmServerConnectionNotSupported);

@@ -256,7 +256,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // Devices are cloned so that edits made in the dialog leave the shared device
                 // untouched until the result is saved; a device whose clone is not a
                 // SmartDeviceObservable is skipped.
-                var clone = ((ICloneable)device).Clone() as SmartDeviceObservable;
+                var clone = device.Clone() as SmartDeviceObservable;
                 if (clone == null)
                 {
                     continue;
@@ -353,7 +353,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var group = new MonitoringGroupListItemModel
                 {
-                    Id = (int)monitoringEventGroup.Id,
+                    Id = monitoringEventGroup.Id,
                     Text = monitoringEventGroup.Name,
                     Info = monitoringEventGroup.Description
                 };
@@ -382,7 +382,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var subGroup = new MonitoringGroupListItemModel
                 {
-                    Id = (int)group.Id,
+                    Id = group.Id,
                     Text = group.Name,
                     Parent = mainGroup
                 };
@@ -413,7 +413,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 var control = new CheckableListItemModel
                 {
-                    Id = (int)monitoringEventModel.DeviceEvent.Id,
+                    Id = monitoringEventModel.DeviceEvent.Id,
                     Text = monitoringEventModel.Name,
                     Parent = mainGroup,
                     ExtraData = monitoringEventModel,

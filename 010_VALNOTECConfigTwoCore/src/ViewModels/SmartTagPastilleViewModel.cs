@@ -77,7 +77,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // ViewAppearing is called directly so the user combo box is filled before the screen
             // is shown.
             SmartTag = smartTag;
-           ((MvxViewModel)this).ViewAppearing();
+           ViewAppearing();
         }
 
         public override void ViewAppearing()
@@ -89,7 +89,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             IEnumerable<object> users = new List<object> { _unassignedUserObservable }.Concat(_context.ObservableDevice.Users);
             _user.ComboBoxItems = users.ToList();
             _user.SelectedItem = selectedUser != null
-                ? ((IList<object>)_user.ComboBoxItems).SingleOrDefault(e => Equals(e, selectedUser))
+                ? _user.ComboBoxItems.SingleOrDefault(e => Equals(e, selectedUser))
                 : _unassignedUserObservable;
         }
 
@@ -111,7 +111,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 // The resync value follows the user Id and is cast to ushort, so it changes each
                 // time the user changes.
-                SmartTag.WirelessDevice.KeeloqCounter.Resync = (ushort)SmartTag.User.Id;
+                SmartTag.WirelessDevice.KeeloqCounter.Resync = SmartTag.User.Id;
             };
         }
 

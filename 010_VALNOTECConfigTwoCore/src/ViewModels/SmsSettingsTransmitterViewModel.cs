@@ -1108,19 +1108,19 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Each period parameter is matched against the SmsPeriodType values of its combo box;
             // with no match the selection is null.
             var cycleTestSentToServerPeriod =
-                ((TransmitterSmsPeriodCyclicTestsSendToServer)_memoryMapService.GetParam<TransmitterSmsPeriodCyclicTestsSendToServer>(config)).Value.ToUInt();
+                _memoryMapService.GetParam<TransmitterSmsPeriodCyclicTestsSendToServer>(config).Value.ToUInt();
             _testsSentToServerPeriodically.SelectedItem = _testsSentToServerPeriodically.ComboBoxItems
                 .FirstOrDefault(e => (uint)(SmsPeriodType)e == cycleTestSentToServerPeriod);
 
-            var eventsSentToServerPeriod = ((TransmitterSmsPeriodEventsSentToServer)_memoryMapService.GetParam<TransmitterSmsPeriodEventsSentToServer>(config)).Value.ToUInt();
+            var eventsSentToServerPeriod = _memoryMapService.GetParam<TransmitterSmsPeriodEventsSentToServer>(config).Value.ToUInt();
             _eventsSentToServerPeriod.SelectedItem = _eventsSentToServerPeriod.ComboBoxItems
                 .FirstOrDefault(e => (uint)(SmsPeriodType)e == eventsSentToServerPeriod);
 
-            var eventsSentToUserPeriod = ((TransmitterSmsPeriodEventsSentToUser)_memoryMapService.GetParam<TransmitterSmsPeriodEventsSentToUser>(config)).Value.ToUInt();
+            var eventsSentToUserPeriod = _memoryMapService.GetParam<TransmitterSmsPeriodEventsSentToUser>(config).Value.ToUInt();
             _eventsSentToUserPeriod.SelectedItem = _eventsSentToUserPeriod.ComboBoxItems
                 .FirstOrDefault(e => (uint)(SmsPeriodType)e == eventsSentToUserPeriod);
 
-            var commandAnswersPeriod = ((TransmitterSmsPeriodCommandAnswers)_memoryMapService.GetParam<TransmitterSmsPeriodCommandAnswers>(config)).Value.ToUInt();
+            var commandAnswersPeriod = _memoryMapService.GetParam<TransmitterSmsPeriodCommandAnswers>(config).Value.ToUInt();
             _answersForSMSCommandsPeriod.SelectedItem = _answersForSMSCommandsPeriod.ComboBoxItems
                 .FirstOrDefault(e => (uint)(SmsPeriodType)e == commandAnswersPeriod);
         }
@@ -1134,11 +1134,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             var config = _context.CurrentContext.Config;
 
-            var maxQuantity = ((TransmitterSmsLimitsMaxQuantity)_memoryMapService.GetParam<TransmitterSmsLimitsMaxQuantity>(config)).Value;
+            var maxQuantity = _memoryMapService.GetParam<TransmitterSmsLimitsMaxQuantity>(config).Value;
             _maxQuantity.Value = maxQuantity == 0 ? TransmitterSmsLimitsMaxQuantity.Default : maxQuantity;
 
             // Stored in 10 ms units and shown in minutes.
-            var counterResetMinutes = ((TransmitterSmsLimitsCounterReset)_memoryMapService.GetParam<TransmitterSmsLimitsCounterReset>(config)).Value.TenMilisecondsToMinutes();
+            var counterResetMinutes = _memoryMapService.GetParam<TransmitterSmsLimitsCounterReset>(config).Value.TenMilisecondsToMinutes();
             _isLimits.Checked = counterResetMinutes > 0;
 
             if (counterResetMinutes == 0)
@@ -1151,7 +1151,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // for later user changes.
             AddActions();
 
-            var globalSmsOptions = ((TransmitterGlobalOptions)_memoryMapService.GetParam<TransmitterGlobalOptions>(config));
+            var globalSmsOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
             _isCyclicTestsSendToServer.Checked = globalSmsOptions.IsCyclicTestsSendToServer;
             _isEventsSentToServer.Checked = globalSmsOptions.IsEventsSentToServer;
             _isEventsSentToUser.Checked = globalSmsOptions.IsEventsSentToUser;
@@ -1232,7 +1232,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         {
             var groupModel = new GroupExpanderListItemModel
             {
-                Id = (int)eventGroup.Id,
+                Id = eventGroup.Id,
                 Text = eventGroup.Name,
                 IsVisible = true,
                 IsVisibleExpanded = true,
@@ -1249,7 +1249,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         var text = _monitoringHelper.GetMonitoringEventControlName(monitoring, false, out _);
                         var smsEventComboBox = new ComboBoxMonitoringItemModel
                         {
-                            Id = (int)monitoring.DeviceEvent.Id,
+                            Id = monitoring.DeviceEvent.Id,
                             Text = text,
                             ExtraData = monitoring,
                             Parent = groupModel,
@@ -1329,7 +1329,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var observableDevice = _context.TransmitterObservableDevice;
 
             var testPeriodTenMs =
-                ((TransmitterSmsTestMessagePeriod)_memoryMapService.GetParam<TransmitterSmsTestMessagePeriod>(_context.CurrentContext.Config)).Value;
+                _memoryMapService.GetParam<TransmitterSmsTestMessagePeriod>(_context.CurrentContext.Config).Value;
             var testMessageDelay = testPeriodTenMs.TenMilisecondsToSeconds();
 
             var i = 0;
@@ -1595,8 +1595,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // used, converted from seconds to 10 ms units; with no notifications the default is
             // used.
             long delay = SmsNotifications.Count > 0
-                ? (long)SmsNotifications[0].TestMessageDelay.SecondsToTenMiliseconds()
-                : (long)TransmitterSmsTestMessagePeriod.DefaultValue;
+                ? SmsNotifications[0].TestMessageDelay.SecondsToTenMiliseconds()
+                : TransmitterSmsTestMessagePeriod.DefaultValue;
             _memoryMapService.SetParam<TransmitterSmsTestMessagePeriod>(device.Config, delay);
         }
 
@@ -1729,7 +1729,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // off and then reads 0, so limits being turned off are written as 0.
             _memoryMapService.SetParam<TransmitterSmsLimitsCounterReset>(config, (uint)counterReset.MinutesToTenMiliseconds());
 
-            var globalSmsOptions = ((TransmitterGlobalOptions)_memoryMapService.GetParam<TransmitterGlobalOptions>(config));
+            var globalSmsOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
             globalSmsOptions.IsCyclicTestsSendToServer = _isCyclicTestsSendToServer.Checked;
             globalSmsOptions.IsEventsSentToServer = _isEventsSentToServer.Checked;
             globalSmsOptions.IsEventsSentToUser = _isEventsSentToUser.Checked;

@@ -1347,7 +1347,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			{
 				var group = new GroupExpanderListItemModel
 				{
-					Id = (int)monitoringEventGroup.Id,
+					Id = monitoringEventGroup.Id,
 					Text = monitoringEventGroup.Name,
 					Info = monitoringEventGroup.DescriptionForNotifications
 				};
@@ -1466,7 +1466,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 					{
 						var expander = new ComboBoxMonitoringItemModel
 						{
-							Id = (int)subGroup.Id,
+							Id = subGroup.Id,
 							Text = subGroup.Name,
 							ExtraData = deviceEvents,
 							Parent = mainGroup
@@ -1481,7 +1481,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 				{
 					var expander = new GroupExpanderListItemModel
 					{
-						Id = (int) subGroup.Id,
+						Id = subGroup.Id,
 						Text = subGroup.Name,
 						Parent = mainGroup
 					};
@@ -1503,7 +1503,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
 					var comboBox = new ComboBoxMonitoringItemModel
 					{
-						Id = (int) deviceEvent.Id,
+						Id = deviceEvent.Id,
 						Text = monitoringEvent.Name,
 						ExtraData = new List<MonitoringEventBase> {monitoringEvent.DeviceEvent},
 						Parent = mainGroup

@@ -349,7 +349,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var mainGroup = new MonitoringGroupListItemModel()
                 {
-                    Id = (int)monitoringEventGroup.Id,
+                    Id = monitoringEventGroup.Id,
                     Text = monitoringEventGroup.Name,
                     Info = monitoringEventGroup.Description,
                     IsReadOnly = IsReadOnly,
@@ -380,7 +380,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 var newSubGroup = new MonitoringGroupListItemModel()
                 {
-                    Id = (int)monitoringEventSubGroup.Id,
+                    Id = monitoringEventSubGroup.Id,
                     Text = monitoringEventSubGroup.Name,
                     Parent = mainGroup,
                     IsReadOnly = IsReadOnly,
@@ -408,7 +408,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 var checkableList = new CheckableListItemModel()
                 {
-                    Id = (int)monitoringEventModelBase.DeviceEvent.Id,
+                    Id = monitoringEventModelBase.DeviceEvent.Id,
                     Text = monitoringEventModelBase.Name,
                     Parent = mainGroup,
                     ExtraData = monitoringEventModelBase,

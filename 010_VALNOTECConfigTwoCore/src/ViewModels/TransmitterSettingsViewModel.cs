@@ -666,9 +666,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 AccessAndAuthorizationGroup.Items.Clear();
                 AccessAndAuthorizationGroup.Items.Add(_userCode);
             }
-            _serviceCode.Value = ((TransmitterServiceCode) _memoryMapService.GetParam<TransmitterServiceCode>(memoryMap))
+            _serviceCode.Value = _memoryMapService.GetParam<TransmitterServiceCode>(memoryMap)
                 .Value;
-            _intallerCode.Value = ((TransmitterInstallerCode) _memoryMapService.GetParam<TransmitterInstallerCode>(memoryMap))
+            _intallerCode.Value = _memoryMapService.GetParam<TransmitterInstallerCode>(memoryMap)
                 .Value;
             if (Support.NoGsm)
             {
@@ -676,7 +676,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             else
             {
-                _simCard1Pin.Value = ((TransmitterPin1Code) _memoryMapService.GetParam<TransmitterPin1Code>(memoryMap))
+                _simCard1Pin.Value = _memoryMapService.GetParam<TransmitterPin1Code>(memoryMap)
                     .Value;
             }            
             // Installer mode hides the GSM watchdog.
@@ -715,12 +715,12 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (Support.DualSim)
             {
                 _isDualSim.Checked = transmitterGlobalOptions.IsDualSim;
-                _simCard2Pin.Value = ((TransmitterSim2CardPin) _memoryMapService.GetParam<TransmitterSim2CardPin>(memoryMap)).Value;
+                _simCard2Pin.Value = _memoryMapService.GetParam<TransmitterSim2CardPin>(memoryMap).Value;
                 // The stored period is converted to whole hours and truncated by the cast. For
                 // example, if the unit is ten milliseconds, 360000 is one hour. Zero means the
                 // test is off.
                 var tmp = (long) GaltaLio.Utils.Converters.TenMilisecondsToHours(
-                    ((TransmitterTimeOfTestInactiveSimCard) _memoryMapService.GetParam<TransmitterTimeOfTestInactiveSimCard>(memoryMap))
+                    _memoryMapService.GetParam<TransmitterTimeOfTestInactiveSimCard>(memoryMap)
                     .Value);
                 // When the test is off, the slider still shows the parameter's default period, so
                 // turning the test on starts from a valid value in the 1–24 range.
@@ -736,7 +736,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 TransmitterMonitoringCodeSettings transmitterMonitoringCodeSettings = _memoryMapService.GetParam<TransmitterMonitoringCodeSettings>(memoryMap);
                 _useMonitorCode.Checked = transmitterMonitoringCodeSettings.IsMonitoringDataEncrypted;
-                _monitorCode.Value = ((TransmitterMonitoringCode) _memoryMapService.GetParam<TransmitterMonitoringCode>(memoryMap))
+                _monitorCode.Value = _memoryMapService.GetParam<TransmitterMonitoringCode>(memoryMap)
                     .Value;
             }
             else
@@ -747,7 +747,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 TransmitterFirmwareCodeSettings transmitterFirmwareCodeSettings = _memoryMapService.GetParam<TransmitterFirmwareCodeSettings>(memoryMap);
                 _useFirmwareCode.Checked = transmitterFirmwareCodeSettings.IsFirmwarePasswordRequired;
-                _firmwareCode.Value = ((TransmitterFirmwareCode) _memoryMapService.GetParam<TransmitterFirmwareCode>(memoryMap))
+                _firmwareCode.Value = _memoryMapService.GetParam<TransmitterFirmwareCode>(memoryMap)
                     .Value;
             }
             else
@@ -756,7 +756,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             if (Support.UserCode)
             {
-                _userCode.Value = ((TransmitterUserCode) _memoryMapService.GetParam<TransmitterUserCode>(memoryMap)).Value;
+                _userCode.Value = _memoryMapService.GetParam<TransmitterUserCode>(memoryMap).Value;
             }
             else
             {
@@ -767,8 +767,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Converted to seconds so it matches the combo's time elements. LoadValueFrom is given
             // the value as a double.
             var selectedValue = (double) GaltaLio.Utils.Converters.TenMilisecondsToSeconds(
-                ((TransmitterDetectionPowerFailureAfterTime) _memoryMapService
-                    .GetParam<TransmitterDetectionPowerFailureAfterTime>(memoryMap)).Value);
+                _memoryMapService
+                    .GetParam<TransmitterDetectionPowerFailureAfterTime>(memoryMap).Value);
             _reportPowerFailureLongerThan.LoadValueFrom(selectedValue, true);
 
             if (!Support.NoGsm)
@@ -799,7 +799,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 // Any non-zero attempt count shows as checked, so on save a count other than 3 is
                 // normalised to 3.
-                _temporarilyBlockAccess.Checked = ((TransmitterBadCodeAttempts) _memoryMapService.GetParam<TransmitterBadCodeAttempts>(memoryMap)).Value > 0;
+                _temporarilyBlockAccess.Checked = _memoryMapService.GetParam<TransmitterBadCodeAttempts>(memoryMap).Value > 0;
             }
             if (Support.SmartConnect)
             {
@@ -882,7 +882,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var longCode = Support.Grade3 && _useFirmwareCode.Checked && _useMonitorCode.Checked &&
                            _isDefaultsRestoralLock.Checked && checkForDeviceState;
 
-            Func<string, bool> isCodeText = longCode ? (Func<string, bool>) Functions.IsLongCodeText : Functions.IsCodeText;
+            Func<string, bool> isCodeText = longCode ? Functions.IsLongCodeText : Functions.IsCodeText;
             _serviceCode.ValueRegexAction = isCodeText;
             _serviceCode.WrongCodeInfo = longCode ? Resource.WrongCodeLongInfo : Resource.WrongCodeInfo;
             _intallerCode.ValueRegexAction = isCodeText;

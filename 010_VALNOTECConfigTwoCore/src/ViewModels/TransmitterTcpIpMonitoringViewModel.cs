@@ -32,7 +32,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
         }
 
-        public bool IsSecurityVisible => !IsInstallerMode && ((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm;
+        public bool IsSecurityVisible => !IsInstallerMode && _context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm;
         public bool SupportsDualPath => _context.CurrentContext.Properties.Support.DualPath;
 
         bool _isDualPathVisible;
@@ -77,7 +77,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var config = _context.CurrentContext.Config;
             var transmitterGlobalOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
 
-            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
+            if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
             {
                 string value = _memoryMapService.GetParam<TransmitterTcpEncryptionKey>(config).Value;
                 // An empty field stands for the factory key; a stored value equal to DefaultKey is
@@ -179,7 +179,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // their other fields keep their stored values.
             var transmitterGlobalOptions = _memoryMapService.GetParam<TransmitterGlobalOptions>(config);
 
-            if (((IObservableDevice)_context.TransmitterObservableDevice).ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
+            if (_context.TransmitterObservableDevice.ProtocolType == MonitoringStationProtocolType.ValnotecOsm)
             {
                 var key = (EncryptionKeyValue == string.Empty) ? DefaultKey : EncryptionKeyValue;
                 _memoryMapService.SetParam<TransmitterTcpEncryptionKey>(device.Config, key);

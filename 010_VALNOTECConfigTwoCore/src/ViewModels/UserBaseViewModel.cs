@@ -225,7 +225,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     d.User = UserObservable.GetUnassignedUser();
                     // The Resync counter is kept equal to the owning user's id, here the
                     // unassigned user's id, and cast to ushort so the id must fit in 16 bits.
-                    d.WirelessDevice.KeeloqCounter.Resync = (ushort)UserFactory.UnassignedUserId;
+                    d.WirelessDevice.KeeloqCounter.Resync = UserFactory.UnassignedUserId;
                 }
             }
 
@@ -234,22 +234,22 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 if (item is IRemoteController remote)
                 {
                     remote.User = User;
-                    remote.WirelessDevice.KeeloqCounter.Resync = (ushort)User.Id;
+                    remote.WirelessDevice.KeeloqCounter.Resync = User.Id;
                     // The returned item and the matching entry in the device's collection are both
                     // updated; First throws if the dialog returns a remote whose Id is not in
                     // RemoteControllers.
                     var rc = _context.ObservableDevice.RemoteControllers.First(r => r.Id == remote.Id);
                     rc.User = User;
-                    rc.WirelessDevice.KeeloqCounter.Resync = (ushort)User.Id;
+                    rc.WirelessDevice.KeeloqCounter.Resync = User.Id;
                 }
 
                 if (item is ISmartTag smartTag)
                 {
                     smartTag.User = User;
-                    smartTag.WirelessDevice.KeeloqCounter.Resync = (ushort)User.Id;
+                    smartTag.WirelessDevice.KeeloqCounter.Resync = User.Id;
                     var smart = _context.ObservableDevice.SmartTags.First(st => st.Id == smartTag.Id);
                     smart.User = User;
-                    smart.WirelessDevice.KeeloqCounter.Resync = (ushort)User.Id;
+                    smart.WirelessDevice.KeeloqCounter.Resync = User.Id;
                 }
             }
 
@@ -306,7 +306,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var index = ConnectedDevicesViewModels.IndexOf(deviceViewModel);
             // Unassigning keeps the Resync counter in step with the user id, as when assigning.
             deviceViewModel.User = UserFactory.GetUnassignedUser();
-            deviceViewModel.WirelessDevice.KeeloqCounter.Resync = (ushort)UserFactory.UnassignedUserId;
+            deviceViewModel.WirelessDevice.KeeloqCounter.Resync = UserFactory.UnassignedUserId;
             ConnectedDevicesViewModels.Remove(deviceViewModel);
             RemovedItem = true;
             if (ConnectedDevicesViewModels.Count > 0)
@@ -401,7 +401,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Id = e.Id,
                     IsVisible = e.IsVisible,
                     Text = _context.ObservableDevice.Partitions.Single(x => x.Id == e.Id).DisplayName,
-                    Checked = User.Partitions.ContainsKey((int)_context.ObservableDevice.Partitions.Single(x => x.Id == e.Id).Id) ? User.Partitions[(int)_context.ObservableDevice.Partitions.Single(x => x.Id == e.Id).Id] > 0 : User.Category == UserCategoryType.Administrator,
+                    Checked = User.Partitions.ContainsKey(_context.ObservableDevice.Partitions.Single(x => x.Id == e.Id).Id) ? User.Partitions[_context.ObservableDevice.Partitions.Single(x => x.Id == e.Id).Id] > 0 : User.Category == UserCategoryType.Administrator,
                     ExtraData = _context.ObservableDevice.Partitions.Single(x => x.Id == e.Id)
                 }).ToList<ListItemModel>();
                         
@@ -415,9 +415,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     {
                         IsVisible = true,
                         Text = partition.DisplayName,
-                        Id = (int)partition.Id,
-                        Checked = User.Partitions.ContainsKey((int)partition.Id)
-                            ? User.Partitions[(int)partition.Id] > 0
+                        Id = partition.Id,
+                        Checked = User.Partitions.ContainsKey(partition.Id)
+                            ? User.Partitions[partition.Id] > 0
                             : User.Category == UserCategoryType.Administrator,
                         ExtraData = partition
                     });

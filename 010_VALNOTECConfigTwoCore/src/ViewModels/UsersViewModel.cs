@@ -521,7 +521,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // here is not used.
             if (AdminViewModels.Count == 0)
             {
-                var adminCodeLength = ((ByteParam)_memoryMapService.GetParam<CpxUserCodeLength>(_context.CurrentContext.Config)).Value;
+                var adminCodeLength = _memoryMapService.GetParam<CpxUserCodeLength>(_context.CurrentContext.Config).Value;
                 var newAdmin = UserFactory.GetAdministrator(_context.CurrentContext.Counts.Partitions);
                 AddAdministrator(newAdmin);
             }

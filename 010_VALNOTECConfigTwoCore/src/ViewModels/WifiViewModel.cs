@@ -843,7 +843,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // never starts below its minimum of 1.
             _backupNumberOfConnectionAttempts.Value = attemptsBackup.Value == 0
 
-                ? (long)CpxWiFiBackupServerNumberOfConnectionAttempts.Default
+                ? CpxWiFiBackupServerNumberOfConnectionAttempts.Default
 
                 : attemptsBackup.Value;
 

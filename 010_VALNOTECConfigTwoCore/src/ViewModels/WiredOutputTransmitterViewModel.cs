@@ -193,7 +193,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var inputState = (ActiveOutputByInputStates)input.SelectedItemObservable;
                 // Combo boxes whose ExtraData is no longer an input get -1 and are skipped, so
                 // their slot keeps the default 0.
-                int inputId = (input as ListItemModel).ExtraData is IInput i ? i.Id : -1;
+                int inputId = input.ExtraData is IInput i ? i.Id : -1;
                 if (inputId != -1)
                 {
                     if (inputsActiveOutputStates.ContainsKey(inputId))
@@ -229,7 +229,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             return;
                         }
-                        if ((sender as ListItemModel).ExtraData is IInput input)
+                        if (sender.ExtraData is IInput input)
                         {
                             var inputState = (ActiveOutputByInputStates)((sender as ComboBoxListItemModel).SelectedItemObservable);
                             Output.ActiveOutputByInputStates[input.Id] = inputState;
@@ -331,7 +331,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 outputsReactionTimes.Values.Add(0);
             }
-            outputsReactionTimes.Values[(int)Output.Id] = Output.ReactionTime;
+            outputsReactionTimes.Values[Output.Id] = Output.ReactionTime;
             _memoryMapService.SetDtaParam(config, outputsReactionTimes);
             // Phone numbers are rebuilt from the UI each time. When the option is unchecked, an
             // empty list is written so stale numbers are not kept.
@@ -348,19 +348,19 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // with GSM keep them in slot 1. Only the slot in use is written back below.
             if (Support.NoGsm)
             {
-                transmitterWatchdogOptionsWifiData.SetActivateOutput((int)Output.Id, Output.ActivateWhenWifiDataWatchdog);
-                transmitterWatchdogOptionsWifiData.SetImmediatelyActivateOutput((int)Output.Id, Output.ActivateWhenNoConnectionToServer);
+                transmitterWatchdogOptionsWifiData.SetActivateOutput(Output.Id, Output.ActivateWhenWifiDataWatchdog);
+                transmitterWatchdogOptionsWifiData.SetImmediatelyActivateOutput(Output.Id, Output.ActivateWhenNoConnectionToServer);
             }
             else
             {
-                transmitterWatchdogOptionsMobileData.SetActivateOutput((int)Output.Id, Output.ActivateWhenMobileDataWatchdog);
-                transmitterWatchdogOptionsMobileData.SetImmediatelyActivateOutput((int)Output.Id, Output.ActivateWhenNoConnectionToServer);
+                transmitterWatchdogOptionsMobileData.SetActivateOutput(Output.Id, Output.ActivateWhenMobileDataWatchdog);
+                transmitterWatchdogOptionsMobileData.SetImmediatelyActivateOutput(Output.Id, Output.ActivateWhenNoConnectionToServer);
             }
-            transmitterWatchdogOptionsWifi.SetActivateOutput((int)Output.Id, Output.ActivateWhenEthernetWatchdog);
-            transmitterWatchdogOptionsMobileNetwork.SetActivateOutput((int)Output.Id, Output.ActivateWhenMobileNetworkWatchdog);
+            transmitterWatchdogOptionsWifi.SetActivateOutput(Output.Id, Output.ActivateWhenEthernetWatchdog);
+            transmitterWatchdogOptionsMobileNetwork.SetActivateOutput(Output.Id, Output.ActivateWhenMobileNetworkWatchdog);
             // Slot 0's "immediately activate" bit holds no-Wi-Fi-signal on devices without GSM and
             // no-GSM-signal on devices with it, so one bit serves both signal-loss options.
-            transmitterWatchdogOptionsMobileNetwork.SetImmediatelyActivateOutput((int)Output.Id, Support.NoGsm
+            transmitterWatchdogOptionsMobileNetwork.SetImmediatelyActivateOutput(Output.Id, Support.NoGsm
                 ? Output.ActivateWhenNoWifiSignal
                 : Output.ActivateWhenNoGsmSignal);
             _memoryMapService.SetParam(config, transmitterWatchdogOptionsWifi);
@@ -406,15 +406,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // other state clears it, so each pass only changes this input's bit and keeps the
                 // rest of the stored value.
                 var active = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.WhenNetworkAvailable || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Always
-                    ? activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] | bitField << position
-                    : activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] & ~(bitField << position);
+                    ? activationOutputByInputAndNetworkAvailable.Values[Output.Id] | bitField << position
+                    : activationOutputByInputAndNetworkAvailable.Values[Output.Id] & ~(bitField << position);
                 // Notactive and Both set the bit in the "network not available" mask. Both
                 // therefore sets the same bit in both masks, and 0 clears it in both.
                 var notActive = Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.WhenNoNetwork || Output.ActiveOutputByInputStates[i] == ActiveOutputByInputStates.Always
-                    ? activationOutputByInputAndNetworkNotAvailable.Values[(int)Output.Id] | bitField << position
-                    : activationOutputByInputAndNetworkNotAvailable.Values[(int)Output.Id] & ~(bitField << position);
-                activationOutputByInputAndNetworkAvailable.Values[(int)Output.Id] = (uint)active;
-                activationOutputByInputAndNetworkNotAvailable.Values[(int)Output.Id] = (uint)notActive;
+                    ? activationOutputByInputAndNetworkNotAvailable.Values[Output.Id] | bitField << position
+                    : activationOutputByInputAndNetworkNotAvailable.Values[Output.Id] & ~(bitField << position);
+                activationOutputByInputAndNetworkAvailable.Values[Output.Id] = (uint)active;
+                activationOutputByInputAndNetworkNotAvailable.Values[Output.Id] = (uint)notActive;
             }
             _memoryMapService.SetDtaParam(config, activationOutputByInputAndNetworkAvailable);
             _memoryMapService.SetDtaParam(config, activationOutputByInputAndNetworkNotAvailable);
@@ -451,7 +451,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             outputsAdvancedControls[index].Outputs.Add(0);
                         }
-                        outputsAdvancedControls[index].Outputs[(int)Output.Id] = (AdvancedOutputControlAction)comboboxItem.SelectedItem;
+                        outputsAdvancedControls[index].Outputs[Output.Id] = (AdvancedOutputControlAction)comboboxItem.SelectedItem;
                     }
                     else
                     {
@@ -465,7 +465,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                         {
                             newControl.Outputs.Add(0);
                         }
-                        newControl.Outputs[(int)Output.Id] = (AdvancedOutputControlAction)comboboxItem.SelectedItem;
+                        newControl.Outputs[Output.Id] = (AdvancedOutputControlAction)comboboxItem.SelectedItem;
                         outputsAdvancedControls.Add(newControl);
                     }
                 }
@@ -582,7 +582,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _isWhenIncomingCallDetectedFromNumber.Items = new List<ListItemModel>(_incomingPhoneNumbers);
             _isWhenIncomingCallDetectedFromNumber.Checked = Output.IsActivePhoneNumber;
             // The option counts as checked when any input has a non-zero state.
-            _isDepententOnStateTransitions.Checked = output.ActiveOutputByInputStates.Any(e => (int)e != 0);
+            _isDepententOnStateTransitions.Checked = output.ActiveOutputByInputStates.Any(e => e != 0);
             if (_isDepententOnStateTransitions.Checked)
             {
                 for (int i = 0; i < output.ActiveOutputByInputStates.Count; i++)
@@ -639,9 +639,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     var index = events.IndexOf(deviceEvent);
                     // NoAction is used when the event is not in the device list, has no control
                     // entry, or that entry has no slot for this output.
-                    var monitoringEnum = deviceEvent == null || index >= outputsAdvancedControl.Count || (int)Output.Id >= outputsAdvancedControl[index].Outputs.Count
+                    var monitoringEnum = deviceEvent == null || index >= outputsAdvancedControl.Count || Output.Id >= outputsAdvancedControl[index].Outputs.Count
                         ? AdvancedOutputControlAction.DoNothing
-                        : (AdvancedOutputControlAction)outputsAdvancedControl[index].Outputs[(int)Output.Id];
+                        : outputsAdvancedControl[index].Outputs[Output.Id];
                     var eventName = _monitoringHelper.GetMonitoringEventControlName(monitoringEvent, false, out var visible);
                     var comboBox = new ComboBoxListItemModel
                     {

@@ -601,7 +601,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // output's bit is changed, and the table is marked enabled.
                 EmergencyButtonParam emergencyParam = _memoryMapService.GetParam<CpxEmergencyButtonFire>(device.Config);
                 emergencyParam.IsEnabled = true;
-                emergencyParam.SetButton((int)id, _isEmergencyButtonFire.Checked);
+                emergencyParam.SetButton(id, _isEmergencyButtonFire.Checked);
                 _memoryMapService.SetParam(device.Config, emergencyParam);
                 Output.IsEmergencyButtonFire = _isEmergencyButtonFire.Checked;
                 if (_isEmergencyButtonFire.Checked)
@@ -611,7 +611,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 emergencyParam = _memoryMapService.GetParam<CpxEmergencyButtonHelp>(device.Config);
                 emergencyParam.IsEnabled = true;
-                emergencyParam.SetButton((int)id, _isEmergencyButtonHelp.Checked);
+                emergencyParam.SetButton(id, _isEmergencyButtonHelp.Checked);
                 _memoryMapService.SetParam(device.Config, emergencyParam);
                 Output.IsEmergencyButtonHelp = _isEmergencyButtonHelp.Checked;
                 if (_isEmergencyButtonHelp.Checked)
@@ -621,7 +621,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                 emergencyParam = _memoryMapService.GetParam<CpxEmergencyButtonPanic>(device.Config);
                 emergencyParam.IsEnabled = true;
-                emergencyParam.SetButton((int)id, _isEmergencyButtonPanic.Checked);
+                emergencyParam.SetButton(id, _isEmergencyButtonPanic.Checked);
                 _memoryMapService.SetParam(device.Config, emergencyParam);
                 Output.IsEmergencyButtonPanic = _isEmergencyButtonPanic.Checked;
                 if (_isEmergencyButtonPanic.Checked)
@@ -633,7 +633,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     emergencyParam = _memoryMapService.GetParam<CpxEmergencyButtonSilentAlarm>(device.Config);
                     emergencyParam.IsEnabled = true;
-                    emergencyParam.SetButton((int)id, _isEmergencyButtonSilentAlarm.Checked);
+                    emergencyParam.SetButton(id, _isEmergencyButtonSilentAlarm.Checked);
                     _memoryMapService.SetParam(device.Config, emergencyParam);
                     Output.IsEmergencyButtonSilentAlarm = _isEmergencyButtonSilentAlarm.Checked;
                     if (_isEmergencyButtonSilentAlarm.Checked)

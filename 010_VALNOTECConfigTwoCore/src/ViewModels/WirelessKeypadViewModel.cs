@@ -94,7 +94,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         }
 
 
-        public uint OrderKey => (uint)Input.WirelessDevice.Number;
+        public uint OrderKey => Input.WirelessDevice.Number;
         public event Action Reorder;
         public ModelGroup Group { get; set; }
         public void Search(BaseViewModel sender, SearchMessage message, SearchedElementsGroup searchedElementGroup)

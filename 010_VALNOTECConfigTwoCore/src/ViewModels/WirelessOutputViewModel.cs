@@ -581,7 +581,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             Output.AddOrUpdateSection(new SectionValue(SectionType.SerialNumber, 
                 Functions.WirelessDeviceSerialNumberToString(Output.WirelessDevice.SerialNumber, true)));
 
-            Output.AddOrUpdateSection(new SectionValue(SectionType.LineOut, 1, context.WirelessOutputIdToNumber((int)Output.Id)));
+            Output.AddOrUpdateSection(new SectionValue(SectionType.LineOut, 1, context.WirelessOutputIdToNumber(Output.Id)));
 
             // A supervision section is written only when a sync counter is set.
             if (Output.WirelessDevice.KeeloqCounter.Sync != 0)
@@ -636,7 +636,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             else
             {
                 // Without zones the device number mirrors the output id.
-                Output.WirelessDevice.Number = (ushort)outputId;
+                Output.WirelessDevice.Number = outputId;
             }
 
             if (Support.EmergencyButtons)
@@ -703,7 +703,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             for (short i = 0; i < device.Counts.Partitions; i++)
             {
                 var partChk = Output.Partitions.ContainsKey(i) && Output.Partitions[i];
-                pPartition.SetPartition((int)i, partChk);
+                pPartition.SetPartition(i, partChk);
             }
 
             _memoryMapService.SetParam(device.Config, pPartition);
@@ -721,7 +721,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 for (short i = 0; i < device.Counts.Partitions; i++)
                 {
                     var partChk = Output.Partitions.ContainsKey(i) && Output.Partitions[i];
-                    pPartitionZ.SetPartition((int)i, partChk);
+                    pPartitionZ.SetPartition(i, partChk);
                 }
 
                 // The zone that backs the siren is always marked enabled when its partitions are

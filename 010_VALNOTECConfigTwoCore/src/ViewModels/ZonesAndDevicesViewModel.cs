@@ -633,7 +633,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
                     if (newZoneOrDevice is NewWirelessInput newWirelessInput)
                     {
-                        wirelessDevice.Number = (uint) newWirelessInput.ZoneNumber;
+                        wirelessDevice.Number = newWirelessInput.ZoneNumber;
                         if (_wirelessDeviceService.IsKeypad(wirelessDevice))
                         {
                             var keypadInput = newZoneOrDevice as NewWirelessKeypad;
@@ -680,7 +680,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     }
                     else if (newZoneOrDevice is NewWirelessOutput newWirelessOutput)
                     {
-                        wirelessDevice.Number = (uint)newWirelessOutput.ZoneNumber;
+                        wirelessDevice.Number = newWirelessOutput.ZoneNumber;
                         var wirelessOutput = OutputFactory.GetWirelessOutput(wirelessDevice);
                         wirelessOutput.Name = newWirelessOutput.Name;
                         wirelessOutput.Id = newWirelessOutput.OutputNumber;
@@ -691,7 +691,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     }
                     else if (newZoneOrDevice is NewWirelessSmartTag newWirelessSmartTag)
                     {
-                        wirelessDevice.Number = (uint) newWirelessSmartTag.ZoneNumber;
+                        wirelessDevice.Number = newWirelessSmartTag.ZoneNumber;
                         var smartTag = SmartTagFactory.GetSmartTag(wirelessDevice);
                         smartTag.User = newWirelessSmartTag.User;
                         var smartTagObservable = SmartTagObservableFactory.GetSmartTagObservable(_context.ObservableDevice.Users, smartTag);
@@ -701,7 +701,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     }
                     else if (newZoneOrDevice is NewWirelessRemoteController newWirelessRemoteController)
                     {
-                        wirelessDevice.Number = (uint) newWirelessRemoteController.ZoneNumber;
+                        wirelessDevice.Number = newWirelessRemoteController.ZoneNumber;
                         var deviceType = _context.ObservableDevice.Type;
                         var remoteController = RemoteControllerFactory.GetRemoteController(wirelessDevice, deviceType);
                         remoteController.User = newWirelessRemoteController.User;
@@ -914,7 +914,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 wirelessDevice.Number = _inputService.GetAvailableWirelessLineId();
                 var cpxWirelessOutput = OutputFactory.GetWirelessOutput(wirelessDevice);
                 var lineNumber = _wirelessDeviceService.GetOutputFirstEmptyLineNumber();
-                cpxWirelessOutput.Id = (ushort)lineNumber;
+                cpxWirelessOutput.Id = lineNumber;
                 var cpxWirelessOutputObservable = new CpxWirelessOutputObservable(_context.CurrentContext, cpxWirelessOutput);
                 AddInitializableElement<WirelessOutputViewModel, CpxWirelessOutputObservable>(cpxWirelessOutputObservable, true);
             }

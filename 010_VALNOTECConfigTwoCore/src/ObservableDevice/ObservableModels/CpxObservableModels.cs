@@ -98,7 +98,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
     {
       Id = partition.Id;
       // Read through IPartition, which is the interface the name is taken from.
-      Name = ((IPartition) partition).Name.StringClone();
+      Name = partition.Name.StringClone();
       IsDefault = partition.IsDefault;
       TimeForExit = partition.TimeForExit;
       AlarmTime = partition.AlarmTime;
@@ -245,8 +245,8 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
       : this()
     {
       Id = input.Id;
-      Name = ((IInput)input).Name.StringClone();
-      Mode = ((IInput)input).Mode;
+      Name = input.Name.StringClone();
+      Mode = input.Mode;
       ResponseType = input.ResponseType;
       IsInterlocking = input.IsInterlocking;
       InterlockingDisruptions = input.InterlockingDisruptions;

@@ -31,7 +31,7 @@ namespace VALNOTEC.Config.Two.Core.ObservableDevice.ObservableModels
 		#endregion
 
 		public SmartDeviceDoorWindowObservable(SmartDeviceDoorWindow device)
-	: base(device as ISmartDevice)
+	: base(device)
 		{
 			BasicState = device.BasicState;
 			AlarmState = device.AlarmState;
