@@ -602,9 +602,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			// The watchdog options are read with index 2, and the watchdog params are built from
 			// the current controls before being written back.
-			var options2 = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
+			var watchdogOptions = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
 			var watchdog = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(
-				WatchdogType.Ethernet, options2, _isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice);
+				WatchdogType.Ethernet, watchdogOptions, _isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice);
 			_memoryMapService.SetParam(config, watchdog);
 			// Options are written last, so the primary-first flag changed above is stored along
 			// with the rest.

@@ -246,11 +246,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _primaryServerAddress.Value = _memoryMapService.GetParam<CpxEthernetPrimaryServerAddress>(config).Value;
             // The stored port is passed through long.TryParse so a non-numeric stored value
             // becomes an empty field, and a value like "080" is shown as "80".
-            _primaryServerPortNumber.Value = long.TryParse(_memoryMapService.GetParam<CpxEthernetPrimaryServerPortNumber>(config).Value, out long evalBuffPrim_port) ? evalBuffPrim_port.ToString() : string.Empty;
+            _primaryServerPortNumber.Value = long.TryParse(_memoryMapService.GetParam<CpxEthernetPrimaryServerPortNumber>(config).Value, out long primaryPortNumber) ? primaryPortNumber.ToString() : string.Empty;
 
             var bcpAddr = _memoryMapService.GetParam<CpxEthernetBackupServerAddress>(config).Value.Trim();
             _backupServerAddress.Value = bcpAddr;
-            _backupServerPortNumber.Value = long.TryParse(_memoryMapService.GetParam<CpxEthernetBackupServerPortNumber>(config).Value, out long evalBuffBcp_port) ? evalBuffBcp_port.ToString() : string.Empty;
+            _backupServerPortNumber.Value = long.TryParse(_memoryMapService.GetParam<CpxEthernetBackupServerPortNumber>(config).Value, out long backupPortNumber) ? backupPortNumber.ToString() : string.Empty;
             // The backup server counts as enabled only when a non-blank address is stored; the
             // address is trimmed first, so an address of only spaces leaves the group unchecked.
             _backupServerGroup.Checked = !string.IsNullOrEmpty(bcpAddr);

@@ -1283,8 +1283,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             logSb.Append(RtfBase + "Created with VALNOTEC Config}");
 
-            var myString = logSb.ToString();
-            var logBytes = System.Text.Encoding.Default.GetBytes(myString);
+            var logText = logSb.ToString();
+            var logBytes = System.Text.Encoding.Default.GetBytes(logText);
 
             return logBytes;
         }

@@ -850,11 +850,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			var config = _context.CurrentContext.Config;
 			IsInstallerMode = _context.CurrentContext.AuthorizationType == AuthorizationType.Installer;
 
-			var commonPodam = _memoryMapService.GetParam<CpxSmsLimitsMaxQuantity>(config);
+			var maxQuantityParam = _memoryMapService.GetParam<CpxSmsLimitsMaxQuantity>(config);
 			// A stored 0 is treated as unset and shown as the default maximum.
-			_maxQuantity.Value = commonPodam.Value == 0
+			_maxQuantity.Value = maxQuantityParam.Value == 0
 				? CpxSmsLimitsMaxQuantity.Default
-				: commonPodam.Value;
+				: maxQuantityParam.Value;
 
 			var counterResetValue = Converters.TenMilisecondsToMinutes(_memoryMapService.GetParam<CpxSmsLimitsCounterReset>(config).Value);
 

@@ -192,15 +192,15 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public async void AddDeviceCommand()
         {
-            var waillingDevices = _context.ObservableDevice.RemoteControllers.Where(rc =>
+            var availableRemoteControllers = _context.ObservableDevice.RemoteControllers.Where(rc =>
                     rc.User.Equals(User) || rc.User.Equals(UserFactory.GetUnassignedUser()))
                 .OrderBy(rc => rc.WirelessDevice.Number).Cast<object>();
 
-            var waillingSmartTags = _context.ObservableDevice.SmartTags.Where(st =>
+            var availableSmartTags = _context.ObservableDevice.SmartTags.Where(st =>
                     st.User.Equals(User) || st.User.Equals(UserFactory.GetUnassignedUser()))
                 .OrderBy(s => s.WirelessDevice.Number).Cast<object>();
 
-            IEnumerable<object> allAvialableDevices = waillingSmartTags.Concat(waillingDevices);
+            IEnumerable<object> allAvialableDevices = availableSmartTags.Concat(availableRemoteControllers);
 
             if (!allAvialableDevices.Any())
             {
@@ -266,8 +266,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             
             if (modelsCollection.Length > 0)
             {
-                var des = Mvx.IoCProvider.IoCConstruct<RemoveItemsDialogViewModel>();
-                var dialogResult = await _navigationService.Navigate<int, bool>(des, modelsCollection.Length);
+                var removeDialog = Mvx.IoCProvider.IoCConstruct<RemoveItemsDialogViewModel>();
+                var dialogResult = await _navigationService.Navigate<int, bool>(removeDialog, modelsCollection.Length);
 
                 if (!dialogResult)
                     return;

@@ -343,33 +343,33 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 id -= device.Counts.WiredInputs;
             }
-            var ovrt = device.Config;
+            var config = device.Config;
 
             var sensitivityParam =
-              _memoryMapService.GetDtaParam<TransmitterInputsSensitivity>(ovrt);
+              _memoryMapService.GetDtaParam<TransmitterInputsSensitivity>(config);
             // Sensitivity is held in the view as milliseconds and stored on the device in 10 ms
             // units, so 250 ms is written as 25.
             var sensitivityValue = _sensitivity.SelectedValueInCustomValueType.Value;
             sensitivityParam.Values[id] = (uint)Converters.MilisecondsToTenMiliseconds(sensitivityValue);
-            _memoryMapService.SetDtaParam(ovrt, sensitivityParam);
+            _memoryMapService.SetDtaParam(config, sensitivityParam);
 
             var interlockingPeriodParam =
-              _memoryMapService.GetDtaParam<TransmitterWiredInputInterlockingPeriod>(ovrt);
+              _memoryMapService.GetDtaParam<TransmitterWiredInputInterlockingPeriod>(config);
             interlockingPeriodParam.Values[id] = (uint)Converters
                 .MinutesToTenMiliseconds(_interlockingDuration.SelectedValueInCustomValueType.Value);
-            _memoryMapService.SetDtaParam(ovrt, interlockingPeriodParam);
+            _memoryMapService.SetDtaParam(config, interlockingPeriodParam);
 
             var interlockingViolationsParam =
-                _memoryMapService.GetDtaParam<TransmitterWiredInputInterlockingViolations>(ovrt);
+                _memoryMapService.GetDtaParam<TransmitterWiredInputInterlockingViolations>(config);
             // When interlocking is off, the violation count is written as 0 whatever the slider
             // shows. The same rule is applied when the slider changes.
             interlockingViolationsParam.Values[id] =
                 _isInterlocking.Checked ? (uint)_interlockingDisruptionsSlider.Value : 0;
-            _memoryMapService.SetDtaParam(ovrt, interlockingViolationsParam);
+            _memoryMapService.SetDtaParam(config, interlockingViolationsParam);
 
-            var noInput = _memoryMapService.GetParam<TransmitterNOInput>(ovrt);
-            var eolInput = _memoryMapService.GetParam<TransmitterEOLInput>(ovrt);
-            var deolInput = _memoryMapService.GetParam<TransmitterDEOLInput>(ovrt);
+            var noInput = _memoryMapService.GetParam<TransmitterNOInput>(config);
+            var eolInput = _memoryMapService.GetParam<TransmitterEOLInput>(config);
+            var deolInput = _memoryMapService.GetParam<TransmitterDEOLInput>(config);
 
             // The circuit mode is stored as three separate bit flags rather than one value.
             // BistableImpulseP sets all three flags, Pir sets NO and EOL, and Bistable sets only
@@ -392,14 +392,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The three flag parameters are written back only after all of them are set, so a mode
             // change updates them together.
-            _memoryMapService.SetParam(ovrt, noInput);
-            _memoryMapService.SetParam(ovrt, eolInput);
-            _memoryMapService.SetParam(ovrt, deolInput);
+            _memoryMapService.SetParam(config, noInput);
+            _memoryMapService.SetParam(config, eolInput);
+            _memoryMapService.SetParam(config, deolInput);
 
             var inputDelayedParam =
-              _memoryMapService.GetParam<TransmitterInputDelayed>(ovrt);
+              _memoryMapService.GetParam<TransmitterInputDelayed>(config);
             var inputLockedParam =
-              _memoryMapService.GetParam<TransmitterInputLock>(ovrt);
+              _memoryMapService.GetParam<TransmitterInputLock>(config);
 
             // If nothing is selected, the nullable comparison is false and the delayed flag is
             // cleared.
@@ -411,8 +411,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             inputLockedParam.Set(id,
                 Input.IsLocked);
 
-            _memoryMapService.SetParam(ovrt, inputDelayedParam);
-            _memoryMapService.SetParam(ovrt, inputLockedParam);
+            _memoryMapService.SetParam(config, inputDelayedParam);
+            _memoryMapService.SetParam(config, inputLockedParam);
 
         }
 

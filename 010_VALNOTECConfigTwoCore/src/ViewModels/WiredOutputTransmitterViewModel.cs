@@ -340,7 +340,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 : new List<string>();
             // Watchdog slots are fetched by index. Slot 2 holds the Ethernet flag, 1 mobile data,
             // 0 mobile network and 3 Wi-Fi data, as the setters below show.
-            var transmitterWatchdogOptionsWifi = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
+            var transmitterWatchdogOptionsEthernet = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
             var transmitterWatchdogOptionsMobileData = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 1);
             var transmitterWatchdogOptionsMobileNetwork = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 0);
             var transmitterWatchdogOptionsWifiData = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 3);
@@ -356,14 +356,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 transmitterWatchdogOptionsMobileData.SetActivateOutput(Output.Id, Output.ActivateWhenMobileDataWatchdog);
                 transmitterWatchdogOptionsMobileData.SetImmediatelyActivateOutput(Output.Id, Output.ActivateWhenNoConnectionToServer);
             }
-            transmitterWatchdogOptionsWifi.SetActivateOutput(Output.Id, Output.ActivateWhenEthernetWatchdog);
+            transmitterWatchdogOptionsEthernet.SetActivateOutput(Output.Id, Output.ActivateWhenEthernetWatchdog);
             transmitterWatchdogOptionsMobileNetwork.SetActivateOutput(Output.Id, Output.ActivateWhenMobileNetworkWatchdog);
             // Slot 0's "immediately activate" bit holds no-Wi-Fi-signal on devices without GSM and
             // no-GSM-signal on devices with it, so one bit serves both signal-loss options.
             transmitterWatchdogOptionsMobileNetwork.SetImmediatelyActivateOutput(Output.Id, Support.NoGsm
                 ? Output.ActivateWhenNoWifiSignal
                 : Output.ActivateWhenNoGsmSignal);
-            _memoryMapService.SetParam(config, transmitterWatchdogOptionsWifi);
+            _memoryMapService.SetParam(config, transmitterWatchdogOptionsEthernet);
             _memoryMapService.SetParam(config, Support.NoGsm ? transmitterWatchdogOptionsWifiData : transmitterWatchdogOptionsMobileData);
             _memoryMapService.SetParam(config, transmitterWatchdogOptionsMobileNetwork);
             UpdateContextActivateWhenNetwork(config);
