@@ -602,7 +602,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			// The watchdog options are read with index 2, and the watchdog params are built from
 			// the current controls before being written back.
-			var watchdogOptions = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, 2);
+			var watchdogOptions = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(config, (int)WatchdogType.Ethernet);
 			var watchdog = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(
 				WatchdogType.Ethernet, watchdogOptions, _isWatchdog, _ethernetReactAfterInactivityTime, _resetDevice);
 			_memoryMapService.SetParam(config, watchdog);

@@ -1007,7 +1007,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // saved from its controls here.
             if (!Support.NoGsm)
             {
-                TransmitterWatchdogOptionsParam currentParam = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(memoryMap, 0);
+                TransmitterWatchdogOptionsParam currentParam = _memoryMapService.GetParam<TransmitterWatchdogOptionsParam>(memoryMap, (int)WatchdogType.Gsm);
                 WatchdogSettingsParam<TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam> newParam = WatchdogAssistant.SetWatchdogParams<TransmitterWatchdogSettingsParam, TransmitterWatchdogTimeoutParam, TransmitterWatchdogOptionsParam>(WatchdogType.Gsm, currentParam, _isGsmWatchdog, _gsmReactAfterInactivityTime, _gsmResetDevice);
                 _memoryMapService.SetParam(memoryMap, newParam);
             }
