@@ -1284,9 +1284,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             logSb.Append(RtfBase + "Created with VALNOTEC Config}");
 
             var logText = logSb.ToString();
-            var logBytes = System.Text.Encoding.Default.GetBytes(logText);
-
-            return logBytes;
+            return System.Text.Encoding.Default.GetBytes(logText);
         }
 
         /// <summary>

@@ -291,8 +291,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 		{
 			// Id is zero-based, but the title shows it one-based. For example, Id 2 gives line
 			// "3".
-			var result = Resource.LineNameTemplate.Replace("{0}", $"{Id + 1}");
-			return result;
+			return Resource.LineNameTemplate.Replace("{0}", $"{Id + 1}");
 		}
 
 		private void UpdateLineNumber()
