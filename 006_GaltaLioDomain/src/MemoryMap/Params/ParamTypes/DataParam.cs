@@ -26,56 +26,56 @@ namespace GaltaLio.Domain.MemoryMap.Params.ParamTypes
             get { return (Value & EnableAllMask) != 0; }
             // Clearing keeps only the low 24 bits, which are the time, so all eight flags go off
             // at once.
-            set { Value = value ? Value | EnableAllMask : Value & (16777215); }
+            set { Value = value ? Value | EnableAllMask : Value & ~EnableAllMask; }
         }
 
         public bool IsEnable
         {
             get { return (Value & EnableMask) != 0; }
-            // Each clearing constant is the complement of its mask. Here it clears bit 31.
-            set { Value = value ? Value | EnableMask : Value & (2147483647); }
+            // Each flag clears with the complement of its mask. Here it clears bit 31.
+            set { Value = value ? Value | EnableMask : Value & ~EnableMask; }
         }
 
         public bool IsEnableInSunday
         {
             get { return (Value & EnableInSundayMask) != 0; }
-            set { Value = value ? Value | EnableInSundayMask : Value & (3221225471); }
+            set { Value = value ? Value | EnableInSundayMask : Value & ~EnableInSundayMask; }
         }
 
         public bool IsEnableInSaturday
         {
             get { return (Value & EnableInSaturdayMask) != 0; }
-            set { Value = value ? Value | EnableInSaturdayMask : Value & (3758096383); }
+            set { Value = value ? Value | EnableInSaturdayMask : Value & ~EnableInSaturdayMask; }
         }
 
         public bool IsEnableInFriday
         {
             get { return (Value & EnableInFirdayMask) != 0; }
-            set { Value = value ? Value | EnableInFirdayMask : Value & (4026531839); }
+            set { Value = value ? Value | EnableInFirdayMask : Value & ~EnableInFirdayMask; }
         }
 
         public bool IsEnableInThursday
         {
             get { return (Value & EnableInThursdayMask) != 0; }
-            set { Value = value ? Value | EnableInThursdayMask : Value & (4160749567); }
+            set { Value = value ? Value | EnableInThursdayMask : Value & ~EnableInThursdayMask; }
         }
 
         public bool IsEnableInWensday
         {
             get { return (Value & EnableInWensdayMask) != 0; }
-            set { Value = value ? Value | EnableInWensdayMask : Value & (4227858431); }
+            set { Value = value ? Value | EnableInWensdayMask : Value & ~EnableInWensdayMask; }
         }
 
         public bool IsEnableInTuesday
         {
             get { return (Value & EnableInTuesdayMask) != 0; }
-            set { Value = value ? Value | EnableInTuesdayMask : Value & (4261412863); }
+            set { Value = value ? Value | EnableInTuesdayMask : Value & ~EnableInTuesdayMask; }
         }
 
         public bool IsEnableInMonday
         {
             get { return (Value & EnableInMondayMask) != 0; }
-            set { Value = value ? Value | EnableInMondayMask : Value & (4278190079); }
+            set { Value = value ? Value | EnableInMondayMask : Value & ~EnableInMondayMask; }
         }
 
         public TimeSpan Time
