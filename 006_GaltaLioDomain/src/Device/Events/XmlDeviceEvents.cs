@@ -261,9 +261,6 @@ namespace GaltaLio.Domain.Device.Events
                     for (int i = 0; i < eventTypes.Count; i++)
                     {
                         var eventType = eventTypes[i];
-                        // Same reference as eventType, so the changes below alter the loaded entry
-                        // itself.
-                        var eventType2 = eventType;
 
                         var use = true;
 
@@ -322,19 +319,19 @@ namespace GaltaLio.Domain.Device.Events
                                     EventsLists[iList].EventTypes[i].EventCount = eventDetails.EventDetails.Count;
                                 }
 
-                                eventType2.EventDetails = eventDetails.EventDetails;
+                                eventType.EventDetails = eventDetails.EventDetails;
                             }
                         }
 
                         // A valid CapsCount replaces any count from the XML with the device's own
                         // capacity, e.g. wired inputs.
                         if (Enum.IsDefined(typeof(CapsSelect), eventType.CapsCount))
-                            eventType2.EventCount = GetCaps(eventType.CapsCount, device.Counts);
+                            eventType.EventCount = GetCaps(eventType.CapsCount, device.Counts);
 
                         // A count is never left at zero, so every kept type yields at least one
                         // event.
-                        if (eventType2.EventCount == 0)
-                            eventType2.EventCount = 1;
+                        if (eventType.EventCount == 0)
+                            eventType.EventCount = 1;
 
                         var extraDataSchemeName = "";
                         if (!string.IsNullOrEmpty(EventsLists[iList].ExtraData))
@@ -375,21 +372,21 @@ namespace GaltaLio.Domain.Device.Events
                                             extra.EventDetails = extraData.EventDetails;
                                     }
 
-                                    eventType2.ExtraDataScheme.Name = extraDataSchemeRaw.Name;
-                                    eventType2.ExtraDataScheme.Pattern = extraDataSchemeRaw.Pattern;
-                                    eventType2.ExtraDataScheme.Join = extraDataSchemeRaw.Join;
+                                    eventType.ExtraDataScheme.Name = extraDataSchemeRaw.Name;
+                                    eventType.ExtraDataScheme.Pattern = extraDataSchemeRaw.Pattern;
+                                    eventType.ExtraDataScheme.Join = extraDataSchemeRaw.Join;
                                     // The scheme's entries are appended to whatever the event type
                                     // already held.
-                                    eventType2.ExtraDataScheme.ExtraDataList.Add(extra);
+                                    eventType.ExtraDataScheme.ExtraDataList.Add(extra);
                                 }
                             }
                             else
-                                eventType2.ExtraData = null;
+                                eventType.ExtraData = null;
                         }
                         else
-                            eventType2.ExtraData = null;
+                            eventType.ExtraData = null;
 
-                        eventTypes2.Add(eventType2);
+                        eventTypes2.Add(eventType);
                     }
 
                     // Replaces the list with only the event types kept for this device.
