@@ -70,8 +70,8 @@ namespace GaltaLio.Domain.Users
             writer.Write(_name);
 
             // Add trailing padding
-            var dummy = NameSize - Encoding.UTF8.GetByteCount(_name);
-            writer.Write(new byte[dummy]);
+            var paddingLength = NameSize - Encoding.UTF8.GetByteCount(_name);
+            writer.Write(new byte[paddingLength]);
          }
       }
 
