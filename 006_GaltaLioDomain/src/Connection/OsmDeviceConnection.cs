@@ -91,19 +91,19 @@ namespace GaltaLio.Domain.Connection
         /// Copy constructor that copies every property. A null source throws
         /// NullReferenceException.
         /// </summary>
-        public OsmDeviceConnection(OsmDeviceConnection g)
+        public OsmDeviceConnection(OsmDeviceConnection source)
         {
-            ConnectionName = g.ConnectionName;
-            IP = g.IP;
-            Port = g.Port;
-            AnalyzerName = g.AnalyzerName;
+            ConnectionName = source.ConnectionName;
+            IP = source.IP;
+            Port = source.Port;
+            AnalyzerName = source.AnalyzerName;
 
-            DeviceType = g.DeviceType;
-            SerialNumber = g.SerialNumber;
-            KeyGPRS = g.KeyGPRS;
-            KeySMS = g.KeySMS;
-            AccessCode = g.AccessCode;
-            OsmPassword = g.OsmPassword;
+            DeviceType = source.DeviceType;
+            SerialNumber = source.SerialNumber;
+            KeyGPRS = source.KeyGPRS;
+            KeySMS = source.KeySMS;
+            AccessCode = source.AccessCode;
+            OsmPassword = source.OsmPassword;
         }
     }
 
