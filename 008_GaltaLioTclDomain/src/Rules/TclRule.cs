@@ -52,14 +52,13 @@ namespace GaltaLio.Tcl.Domain.Rules
 
         public object Clone()
         {
-            var me = this;
             // Elements that fail the cast to TclAction or TclEvent become null entries; GetActions
             // skips null actions.
             return new TclRule
             {
-                Name = me.Name.StringClone(),
-                Actions = me.Actions.Select(e=> e.Clone() as TclAction).ToList(),
-                Events = me.Events.Select(e => e.Clone() as TclEvent).ToList()
+                Name = this.Name.StringClone(),
+                Actions = this.Actions.Select(e=> e.Clone() as TclAction).ToList(),
+                Events = this.Events.Select(e => e.Clone() as TclEvent).ToList()
             };
         }
     }

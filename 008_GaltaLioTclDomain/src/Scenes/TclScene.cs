@@ -51,11 +51,10 @@ namespace GaltaLio.Tcl.Domain.Scenes
         /// </summary>
         public object Clone()
         {
-            var me = this;
             return new TclScene
             {
-                Name = me.Name.StringClone(),
-                Actions = me.Actions.Select(e => e.Clone() as TclAction).ToList()
+                Name = this.Name.StringClone(),
+                Actions = this.Actions.Select(e => e.Clone() as TclAction).ToList()
             };
         }
     }

@@ -15,12 +15,11 @@ namespace GaltaLio.Tcl.Domain.Events.Types
 
         public override object Clone()
         {
-            var me = this;
             return new CpxEvent
             {
-                Name = me.Name.StringClone(),
-                Detail = me.Detail.StringClone(),
-                Text = me.Text.StringClone()
+                Name = this.Name.StringClone(),
+                Detail = this.Detail.StringClone(),
+                Text = this.Text.StringClone()
             };
         }
     }

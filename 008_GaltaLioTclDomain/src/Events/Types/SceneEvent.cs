@@ -43,13 +43,12 @@ namespace GaltaLio.Tcl.Domain.Events.Types
 
         public override object Clone()
         {
-            var me = this;
             return new SceneEvent()
             {
-                Name = me.Name.StringClone(),
-                Detail = me.Detail.StringClone(),
-                SceneName = me.SceneName.StringClone(),
-                Type = me.Type
+                Name = this.Name.StringClone(),
+                Detail = this.Detail.StringClone(),
+                SceneName = this.SceneName.StringClone(),
+                Type = this.Type
             };
         }
     }

@@ -56,13 +56,12 @@ namespace GaltaLio.Tcl.Domain.Events.Types
 
         public override object Clone()
         {
-            var me = this;
             return new TimeEvent
             {
-                DaysOfWeek = new List<TclDayOfWeek>(me.DaysOfWeek),
-                Name = me.Name.StringClone(),
-                Detail = me.Detail.StringClone(),
-                Time = me.Time
+                DaysOfWeek = new List<TclDayOfWeek>(this.DaysOfWeek),
+                Name = this.Name.StringClone(),
+                Detail = this.Detail.StringClone(),
+                Time = this.Time
             };
         }
     }
