@@ -175,6 +175,15 @@ namespace GaltaLio.Utils
             return value.ToString("X" + (padDigits > 0 ? padDigits.ToString() : ""));
         }
 
+        /// <summary>
+        /// A port as it is stored: empty text stays empty, a number loses its leading zeros
+        /// ("0080" gives "80"), and text that is no number is kept as entered.
+        /// </summary>
+        public static string NormalizePort(this string port)
+        {
+            return string.IsNullOrEmpty(port) ? "" : long.TryParse(port, out long number) ? number.ToString() : port;
+        }
+
         public static string ToHexString(this byte[] data, int startIndex = 0, int arrayPart = -1)
         {
             string valueInHex = "";

@@ -7,6 +7,7 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Monitoring;
 using GaltaLio.Services;
+using GaltaLio.Utils;
 using VALNOTEC.Config.Two.Core.Messages;
 using GaltaLio.Domain.ConnectionChannel.ConnectionChannelTypes;
 using GaltaLio.Domain.MemoryMap;
@@ -108,9 +109,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 {
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerAddress>(config, _primaryAddress.Value);
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerPortNumber>(config,
-                        string.IsNullOrEmpty(_primaryPortNumber.Value)
-                            ? ""
-                            : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value);
+                        _primaryPortNumber.Value.NormalizePort());
 
                     _channel.PrimaryServer.Address = _primaryAddress.Value;
                     _channel.PrimaryServer.Port = _primaryPortNumber.Value;
@@ -144,9 +143,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (!validates || ValidatorAssistant.FieldValidates(_backupPortNumber))
             {
                 _memoryMapService.SetParam<TransmitterGprsServerBackupPortNumber>(config,
-                    string.IsNullOrEmpty(_backupPortNumber.Value)
-                        ? ""
-                        : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value);
+                    _backupPortNumber.Value.NormalizePort());
                 if (_channel != null)
                     _channel.BackupServer.Port = _backupPortNumber.Value;
             }

@@ -131,7 +131,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 _memoryMapService.SetParam<TransmitterProfileCellularNetworkPrimaryServerAddress>(config, _primaryAddress.Value, index);
                 // The port is normalised through long.TryParse, so an empty entry is stored as "" and
                 // "0080" as "80"; a value that does not parse is stored as entered.
-                _memoryMapService.SetParam<TransmitterProfileCellularNetworkPrimaryServerPortNumber>(config, string.IsNullOrEmpty(_primaryPortNumber.Value) ? "" : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value, index);
+                _memoryMapService.SetParam<TransmitterProfileCellularNetworkPrimaryServerPortNumber>(config, _primaryPortNumber.Value.NormalizePort(), index);
                 _channel.PrimaryServer.Address = _primaryAddress.Value;
                 _channel.PrimaryServer.Port = _primaryPortNumber.Value;
             }
@@ -160,7 +160,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             if (!validates || ValidatorAssistant.FieldValidates(_backupPortNumber))
             {
-                _memoryMapService.SetParam<TransmitterProfileCellularNetworkBackupServerPortNumber>(config, string.IsNullOrEmpty(_backupPortNumber.Value) ? "" : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value, index);
+                _memoryMapService.SetParam<TransmitterProfileCellularNetworkBackupServerPortNumber>(config, _backupPortNumber.Value.NormalizePort(), index);
                 _channel.BackupServer.Port = _backupPortNumber.Value;
             }
 

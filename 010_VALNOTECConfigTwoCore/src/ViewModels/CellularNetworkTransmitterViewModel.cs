@@ -705,9 +705,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerAddress>(map, _primaryAddress.Value);
                     // An empty port is written as an empty string and digits without leading zeros;
                     // with validation off, a port that is not a number is written as entered.
-                    _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerPortNumber>(map, string.IsNullOrEmpty(_primaryPortNumber.Value)
-                        ? ""
-                        : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value);
+                    _memoryMapService.SetParam<TransmitterCellularNetworkPrimaryServerPortNumber>(map, _primaryPortNumber.Value.NormalizePort());
                     _channel.PrimaryServer.Address = _primaryAddress.Value;
                     _channel.PrimaryServer.Port = _primaryPortNumber.Value;
                 }
@@ -736,7 +734,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if ((!validates || ValidatorAssistant.FieldValidates(_backupPortNumber)))
             {
                 _memoryMapService.SetParam<TransmitterGprsServerBackupPortNumber>(map,
-                    string.IsNullOrEmpty(_backupPortNumber.Value) ? "" : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value);
+                    _backupPortNumber.Value.NormalizePort());
                 _channel.BackupServer.Port = _backupPortNumber.Value;
             }
             if (_context.CurrentContext.Properties.Support.DualSim)

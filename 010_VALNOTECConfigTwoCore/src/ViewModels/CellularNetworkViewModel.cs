@@ -705,7 +705,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     _memoryMapService.SetParam<CpxCellularNetworkPrimaryServerAddress>(config, _primaryAddress.Value);
                     // Writes the port normalised, so "080" is stored as "80". An empty field is
                     // stored as an empty string.
-                    _memoryMapService.SetParam<CpxCellularNetworkPrimaryServerPortNumber>(config, string.IsNullOrEmpty(_primaryPortNumber.Value) ? "" : long.TryParse(_primaryPortNumber.Value, out long primaryPort) ? primaryPort.ToString() : _primaryPortNumber.Value);
+                    _memoryMapService.SetParam<CpxCellularNetworkPrimaryServerPortNumber>(config, _primaryPortNumber.Value.NormalizePort());
 
                     _channel.PrimaryServer.Address = _primaryAddress.Value;
                     _channel.PrimaryServer.Port = _primaryPortNumber.Value;
@@ -733,7 +733,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             if (!validates || ValidatorAssistant.FieldValidates(_backupPortNumber))
             {
-                _memoryMapService.SetParam<CpxGprsServerBackupPortNumber>(config, string.IsNullOrEmpty(_backupPortNumber.Value) ? "" : long.TryParse(_backupPortNumber.Value, out long backupPort) ? backupPort.ToString() : _backupPortNumber.Value);
+                _memoryMapService.SetParam<CpxGprsServerBackupPortNumber>(config, _backupPortNumber.Value.NormalizePort());
                 _channel.BackupServer.Port = _backupPortNumber.Value;
             }
 

@@ -1027,7 +1027,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     // A port that is empty is written as empty. Otherwise it is normalised through
                     // long.TryParse; text that is not numeric, possible when validates is false, is
                     // written as entered.
-                    _memoryMapService.SetParam<CpxEthernetPhotoServerPort>(config, string.IsNullOrEmpty(_ethernetPhotoServerPortNumber.Value) ? "" : long.TryParse(_ethernetPhotoServerPortNumber.Value, out long ethernetPhotoServerPort) ? ethernetPhotoServerPort.ToString() : _ethernetPhotoServerPortNumber.Value);
+                    _memoryMapService.SetParam<CpxEthernetPhotoServerPort>(config, _ethernetPhotoServerPortNumber.Value.NormalizePort());
                 }
                 if (!validates || _sim1PhotoServerAddress.FieldValidates())
                 {
@@ -1035,7 +1035,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 if (!validates || _sim1PhotoServerPortNumber.FieldValidates())
                 {
-                    _memoryMapService.SetParam<CpxSim1PhotoServerPort>(config, string.IsNullOrEmpty(_sim1PhotoServerPortNumber.Value) ? "" : long.TryParse(_sim1PhotoServerPortNumber.Value, out long sim1PhotoServerPort) ? sim1PhotoServerPort.ToString() : _sim1PhotoServerPortNumber.Value);
+                    _memoryMapService.SetParam<CpxSim1PhotoServerPort>(config, _sim1PhotoServerPortNumber.Value.NormalizePort());
                 }
                 if (!validates || _sim2PhotoServerAddress.FieldValidates())
                 {
@@ -1045,7 +1045,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 }
                 if (!validates || _sim2PhotoServerPortNumber.FieldValidates())
                 {
-                    _memoryMapService.SetParam<CpxSim2PhotoServerPort>(config, string.IsNullOrEmpty(_sim2PhotoServerPortNumber.Value) ? "" : long.TryParse(_sim2PhotoServerPortNumber.Value, out long sim2PhotoServerPort) ? sim2PhotoServerPort.ToString() : _sim2PhotoServerPortNumber.Value);
+                    _memoryMapService.SetParam<CpxSim2PhotoServerPort>(config, _sim2PhotoServerPortNumber.Value.NormalizePort());
                 }
                 // With DHCP selected, all static network fields are cleared. Load derives Fixed or
                 // DHCP from the stored address, so an empty address reads back as DHCP.

@@ -545,7 +545,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 				// An empty port is stored as an empty string. A value that does not parse as a
 				// number, which can happen when validates is false, is stored as entered.
 				_memoryMapService.SetParam<TransmitterEthernetPrimaryServerPortNumber>(config,
-					string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.TryParse(_primaryServerPortNumber.Value, out long primaryServerPort) ? primaryServerPort.ToString() : _primaryServerPortNumber.Value);
+					_primaryServerPortNumber.Value.NormalizePort());
 				_channel.PrimaryServer.Port = _primaryServerPortNumber.Value;
 			}
 
@@ -557,7 +557,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels {
 
 			if (!validates || _backupServerPortNumber.FieldValidates()) {
 				_memoryMapService.SetParam<TransmitterEthernetBackupServerPortNumber>(config,
-					string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.TryParse(_backupServerPortNumber.Value, out long backupServerPort) ? backupServerPort.ToString() : _backupServerPortNumber.Value);
+					_backupServerPortNumber.Value.NormalizePort());
 				_channel.BackupServer.Port = _backupServerPortNumber.Value;
 			}
 

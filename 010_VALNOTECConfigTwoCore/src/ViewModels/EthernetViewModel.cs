@@ -335,7 +335,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 // An empty port is written as an empty string. Otherwise the value is normalised
                 // through long.TryParse; with validates false, a non-numeric entry is written as
                 // entered.
-                _memoryMapService.SetParam<CpxEthernetPrimaryServerPortNumber>(config, string.IsNullOrEmpty(_primaryServerPortNumber.Value) ? "" : long.TryParse(_primaryServerPortNumber.Value, out long primaryServerPort) ? primaryServerPort.ToString() : _primaryServerPortNumber.Value);
+                _memoryMapService.SetParam<CpxEthernetPrimaryServerPortNumber>(config, _primaryServerPortNumber.Value.NormalizePort());
                 _channel.PrimaryServer.Port = _primaryServerPortNumber.Value;
             }
 
@@ -350,7 +350,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (!validates || _backupServerPortNumber.FieldValidates())
             {
                 // Same port normalisation as the primary server.
-                _memoryMapService.SetParam<CpxEthernetBackupServerPortNumber>(config, string.IsNullOrEmpty(_backupServerPortNumber.Value) ? "" : long.TryParse(_backupServerPortNumber.Value, out long backupServerPort) ? backupServerPort.ToString() : _backupServerPortNumber.Value);
+                _memoryMapService.SetParam<CpxEthernetBackupServerPortNumber>(config, _backupServerPortNumber.Value.NormalizePort());
                 _channel.BackupServer.Port = _backupServerPortNumber.Value;
             }
 
