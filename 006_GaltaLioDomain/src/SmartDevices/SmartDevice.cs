@@ -105,6 +105,14 @@ namespace GaltaLio.Domain.SmartDevices
 			return base.GetHashCode();
 		}
 
+		/// <summary>
+		/// A clone's own list of the advanced parameters (null stays null).
+		/// </summary>
+		protected List<uint> CopyOfAdvancedParameters()
+		{
+			return AdvancedParameters == null ? null : new List<uint>(AdvancedParameters);
+		}
+
 		public virtual object Clone()
 		{
 			return new SmartDevice(SerialNumber)
@@ -115,7 +123,7 @@ namespace GaltaLio.Domain.SmartDevices
 				ProductId = ProductId,
 				Rule = Rule,
 				TypeId = TypeId,
-				AdvancedParameters = AdvancedParameters == null ? null : new List<uint>(AdvancedParameters)
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 	}

@@ -79,7 +79,7 @@ namespace GaltaLio.Domain.SmartDevices
 				LineOut = LineOut,
 				DimmerLevel = DimmerLevel,
 				DimmerTime = DimmerTime,
-				AdvancedParameters = AdvancedParameters == null ? null : new List<uint>(AdvancedParameters)
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 

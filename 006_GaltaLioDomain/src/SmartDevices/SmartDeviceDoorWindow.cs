@@ -54,7 +54,7 @@ namespace GaltaLio.Domain.SmartDevices
 				BasicState = BasicState,
 				AlarmState = AlarmState,
 				LineIn = LineIn,
-				AdvancedParameters = AdvancedParameters == null ? null : new List<uint>(AdvancedParameters)
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 

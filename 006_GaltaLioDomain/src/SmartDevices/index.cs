@@ -84,7 +84,7 @@ namespace GaltaLio.Domain.SmartDevices
 				BasicState = BasicState,
 				AlarmState = AlarmState,
 				LineIn = LineIn,
-				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 
@@ -215,7 +215,7 @@ namespace GaltaLio.Domain.SmartDevices
 				TemperatureCurrent = TemperatureCurrent,
 				TemperatureSet = TemperatureSet,
 				PowerLevel = PowerLevel,
-				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 
@@ -331,7 +331,7 @@ namespace GaltaLio.Domain.SmartDevices
 				TypeId = TypeId,
 				BasicState = BasicState,
 				LineOut = LineOut,
-				AdvancedParameters = AdvancedParameters != null ? new List<uint>(AdvancedParameters) : null
+				AdvancedParameters = CopyOfAdvancedParameters()
 			};
 		}
 
