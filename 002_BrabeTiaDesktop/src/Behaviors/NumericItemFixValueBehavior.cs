@@ -30,7 +30,7 @@ namespace BrabeTia.Desktop.Behaviors
         private void OnLostKeyboardFocusNumeric(Object sender, RoutedEventArgs e)
         {
             TextBox textBox = e.Source as TextBox;
-            NumericListItemModel model = (textBox?.VisualParentSearch<NumericItem>())?.DataContext as NumericListItemModel;
+            NumericListItemModel model = textBox?.VisualParentSearch<NumericItem>()?.DataContext as NumericListItemModel;
             if (model == null || textBox == null)
             {
                 return;
@@ -42,7 +42,7 @@ namespace BrabeTia.Desktop.Behaviors
         {
             TextBox textBox = e.Source as TextBox;
             // Range sliders get their own fix method, plain sliders share the long-integer one.
-            SliderListItemModel model = (textBox?.VisualParentSearch<Grid>())?.DataContext as SliderListItemModel;
+            SliderListItemModel model = textBox?.VisualParentSearch<Grid>()?.DataContext as SliderListItemModel;
             if (model == null || textBox == null)
             {
                 return;
@@ -60,7 +60,7 @@ namespace BrabeTia.Desktop.Behaviors
         private void OnLostKeyboardFocusSliderFloating(Object sender, RoutedEventArgs e)
         {
             TextBox textBox = e.Source as TextBox;
-            SliderFloatingListItemModel model = (textBox?.VisualParentSearch<Grid>())?.DataContext as SliderFloatingListItemModel;
+            SliderFloatingListItemModel model = textBox?.VisualParentSearch<Grid>()?.DataContext as SliderFloatingListItemModel;
             if (model == null || textBox == null)
             {
                 return;

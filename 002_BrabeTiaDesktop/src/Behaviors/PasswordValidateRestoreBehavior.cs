@@ -41,8 +41,8 @@ namespace BrabeTia.Desktop.Behaviors
             bool textChanged = true;
             TextBox textBox = e.Source as TextBox;
             PasswordBox passwordBox = e.Source as PasswordBox;
-            PasswordTextListItemModel textBoxModel = (textBox?.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
-            PasswordTextListItemModel pwBoxModel = (passwordBox?.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
+            PasswordTextListItemModel textBoxModel = textBox?.VisualParentSearch<TextItemPassword>()?.DataContext as PasswordTextListItemModel;
+            PasswordTextListItemModel pwBoxModel = passwordBox?.VisualParentSearch<TextItemPassword>()?.DataContext as PasswordTextListItemModel;
             FrameworkElement leaveElement = e.OldFocus as FrameworkElement;
             FrameworkElement enterElement = e.NewFocus as FrameworkElement;
             // When the new focus shares the old one's DataContext, as when moving between the text
@@ -55,8 +55,8 @@ namespace BrabeTia.Desktop.Behaviors
             {
                 textBox = leaveElement.Parent.VisualDownwardSearch<TextBox>();
                 passwordBox = leaveElement.Parent.VisualDownwardSearch<PasswordBox>();
-                textBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
-                pwBoxModel = (leaveElement.VisualParentSearch<TextItemPassword>())?.DataContext as PasswordTextListItemModel;
+                textBoxModel = leaveElement.VisualParentSearch<TextItemPassword>()?.DataContext as PasswordTextListItemModel;
+                pwBoxModel = leaveElement.VisualParentSearch<TextItemPassword>()?.DataContext as PasswordTextListItemModel;
             }
 
             bool textRestored = false;
