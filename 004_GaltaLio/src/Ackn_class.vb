@@ -73,7 +73,7 @@ Friend Class Ackn_class
         ' Width grows 8 px per prompt character on top of 60 px, with a floor of 400. For example,
         ' 20 characters give 220, which is raised to 400, and 50 characters give 460. The floor
         ' keeps the "Don't ask" box at x 385 inside the panel.
-        pn.Width = 60 + prompt.Length * 8
+        pn.Width = 60 + p1.Length * 8
         If pn.Width < 400 Then
             pn.Width = 400
         End If
@@ -315,6 +315,8 @@ Friend Class Ackn_class
         If e.KeyCode = Keys.Escape Then
             _running = False
             pn.Visible = False
+            pn.Dispose()
+            pn = Nothing
             jetzt.Dispose()
             jetzt = Nothing
             Mainform.messagelock -= 1
@@ -338,10 +340,9 @@ Friend Class Ackn_class
         End Select
 
 
-        ' With butval 14, no branch matches, so no flag is set and longmessageresult keeps its old
-        ' value. The panel is still closed and the lock is still released.
+        ' Butval 14 shows a single OK button, so it shares the OK branch of butval 0.
         Select Case butval
-            Case 0
+            Case 0, 14
                 retval = MsgBoxResult.Ok
                 Mainform.longmessageresult = MsgBoxResult.Ok
                 _clickedOK = True
@@ -427,6 +428,8 @@ Friend Class Ackn_class
         ' The panel is disposed here, not just hidden, so each instance answers only once.
         pn.Dispose()
         pn = Nothing
+        jetzt.Dispose()
+        jetzt = Nothing
         _running = False
     End Sub
     ''' <summary>
@@ -454,9 +457,13 @@ Friend Class Ackn_class
     ''' This hides the panel and stops the timer but leaves messagelock unchanged.
     ''' </summary>
     Public Sub Dispose()
-        pn.Visible = False
-        jetzt.Dispose()
-        jetzt = Nothing
+        If pn IsNot Nothing Then
+            pn.Visible = False
+        End If
+        If jetzt IsNot Nothing Then
+            jetzt.Dispose()
+            jetzt = Nothing
+        End If
     End Sub
 
     Public Property Button_OK() As Boolean
