@@ -62,7 +62,7 @@ Public Class FWPanel
             ' Only .alf and .alu files are read. Any other file leaves length at 0, so the size
             ' check below rejects it.
             If file.EndsWith(".alf") Or file.EndsWith(".ALF") Or file.EndsWith(".alu") Or file.EndsWith(".ALU") Then
-                Using rd As System.IO.Stream = System.IO.File.Open(file, IO.FileMode.Open)
+                Using rd As System.IO.Stream = System.IO.File.Open(file, IO.FileMode.Open, IO.FileAccess.Read)
                     Mainform.akt_ofd_pfad = FileString
                     ' Strips characters until the path ends in "\", leaving the folder. For
                     ' example, "C:\fw\a.alf" becomes "C:\fw\".
@@ -70,6 +70,7 @@ Public Class FWPanel
                         Mainform.akt_ofd_pfad = Mainform.akt_ofd_pfad.Remove((Mainform.akt_ofd_pfad.Length - 1), 1)
                     Loop Until Mainform.akt_ofd_pfad.EndsWith(IO.Path.DirectorySeparatorChar)
                     If Not rd Is Nothing Then
+                        If rd.Length > mybyte.Length Then ReDim mybyte(CInt(rd.Length))
                         If file.EndsWith(".xml") Or file.EndsWith(".XML") Then
                             rd.Close()
                         ElseIf file.EndsWith(".alf") Or file.EndsWith(".ALF") Then
@@ -102,7 +103,7 @@ Public Class FWPanel
         'Änderungen vom 7.9.011
         'V1.7.955.16
         lon = mybyte(&H3FC)
-        lon = lon * 16777216
+        lon = lon << 24
         filetypeName = lon
         lon = mybyte(&H3FD)
         lon = lon * 65536
@@ -206,9 +207,11 @@ Public Class FWPanel
             brush = New LinearGradientBrush(e.ClipRectangle, Color.LightGreen, SystemColors.ControlDarkDark, LinearGradientMode.ForwardDiagonal)
             e.Graphics.FillRectangle(brush, e.ClipRectangle)
         End If
-        e.Graphics.DrawString(trimmed_username.Split(" ")(0), MyFont("Microsoft Sans Serif", 8, FontStyle.Bold), Brushes.Black, 6, 3)
-        e.Graphics.DrawString(trimmed_username.Split(" ")(1), MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), Brushes.Maroon, 40, 18)
-        e.Graphics.DrawString(trimmed_username.Split(" ")(2), MyFont("Microsoft Sans Serif", 8, FontStyle.Italic), Brushes.Black, 80, 18)
+        brush.Dispose()
+        Dim words() As String = (trimmed_username + "  ").Split(" ")
+        e.Graphics.DrawString(words(0), MyFont("Microsoft Sans Serif", 8, FontStyle.Bold), Brushes.Black, 6, 3)
+        e.Graphics.DrawString(words(1), MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), Brushes.Maroon, 40, 18)
+        e.Graphics.DrawString(words(2), MyFont("Microsoft Sans Serif", 8, FontStyle.Italic), Brushes.Black, 80, 18)
         e.Graphics.DrawString(ALUFlag, MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), Brushes.Black, 6, 18)
     End Sub
     ''' <summary>
