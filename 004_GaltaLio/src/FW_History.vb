@@ -1,6 +1,6 @@
 <Serializable()> Public Class FW_History
     ''' <summary>
-    ''' Indices 0 to 500 hold up to 501 entries in write order; MaxPos counts entries written.
+    ''' Indices from 0 hold entries in write order and the array grows as needed; MaxPos counts entries written.
     ''' </summary>
     Private entrystr(500) As String
     Private entrypos As Integer = 0
@@ -9,6 +9,7 @@
     End Sub
 
     Public Sub Write(ByVal str As String)
+        If entrypos > UBound(entrystr) Then ReDim Preserve entrystr(entrypos * 2)
         entrystr(entrypos) = str
         entrypos += 1
     End Sub
