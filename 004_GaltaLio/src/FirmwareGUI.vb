@@ -411,6 +411,7 @@ Public Class FirmwareGUI
         Mainform.ofd_centering.Enabled = True
         Mainform.OpenFileDialog1.Reset()
         Mainform.OpenFileDialog1.InitialDirectory = Mainform.akt_ofd_pfad
+        Mainform.OpenFileDialog1.RestoreDirectory = True
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "AktOFDPath", Mainform.akt_ofd_pfad)
         If Mainform.OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             FWDatei = Mainform.OpenFileDialog1.FileName
@@ -622,7 +623,9 @@ Public Class FirmwareGUI
 
             End If
 
-        Catch
+        Catch ex As Exception
+            DebugPrint("Exception FWTreeview_Dragdrop: " & ex.ToString)
+            Info(ex.Message, 2000, Color.LightPink)
         End Try
 
     End Sub
@@ -1196,7 +1199,6 @@ Public Class FirmwareGUI
                 End If
             Catch ex3 As NullReferenceException
                 DebugPrint("NullReferenceException 0xA0182: " & ex3.ToString)
-                Mainform.messagelock -= 1
                 Balken.Dispose()
                 If content = 0 Then
                     DebugPrint(My.Resources.Strings.Str_FW_Upload_Fehler_fuer & ipofdevice & ex3.ToString) 'Show Error in Logfile
@@ -1207,7 +1209,6 @@ Public Class FirmwareGUI
                 num_of_sockets = 255
             Catch ex4 As Exception
                 DebugPrint("Exception 0xA0183: " & ex4.ToString)
-                Mainform.messagelock -= 1
                 Balken.Dispose()
                 If content = 0 Then
                     DebugPrint(My.Resources.Strings.Str_FW_Upload_Fehler_fuer & ipofdevice & ex4.ToString) 'Show Error in Logfile
