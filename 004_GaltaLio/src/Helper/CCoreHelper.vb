@@ -258,10 +258,10 @@ Namespace Helper
                 protpropGrid.Width = ProtDebugForm.Width - 50 : protpropGrid.Height = ProtDebugForm.Height - 50
                 protpropGrid.Top = 1 : protpropGrid.Left = 1
                 ProtDebugForm.Controls.Add(protpropGrid) : protpropGrid.Visible = True
-                protpropGrid.SelectedObject = ptype + str
+                protpropGrid.SelectedObject = str
                 ProtDebugForm.BringToFront()
             End If
-            Console.WriteLine(ptype + str)
+            Console.WriteLine(ptype + Convert.ToString(str))
         End Sub
 
         ''' <summary>
@@ -553,12 +553,12 @@ Namespace Helper
             InfoText.Left = (InfoPanel.Width - System.Windows.Forms.TextRenderer.MeasureText(InfoText.Text, InfoText.Font).Width) / 2
             InfoPanel.Controls.Add(InfoText)
             InfoText.BringToFront()
-            ' Blocks the caller for time ms by time of day. DoEvents keeps the form responsive, so
+            ' Blocks the caller for time ms measured by a stopwatch. DoEvents keeps the form responsive, so
             ' other event handlers can run during the wait.
-            Dim vorher As Long = MyMilliSecTimer()
+            Dim vorher As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
             While True
                 Application.DoEvents()
-                If MyMilliSecTimer() > vorher + time Then Exit While
+                If vorher.ElapsedMilliseconds > time Then Exit While
             End While
             InfoText.Dispose() : InfoText = Nothing
             InfoPanel.Dispose() : InfoPanel = Nothing
@@ -834,10 +834,11 @@ Namespace Helper
             Dim a As New Longmessage(prompt, inputstr, pict, dontask, buttons)
             Dim ok As Boolean = a.Button_OK : Dim cn As Boolean = a.Button_Cancel : Dim yes As Boolean = a.Button_Yes : Dim no As Boolean = a.Button_No : Dim del As Boolean = a.Button_Del : Dim ret As Boolean = a.Button_Retry : Dim abr As Boolean = a.Button_Abort : Dim ign As Boolean = a.Button_Ignore
             ' The condition stays true until every flag is set, so in practice only the form's
-            ' Running flag ends the wait. ret and ign keep the values they had before the loop.
+            ' Running flag ends the wait. The flags, ret and ign among them, are read after the
+            ' click has been handled.
             While ok = False Or cn = False Or yes = False Or no = False Or del = False Or abr = False
-                ok = a.Button_OK : cn = a.Button_Cancel : yes = a.Button_Yes : no = a.Button_No : del = a.Button_Del : abr = a.Button_Abort
                 Application.DoEvents()
+                ok = a.Button_OK : cn = a.Button_Cancel : yes = a.Button_Yes : no = a.Button_No : del = a.Button_Del : abr = a.Button_Abort : ret = a.Button_Retry : ign = a.Button_Ignore
                 ' During shutdown Cancel is forced, so the caller receives the Cancel code.
                 If Mainform.going_down Then a.Button_Cancel = True
                 If a.Running = False Then Exit While
@@ -973,19 +974,19 @@ Namespace Helper
                     End While
                     'Daten vom Stream in Array pushen.. auch ALF-Files kennzeichnen
                     If myStream IsNot Nothing Then
-                        ' Only all-lower-case or all-upper-case extensions are read. ".xml" files
-                        ' and mixed case such as ".Alf" load nothing and leave Wert at 0, so the
+                        ' Firmware extensions are compared without regard to case. ".xml" files
+                        ' load nothing and leave Wert at 0, so the
                         ' size check rejects them.
                         If Dateipfad.EndsWith(".xml") Or Dateipfad.EndsWith(".XML") Then
                             myStream.Close()
-                        ElseIf Dateipfad.EndsWith(".alf") Or Dateipfad.EndsWith(".ALF") Then
+                        ElseIf Dateipfad.EndsWith(".alf", StringComparison.OrdinalIgnoreCase) Then
                             Daten_type = 0
                             For Wert = 0 To myStream.Length - 1
                                 FWImage(Wert) = myStream.ReadByte()
                             Next
                             myStream.Close()
 
-                        ElseIf Dateipfad.EndsWith(".alu") Or Dateipfad.EndsWith(".ALU") Then
+                        ElseIf Dateipfad.EndsWith(".alu", StringComparison.OrdinalIgnoreCase) Then
                             Daten_type = 1
                             For Wert = 0 To myStream.Length - 1
                                 FWImage(Wert) = myStream.ReadByte()
@@ -1042,6 +1043,7 @@ Namespace Helper
             ' bytes 4 to 33 there is no file revision to compare, so no update is attempted.
             If arti_rev = Nothing Then
                 Longmessage(My.Resources.Strings.Str_Firmware_Datei_enthaelt_keine_Revisionsinformationen + vbNewLine + My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, "", "Danger.bmp", False, MsgBoxStyle.OkOnly)
+                enable_controls(True)
                 Exit Sub
             Else
                 ' CR and LF become blanks so the text stays on one line in the dialog. The text
@@ -1150,6 +1152,7 @@ Namespace Helper
                                             Info(My.Resources.Strings.Str_Revisionsfehler_fuer & akt_node_str.ToString, 2000, Color.LightPink)
                                             akt_node = Nothing
                                             Mainform.TreeView1.Enabled = True
+                                            enable_controls(True)
                                             Exit Sub
                                         Else
                                             ' Only this fallback passes 1 for .alu files. The
@@ -1213,6 +1216,7 @@ Namespace Helper
                     Info(My.Resources.Strings.Str_Transfer_abgebrochen, 2000, Color.LightPink)
                     If Mainform.going_down Then Exit Sub
                 End If
+                enable_controls(True)
             Else
 
                 ' Taken when dont_ask is set: there is no confirmation. The revision rules are the
@@ -1352,7 +1356,7 @@ Namespace Helper
         Public Shared Function Ackn_news(ByVal prompt As String, Optional ByRef buttons As Object = Nothing) As MsgBoxResult
             ' While messagelock is above 0, no box is shown and 0 is returned.
             If Mainform.messagelock > 0 Then Return Nothing
-            Dim a As New Ackn_class(prompt, "Message", buttons, Nothing)
+            Dim a As New Ackn_class(prompt, "Message", False, buttons)
             Dim ok As Boolean = a.Button_OK : Dim cn As Boolean = a.Button_Cancel : Dim yes As Boolean = a.Button_Yes : Dim no As Boolean = a.Button_No : Dim del As Boolean = a.Button_Del : Dim ret As Boolean = a.Button_Retry : Dim abr As Boolean = a.Button_Abort : Dim ign As Boolean = a.Button_Ignore
             ' Only the form's Running flag ends this wait.
             While True
@@ -1405,7 +1409,7 @@ Namespace Helper
                 prgb.Value = 1 + i
                 Thread.Sleep(waittime / 5)
             Next i
-            prgb.Visible = False : prgb = Nothing
+            prgb.Visible = False : Mainform.Controls.Remove(prgb) : prgb.Dispose() : prgb = Nothing
             Mainform.Cursor = Cursors.Default
         End Sub
 
@@ -1515,15 +1519,16 @@ Namespace Helper
             Dim zielnode As System.Xml.XmlNode
 
             zielnode = targetfilestub.ImportNode(work_file.DocumentElement.FirstChild, True)
-            ' The source is deleted before the new content is saved and copied back. Until
+            ' The source is deleted only after the new content has been saved to the "_" file. Until
             ' File.Copy finishes, only the "_" file holds the data.
-            File.Delete(SWParam)
             targetfilestub.DocumentElement.AppendChild(zielnode)
             Try
                 SaveFormattedXml(targetfilestub, aktcfgpath)
             Catch ex As Exception
                 DebugPrint(ex.ToString)
             End Try
+            If New FileInfo(aktcfgpath).Length = 0 Then File.Delete(aktcfgpath) : Exit Sub
+            File.Delete(SWParam)
 
             ' File.Copy does not overwrite, so it relies on the delete above having removed
             ' SWParam.
