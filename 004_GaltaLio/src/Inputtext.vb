@@ -39,11 +39,11 @@ Friend Class Inputtext
             ' Val returns 0 for non-numeric text, so a corrupt entry loads as speed 0. Values
             ' above 100 are clamped back to 100 in the registry.
             If Val(regval) > 100 Then
-                Mainform.speed = "5000"
+                Mainform.speed = "1"
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "DMXViewTextSpeed", "100")
             Else
-                ' Load maps position to speed as 50 per step, e.g. stored "40" gives 2000.
-                Mainform.speed = 50 * Val(regval)
+                ' Load maps position to speed as 5001 minus 50 per step, e.g. stored "40" gives 3001.
+                Mainform.speed = 5001 - 50 * Val(regval)
             End If
         End If
         regval = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "DMXViewText", Nothing)
@@ -90,10 +90,11 @@ Friend Class Inputtext
         HScroll.TabIndex = 16
         HScroll.Visible = True
         HScroll.Minimum = 0
-        HScroll.Maximum = 100
+        HScroll.Maximum = 100 + HScroll.LargeChange - 1
         ' HScroll.Value must stay within 0..100 or the assignment throws, so Mainform.speed must
-        ' be between 0 and 5000 here. For example, 2500 gives position 50.
-        HScroll.Value = CInt(Mainform.speed / 50)
+        ' be between 1 and 5001 here. For example, 2501 gives position 50. A speed never loaded
+        ' (0) leaves the slider at 0, the position stored as the default.
+        If Val(Mainform.speed) <> 0 Then HScroll.Value = CInt((5001 - Mainform.speed) / 50)
         HScroll.SmallChange = 1
 
         pn.Controls.Add(Tbox)
@@ -221,8 +222,8 @@ Friend Class Inputtext
         jetzt.Interval = 100
         jetzt.Enabled = True
         _running = True
-        ' Each instance holds one count on messagelock. Every path through taste_Click gives it
-        ' back, and no other path does.
+        ' Each instance holds one count on messagelock. It is given back once, by taste_Click,
+        ' by the timer tick or by dispose.
         Mainform.messagelock += 1
     End Sub
     ''' <summary>
@@ -238,7 +239,7 @@ Friend Class Inputtext
     ''' </summary>
     Protected Overridable Overloads Sub dispose(ByVal disposing As Boolean)
         If disposing Then
-            RemoveHandler jetzt.Tick, AddressOf OnTimedEvent
+            If jetzt IsNot Nothing Then RemoveHandler jetzt.Tick, AddressOf OnTimedEvent
             RemoveHandler _taste_0.Click, AddressOf taste_Click
             RemoveHandler _taste_2.Click, AddressOf taste_Click
             Dim i As Integer = 1
@@ -257,24 +258,28 @@ Friend Class Inputtext
                 Next
                 i = i + 1
             Loop
-            pn.Dispose()
+            If pn IsNot Nothing Then pn.Dispose()
             pn = Nothing
-            jetzt.Dispose()
+            If jetzt IsNot Nothing Then jetzt.Dispose()
             jetzt = Nothing
             Mainform.exist_inputtext_window = False
+            If _running Then Mainform.messagelock -= 1
             _running = False
         End If
     End Sub
     Public Sub pn_knopf_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The header sits at 0,0 on its parent, so its Bounds cover exactly its own client area.
         ' The gradient runs left to right from Control to ControlDarkDark.
-        Dim g As Graphics = pn_kopf.CreateGraphics()
+        Dim g As Graphics = e.Graphics
         Dim b As Brush = New Drawing2D.LinearGradientBrush(pn_kopf.Bounds,
                                               SystemColors.Control,
                                               SystemColors.ControlDarkDark,
                                               Drawing2D.LinearGradientMode.Horizontal)
         g.FillRectangle(b, pn_kopf.Bounds)
-        g.DrawString(My.Resources.Strings.Str_Texteingabe, MyFont("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Bold), Brushes.Black, 18, 3)
+        b.Dispose()
+        Using f As Font = MyFont("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Bold)
+            g.DrawString(My.Resources.Strings.Str_Texteingabe, f, Brushes.Black, 18, 3)
+        End Using
     End Sub
     Public Sub OnTimedEvent(ByVal source As Object, ByVal e As System.EventArgs)
         If _clickedOK Or _clickedCancel Then
@@ -282,6 +287,7 @@ Friend Class Inputtext
             jetzt.Dispose()
             jetzt = Nothing
             Mainform.exist_inputtext_window = False
+            Mainform.messagelock -= 1
             _running = False
         End If
     End Sub
@@ -303,7 +309,7 @@ Friend Class Inputtext
         ' The result depends on the button set chosen in New. _taste_0 is the primary answer and
         ' the close button X is the secondary one.
         Select Case butval
-            Case 0
+            Case 0, 14
                 'OK
                 retval = Enumerated.DialogResult.OK
                 Mainform.longmessageresult = Enumerated.DialogResult.OK
