@@ -30,6 +30,7 @@ Public Class Kreisel
 
     Protected Overridable Shadows Sub dispose(ByVal disposing As Boolean)
         If disposing Then
+            _stopped = True
             If Timer1 IsNot Nothing Then
                 Timer1.Enabled = False
                 RemoveHandler Timer1.Tick, AddressOf Timer1_Tick
@@ -50,6 +51,8 @@ Public Class Kreisel
                 Timer1.Dispose()
                 Timer1 = Nothing
             End If
+            stift.Dispose()
+            radierer.Dispose()
         End If
     End Sub
     Public Shadows Sub Dispose() Implements System.IDisposable.Dispose
@@ -65,7 +68,7 @@ Public Class Kreisel
         AddHandler pn.Click, AddressOf pn_click
 
         abrunden(pn, 0, 0, pn.Width, pn.Height, 60)
-        Mainform.Controls.Add(pn)
+        frm.Controls.Add(pn)
         pn.BringToFront()
         stift = New Pen(Color.DarkRed, 4)
         radierer = New Pen(farbe, 6)
@@ -104,7 +107,7 @@ Public Class Kreisel
                 Exit While
             End If
         End While
-        If _stopped = True Then
+        If _stopped = True AndAlso pn IsNot Nothing Then
             pn.Dispose()
         End If
     End Sub
@@ -117,7 +120,7 @@ Public Class Kreisel
         End Get
         Set(ByVal val As Boolean)
             _stopped = val
-            pn.Dispose()
+            If val Then pn.Dispose()
         End Set
     End Property
     Private Sub RotateOn(cont As Object, x As Single, y As Single, grad As Integer)
@@ -141,9 +144,9 @@ Public Class Kreisel
             col = 0
         End If
         Try
-            gr.DrawArc(radierer, cx - 25, cy - 25, 50, 50, grad - 7, grad + 7)
+            gr.DrawArc(radierer, cx - 25, cy - 25, 50, 50, grad - 7, 7)
 
-            gr.DrawArc(stift, cx - 25, cy - 25, 50, 50, grad, grad + 7)
+            gr.DrawArc(stift, cx - 25, cy - 25, 50, 50, grad, 7)
         Catch e As NullReferenceException
         End Try
 
