@@ -418,6 +418,7 @@ Public Class Lichtempfangen
             ' This branch redraws the empty grid: 8 columns by 16 rows of four cells, 512
             ' channels, all black with "00".
             dyntimer.Enabled = False
+            Array.Clear(_DMX, 0, _DMX.Length)
             Farbe1.Color = System.Drawing.Color.Black
             Farbe2.Color = System.Drawing.Color.Black
             Farbe3.Color = System.Drawing.Color.Black
@@ -460,10 +461,13 @@ Public Class Lichtempfangen
 
 #Region "constructor-defaults"
     Private Sub pn_paint_kopf(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim g As Brush = New Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.ForwardDiagonal)
-        e.Graphics.FillRectangle(g, e.ClipRectangle)
+        Using g As Brush = New Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.ForwardDiagonal)
+            e.Graphics.FillRectangle(g, e.ClipRectangle)
+        End Using
 
-        e.Graphics.DrawString(My.Resources.Strings.Str_Licht_empfangen, MyFont("Microsoft Sans Serif", 10, FontStyle.Bold), Brushes.Black, 18, 3)
+        Using kopffont As Font = MyFont("Microsoft Sans Serif", 10, FontStyle.Bold)
+            e.Graphics.DrawString(My.Resources.Strings.Str_Licht_empfangen, kopffont, Brushes.Black, 18, 3)
+        End Using
     End Sub
 
     'ADD-2005011336
@@ -529,6 +533,8 @@ Public Class Lichtempfangen
             RemoveHandler tbox.MouseDown, AddressOf tbox_MouseDown
             RemoveHandler dyntimer.Tick, AddressOf dyntimer_tick
             RemoveHandler ltimer.Tick, AddressOf ltimer_tick
+            RemoveHandler Wheeltimer.Tick, AddressOf wheeltimer_lo_tick
+            Wheeltimer.Dispose()
             ' The panel named "Lichtempfangen" is pn, as named in the constructor; its child
             ' controls are disposed here.
             For i As Short = 1 To 10
@@ -1078,17 +1084,17 @@ Public Class Lichtempfangen
             sAcnUniv = Val(TB_sAcn.Text)
             ' The old groups are dropped before joinfield is overwritten, since joinfield is the
             ' only record of them. A failed drop is logged and the new joins still run.
-            Try
-                For i As Short = 0 To 9
+            For i As Short = 0 To 9
+                Try
                     sACNsocket.DropMulticastGroup(System.Net.IPAddress.Parse(joinfield(i)))
-                Next
-            Catch ex As System.Net.Sockets.SocketException
-                Helper.CCoreHelper.DebugPrint("SocketException 0x900CA: " + ex.ToString)
-            Catch ex As NullReferenceException
-                Helper.CCoreHelper.DebugPrint("NullReferenceException 0x900CB: " + ex.ToString)
-            Catch ex As Exception
-                Helper.CCoreHelper.DebugPrint("Exception 0x900CC: " + ex.ToString)
-            End Try
+                Catch ex As System.Net.Sockets.SocketException
+                    Helper.CCoreHelper.DebugPrint("SocketException 0x900CA: " + ex.ToString)
+                Catch ex As NullReferenceException
+                    Helper.CCoreHelper.DebugPrint("NullReferenceException 0x900CB: " + ex.ToString)
+                Catch ex As Exception
+                    Helper.CCoreHelper.DebugPrint("Exception 0x900CC: " + ex.ToString)
+                End Try
+            Next
 
             For i As Short = 0 To 9
                 Dim uni As Long = i + sAcnUniv
@@ -1176,9 +1182,13 @@ Public Class Lichtempfangen
                                 stream1.Write(info2, 0, info2.Length)
                                 ' Above 1 MiB the log is copied to dmx<cnt>.log and deleted, so
                                 ' the next write starts a new dmx.log. cnt starts at 0 for each
-                                ' instance. Paths are relative to the current directory.
+                                ' instance and skips names already taken. Paths are relative to
+                                ' the current directory.
                                 If stream1.Length > 1024 * 1024 Then
                                     stream1.Close()
+                                    Do While File.Exists("dmx" + cnt.ToString + ".log")
+                                        cnt += 1
+                                    Loop
                                     File.Copy("dmx.log", "dmx" + cnt.ToString + ".log")
                                     cnt += 1
                                     File.Delete("dmx.log")
