@@ -188,6 +188,7 @@ Partial Public Class Lichtsenden
     ''' reference is cleared in both modes; everything else only when disposing.
     ''' </summary>
     Protected Overridable Sub dispose(ByVal disposing As Boolean)
+        If Not (sACNsocket Is Nothing) Then sACNsocket.Close()
         sACNsocket = Nothing
 
         If disposing Then
