@@ -251,6 +251,7 @@ Partial Public Class Lichtsenden
     Private Sub pn_paint_kopf(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim myBrush As Brush = New System.Drawing.Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.ForwardDiagonal)
         e.Graphics.FillRectangle(myBrush, e.ClipRectangle)
+        myBrush.Dispose()
         e.Graphics.DrawString(My.Resources.Strings.Str_Lichtsenden, MS_CODE.MyFont("Microsoft Sans Serif", 10, System.Drawing.FontStyle.Bold), Brushes.Black, 18, 3)
     End Sub
 #End Region
@@ -264,6 +265,13 @@ Partial Public Class Lichtsenden
             Me.pn.Visible = False
             Me.jetzt.Dispose()
             Me.jetzt = Nothing
+            If Me.sACNsocket IsNot Nothing Then
+                Try
+                    Me.sACNsocket.DropMulticastGroup(IPAddress.Parse(acn_ip))
+                Catch Ex As Exception
+                End Try
+                Me.sACNsocket.Close()
+            End If
             Me.sACNsocket = Nothing
             ' The lock is decremented here as well, the same as the close button does.
             Mainform.messagelock -= 1S
@@ -336,6 +344,11 @@ Partial Public Class Lichtsenden
                 If s16bitaufab_on = True Then
                     Me.Btn_16bitaufab_Click(Nothing, Nothing)
                 End If
+
+                If laola = True Then
+                    Me.Btn_Laola_Click(Nothing, Nothing)
+                End If
+                heartbeat = False
 
                 ' Every path closes the socket, even when leaving the multicast group fails.
                 Try
