@@ -188,7 +188,7 @@ fertig:
                 If Not kreis Is Nothing Then kreis(i) = 0
             Next
             Btn_Schrift.ForeColor = Color.Black
-            Btn_Heartbeat.UseVisualStyleBackColor = True
+            Btn_Schrift.UseVisualStyleBackColor = True
             View_Refresh()
             Exit Sub
         End If
@@ -230,7 +230,7 @@ fertig:
             For zeile = 0 To 15
                 For spalte = 0 To 31
                     ' Checked on every cell so the loop ends as soon as the grid is gone.
-                    If kreis Is Nothing Then GoTo schrift_fertig
+                    If kreis Is Nothing OrElse schrift_on = False Then GoTo schrift_fertig
                     ' Fills the 16x32 grid row by row from textfeld, shifted left by
                     ' spalten_versch columns. i_schrift is capped at 511 so it never passes the
                     ' last cell.
