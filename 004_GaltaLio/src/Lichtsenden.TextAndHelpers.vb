@@ -125,7 +125,7 @@ Partial Public Class Lichtsenden
                     add_char8(Key8_groesser)
                 Case "<"
                     add_char8(Key8_kleiner)
-                Case "s"
+                Case "ß"
                     add_char8(Key8_esszett)
                 Case "°"
                     add_char8(Key8_grad)
