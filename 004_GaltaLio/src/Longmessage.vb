@@ -240,9 +240,14 @@ Friend Class Longmessage
         If pict <> "" Then
             ' The stream comes from Mainform.GetPictureFromRessource. It is read only when a
             ' picture name is given.
-            Me.Picture1.Image = Image.FromStream(Mainform.GetPictureFromRessource(pict))
+            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(pict)
+                Using img As Image = Image.FromStream(s)
+                    Me.Picture1.Image = New System.Drawing.Bitmap(img)
+                End Using
+            End Using
         End If
         text_Renamed.Text = [prompt]
+        Text1.Visible = False
         ' Input text is prefilled only for the OK/Cancel layout, the only layout that returns
         ' Text1.Text.
         If inputstr <> "" And butval = 1 Then Text1.Text = [inputstr] : Text1.Visible = True
@@ -262,7 +267,6 @@ Friend Class Longmessage
         ' One increment per open box. It is released by a button click or by Escape, and each path
         ' decrements exactly once.
         Mainform.messagelock += 1s
-        Text1.Visible = False
 
 
     End Sub
@@ -278,17 +282,18 @@ Friend Class Longmessage
 
         If disposing Then
             ' dispose managed resources
-            RemoveHandler jetzt.Tick, AddressOf Me.OnTimedEvent     ' after creations
+            If jetzt IsNot Nothing Then RemoveHandler jetzt.Tick, AddressOf Me.OnTimedEvent     ' after creations
             RemoveHandler _taste_0.Click, AddressOf Me.taste_Click     ' after creations
             RemoveHandler _taste_1.Click, AddressOf Me.taste_Click     ' after creations
             RemoveHandler _taste_2.Click, AddressOf Me.taste_Click     ' after creations
+            If Picture1.Image IsNot Nothing Then Picture1.Image.Dispose() : Picture1.Image = Nothing
             ' Disposing a child removes it from the collection being walked, so one pass can leave
-            ' some behind. The pass is repeated ten times. It matches every panel named
-            ' "Longmessage" on Mainform, so children of other open message boxes are disposed too.
+            ' some behind. The pass is repeated ten times. It matches only this box's own panel,
+            ' so other open message boxes are left alone.
             For i As Short = 1 To 10
                 For Each ctrl As Control In Mainform.Controls
 
-                    If ctrl.Name.Equals("Longmessage") Then
+                    If ctrl Is pn Then
 
                         For Each ctr As Control In ctrl.Controls
                             ctr.Dispose()
@@ -298,10 +303,10 @@ Friend Class Longmessage
                 Next
 
             Next i
-            pn.Dispose()
+            If pn IsNot Nothing Then pn.Dispose()
             pn = Nothing
 
-            jetzt.Dispose()
+            If jetzt IsNot Nothing Then jetzt.Dispose()
             jetzt = Nothing
 
         End If
@@ -325,6 +330,7 @@ Friend Class Longmessage
             jetzt.Dispose()
             jetzt = Nothing
             Mainform.messagelock -= 1s
+            dispose(True)
 
         End If
     End Sub
