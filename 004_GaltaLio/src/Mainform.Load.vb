@@ -294,18 +294,18 @@ Partial Public Class Mainform
             Dim CoreIPfound As Boolean = False
             If applicationArgs.Count > 0 Then
                 Helper.CCoreHelper.DebugPrint(My.Resources.Strings.Str_Kommandozeilenparameter)
-                ' The loop leaves after its first pass, so only the first argument decides whether
-                ' addresses come from the command line.
+                ' The loop leaves at the first /IP: argument, which decides that addresses come
+                ' from the command line.
                 For Args As Int16 = 0 To applicationArgs.Count - 1
                     If (applicationArgs(Args)).StartsWith("/IP:") Then
                         CoreIPfound = True
+                        Exit For
                     End If
-                    Exit For
                 Next
             End If
             Dim HasStrIPinReg As Boolean = False
 
-            If Not My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", Nothing).Equals(String.Empty) Then
+            If Not String.IsNullOrEmpty(CStr(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "StrIP", Nothing))) Then
                 HasStrIPinReg = True
             End If
 
