@@ -125,6 +125,7 @@ Partial Public Class Mainform
         ' Every size divides a current width or height, and a zero dimension gives a 0 pt size,
         ' which the Font constructor rejects.
         Resize_Controls()
+        If Me.WindowState = FormWindowState.Minimized Then Exit Sub
 
         For Each ctrl As Control In tlp_Buttons.Controls
             If TypeOf ctrl Is Button Then
@@ -203,9 +204,9 @@ Partial Public Class Mainform
             For Each ctrl1 As Control In ctrl.Controls
                 If TypeOf ctrl1 Is Label Then
                     If CSng(ctrl.Height / 66) < CSng(ctrl.Width / 50) Then
-                        ctrl.Font = New Font(ctrl.Font.Name, CSng(ctrl.Height / 66), ctrl.Font.Style)
+                        ctrl1.Font = New Font(ctrl1.Font.Name, CSng(ctrl.Height / 66), ctrl1.Font.Style)
                     Else
-                        ctrl.Font = New Font(ctrl.Font.Name, CSng(ctrl.Width / 50), ctrl.Font.Style)
+                        ctrl1.Font = New Font(ctrl1.Font.Name, CSng(ctrl.Width / 50), ctrl1.Font.Style)
                     End If
                 End If
             Next ctrl1
@@ -229,10 +230,10 @@ Partial Public Class Mainform
             If TypeOf ctrl Is Panel Then
                 For Each ctrl1 As Control In ctrl.Controls
                     If TypeOf ctrl1 Is MenuStrip Then
-                        If CSng(TreeView1.Height / 33) < CSng(TreeView1.Height / 35) Then
+                        If CSng(TreeView1.Height / 33) < CSng(TreeView1.Width / 35) Then
                             ctrl1.Font = New Font(ctrl1.Font.Name, CSng(TreeView1.Height / 33), ctrl1.Font.Style)
                         Else
-                            ctrl1.Font = New Font(ctrl1.Font.Name, CSng(TreeView1.Height / 35), ctrl1.Font.Style)
+                            ctrl1.Font = New Font(ctrl1.Font.Name, CSng(TreeView1.Width / 35), ctrl1.Font.Style)
                         End If
                     End If
                 Next ctrl1
@@ -350,7 +351,7 @@ Partial Public Class Mainform
     Private Sub MenuStrip1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MenuStrip1.KeyDown
         If e.KeyCode() = Keys.Escape Then
             If Ackn(My.Resources.Strings.Str_Beenden_Frage, My.Resources.Strings.Str_Achtung, False, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                Me.Dispose()
+                Me.Close()
             End If
         End If
     End Sub
@@ -506,11 +507,11 @@ Partial Public Class Mainform
         Dim something_selected As Boolean = False
 
         Dim real_source_addr As IPAddress
-        ' An exception here means nothing is selected, because SelectedNode is Nothing. An empty
+        ' A SelectedNode of Nothing means nothing is selected. An empty
         ' tree skips the loop and also counts as nothing selected.
         For i As Int16 = 0 To CType(TreeView1.Nodes.Count - 1, Int16)
             Try
-                If (TreeView1.SelectedNode.Index = i) Then
+                If (TreeView1.SelectedNode IsNot Nothing) Then
                     something_selected = True
                     Exit For
                 End If
@@ -576,7 +577,7 @@ Partial Public Class Mainform
         Dim real_source_addr As IPAddress
         For i As Int16 = 0 To CType(TreeView1.Nodes.Count - 1, Int16)
             Try
-                If (TreeView1.SelectedNode.Index = i) Then
+                If (TreeView1.SelectedNode IsNot Nothing) Then
                     something_selected = True
                     Exit For
                 End If
