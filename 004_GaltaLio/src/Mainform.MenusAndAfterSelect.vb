@@ -35,12 +35,13 @@ Partial Public Class Mainform
                     Continue For
                 End If
             End Try
+            If (err Is Nothing) Then Continue For
 
 
             ' Devices with child nodes are saved from the node with CSVSave_1. Devices without
             ' children are saved from their ArtReply alone with CSVSave.
             If (child.Nodes.Count > 0) Then
-                lssres = DirectCast(child.Nodes(0).Tag, DaldarelReply)
+                lssres = TryCast(child.Nodes(0).Tag, DaldarelReply)
                 If (child.Nodes.Count > 1) Then
                     CSVSave_1(child, Str + ".csv")
                 Else
@@ -212,6 +213,7 @@ Partial Public Class Mainform
         Dim oemStr As [String]
         Dim rev As [String]
         Dim RM As Boolean
+        Dim oldImage As System.Drawing.Image = Picture1.Image
 
         ' The button style is reset on every selection, even when the guards below return early.
         Button_set.UseVisualStyleBackColor = True
@@ -594,6 +596,8 @@ Partial Public Class Mainform
 
         End If
 
+
+        If (oldImage IsNot Nothing AndAlso Picture1.Image IsNot oldImage) Then oldImage.Dispose()
 
     End Sub
 
