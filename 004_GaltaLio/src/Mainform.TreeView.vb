@@ -96,7 +96,9 @@ Partial Public Class Mainform
                 AddHandler CMenu.ItemClicked, AddressOf cms_ItemClicked
                 ' A fresh strip is built each time, so each handler is attached once. Adding them
                 ' again to an existing strip would run each handler once per AddHandler.
+                Dim oldMenu As ContextMenuStrip = TreeView1.SelectedNode.ContextMenuStrip
                 TreeView1.SelectedNode.ContextMenuStrip = CMenu
+                DisposeMenu(oldMenu)
             Else
                 CMenu = New ContextMenuStrip
                 CMenu.ShowItemToolTips = False
@@ -112,7 +114,9 @@ Partial Public Class Mainform
                 AddHandler CMenu.Opening, AddressOf cms_Opening2
                 AddHandler CMenu.Closed, AddressOf cms_Closed
                 AddHandler CMenu.ItemClicked, AddressOf cms_ItemClicked2
+                Dim oldMenu As ContextMenuStrip = TreeView1.ContextMenuStrip
                 TreeView1.ContextMenuStrip = CMenu
+                DisposeMenu(oldMenu)
             End If
             mynode = Nothing
         ElseIf e.KeyCode = Keys.Escape Then
@@ -148,7 +152,9 @@ Partial Public Class Mainform
                 AddHandler CMenu.Opening, AddressOf cms_Opening
                 AddHandler CMenu.Closed, AddressOf cms_Closed
                 AddHandler CMenu.ItemClicked, AddressOf cms_ItemClicked
+                Dim oldMenu As ContextMenuStrip = TreeView1.SelectedNode.ContextMenuStrip
                 TreeView1.SelectedNode.ContextMenuStrip = CMenu
+                DisposeMenu(oldMenu)
             Else
                 CMenu = New ContextMenuStrip
                 CMenu.ShowItemToolTips = False
@@ -163,7 +169,9 @@ Partial Public Class Mainform
                 AddHandler CMenu.Opening, AddressOf cms_Opening2
                 AddHandler CMenu.Closed, AddressOf cms_Closed
                 AddHandler CMenu.ItemClicked, AddressOf cms_ItemClicked2
+                Dim oldMenu As ContextMenuStrip = TreeView1.ContextMenuStrip
                 TreeView1.ContextMenuStrip = CMenu
+                DisposeMenu(oldMenu)
             End If
             mynode = Nothing
 
@@ -404,15 +412,45 @@ Partial Public Class Mainform
             Catch ex As NullReferenceException
                 CCoreHelper.DebugPrint("NullReferenceException 0x1013E: " & ex.ToString)
                 PropertyGrid1.PropertyTabs.Clear(System.ComponentModel.PropertyTabScope.Document)
-                CustomPropertyGrid(_Outprot)
+                RetryCustomPropertyGrid(_Outprot)
             Catch ex As Exception
                 CCoreHelper.DebugPrint("Exception 0x1013F: " & ex.ToString)
                 PropertyGrid1.PropertyTabs.Clear(System.ComponentModel.PropertyTabScope.Document)
-                CustomPropertyGrid(_Outprot)
+                RetryCustomPropertyGrid(_Outprot)
             End Try
             outprot = Nothing
             myPropertydescriptor = Nothing
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Disposes a context menu that a new one replaces. The buttons and text boxes in its submenus
+    ''' are the form's own fields, which the next opening adds again, so they leave it first and
+    ''' are not disposed with it.
+    ''' </summary>
+    Private Sub DisposeMenu(ByVal menu As ToolStrip, Optional ByVal submenu As Boolean = False)
+        If menu Is Nothing Then Exit Sub
+        For Each item As ToolStripItem In menu.Items.Cast(Of ToolStripItem)().ToArray()
+            If TypeOf item Is ToolStripButton OrElse TypeOf item Is ToolStripControlHost Then
+                menu.Items.Remove(item)
+            ElseIf TypeOf item Is ToolStripMenuItem AndAlso CType(item, ToolStripMenuItem).HasDropDownItems Then
+                DisposeMenu(CType(item, ToolStripMenuItem).DropDown, True)
+            End If
+        Next
+        ' A submenu is disposed with the menu that holds it.
+        If Not submenu Then menu.Dispose()
+    End Sub
+
+    Private customGridRetrying As Boolean
+
+    Private Sub RetryCustomPropertyGrid(ByVal _Outprot As Object)
+        If customGridRetrying Then Exit Sub
+        customGridRetrying = True
+        Try
+            CustomPropertyGrid(_Outprot)
+        Finally
+            customGridRetrying = False
+        End Try
     End Sub
 
 
