@@ -167,7 +167,7 @@ Partial Public Class Mainform
                     If Not t_arg0.DMX_Output_3.valDMX_Outputs.Config < 1 Then statelb6.Text += "Out,"
                     If Not t_arg0.DMX_Input_4.valDMXInProp.Config < 1 Then statelb6.Text += "In"
                     If Not t_arg0.DMX_Output_4.valDMX_Outputs.Config < 1 Then statelb6.Text += "Out"
-                    If statelb6.Text = My.Resources.Strings.Str_Port_Konfiguration Then statelb6.Text = My.Resources.Strings.Str_Port_Konfiguration + My.Resources.Strings.Str_nicht_gemeldet
+                    If statelb6.Text = "" Then statelb6.Text = My.Resources.Strings.Str_Port_Konfiguration + My.Resources.Strings.Str_nicht_gemeldet
 
                 Case 2130 'Power
 
@@ -298,7 +298,7 @@ Partial Public Class Mainform
                     ' This case reads the ArtReply's Revision, so it needs an ArtReply among the
                     ' arguments. Revision 90 and above marks bootloader firmware, and a lower
                     ' revision leaves the labels unchanged.
-                    If Val(t_arg.Revision) >= 90 Then
+                    If t_arg IsNot Nothing AndAlso Val(t_arg.Revision) >= 90 Then
                         statelb1.Text = "Bootloader Firmware!"
                         statelb2.Text = "Can only be used for uploads!"
                         statelb3.Text = "Firmware " + t_arg0.Software.Software_Version
