@@ -209,6 +209,8 @@ Partial Public Class Mainform
         btn_Geraeteliste_einlesen.AutoToolTip = False
         btn_Geraeteliste_speichern.AutoToolTip = False
 
+        RemoveHandler btn_Geraeteliste_einlesen.Click, AddressOf btn_Geraeteliste_einlesen_Click
+        RemoveHandler btn_Geraeteliste_speichern.Click, AddressOf btn_Geraeteliste_speichern_Click
         AddHandler btn_Geraeteliste_einlesen.Click, AddressOf btn_Geraeteliste_einlesen_Click
         AddHandler btn_Geraeteliste_speichern.Click, AddressOf btn_Geraeteliste_speichern_Click
 
@@ -349,9 +351,29 @@ Partial Public Class Mainform
         tsmi_new_parameterfile_pd.DropDownItems.Add(btn_neue_Parameterdatei_PowerdimWM)
 
 
-        ' clicked2 allows one parameter template per menu opening, however many handler copies the
-        ' repeated AddHandler calls have attached.
+        ' clicked2 allows one parameter template per menu opening.
         clicked2 = False
+
+        RemoveHandler btn_neue_Parameterdatei_Masterport1_4in.Click, AddressOf btn_neue_Parameterdatei_Masterport1_4in_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport1_4out.Click, AddressOf btn_neue_Parameterdatei_Masterport1_4out_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport1_2in2out.Click, AddressOf btn_neue_Parameterdatei_Masterport1_2in2out_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport2_4in.Click, AddressOf btn_neue_Parameterdatei_Masterport2_4in_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport2_4out.Click, AddressOf btn_neue_Parameterdatei_Masterport2_4out_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport2_2in2out.Click, AddressOf btn_neue_Parameterdatei_Masterport2_2in2out_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport3_4in.Click, AddressOf btn_neue_Parameterdatei_Masterport3_4in_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport3_4out.Click, AddressOf btn_neue_Parameterdatei_Masterport3_4out_Click
+        RemoveHandler btn_neue_Parameterdatei_Masterport3_2in2out.Click, AddressOf btn_neue_Parameterdatei_Masterport3_2in2out_Click
+        RemoveHandler btn_neue_Parameterdatei_Mastergate.Click, AddressOf btn_neue_Parameterdatei_Mastergate_Click
+        RemoveHandler btn_neue_Parameterdatei_MastergateP4.Click, AddressOf btn_neue_Parameterdatei_MastergateP4_Click
+        RemoveHandler btn_neue_Parameterdatei_Mastergate2.Click, AddressOf btn_neue_Parameterdatei_Mastergate2_Click
+        RemoveHandler btn_neue_Parameterdatei_MasterportPSU_Typ1.Click, AddressOf btn_neue_Parameterdatei_MasterportPSU_Typ1_Click
+        RemoveHandler btn_neue_Parameterdatei_MasterportPSU_Typ2.Click, AddressOf btn_neue_Parameterdatei_MasterportPSU_Typ2_Click
+        RemoveHandler btn_neue_Parameterdatei_MasterportPSU_Typ3.Click, AddressOf btn_neue_Parameterdatei_MasterportPSU_Typ3_Click
+        RemoveHandler btn_neue_Parameterdatei_MasterPortRM.Click, AddressOf btn_neue_Parameterdatei_MasterPortRM_Click
+        RemoveHandler btn_neue_Parameterdatei_Railcontroller.Click, AddressOf btn_neue_Parameterdatei_Railcontroller_Click
+        RemoveHandler btn_neue_Parameterdatei_Powerdim2.Click, AddressOf btn_neue_Parameterdatei_Powerdim2_Click
+        RemoveHandler btn_neue_Parameterdatei_Powerdim3.Click, AddressOf btn_neue_Parameterdatei_Powerdim3_Click
+        RemoveHandler btn_neue_Parameterdatei_PowerdimWM.Click, AddressOf btn_neue_Parameterdatei_PowerdimWM_Click
 
         AddHandler btn_neue_Parameterdatei_Masterport1_4in.Click, AddressOf btn_neue_Parameterdatei_Masterport1_4in_Click
         AddHandler btn_neue_Parameterdatei_Masterport1_4out.Click, AddressOf btn_neue_Parameterdatei_Masterport1_4out_Click
