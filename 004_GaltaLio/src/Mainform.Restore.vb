@@ -15,7 +15,8 @@ Partial Public Class Mainform
         If Not btn_restore_clickevent Then Exit Sub
         ' A node counts as online only while its ForeColor is Black. For a sub-module the parent
         ' device's colour decides.
-        If TreeView1.SelectedNode.Parent Is Nothing Then
+        If IsNothing(TreeView1.SelectedNode) Then
+        ElseIf TreeView1.SelectedNode.Parent Is Nothing Then
             If TreeView1.SelectedNode.ForeColor <> Color.Black Then
                 Helper.CCoreHelper.Info(My.Resources.Strings.Str_Geraet_nicht_online, 2000, Color.LightPink)
                 Exit Sub
@@ -137,7 +138,7 @@ Partial Public Class Mainform
                         Exit Sub
                     End If
                 Else
-                    If comparestruct1.oem = Nothing Then
+                    If comparestruct2.oem = Nothing Then
                         Helper.CCoreHelper.Info(My.Resources.Strings.Str_Protokollfehler, 1500, Color.LightPink)
                         btn_restore_clickevent = False
                         comparestruct1 = Nothing
