@@ -89,9 +89,9 @@ Partial Public Class Mainform
             For i = 0 To TreeView1.Nodes.Count - 1
 
                 Try
-                    ' Index is the position among siblings, so a child node whose index is below
-                    ' the root count also passes this test.
-                    If TreeView1.SelectedNode.Index = i Then
+                    ' Index is the position among siblings, so a child node is accepted through
+                    ' its parent instead.
+                    If TreeView1.SelectedNode.Parent IsNot Nothing OrElse TreeView1.SelectedNode.Index = i Then
                         ipcf = True
                         Exit For
                     End If
@@ -197,7 +197,8 @@ Partial Public Class Mainform
 
         ' The grid may show a PropertyManager wrapper. Storing the wrapped _Obj keeps the tag a
         ' protocol reply, so the TypeOf checks below still match.
-        If TypeOf (PropertyGrid1.SelectedObject) Is Protocol.PropertyManager Then
+        If TreeView1.SelectedNode Is Nothing Then
+        ElseIf TypeOf (PropertyGrid1.SelectedObject) Is Protocol.PropertyManager Then
             TreeView1.SelectedNode.Tag = PropertyGrid1.SelectedObject._Obj
         Else
             TreeView1.SelectedNode.Tag = PropertyGrid1.SelectedObject
@@ -209,7 +210,8 @@ Partial Public Class Mainform
         ' Only the node itself and its direct parent are checked, so this assumes a tree at most
         ' two levels deep. Nodes under an "XML" root are written back through XMLSave_1 or
         ' XMLSave_2 and are not sent on the network.
-        If TreeView1.SelectedNode.Parent IsNot Nothing Then
+        If TreeView1.SelectedNode Is Nothing Then
+        ElseIf TreeView1.SelectedNode.Parent IsNot Nothing Then
             If TreeView1.SelectedNode.Parent.Text.StartsWith("XML") Then
                 ipcf = True
             End If
@@ -261,8 +263,8 @@ Partial Public Class Mainform
                 SendSocket = New UdpClient() With {.EnableBroadcast = True}
                 SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
                 mypointBC = New Net.IPEndPoint(System.Net.IPAddress.Parse(Helper.CCoreHelper.prepare_to_parse(alleaddr(0).ipaddr)), 6454)
-                SendSocket.Client.Bind(mypointBC)
                 Try
+                    SendSocket.Client.Bind(mypointBC)
                     ' Only the first 14 bytes returned by Pollbytes are sent. This count must
                     ' follow any change in that array's length.
                     ' Outside Windows the poll goes to the adapter's own broadcast address.
