@@ -381,6 +381,7 @@ Partial Public Class Mainform
                         akt_snap_path = FolderBrowserDialog1.SelectedPath
                     Else
                         filename = Nothing
+                        akt_snap_cancel = True
                         Exit Sub
                     End If
                 End Using
@@ -727,9 +728,9 @@ Partial Public Class Mainform
         'Test auf IP
         For i As Short = 0 To _alleaddr.Length - 1
 
-            Dim lIP As IPAddress = IPAddress.Parse(CCoreHelper.prepare_to_parse(CType(alleaddr(i), Addr).ipaddr))
+            Dim lIP As IPAddress = IPAddress.Parse(CCoreHelper.prepare_to_parse(CType(_alleaddr(i), Addr).ipaddr))
             Dim lIPaddr() As Byte = lIP.GetAddressBytes()
-            Dim lSubNet As IPAddress = IPAddress.Parse(CCoreHelper.prepare_to_parse(CType(alleaddr(i), Addr).subnetaddr))
+            Dim lSubNet As IPAddress = IPAddress.Parse(CCoreHelper.prepare_to_parse(CType(_alleaddr(i), Addr).subnetaddr))
             Dim lSubNetAddr() As Byte = lSubNet.GetAddressBytes()
 
             Dim ByteNet(3) As Byte
