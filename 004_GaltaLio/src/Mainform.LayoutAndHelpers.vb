@@ -251,9 +251,9 @@ Partial Public Class Mainform
     End Sub
     Private Sub PaintInRed(ByVal ip As String)
         Dim ctrl As Control
-        ' Me.Controls holds only the direct children of the form, so labels placed inside the
-        ' table layout panels are not visited.
-        For Each ctrl In Me.Controls
+        ' AllControls walks the form and every nested container, so labels placed inside the
+        ' table layout panels are visited too.
+        For Each ctrl In AllControls(Me)
             If TypeOf (ctrl) Is Label Then
                 If IsValidIPAddress(ctrl.Text) Then
                     ' Both texts go through the same prepare_to_parse call, so the match follows
@@ -267,6 +267,14 @@ Partial Public Class Mainform
             End If
         Next
     End Sub
+    Private Function AllControls(ByVal parent As Control) As System.Collections.Generic.List(Of Control)
+        Dim result As New System.Collections.Generic.List(Of Control)
+        For Each child As Control In parent.Controls
+            result.Add(child)
+            result.AddRange(AllControls(child))
+        Next
+        Return result
+    End Function
     Public Function IsValidIPAddress(ByVal Address As String) As Boolean
         ' Requires exactly three dots, so "1.2.3" and "1.2.3.4.5" are rejected before any
         ' splitting. A Nothing address throws instead of returning False.
