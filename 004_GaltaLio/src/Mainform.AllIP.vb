@@ -65,22 +65,22 @@ Partial Public Class Mainform
             sock = New UdpClient() With {.EnableBroadcast = True}
             '!!!! SO_REUSEADDR must be set before the bind
             sock.Client.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReuseAddress, True)
-            ' A failed bind ends the whole loop, so adapters after this one get no poll.
+            ' A failed bind skips only this entry; the remaining adapters still get a poll.
             Try
                 sock.Client.Bind(ipep)
 
             Catch ex1 As NullReferenceException
                 DebugPrint("NullReferenceException 0x101BE: " & ex1.ToString)
                 sock.Close()
-                Exit For
+                Continue For
             Catch ex2 As SocketException
                 DebugPrint("SocketException 0x101BF: " & ex2.ToString)
                 sock.Close()
-                Exit For
+                Continue For
             Catch ex As Exception
                 DebugPrint("Exception 0x101C0: " & ex.ToString)
                 sock.Close()
-                Exit For
+                Continue For
             End Try
 
             Try
@@ -154,6 +154,17 @@ Public Class AllIP
                 If nic.OperationalStatus = OperationalStatus.Up Then
                     nics(anzadapter) = nic
                     'Info: Wollen wir ein IP+ Sub_Net#nicNO
+                    uAC = nic.GetIPProperties().UnicastAddresses
+                    For Each uai As UnicastIPAddressInformation In uAC
+                        If uai.Address.AddressFamily = AddressFamily.InterNetwork Then
+                            ips(index).ipaddr = uai.Address.ToString
+                            ips(index).subnetaddr = uai.IPv4Mask.ToString
+                            ips(index).macaddr = BitConverter.ToString(nic.GetPhysicalAddress().GetAddressBytes()).Replace("-", ":")
+                            ips(index).bcastaddr = BCastaddr(ips(index).ipaddr, ips(index).subnetaddr)
+                            ips(index).nicno = anzadapter
+                            index += 1
+                        End If
+                    Next
                     anzadapter += 1
                 End If
             End If
@@ -176,7 +187,7 @@ Public Class AllIP
         Dim subs_a() As String = Adapter2.GetPropertyValue("IPSubnet")
         Dim mac As String = Adapter2.GetPropertyValue("MACAddress")
         Dim reta() As Mainform.Addr
-        For i_1 As Int16 = 0 To ips_a.Length - 1
+        For i_1 As Int16 = 0 To If(ips_a Is Nothing, -1, ips_a.Length - 1)
             Dim ipString As String = String.Empty
             Dim subnetMask As String = String.Empty
             If ips_a IsNot Nothing Then
