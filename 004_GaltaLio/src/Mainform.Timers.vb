@@ -188,7 +188,9 @@ Partial Public Class Mainform
         ' midnight.
         Dim timestamp As Integer = DateTime.Now.TimeOfDay.TotalSeconds
 
-        For Each node As TreeNode In TreeView1.Nodes()
+        Dim topnodes(TreeView1.Nodes.Count - 1) As TreeNode
+        TreeView1.Nodes.CopyTo(topnodes, 0)
+        For Each node As TreeNode In topnodes
             Try
                 Dim nodevalue As Integer = node.Tag.timestamp
                 ' A timestamp of 0 is shown dark green and skips the ageing, removal and
@@ -197,6 +199,7 @@ Partial Public Class Mainform
                     node.ForeColor = Color.DarkGreen
                     Continue For
                 Else
+                    If nodevalue > timestamp Then nodevalue -= 86400
                     ' A timeout of 0 turns removal off. A positive timeout removes the node once
                     ' it is more than timeout seconds old, before any colouring.
                     If (nodevalue + timeout < timestamp) Then
