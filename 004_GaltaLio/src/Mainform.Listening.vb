@@ -218,7 +218,7 @@ Partial Public Class Mainform
         Dim UDPpacket As Byte()
         Dim e As IPEndPoint = CType(ar.AsyncState, UdpState).e
         ' This counts every completion on every slot, including receives that failed.
-        packetcounter += 1L
+        System.Threading.Interlocked.Increment(packetcounter)
         UDPread = New Byte() {}
         ' EndReceive and the re-arm both run under this slot's lock. The re-arm sits in Finally so
         ' that a failed EndReceive still queues the next receive. In that case UDPread stays an
@@ -302,7 +302,7 @@ Partial Public Class Mainform
         Dim UDPread As Byte()
         Dim UDPpacket As Byte()
         Dim e As IPEndPoint = CType(ar.AsyncState, UdpState).e
-        packetcounter += 1L
+        System.Threading.Interlocked.Increment(packetcounter)
         UDPread = New Byte() {}
         SyncLock UDPReadLock(1)
             Try
@@ -364,7 +364,7 @@ Partial Public Class Mainform
         Dim UDPread As Byte()
         Dim UDPpacket As Byte()
         Dim e As IPEndPoint = CType(ar.AsyncState, UdpState).e
-        packetcounter += 1L
+        System.Threading.Interlocked.Increment(packetcounter)
         UDPread = New Byte() {}
         SyncLock UDPReadLock(2)
             Try
