@@ -28,7 +28,7 @@ Partial Public Class Mainform
         Dim Remote3 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket3 As Byte() = New Byte(-1) {}
         ' Counts every completion, including failed reads.
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
         SyncLock UDPReadLock(3)
             Try
                 ' Any failure leaves TempPacket3 empty, so the record carries a zero payload but
@@ -40,9 +40,10 @@ Partial Public Class Mainform
                 ' socket is closed, BeginReceive throws, this catch swallows it, and the callback
                 ' chain ends.
                 Try
-                    state.e = Remote3
-                    state.u = ListenSocket(3)
-                    ListenSocket(3).BeginReceive(AddressOf ProcessPacket3, state)
+                    Dim st As New UdpState()
+                    st.e = Remote3
+                    st.u = ListenSocket(3)
+                    ListenSocket(3).BeginReceive(AddressOf ProcessPacket3, st)
                 Catch
 
                 End Try
@@ -113,7 +114,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket4(ByVal ar As IAsyncResult)
         Dim Remote4 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket4 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         ' Lock 4 serializes EndReceive and re-arm for slot 4 only.
         SyncLock UDPReadLock(4)
@@ -122,9 +123,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote4
-                    state.u = ListenSocket(4)
-                    ListenSocket(4).BeginReceive(AddressOf ProcessPacket4, state)
+                    Dim st As New UdpState()
+                    st.e = Remote4
+                    st.u = ListenSocket(4)
+                    ListenSocket(4).BeginReceive(AddressOf ProcessPacket4, st)
                 Catch
 
                 End Try
@@ -181,7 +183,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket5(ByVal ar As IAsyncResult)
         Dim Remote5 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket5 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         SyncLock UDPReadLock(5)
             Try
@@ -189,9 +191,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote5
-                    state.u = ListenSocket(5)
-                    ListenSocket(5).BeginReceive(AddressOf ProcessPacket5, state)
+                    Dim st As New UdpState()
+                    st.e = Remote5
+                    st.u = ListenSocket(5)
+                    ListenSocket(5).BeginReceive(AddressOf ProcessPacket5, st)
                 Catch
 
                 End Try
@@ -249,7 +252,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket6(ByVal ar As IAsyncResult)
         Dim Remote6 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket6 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         SyncLock UDPReadLock(6)
             Try
@@ -257,9 +260,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote6
-                    state.u = ListenSocket(6)
-                    ListenSocket(6).BeginReceive(AddressOf ProcessPacket6, state)
+                    Dim st As New UdpState()
+                    st.e = Remote6
+                    st.u = ListenSocket(6)
+                    ListenSocket(6).BeginReceive(AddressOf ProcessPacket6, st)
                 Catch
 
                 End Try
@@ -317,7 +321,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket7(ByVal ar As IAsyncResult)
         Dim Remote7 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket7 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         SyncLock UDPReadLock(7)
             Try
@@ -325,9 +329,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote7
-                    state.u = ListenSocket(7)
-                    ListenSocket(7).BeginReceive(AddressOf ProcessPacket7, state)
+                    Dim st As New UdpState()
+                    st.e = Remote7
+                    st.u = ListenSocket(7)
+                    ListenSocket(7).BeginReceive(AddressOf ProcessPacket7, st)
                 Catch
 
                 End Try
@@ -385,7 +390,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket8(ByVal ar As IAsyncResult)
         Dim Remote8 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket8 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         SyncLock UDPReadLock(8)
             Try
@@ -393,9 +398,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote8
-                    state.u = ListenSocket(8)
-                    ListenSocket(8).BeginReceive(AddressOf ProcessPacket8, state)
+                    Dim st As New UdpState()
+                    st.e = Remote8
+                    st.u = ListenSocket(8)
+                    ListenSocket(8).BeginReceive(AddressOf ProcessPacket8, st)
                 Catch
 
                 End Try
@@ -453,7 +459,7 @@ Partial Public Class Mainform
     Private Sub ProcessPacket9(ByVal ar As IAsyncResult)
         Dim Remote9 As IPEndPoint = CType(ar.AsyncState, UdpState).e
         Dim TempPacket9 As Byte() = New Byte(-1) {}
-        packetcounter += 1
+        Interlocked.Increment(packetcounter)
 
         SyncLock UDPReadLock(9)
             Try
@@ -461,9 +467,10 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = Remote9
-                    state.u = ListenSocket(9)
-                    ListenSocket(9).BeginReceive(AddressOf ProcessPacket9, state)
+                    Dim st As New UdpState()
+                    st.e = Remote9
+                    st.u = ListenSocket(9)
+                    ListenSocket(9).BeginReceive(AddressOf ProcessPacket9, st)
                 Catch
 
                 End Try
