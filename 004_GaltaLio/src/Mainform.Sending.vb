@@ -117,14 +117,17 @@ Partial Public Class Mainform
                             ausendebild(201 + i2) = ausgabe(i2)
                         Next
                         SendSocket = New UdpClient
-                        ' ReuseAddress must be set before Bind so the bind to port 6454 still
-                        ' works while another socket holds that port. Binding to the adapter
-                        ' address picks the outgoing interface and makes 6454 the source port.
-                        SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                        Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                        SendSocket.Client.Bind(SockEndPkt1)
-                        SendSocket.Send(ausendebild, index, rAddr)
-                        SendSocket.Close()
+                        Try
+                            ' ReuseAddress must be set before Bind so the bind to port 6454 still
+                            ' works while another socket holds that port. Binding to the adapter
+                            ' address picks the outgoing interface and makes 6454 the source port.
+                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                            SendSocket.Client.Bind(SockEndPkt1)
+                            SendSocket.Send(ausendebild, index, rAddr)
+                        Finally
+                            SendSocket.Close()
+                        End Try
                     End If
                 Else
                     ' And evaluates both sides, so LocalIP must not be Nothing even when the
@@ -186,19 +189,22 @@ Partial Public Class Mainform
                     ' adapters is polled twice.
                     If SameSubnet(Kompare, KompareMask, source) Then
                         Dim SendSocketTEMP = New UdpClient
-                        ' Windows 7-Antwort
-                        SendSocketTEMP.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                        Dim SockEndPktTEMP As New IPEndPoint(Kompare, 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                        SendSocketTEMP.Client.Bind(SockEndPktTEMP)
-                        If DoDiag.Equals(source) Then
-                            ' Only the first 14 bytes of the Pollbytes result are sent. The
-                            ' matching DoDiag target gets itself as the second argument, and all
-                            ' others get IPAddress.None.
-                            SendSocketTEMP.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(source, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        Else
-                            SendSocketTEMP.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(source, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        End If
-                        SendSocketTEMP.Close()
+                        Try
+                            ' Windows 7-Antwort
+                            SendSocketTEMP.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                            Dim SockEndPktTEMP As New IPEndPoint(Kompare, 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                            SendSocketTEMP.Client.Bind(SockEndPktTEMP)
+                            If DoDiag.Equals(source) Then
+                                ' Only the first 14 bytes of the Pollbytes result are sent. The
+                                ' matching DoDiag target gets itself as the second argument, and all
+                                ' others get IPAddress.None.
+                                SendSocketTEMP.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(source, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            Else
+                                SendSocketTEMP.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(source, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            End If
+                        Finally
+                            SendSocketTEMP.Close()
+                        End Try
                     End If
                 Next
 
