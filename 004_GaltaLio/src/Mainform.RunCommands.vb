@@ -68,15 +68,18 @@ Partial Public Class Mainform
                     If wine Then
                         If SameSubnet(hupx, hupxb, hupxc) Then
                             SendSocket = New UdpClient
-                            ' ReuseAddress must be set before Bind, so the bind to this interface
-                            ' address and port can succeed when that endpoint is already in use.
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            ' Binding to the interface address makes the packet leave from that
-                            ' interface, using the same port number as the remote endpoint.
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                ' ReuseAddress must be set before Bind, so the bind to this interface
+                                ' address and port can succeed when that endpoint is already in use.
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                ' Binding to the interface address makes the packet leave from that
+                                ' interface, using the same port number as the remote endpoint.
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         ' And does not short-circuit, so LocalIP must not be Nothing, even for
