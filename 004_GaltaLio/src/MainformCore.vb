@@ -182,6 +182,7 @@ Partial Public Class Mainform
                                 Application.DoEvents()
                                 If firm_ack = 0 Then Exit Do
                                 If firm_ack = 255 Then Exit Do
+                                If firm_ack = 17 Then Exit Do
                                 If CCoreHelper.MyTimer > i + 1 Then
                                     My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
                                     CCoreHelper.DebugPrint("**")
@@ -196,6 +197,7 @@ Partial Public Class Mainform
                                         Application.DoEvents()
                                         If firm_ack = 0 Then Exit Do
                                         If firm_ack = 255 Then Exit Do
+                                        If firm_ack = 17 Then Exit Do
                                         If CCoreHelper.MyTimer > i + 1 Then
                                             My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
                                             CCoreHelper.DebugPrint("***")
@@ -210,6 +212,7 @@ Partial Public Class Mainform
                                                 Application.DoEvents()
                                                 If firm_ack = 0 Then Exit Do
                                                 If firm_ack = 255 Then Exit Do
+                                                If firm_ack = 17 Then Exit Do
                                                 If CCoreHelper.MyTimer > i + 1 Then
                                                     My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
                                                     CCoreHelper.DebugPrint("****")
@@ -224,6 +227,7 @@ Partial Public Class Mainform
                                                         Application.DoEvents()
                                                         If firm_ack = 0 Then Exit Do
                                                         If firm_ack = 255 Then Exit Do
+                                                        If firm_ack = 17 Then Exit Do
                                                         If CCoreHelper.MyTimer > i + 1 Then
                                                             firm_ack = 99
                                                             excape = True
@@ -358,8 +362,6 @@ Partial Public Class Mainform
 
             Catch ex_NullReferenceException As NullReferenceException
 
-                messagelock -= 1
-
                 mp.Dispose()
 
                 If content = 0 Then
@@ -373,8 +375,6 @@ Partial Public Class Mainform
                 SendArtFWMaster = 255
 
             Catch ex As Exception
-
-                messagelock -= 1
 
                 mp.Dispose()
 
@@ -496,6 +496,7 @@ Partial Public Class Mainform
                 If SameSubnet(ipb1, ipb2, ipb3) And ipb4.Equals(ipb1) Then
 
                     SendSocket = New System.Net.Sockets.UdpClient()
+                    Try
                     ' ReuseAddress lets this socket bind to port 6454 on the adapter address while
                     ' another socket may already hold that port; without it Bind can fail with the
                     ' address in use.
@@ -513,7 +514,9 @@ Partial Public Class Mainform
                         SendSocket.Send(Pollbytes(True, Net.IPAddress.None), 14, EndPoint2)
                     End If
 
+                    Finally
                     SendSocket.Close()
+                    End Try
 
                 End If
                 
@@ -645,11 +648,14 @@ Partial Public Class Mainform
                         ' ReuseAddress, so the reply leaves from that adapter while other sockets
                         ' may hold the port.
                         SendSocket = New System.Net.Sockets.UdpClient()
+                        Try
                         SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
                         Dim Ports As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(count).ipaddr)), 6454)
                         SendSocket.Client.Bind(Ports)
                         SendSocket.Send(ByteArray, tmpword, EndPoint2)
+                        Finally
                         SendSocket.Close()
+                        End Try
 
                     End If
                 Else
@@ -671,11 +677,14 @@ Partial Public Class Mainform
                         Next
 
                         SendSocket = New System.Net.Sockets.UdpClient()
+                        Try
                         SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
                         Dim Ports As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(count).ipaddr)), 6454)
                         SendSocket.Client.Bind(Ports)
                         SendSocket.Send(ByteArray, tmpword, EndPoint2)
+                        Finally
                         SendSocket.Close()
+                        End Try
 
                     End If
                 End If
