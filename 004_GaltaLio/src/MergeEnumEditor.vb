@@ -103,9 +103,9 @@ Partial Public Class MergeEnumEditor
 				End If
 			Next
 
-			' This requires at least one listed item. It fails if the mask or the none/off rule
+			' This selects the first listed item, if any. The mask or the none/off rule may have
 			' filtered out every field.
-			.SetSelected(0, True)
+			If .Items.Count > 0 Then .SetSelected(0, True)
 		End With
 	End Sub
 
@@ -133,7 +133,7 @@ Partial Public Class MergeEnumEditor
 					Exit For
 				End If
 				If fi.Name = flag Then
-					GetValue = CInt(fi.GetValue(fi.Name))
+					GetValue = GetValue Or CInt(fi.GetValue(fi.Name))
 					Exit For
 				End If
 			Next
