@@ -97,6 +97,8 @@ Public Class MyHScroll2
         Dim mybrush As Brush = New System.Drawing.Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.ControlDarkDark, SystemColors.Control, System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal)
         e.Graphics.FillRectangle(mybrush_ohne_Verlauf, 1, 1, 469, 24)
         e.Graphics.FillRectangle(mybrush, 1, 1, 465, 5)
+        mybrush_ohne_Verlauf.Dispose()
+        mybrush.Dispose()
 
         e.Graphics.DrawLine(Pens.LightBlue, 7, 1, 7, 5)
         e.Graphics.DrawLine(Pens.LightBlue, 37, 1, 37, 5)
@@ -197,9 +199,11 @@ Public Class MyHScroll2
         Dim mybrushx As Brush
         mybrushx = New System.Drawing.Drawing2D.LinearGradientBrush(New System.Drawing.Rectangle(0, 24, 470, 40), SystemColors.ControlDark, SystemColors.ControlDark, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(mybrushx, 0, 24, 470, 40)
-        g.DrawString(Value, MyFont("Microsoft Sans Serif", 7.25, FontStyle.Regular), New SolidBrush(Color.Black), newposx, 25)
+        mybrushx.Dispose()
+        g.DrawString(Value, MyFont("Microsoft Sans Serif", 7.25, FontStyle.Regular), Brushes.Black, newposx, 25)
         g.DrawRectangle(Pens.Gray, New Rectangle(1, 1, 464, 40))
         g.DrawRectangle(Pens.LightGray, New Rectangle(0, 0, 463, 39))
+        g.Dispose()
         If paintcnt > 0 Then
             Exit Sub
         End If
