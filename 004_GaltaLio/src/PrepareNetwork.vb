@@ -228,7 +228,7 @@ Public Class PrepareNetwork
             .Location = Loc
             .AllowUserToAddRows = False
             .Name = "DataGridView1"
-            .Size = New System.Drawing.Size(600, 200)
+            .Size = Siz
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
             .DefaultCellStyle.WrapMode = DataGridViewTriState.True
@@ -489,6 +489,7 @@ Public Class PrepareNetwork
                             Dim separator As String = ""
                             If (aa.Length > 4) Then
                                 separator = ":"
+                                Continue For
                             Else
                                 separator = "."
                             End If
@@ -526,10 +527,12 @@ Public Class PrepareNetwork
             ' is Nothing.
             Dim rk As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Control\Network", True)
             Dim nwValues() As String = rk.GetSubKeyNames()
+            rk.Close()
             For i As Integer = 0 To nwValues.Length - 1
                 Try
                     Dim rk2 As RegistryKey = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Control\Network\" & nwValues(i), True)
                     Dim nwValues2() As String = rk2.GetSubKeyNames()
+                    rk2.Close()
                     For j As Integer = 0 To nwValues2.Length - 1
                         ' The adapter id is compared verbatim with the subkey names under every
                         ' class key. The first match supplies the Connection\Name value.
@@ -663,7 +666,7 @@ Public Class PrepareNetwork
         ' the row are replaced by what the system reports now.
         Dim adapters() As Adapterstate = AllAdapters(False, False)
         Dim roar As Adapterstate = _row.Tag
-        Dim artst As New Adapterstate
+        Dim artst As Adapterstate = roar
 
         For counter As Short = 0 To adapters.Length - 1
             If adapters(counter).GUID.Equals(roar.GUID) Then
@@ -750,7 +753,7 @@ Public Class PrepareNetwork
     End Sub
 
     Private Sub dgv_SizeChanged(sender As Object, e As EventArgs)
-        cbcAdapterNr.Width = dgv.Size.Width - cbcAdapter.Width - cbcIPs.Width - cbcSubnets.Width - cbcIP2checked.Width - cbcIP10checked.Width
+        cbcAdapterNr.Width = Math.Max(cbcAdapterNr.MinimumWidth, dgv.Size.Width - cbcAdapter.Width - cbcIPs.Width - cbcSubnets.Width - cbcIP2checked.Width - cbcIP10checked.Width)
     End Sub
     Private Sub dgv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
 
@@ -993,7 +996,7 @@ Public Class PrepareNetwork
                     End Try
                     ' Match by GUID or by MAC. Exit For below ends only the configuration loop, so
                     ' every adapter matching either value is configured.
-                    If guid.Equals(adapter.GUID) Or mac.Equals(adapter.MAC) Then
+                    If (guid IsNot Nothing AndAlso guid.Equals(adapter.GUID)) Or (mac IsNot Nothing AndAlso mac.Equals(adapter.MAC)) Then
                         ' Only IP-enabled configurations are changed; all others are passed over.
                         If CType(nc.GetPropertyValue("IPEnabled"), Boolean) Then
                             s = True
@@ -1003,13 +1006,13 @@ Public Class PrepareNetwork
                             Dim newS_Netbios As Management.ManagementBaseObject = nc.GetMethodParameters("SetTcpipNetbios")
 
                             ' Only the first gateway in str_gw is applied, with cost metric 1.
-                            newS_GateWays("DefaultIPGateway") = New String() {adapter.str_gw.Split(" ")(0)}
+                            newS_GateWays("DefaultIPGateway") = New String() {If(adapter.str_gw, String.Empty).Split(" ")(0)}
                             newS_GateWays("GatewayCostMetric") = New Integer() {1}
                             ' Addresses and masks are sent as parallel arrays. Both lists must
                             ' have the same count, in the same order.
                             newS_IP.SetPropertyValue("IPAddress", CType(adapter.str_ip.TrimEnd().Split(" "), String()))
                             newS_IP.SetPropertyValue("SubnetMask", CType(adapter.str_Subn.TrimEnd().Split(" "), String()))
-                            newS_DNS.SetPropertyValue("DNSServerSearchOrder", CType(adapter.str_dns.TrimEnd().Split(" "), String()))
+                            newS_DNS.SetPropertyValue("DNSServerSearchOrder", CType(If(adapter.str_dns, String.Empty).TrimEnd().Split(" "), String()))
                             newS_Netbios.SetPropertyValue("TcpipNetbiosOptions", CType(1, Integer))
 
                             Dim new_IP As Management.ManagementBaseObject = nc.InvokeMethod("EnableStatic", newS_IP, Nothing)
@@ -1022,7 +1025,7 @@ Public Class PrepareNetwork
                             Dim str3 As String = String.Empty
                             ' The SetGateways result is not checked. Only IP, DNS and NetBIOS
                             ' errors are reported, through Info1 to Info3.
-                            If new_IP.Item("ReturnValue") <> 0 Then
+                            If new_IP.Item("ReturnValue") <> 0 And new_IP.Item("ReturnValue") <> 1 Then
                                 str1 = "IP Error #" & new_IP.Item("ReturnValue").ToString
                             End If
                             If new_DNS.Item("ReturnValue") <> 0 Then
@@ -1035,7 +1038,7 @@ Public Class PrepareNetwork
                             strInfo2 = str2
                             strInfo3 = str3
                             ' The result is "done without errors" only when all three calls
-                            ' returned 0. Otherwise it is an empty string, with the details in
+                            ' succeeded. Otherwise it is an empty string, with the details in
                             ' Info1 to Info3.
                             If str1.Equals(String.Empty) And str2.Equals(String.Empty) And str3.Equals(String.Empty) Then
                                 varStr = "done without errors"
@@ -1050,10 +1053,13 @@ Public Class PrepareNetwork
                     End If
                 Next
             Next
+            If Not s Then
+                varStr = "nothing done"
+            End If
         Catch ex As Exception
             strInfo1 = "Error while setting the selected ip's"
         End Try
-        ' If no adapter matched, this returns an empty string and Info1 still reads "wait...".
+        ' If no adapter matched, this returns "nothing done" and Info1 still reads "wait...".
         Return varStr
     End Function
 
