@@ -1183,6 +1183,8 @@ Public Class ArtReply
         artr = Nothing
         quelle = Nothing
 
+        Return ret
+
     End Function
 
     <System.ComponentModel.Description(""), System.ComponentModel.Category("Namen und Adressen"), System.ComponentModel.Browsable(True)> _
@@ -1192,6 +1194,7 @@ Public Class ArtReply
             Return vallongname.Trim(ChrW(0))
         End Get
         Set(ByVal Value As String)
+            If Value.Length > 61 Then Value = Value.Substring(0, 61)
             vallongname = Value
             Mainform.longnamedflag = True
 
