@@ -392,14 +392,14 @@ Namespace Protocol
             If (data(174) And 64) = 64 Then
                 valin = True
                 valArtPort.Status = data(178)
-                ' data(8) is shifted above the four low bits of the port switch; e.g. data(186)=3
-                ' and data(8)=2 give 3 + 32 = 35. No net part is added here, unlike the ArtReply
-                ' constructor.
-                valArtPort.Universe = data(186) + (data(8) << 4)
+                ' data(19), the sub-net switch, is shifted above the four low bits of the port
+                ' switch; e.g. data(186)=3 and data(19)=2 give 3 + 32 = 35. No net part is added
+                ' here, unlike the ArtReply constructor.
+                valArtPort.Universe = data(186) + (data(19) << 4)
             ElseIf (data(174) And 128) = 128 Then
                 valin = False
                 valArtPort.Status = data(182)
-                valArtPort.Universe = data(190) + (data(8) << 4)
+                valArtPort.Universe = data(190) + (data(19) << 4)
             Else
 
             End If
