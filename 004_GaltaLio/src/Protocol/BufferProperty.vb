@@ -843,7 +843,7 @@ Namespace Protocol
         End Property
 
         Public Overrides Function GetValue(component As Object) As Object
-            Return DirectCast(component, BufferProperty).RXSubnet
+            Return DirectCast(component, BufferProperty).TXSubnet
         End Function
 
         Public Overrides ReadOnly Property IsReadOnly As Boolean
@@ -864,9 +864,9 @@ Namespace Protocol
         Public Overrides Sub SetValue(component As Object, value As Object)
             ' Session numbers allow 0..31.
             If (value < 0) Or (value > 31) Then
-                Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_RXSubnet, value, My.Resources.Strings.Str_Erlaubte_Werte & "0..31")
+                Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_TXSession, value, My.Resources.Strings.Str_Erlaubte_Werte & "0..31")
             Else
-                DirectCast(component, BufferProperty).RXSubnet = CByte(CInt(value))
+                DirectCast(component, BufferProperty).TXSubnet = CByte(CInt(value))
             End If
         End Sub
 
@@ -1340,7 +1340,7 @@ Namespace Protocol
 
         Public Overrides ReadOnly Property PropertyType As Type
             Get
-                Return GetType(Integer)
+                Return GetType(String)
             End Get
         End Property
 
