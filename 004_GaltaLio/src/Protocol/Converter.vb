@@ -24,7 +24,11 @@ Namespace Protocol
             Get
                 ' A new Bitmap is built on every read of this property. Copying the stream image
                 ' into a new Bitmap gives a bitmap that no longer depends on the source stream.
-                Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_RMProtlen_Tab)))
+                Using stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_RMProtlen_Tab)
+                    Using img As Image = Image.FromStream(stream)
+                        Return New Bitmap(img)
+                    End Using
+                End Using
             End Get
         End Property
 
@@ -52,7 +56,7 @@ Namespace Protocol
                                             If objConverter Is Nothing Then
                                                 Return TypeDescriptor.GetProperties(component, attributes)
                                             Else
-                                                Return objConverter.GetProperties(context, attributes)
+                                                Return objConverter.GetProperties(context, component, attributes)
                                             End If
                                     End Select
                             End Select
