@@ -48,6 +48,7 @@ Namespace Protocol
                     ' the file again by that path.
                     mystream = CType(mydialog.OpenFile(), System.IO.FileStream)
                     mydatei = mystream.Name.ToString
+                    mystream.Close()
                     myreturn.datei = mydatei
                 Else
                     ' If the dialog is cancelled, xml_ok is False, datei is empty and no field is
