@@ -322,7 +322,7 @@ Partial Public Class DALDARELDimReply
                         If Mainform.wine Then
                             If Mainform.SameSubnet(tmplocaliptree, tmpnetmtree, tmpdestiptree) Then
 
-                                Dim tmpclient As New System.Net.Sockets.UdpClient
+                                Using tmpclient As New System.Net.Sockets.UdpClient
                                 ' ReuseAddress lets this socket bind the local address on port
                                 ' 6454 even when another socket already holds that port. The
                                 ' packet then leaves with that source port.
@@ -334,19 +334,21 @@ Partial Public Class DALDARELDimReply
                                 ' port 6454.
                                 tmpclient.Send(dataout, 564, addr)
                                 tmpclient.Close()
+                                End Using
 
                             End If
                         Else
 
                             If (Mainform.SameSubnet(tmplocaliptree, tmpnetmtree, tmpdestiptree)) And tmplocaliplss.Equals(tmplocaliptree) Then
 
-                                Dim tmpclient As New System.Net.Sockets.UdpClient
+                                Using tmpclient As New System.Net.Sockets.UdpClient
                                 tmpclient.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
                                 Dim tmpep As New Net.IPEndPoint(Net.IPAddress.Parse(prepare_to_parse(Mainform.alleaddr(anx).ipaddr)), 6454)
 
                                 tmpclient.Client.Bind(tmpep)
                                 tmpclient.Send(dataout, 564, addr)
                                 tmpclient.Close()
+                                End Using
 
                             End If
                         End If
@@ -397,6 +399,7 @@ Partial Public Class DALDARELDimReply
 
         End If
 
+        Return sent
     End Function
 
     Public ReadOnly Property OEM() As OEM
@@ -443,7 +446,6 @@ Partial Public Class DALDARELDimReply
         End Get
         Set(ByVal value As String)
             Dim tmpip As String = prepare_to_parse(value)
-            valIP = System.Net.IPAddress.Parse(tmpip)
             Try
                 valIP = System.Net.IPAddress.Parse(tmpip)
             Catch Excp As Exception
