@@ -963,17 +963,17 @@ Partial Public Class DALDARELDimReply
             ' The Try branch handles the prefixed form that GetValue produces. The Catch branch
             ' handles input without an x.
             Try
-                ' Split on 'x' keeps the text after the first x. For "0x1F" that is "1F", which
+                ' Split on 'x' or 'X' keeps the text after the first x. For "0x1F" that is "1F", which
                 ' Val("&H1F") turns into 31. Input without an x has no element 1, so the lookup
                 ' throws and control moves to the Catch branch.
-                If CByte(Val("&H" + value.Split("x"c)(1))) < 0 Or CByte(Val("&H" + value.Split("x"c)(1))) > 255 Then
+                If Val("&H" + value.Split("x"c, "X"c)(1)) < 0 Or Val("&H" + value.Split("x"c, "X"c)(1)) > 255 Then
                     CType(component, DALDARELDimReply).Err_Mask = oldcap
                     Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_Dim_Err_Mask, value, My.Resources.Strings.Str_Erlaubte_Werte & "0x00..0xFF")
                 End If
                 ' This is the only place in the prefixed path where a new value is stored. It is
                 ' reached only after the range test above has passed.
-                CType(component, DALDARELDimReply).Err_Mask = CByte(Val("&H" + value.Split("x"c)(1)))
-            Catch ex As Exception
+                CType(component, DALDARELDimReply).Err_Mask = CByte(Val("&H" + value.Split("x"c, "X"c)(1)))
+            Catch ex As IndexOutOfRangeException
                 ' Here the whole input is read as hex digits. For example, "A5" becomes
                 ' Val("&HA5") = 165.
                 If CByte(Val("&H" + value)) < 0 Or CByte(Val("&H" + value)) > 255 Then
