@@ -63,7 +63,7 @@ Partial Public Class DALDARELDimReply
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
             If myserv Then
                 Dim save As Byte = CType(component, DALDARELDimReply).Err_Inv
-                If Val("&H" + value) > 255 Then
+                If Val("&H" + Mid(value, InStr(value, "x") + 1)) > 255 Then
                     CType(component, DALDARELDimReply).Err_Inv = save
                     ' paramName carries the localized property name and actualValue the rejected
                     ' text. The message appends the allowed range 0x00..0xFF to the localized
@@ -81,7 +81,7 @@ Partial Public Class DALDARELDimReply
                     End If
                     CType(component, DALDARELDimReply).Err_Inv = CByte(Val("&H" + value.Split(CChar("x"))(1)))
                 Catch ex As Exception
-                    If CByte(Val("&H" + value.Split(CChar("x"))(1))) < 0 Or CByte(Val("&H" + value)) > 255 Then
+                    If InStr(value, "x") = 0 OrElse Val("&H" + value.Split(CChar("x"))(1)) < 0 OrElse Val("&H" + value.Split(CChar("x"))(1)) > 255 Then
                         CType(component, DALDARELDimReply).Err_Inv = save
                         Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_Dim_Err_Inv, value, My.Resources.Strings.Str_Erlaubte_Werte & "0x00..0xFF")
                     End If
