@@ -270,11 +270,11 @@ Public Class DALDARELDimReplyChan
         Me.valDimmer_Errs_en = data(129 + mypos * 40)
         ' The temperature is built as text. The integer part comes from byte 130 and one
         ' fractional digit from byte 131 taken as 1/256 steps. The Double is turned into a String
-        ' in the current culture. Under a comma decimal separator, a byte of 128 gives 0.5, then
+        ' in the invariant culture with the dot replaced by a comma. A byte of 128 gives 0.5, then
         ' "0,5", and Substring(2, 1) takes "5", so the result is "N,5". A byte of 64 gives "0,25",
         ' which is cut to "2", not rounded.
         Dim dummy As Double = data(131 + mypos * 40) / 256
-        Dim st_temp As String = dummy
+        Dim st_temp As String = dummy.ToString(Globalization.CultureInfo.InvariantCulture).Replace(".", ",")
         ' More than one part after splitting on a comma means the fraction text contained a comma.
         ' When the fraction byte is 0 the text is just "0", there is no comma, and the else branch
         ' appends the whole text, giving "N,0".
@@ -899,9 +899,9 @@ Public Class DALDARELDimReplyChan
     End Property
     Public ReadOnly Property Dimmer_Errs_en() As DimErrors_en
         Get
-            ' Any non-zero error value is cut down to bit 0 alone. For example, 3 reads as 1 and 2
-            ' reads as 0.
-            If Me.valDimmer_Errs_en <> 0 Then
+            ' When bit 0 is set, every other error bit is hidden and the value reads as exactly 1.
+            ' Otherwise the full error byte is returned, as in Dimmer_Errs.
+            If (Me.valDimmer_Errs_en And DimErrors_en.Bit_0) = DimErrors_en.Bit_0 Then
                 Return (Me.valDimmer_Errs_en And 1)
             Else
                 Return Me.valDimmer_Errs_en
@@ -910,9 +910,9 @@ Public Class DALDARELDimReplyChan
     End Property
     Public ReadOnly Property Cube_Temp() As Double
         Get
-            ' The stored text such as "25,5" is converted to Double implicitly on every read,
-            ' using the current culture. The default "0,0" follows the same format.
-            Return Me.valCube_Temp
+            ' The stored text such as "25,5" is converted to Double on every read, with the comma
+            ' taken as the decimal separator whatever the culture. The default "0,0" follows the same format.
+            Return Double.Parse(Me.valCube_Temp.Replace(",", "."), Globalization.CultureInfo.InvariantCulture)
         End Get
     End Property
     Public ReadOnly Property Dimmer_Output_Current() As String
