@@ -429,7 +429,7 @@ Namespace Protocol
                     valDNS = IPAddress.Parse(v1)
 
                 Catch ex As System.Exception
-                    Throw New System.ArgumentOutOfRangeException(My.Resources.Strings.Name_GW, value, My.Resources.Strings.Str_Keine_gueltige_Adresse)
+                    Throw New System.ArgumentOutOfRangeException(My.Resources.Strings.Name_DNS, value, My.Resources.Strings.Str_Keine_gueltige_Adresse)
                 End Try
             End Set
         End Property
@@ -462,7 +462,7 @@ Namespace Protocol
                     valBroker_IP = IPAddress.Parse(v1)
 
                 Catch ex As System.Exception
-                    Throw New System.ArgumentOutOfRangeException(My.Resources.Strings.Name_GW, value, My.Resources.Strings.Str_Keine_gueltige_Adresse)
+                    Throw New System.ArgumentOutOfRangeException(My.Resources.Strings.Name_Broker_IP, value, My.Resources.Strings.Str_Keine_gueltige_Adresse)
                 End Try
             End Set
         End Property
