@@ -755,7 +755,7 @@ Namespace Protocol
                     If Mainform.Programmeinstellungen.Language = Lang_enum.deutsch Then
                         CustomProperties.Add(New Descriptor_RCRemoteProt("3. Ethernet"))
                     Else
-                        CustomProperties.Add(New Descriptor_RCRemoteProt_en("4. " + My.Resources.Strings.Str_Einstellungen))
+                        CustomProperties.Add(New Descriptor_RCRemoteProt_en("3. Ethernet"))
                     End If
                     ' Tested as a plain number: any nonzero RCRemoteProt shows the remote address
                     ' and timeout, and 0 hides them.
