@@ -83,6 +83,9 @@ Partial Public Class DALDARELReply
                     valDMX_out(i) = New DMXOutProperty(i, _oem)
                 Next
                 valBuffers = New BufferProperty(7) {}
+                For i As Short = 0 To 7
+                    valBuffers(i) = New BufferProperty(i, _oem, Me)
+                Next
                 valDMX_OutputBehaviour = New DMX_OutputBehaviour(_oem)
                 valDefault_Screen = 0
                 valdefaultScreenNumber = 0
