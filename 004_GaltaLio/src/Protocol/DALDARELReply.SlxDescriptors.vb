@@ -1006,7 +1006,7 @@ Partial Public Class DALDARELReply
         End Sub
 
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
-            DirectCast(component, DALDARELReply).Slx_Menuconfig_Dimmode = CType(value, dimmode)
+            DirectCast(component, DALDARELReply).Slx_Menuconfig_Dimmode_en = CType(value, dimmode_en)
         End Sub
 
         Public Overrides Function ShouldSerializeValue(ByVal component As Object) As Boolean
