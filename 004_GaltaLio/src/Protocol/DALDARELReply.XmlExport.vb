@@ -813,7 +813,7 @@ Partial Public Class DALDARELReply
                     Write_XML_Entry(xml, "SendACNDraft", "Value", CType(Me.valSendACNDraft, Byte))
                     Write_XML_Entry(xml, "Serial_No", "string", Me.valhardwareinfo.Serial_No)
                     Write_XML_Entry(xml, "SL_Keyboard_FirmwareVersion", "String", Me.valhardwareinfo.Component_Info3)
-                    Write_XML_Entry(xml, "valDNS_SD_on", "Value", Me.DNS_SD_on)
+                    Write_XML_Entry(xml, "DNS_SD_on", "Value", Me.DNS_SD_on)
                     Write_XML_Entry(xml, "Software_Version", "string", Me.valsoftwareinfo.Software_Version)
                     Write_XML_Entry(xml, "Subn", "String", Me.valSubn.ToString)
                     Write_XML_Entry(xml, "SW_Date_Time", "string", Me.valsoftwareinfo.SW_Date_Time)
