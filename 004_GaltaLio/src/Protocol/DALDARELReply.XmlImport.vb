@@ -60,6 +60,7 @@ Namespace Protocol
 
                             myStream = CType(.OpenFile, FileStream)
                             datei = myStream.Name.ToString
+                            myStream.Close()
                             result.datei = datei
                         Else
 
@@ -111,6 +112,7 @@ Namespace Protocol
 
                             ' The first reader stopped inside the file, so the entries are read
                             ' again from the start.
+                            reader.Close()
                             reader = New XmlTextReader(_datei)
                             reader.XmlResolver = Nothing
                             ' Cleared before parsing so an older message is not reported for this
@@ -160,6 +162,7 @@ Namespace Protocol
                             lastNumber = 0
                             positions = 0
 
+                            reader.Close()
                             reader = Nothing
 
                             xml_ok2 = False
