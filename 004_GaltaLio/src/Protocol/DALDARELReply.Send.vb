@@ -801,7 +801,6 @@ Partial Public Class DALDARELReply
             CInt(mydata.Net_Speed) << 2 Or
             CInt(mydata.mDNS_on) << 3 Or
             ((mydata.RDM_over_Eth And 3) << 4) Or
-            CInt(mydata.mDNS_on) << 5 Or
             CInt(mydata.Telnet_on) << 6 Or
             CInt(mydata.FTP) << 7 Or
             CInt(ipc) << 8 Or
@@ -960,7 +959,7 @@ Partial Public Class DALDARELReply
                 ElseIf (Mainform.wine = True) Then
                     If ((Mainform.SameSubnet(node_add, node_sub, daldarel_add))) Then
 
-                        Dim sendsocket As New Sockets.UdpClient
+                        Using sendsocket As New Sockets.UdpClient
                         ' ReuseAddress has to be set before Bind. Otherwise the bind on port 6454
                         ' fails while another socket on this machine holds that port.
                         sendsocket.Client.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReuseAddress, True)
@@ -971,7 +970,7 @@ Partial Public Class DALDARELReply
                         ' 8 + 900 = 908 bytes leave the buffer, offsets 0 to 907. The Scope text
                         ' starting at 844 therefore has only its first 64 bytes in the datagram.
                         sendsocket.Send(Packetdata, 8 + 900, temp_endpoint)
-                        sendsocket.Close()
+                        End Using
                         ' ipchanged is raised after each send while changed_ip is not empty.
                         If (Not (Mainform.changed_ip.Equals(String.Empty))) Then
                             Mainform.ipchanged = True
@@ -982,13 +981,13 @@ Partial Public Class DALDARELReply
                     ' Wine, every adapter in the device's subnet sends its own copy.
                     If (((Mainform.SameSubnet(node_add, node_sub, daldarel_add)) And (local_add.Equals(node_add)))) Then
 
-                        Dim sendsocket As New Sockets.UdpClient
+                        Using sendsocket As New Sockets.UdpClient
                         sendsocket.Client.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReuseAddress, True)
 
                         Dim endpoint As New IPEndPoint(IPAddress.Parse(prepare_to_parse(Mainform.alleaddr(i3).ipaddr)), 6454)
                         sendsocket.Client.Bind(endpoint)
                         sendsocket.Send(Packetdata, 8 + 900, temp_endpoint)
-                        sendsocket.Close()
+                        End Using
                         If (Not (Mainform.changed_ip.Equals(String.Empty))) Then
                             Mainform.ipchanged = True
                         End If
@@ -1021,10 +1020,12 @@ Partial Public Class DALDARELReply
         End Try
 
         ' The result message appears only when dest is Nothing and report is True. Which message
-        ' depends on ArtnetRemote_Control, not on success.
+        ' depends on ArtnetRemote_Control and on success.
         If ((dest Is Nothing And report = True)) Then
             If (mydata.ArtnetRemote_Control = anaus.off) Then
                 CCoreHelper.Info(My.Resources.Strings.Str_Updatefehler_Remote_Steuerung_aus, 1000, Color.LightPink)
+            ElseIf Not success Then
+                CCoreHelper.Info(My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, 1000, Color.LightPink)
             Else
                 CCoreHelper.Info(My.Resources.Strings.Str_Update_fertig, 1000, Color.LightGreen)
             End If
