@@ -907,7 +907,7 @@ System.ComponentModel.BrowsableAttribute(True)> _
 
         Public Overrides ReadOnly Property PropertyType() As System.Type
             Get
-                Return GetType(System.Int32)
+                Return GetType(System.String)
             End Get
         End Property
 
