@@ -28,7 +28,11 @@ Public Class DMXTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Return New System.Drawing.Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_DMX_Tab)))
+            Using lStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_DMX_Tab)
+                Using lImage As Image = Image.FromStream(lStream)
+                    Return New System.Drawing.Bitmap(lImage)
+                End Using
+            End Using
         End Get
     End Property
     #End Region
@@ -54,8 +58,8 @@ Public Class DMXTab
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
 
-                If tc IsNot Nothing Then
-                    Return tc.GetProperties(context, attributes)
+                If tc IsNot Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                    Return tc.GetProperties(context, component, attributes)
                 Else
                     Return TypeDescriptor.GetProperties(component, attributes)
                 End If
