@@ -649,9 +649,9 @@ Namespace Protocol
         <Description("off")> _
         Off = 0
         <Description("auto")> _
-        Auto1 = 1
+        Auto1 = 2
         <Description("slow")> _
-        Slow = 2
+        Slow = 1
         <Description("medium")> _
         Medium1 = 3
         <Description("faster")> _
