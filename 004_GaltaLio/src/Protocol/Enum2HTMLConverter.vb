@@ -141,8 +141,8 @@ Namespace Protocol
                             retvalue = retvalue Or CInt(fi.GetValue(fi.Name))
                             Exit For
                         End If
-                        If fi.Name = strpart Then
-                            retvalue = CInt(fi.GetValue(fi.Name))
+                        If fi.Name = strpart.Trim Then
+                            retvalue = retvalue Or CInt(fi.GetValue(fi.Name))
                             Exit For
                         End If
                     Next
@@ -311,8 +311,8 @@ Namespace Protocol
                                 retvalue = retvalue Or CLng(fi.GetValue(fi.Name))
                                 Exit For
                             End If
-                            If fi.Name = strpart Then
-                                retvalue = CLng(fi.GetValue(fi.Name))
+                            If fi.Name = strpart.Trim Then
+                                retvalue = retvalue Or CLng(fi.GetValue(fi.Name))
                                 Exit For
                             End If
                         Next
@@ -335,7 +335,8 @@ Namespace Protocol
                     End If
                 End If
             End If
-            ' This is reached when the target is not String, or the value is neither an enum nor a
+            If destinationType IsNot GetType(String) Then Return MyBase.ConvertTo(context, culture, value, destinationType)
+            ' This is reached when the target is String and the value is neither an enum nor a
             ' string. Negative values are taken as unsigned 32-bit, so -1 becomes 4294967295.
             If (value < 0) Then value = 4294967296L + CLng(value)
             Return "0x" + StringModule.Hexxxxxxxx(value)
@@ -348,10 +349,10 @@ Namespace Protocol
                 If (CStr(value).StartsWith("0x")) Then value = CStr(value).Substring(2)
                 If (CStr(value).Length > 8) Then value = CStr(value).Substring(0, 8)
 
-                ' The parsed number is passed on as decimal text. For example, "0x1A" becomes
-                ' "26".
+                ' The parsed number becomes a value of the enum type. For example, "0x1A" becomes
+                ' 26.
                 Dim hexnumber As Long = "&H" + value
-                Return (EnumDescriptionConverter2.GetEnumValue(MyType, CStr(hexnumber)))
+                Return ([Enum].ToObject(MyType, hexnumber))
             Else
                 If TypeOf value Is [Enum] Then
                     Return (EnumDescriptionConverter2.GetEnumDescription(CType(value, [Enum])))
