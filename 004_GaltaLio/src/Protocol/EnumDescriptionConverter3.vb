@@ -137,11 +137,15 @@ Namespace Protocol
 				value = 4294967296 + CLng(value)
 			End If
 			' Pop as a Byte Val to force creation of 2 characters hex string. Otherwise, larger values will show more than 2 hex chars 
-			Return "0x" & Hexx(CByte(value))
+			Return "0x" & Hexx(CByte(CLng(value) And &HFF))
 			
 		End Function 'ConvertTo
 		Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object
 			If TypeOf value Is String Then
+				Dim retVal As Object = GetEnumValue(MyType, CStr(value))
+				If Not TypeOf retVal Is String Then
+					Return retVal
+				End If
 				' Convert back from HexString
 				' Remove the 0x prefix
 				If CStr(value).StartsWith("0x")
@@ -153,10 +157,12 @@ Namespace Protocol
 					value = CStr(value).Substring(0,8)
 				End If
 				
-				' The hex text becomes a Long, so "0x1F" gives 31, which then reaches GetEnumValue
-				' as the decimal text "31".
-				Dim tempVal As Long = "&H" + value
-				Dim retVal As Object = GetEnumValue(MyType,tempVal)
+				' The hex text becomes a Long, so "0x1F" gives 31, which is returned as the
+				' enum value.
+				Dim tempVal As Long
+				If Long.TryParse(CStr(value), NumberStyles.HexNumber, CultureInfo.InvariantCulture, tempVal) Then
+					retVal = [Enum].ToObject(MyType, tempVal)
+				End If
 				return  retVal
 			
 			ElseIf TypeOf value Is [Enum] Then
