@@ -112,10 +112,11 @@ Public Class DALDARELPatchReply
         Dim e As System.Text.Encoding = System.Text.Encoding.ASCII          ' for the conversion of ASCII-chars to byte
 
         ' Messages shorter than 1501 bytes read as zeros from here on, and longer ones are cut
-        ' off. Only the local parameter is replaced, so Me.data keeps the array as passed.
+        ' off. Me.data also keeps this padded array.
         Dim bdata(1500) As Byte
         Array.Copy(data, bdata, Math.Min(data.Length, bdata.Length))
         data = bdata
+        Me.data = data
 
         timestamp = Mainform.MakeInt32(data, 1487)       'ArtnetParser.LastMessageTicks
         valOemHi = data(14)                     ' use to support legacy console delivering multicast-dmx
@@ -175,9 +176,10 @@ Public Class DALDARELPatchReply
         ' 
         '-
         ' alternative Routine to save the patch in a binary file
-        Dim binstream As New System.IO.FileStream(strbinfile, IO.FileMode.OpenOrCreate)
+        Dim binstream As New System.IO.FileStream(strbinfile, IO.FileMode.Create)
 
         Dim b As New System.IO.BinaryWriter(binstream)
+        Try
         b.Write(CType(valTargetDeviceType, UInt16))
         ' CInt throws OverflowException outside the Int32 range.
         b.Write(CInt(valDate_Time))
@@ -207,7 +209,9 @@ Public Class DALDARELPatchReply
             ' dropped.
             b.Write(CType(((valEntry(n).Src_Buffer << 4) + ((valEntry(n).Src_Position And &H300) >> 8)), Byte))
         Next
+        Finally
         b.Close()
+        End Try
 
     End Sub
     Public Sub LoadBin(ByVal strbinfile As String)
@@ -219,9 +223,10 @@ Public Class DALDARELPatchReply
         ' Load Patch from Binary file
         Dim dummy As Int16
         Dim patch_short As Int16
-        ' A missing file is created empty, and the first read then throws EndOfStreamException.
-        Dim binstream As New System.IO.FileStream(strbinfile, IO.FileMode.OpenOrCreate)
+        ' A missing file throws FileNotFoundException, and a short file throws EndOfStreamException.
+        Dim binstream As New System.IO.FileStream(strbinfile, IO.FileMode.Open)
         Dim b As New System.IO.BinaryReader(binstream)
+        Try
         valTargetDeviceType = b.ReadInt16
         valDate_Time = b.ReadInt32
 
@@ -245,8 +250,10 @@ Public Class DALDARELPatchReply
             valEntry(n).Src_Position = (patch_short And &H3FF)
         Next
 
+        Finally
         b.Close()
         binstream.Close()
+        End Try
     End Sub
     Public ReadOnly Property OEM() As OEM
         Get
