@@ -24,15 +24,15 @@ Public Class EthernetTab : Inherits System.Windows.Forms.Design.PropertyTab
     Public Overrides Function GetProperties(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal component As Object, ByVal attributes() As Attribute) As System.ComponentModel.PropertyDescriptorCollection
         Dim protcol As System.ComponentModel.PropertyDescriptorCollection
         ' Any component other than DALDARELReply gets its ordinary properties: from its type converter
-        ' when one is returned, otherwise straight from TypeDescriptor.
+        ' when that converter supplies properties, otherwise straight from TypeDescriptor.
         If Not TypeOf component Is DALDARELReply Then
             Dim typeConverter As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(component)
-            If typeConverter Is Nothing Then
+            If typeConverter Is Nothing OrElse Not typeConverter.GetPropertiesSupported(context) Then
                 ' Get the properties from type of component
                 Return System.ComponentModel.TypeDescriptor.GetProperties(component, attributes)
             Else
                 'Return the correct property collection
-                Return typeConverter.GetProperties(context, attributes)
+                Return typeConverter.GetProperties(context, component, attributes)
             End If
         End If
 
@@ -164,8 +164,6 @@ Public Class EthernetTab : Inherits System.Windows.Forms.Design.PropertyTab
                 ' and never as the _en descriptor.
                 protcol.Add(New DALDARELReply.Descriptor_RDM_over_Eth("Ethernet"))
 
-                protcol.Add(New DALDARELReply.Descriptor_FullDuplex("Ethernet"))
-                protcol.Add(New DALDARELReply.Descriptor_Net_Speed("Ethernet"))
                 protcol.Add(New DALDARELReply.Descriptor_UDP_ChkSOff("Ethernet"))
 
                 If Mainform.Programmeinstellungen.Language = Lang_enum.deutsch Then
@@ -485,7 +483,11 @@ Public Class EthernetTab : Inherits System.Windows.Forms.Design.PropertyTab
         Get
             ' A new Bitmap is built on every access. Copying into a new Bitmap gives an image that
             ' does not depend on the resource stream staying open.
-            Return New System.Drawing.Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Netzwerk_Tab)))
+            Using stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Netzwerk_Tab)
+                Using img As System.Drawing.Image = Image.FromStream(stream)
+                    Return New System.Drawing.Bitmap(img)
+                End Using
+            End Using
         End Get
     End Property
 End Class
