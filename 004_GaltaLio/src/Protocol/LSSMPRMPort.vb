@@ -1415,7 +1415,7 @@ Namespace Protocol
             If CType(component, LSSMPRMPort).RX_Ethline > 0 Then
                 Return CType(component, LSSMPRMPort).RX_Ethline - 1
             Else
-                Return CType(component, LSSMPRMPort).RX_Ethline - 1
+                Return CType(component, LSSMPRMPort).RX_Ethline
             End If
         End Function
 
