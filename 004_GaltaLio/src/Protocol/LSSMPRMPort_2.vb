@@ -660,9 +660,9 @@ Public Class LSSMPRMPort_2
             Return Me.valDMXOutMergemodeMG
          End Get
          Set(ByVal value As merge_Mode_MG2)
-            ' Same rule for the MG mode, but only Eth1, Eth2 and Eth3 count here. A mode with only
-            ' Eth0 set sets the universe to 0.
-            If (value And (merge_Mode_MG2.Eth1 Or merge_Mode_MG2.Eth2 Or merge_Mode_MG2.Eth3)) = 0 Then
+            ' Same rule for the MG mode: Eth0, Eth1 and Eth2 count here. A mode with only
+            ' Eth3 set sets the universe to 0.
+            If (value And (merge_Mode_MG2.Eth0 Or merge_Mode_MG2.Eth1 Or merge_Mode_MG2.Eth2)) = 0 Then
                Me.DMXOutUniverse = 0
             Else
                If Me.DMXOutUniverse = 0 Then Me.DMXOutUniverse = 1
