@@ -1204,7 +1204,6 @@ Public Class LSSMPRMPort_Prot17
         End Sub
 
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
-            CType(component, LSSMPRMPort_Prot17).DMXOutTimeout = CByte(value)
             If value < 0 Or value > 10 Then Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_TXUniverse, value, My.Resources.Strings.Str_Erlaubte_Werte & "0..10")
             CType(component, LSSMPRMPort_Prot17).DMXOutTimeout = CByte(value)
 
@@ -1801,9 +1800,8 @@ Public Class LSSMPRMPort_Prot17
         ''' The in timeout is limited to 1..10, so unlike the out timeout it cannot be 0.
         ''' </summary>
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
-            CType(component, LSSMPRMPort_Prot17).DMXInTimeout = CByte(value)
-
             If value < 1 Or value > 10 Then Throw New ArgumentOutOfRangeException(My.Resources.Strings.Name_TXUniverse, value, My.Resources.Strings.Str_Erlaubte_Werte & "1..10")
+
             CType(component, LSSMPRMPort_Prot17).DMXInTimeout = CByte(value)
 
 
