@@ -308,8 +308,8 @@ Namespace Protocol
 
         ''' <summary>
         ''' Derived from the raw config codes on every read, so direct writes to the public
-        ''' valDMXOutConfig and valDMXInConfig fields show up here. Only four pairs have a named
-        ''' mode: out 0 with in 0, out 1 with in 0, out 2 with in 0, and out 0 with in 1. Every
+        ''' valDMXOutConfig and valDMXInConfig fields show up here. Five pairs have a named mode:
+        ''' out 0 with in 0, out 1 with in 0, out 2 with in 0, and out 0 or 2 with in 1. Every
         ''' other pair, including codes above 2, reads as not_available. The getter also rewrites
         ''' both cached mode fields, which ToString and GetProperties depend on.
         ''' </summary>
@@ -332,8 +332,8 @@ Namespace Protocol
                     valDmxConfigMG1 = DMX_ConfigMG1.not_available
                     valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
                 ElseIf valDMXOutConfig = 2 And valDMXInConfig = 1 Then
-                    valDmxConfigMG1 = DMX_ConfigMG1.not_available
-                    valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
+                    valDmxConfigMG1 = DMX_ConfigMG1.physIN
+                    valDmxConfigMG1_en = DMX_ConfigMG1_en.physIN
                 ElseIf valDMXOutConfig = 0 And valDMXInConfig = 2 Then
                     valDmxConfigMG1 = DMX_ConfigMG1.not_available
                     valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
@@ -393,8 +393,8 @@ Namespace Protocol
                     valDmxConfigMG1 = DMX_ConfigMG1.not_available
                     valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
                 ElseIf valDMXOutConfig = 2 And valDMXInConfig = 1 Then
-                    valDmxConfigMG1 = DMX_ConfigMG1.not_available
-                    valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
+                    valDmxConfigMG1 = DMX_ConfigMG1.physIN
+                    valDmxConfigMG1_en = DMX_ConfigMG1_en.physIN
                 ElseIf valDMXOutConfig = 0 And valDMXInConfig = 2 Then
                     valDmxConfigMG1 = DMX_ConfigMG1.not_available
                     valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
