@@ -91,9 +91,9 @@ Public Class LSSMPRMReply
         valProtVersion = protver
         Select Case boardrev
             Case 51
-                ' Sixteen slots are allocated but only 0..9 are filled, so slots 10..15 stay
-                ' Nothing. Any loop over the whole array meets those Nothing entries.
-                ReDim valMPRMPort_Prot17_MG1(15)
+                ' Ten slots are allocated and all of them are filled, so a loop over the whole
+                ' array meets no Nothing entries.
+                ReDim valMPRMPort_Prot17_MG1(9)
                 For i As Int16 = 0 To 9
                     valMPRMPort_Prot17_MG1(i) = New LSSMPRMPort_Prot17_MG1(_oem, i, boardrev)
                 Next
@@ -156,8 +156,8 @@ Public Class LSSMPRMReply
                 For i As Int16 = 0 To 15
                     valMPRMPort_Prot17(i) = New LSSMPRMPort_Prot17(data, i)
                 Next
-                ' This constructor sizes the MG1 array at exactly 10 entries. The other
-                ' constructor allocates 16 and fills only 10.
+                ' This constructor sizes the MG1 array at exactly 10 entries, as the other
+                ' constructor does.
                 ReDim valMPRMPort_Prot17_MG1(9)
                 For i As Int16 = 0 To 9
                     valMPRMPort_Prot17_MG1(i) = New LSSMPRMPort_Prot17_MG1(data, i)
@@ -380,6 +380,7 @@ Public Class LSSMPRMReply
                 ' below opens again.
                 Dim reader As System.IO.FileStream = CType(openfiledialog1.OpenFile(), System.IO.FileStream)
                 datei = reader.Name.ToString
+                reader.Close()
                 _returnstructure.datei = datei
             Else
                 Return _returnstructure
@@ -892,7 +893,7 @@ Public Class LSSMPRMReply
     ''' import in GetXML.
     ''' </summary>
     Public Sub GetPatchFromXML(ByVal nr As Int16, ByVal xr As Xml.XmlReader)
-        ReDim valPatch(11)
+        If valPatch Is Nothing Then ReDim valPatch(11)
         valPatch(nr).datetime = CType(xr.GetAttribute(0).ToString, Long)
         valPatch(nr).projectname = xr.GetAttribute(1).ToString
         valPatch(nr).targetslot = xr.GetAttribute(2).ToString
@@ -1008,7 +1009,11 @@ Public Class LSSMPRMReply
                 valMPRMPort_2(nr).DMXOutTimeout = Val(xr.GetAttribute(1).ToString)
                 valMPRMPort_2(nr).DMXOutSubnet = Val(xr.GetAttribute(2).ToString)
                 valMPRMPort_2(nr).DMXOutUniverse = Val(xr.GetAttribute(3).ToString)
-                valMPRMPort_2(nr).DMXOutMergemodeMG = CType(Val(xr.GetAttribute(4).ToString), merge_Mode_MG2)
+                If portoem.Equals(Protocol.OEM.OemDaldarelMasterGate) Then
+                    valMPRMPort_2(nr).DMXOutMergemodeMG = CType(Val(xr.GetAttribute(4).ToString), merge_Mode_MG2)
+                Else
+                    valMPRMPort_2(nr).DMXOutMergemodeRM = CType(Val(xr.GetAttribute(4).ToString), merge_Mode_RM)
+                End If
                 valMPRMPort_2(nr).DMXOutMode = CType(Val(xr.GetAttribute(5).ToString), off_hold_backup)
                 valMPRMPort_2(nr).DMXOutStartcode = Val(xr.GetAttribute(6).ToString)
                 valMPRMPort_2(nr).DMXOutProt_len = Val(xr.GetAttribute(7).ToString)
@@ -1043,8 +1048,13 @@ Public Class LSSMPRMReply
                         valMPRMPort_2(nr).DMXOutMAB_lengthRM.Value = Val(xr.GetAttribute(9).ToString)
                     End If
                 End If
-                valMPRMPort_2(nr).DMXOutMBB_lengthMG = xr.GetAttribute(10).ToString & " µs"
-                valMPRMPort_2(nr).DMXOutMBSL_lengthMG = xr.GetAttribute(11).ToString
+                If portoem.Equals(Protocol.OEM.OemDaldarelMasterGate) Then
+                    valMPRMPort_2(nr).DMXOutMBB_lengthMG = xr.GetAttribute(10).ToString & " µs"
+                    valMPRMPort_2(nr).DMXOutMBSL_lengthMG = xr.GetAttribute(11).ToString
+                Else
+                    valMPRMPort_2(nr).DMXOutMBB_lengthRM.Value = Val(xr.GetAttribute(10).ToString)
+                    valMPRMPort_2(nr).DMXOutMBSL_lengthRM.Value = Val(xr.GetAttribute(11).ToString)
+                End If
                 valMPRMPort_2(nr).Break_mult = Val(xr.GetAttribute(12).ToString)
                 valMPRMPort_2(nr).MAB_mult = Val(xr.GetAttribute(13).ToString)
                 valMPRMPort_2(nr).MBB_mult = Val(xr.GetAttribute(14).ToString)
@@ -1933,7 +1943,6 @@ System.ComponentModel.BrowsableAttribute(True)> _
             ' The value goes through prepare_to_parse so the padded text returned by the getter
             ' can be assigned back.
             Dim wert As String = prepare_to_parse(value)
-            valIP = IPAddress.Parse(wert)
             Try
                 valIP = System.Net.IPAddress.Parse(wert)
             Catch ex As System.Exception
@@ -2605,7 +2614,7 @@ System.ComponentModel.BrowsableAttribute(True)> _
         End Sub
 
         Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
-            CType(component, LSSMPRMPort_Prot17).DMXOutMerge = CType(value, RMMergeConfig)
+            CType(component, LSSMPRMReply).RMPort_Prot17(Me.Number).DMXOutMerge = CType(value, RMMergeConfig)
         End Sub
         Public Overrides Function ShouldSerializeValue(ByVal component As Object) As Boolean
             Return False
