@@ -34,7 +34,11 @@ Namespace Protocol
         Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
             Get
                 ' A new Bitmap is built from the resource stream on every read of this property.
-                Return New Bitmap(Bitmap.FromStream(Mainform.GetPictureFromRessource(Strings.Str_licht_tab)))
+                Using pStream As IO.Stream = Mainform.GetPictureFromRessource(Strings.Str_licht_tab)
+                    Using pImage As Image = Bitmap.FromStream(pStream)
+                        Return New Bitmap(pImage)
+                    End Using
+                End Using
             End Get
         End Property
 
@@ -49,9 +53,9 @@ Namespace Protocol
                 Case TypeOf component Is Lichtrangierung
                 Case Else
                     Dim pIconverter As TypeConverter = TypeDescriptor.GetConverter(component)
-                    ' With no converter, the standard TypeDescriptor properties are shown,
-                    ' filtered by the given attributes.
-                    If (pIconverter Is Nothing) Then Return TypeDescriptor.GetProperties(component, attributes)
+                    ' With no converter, or one that does not supply properties, the standard
+                    ' TypeDescriptor properties are shown, filtered by the given attributes.
+                    If (pIconverter Is Nothing) OrElse Not pIconverter.GetPropertiesSupported(context) Then Return TypeDescriptor.GetProperties(component, attributes)
                     Return pIconverter.GetProperties(context, component, attributes)
             End Select
 
