@@ -210,8 +210,8 @@ Public Class Lichtrangierung
                 ' On a larger set it stays as it is. Example: a count of 20 with DMX_Chan 5 caps
                 ' DMX2_Len at 15.
                 If old > valDMX2_Count Then
-                    If (valLichtrangierung.DMX2_Len > (valDMX2_Count - valDMX_Chan)) Then
-                        valLichtrangierung.DMX2_Len = (valDMX2_Count - valDMX_Chan)
+                    If (valLichtrangierung.DMX2_Len > Math.Max(0, CInt(valDMX2_Count) - CInt(valDMX_Chan))) Then
+                        valLichtrangierung.DMX2_Len = CByte(Math.Max(0, CInt(valDMX2_Count) - CInt(valDMX_Chan)))
                         ' The notice is only appended to Mainform.errStr and is not shown here.
                         Mainform.errStr &= My.Resources.Strings.Str_Zusatzkreise_reduziert & vbNewLine
                     End If
