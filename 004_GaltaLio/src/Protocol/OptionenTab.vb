@@ -29,7 +29,11 @@ Public Class OptionenTab
     Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
         Get
             ' A new Bitmap is built from the resource stream on each read of this property.
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Einstellungen_Tab)))
+            Using resStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Einstellungen_Tab)
+                Using resImage As Image = Image.FromStream(resStream)
+                    Return New Bitmap(resImage)
+                End Using
+            End Using
         End Get
     End Property
 
@@ -45,10 +49,10 @@ Public Class OptionenTab
             Case TypeOf component Is DALDARELReply, TypeOf component Is HardwareInfo, TypeOf component Is CountersInfo, TypeOf component Is SoftwareInfo, TypeOf component Is NetworkInfo
             Case Else
                 ' Types outside this tab get their converter's properties first. The object's own
-                ' descriptor list is used only when no converter is returned.
+                ' descriptor list is used when no converter is returned or it supplies no properties.
                 Dim tc As System.ComponentModel.TypeConverter = TypeDescriptor.GetConverter(component)
                 ' This "filters" the object properties based on the object type. This is the normal functionality of the PropertyGrid...
-                If tc Is Nothing Then
+                If tc Is Nothing OrElse Not tc.GetPropertiesSupported(context) Then
                     Return TypeDescriptor.GetProperties(component, attributes)
                 End If
                 Return tc.GetProperties(context, component, attributes)
