@@ -99,7 +99,11 @@ Public Class PSUTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_PSU_Tab)))
+            Using picstream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_PSU_Tab)
+                Using img As Image = Image.FromStream(picstream)
+                    Return New Bitmap(img)
+                End Using
+            End Using
 
         End Get
     End Property
