@@ -23,7 +23,11 @@ Public Class ParameterTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Return New System.Drawing.Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Parameter_Tab)))
+            Using lTmp_Stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Parameter_Tab)
+                Using lTmp_Image As Image = Image.FromStream(lTmp_Stream)
+                    Return New System.Drawing.Bitmap(lTmp_Image)
+                End Using
+            End Using
         End Get
     End Property
 
