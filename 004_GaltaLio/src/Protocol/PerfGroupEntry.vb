@@ -28,6 +28,7 @@ Public Class PerfGroupEntry
         xmldoc.XmlResolver = Nothing
         xmldoc.Load("DALDAREL_MSPerf.xml")
         newnode = xmldoc.SelectSingleNode("/GaltaLio_MSPerf")
+        Dim appended As Boolean = False
 
         Try
             ' Spaces become underscores so the group name fits an element name. If the group
@@ -39,6 +40,7 @@ Public Class PerfGroupEntry
             ' this value.
             groupnodeAttr.Value = perfgroup
             newnode.Attributes.Append(groupnodeAttr)
+            appended = True
             xmldoc.Save("DALDAREL_MSPerf.xml")
             Return
         Catch ex As System.NullReferenceException
@@ -48,6 +50,7 @@ Public Class PerfGroupEntry
             GaltaLio.Helper.CCoreHelper.DebugPrint("Exception 0x40165: " & ex.ToString)
             'No nodes was selected
         End Try
+        If appended Then Return
 
         Dim strnode As String
         strnode = perfgroup.Replace(" ", "_")
@@ -94,6 +97,8 @@ Public Class PerfGroupEntry
             GaltaLio.Helper.CCoreHelper.DebugPrint("NullReferenceException 0x40166: " & ex.ToString)
         Catch ex As System.Exception
             GaltaLio.Helper.CCoreHelper.DebugPrint("Exception 0x40167: " & ex.ToString)
+        Finally
+            If xtr IsNot Nothing Then xtr.Close()
         End Try
         Return strgroup
 
@@ -130,6 +135,8 @@ Public Class PerfGroupEntry
             GaltaLio.Helper.CCoreHelper.DebugPrint("NullReferenceException 0x40168: " & ex.ToString)
         Catch ex As System.Exception
             GaltaLio.Helper.CCoreHelper.DebugPrint("Exception 0x40169: " & ex.ToString)
+        Finally
+            If xtr IsNot Nothing Then xtr.Close()
         End Try
 
         ' With no matches the upper bound is -1, which gives an empty array.
