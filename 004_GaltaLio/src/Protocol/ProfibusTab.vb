@@ -51,7 +51,11 @@ Public Class ProfibusTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)))
+            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)
+                Using img As Image = Image.FromStream(s)
+                    Return New Bitmap(img)
+                End Using
+            End Using
 
         End Get
     End Property
@@ -133,7 +137,11 @@ Public Class ProfibusTabRC
 
         Get
             ' Reuses the Profibus tab icon, so only the tab name tells it apart from ProfibusTab.
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)))
+            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)
+                Using img As Image = Image.FromStream(s)
+                    Return New Bitmap(img)
+                End Using
+            End Using
 
         End Get
     End Property
