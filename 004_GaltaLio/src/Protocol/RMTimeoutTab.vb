@@ -30,7 +30,11 @@ Namespace Protocol
 
         Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
             Get
-                Return New Bitmap(Bitmap.FromStream(Mainform.GetPictureFromRessource(Strings.Str_RMTimeout_Tab)))
+                Using pStream As System.IO.Stream = Mainform.GetPictureFromRessource(Strings.Str_RMTimeout_Tab)
+                    Using pImage As System.Drawing.Image = Bitmap.FromStream(pStream)
+                        Return New Bitmap(pImage)
+                    End Using
+                End Using
             End Get
         End Property
 
