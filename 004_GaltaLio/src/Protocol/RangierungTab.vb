@@ -25,7 +25,11 @@ Public Class RangierungTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Return New System.Drawing.Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Rangierung_Tab_Bitmap)))
+            Using lStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Rangierung_Tab_Bitmap)
+                Using lImage As Image = Image.FromStream(lStream)
+                    Return New System.Drawing.Bitmap(lImage)
+                End Using
+            End Using
         End Get
     End Property
     #End Region
