@@ -95,7 +95,11 @@ Public Class SLXTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
         Get
             ' Builds a new Bitmap on every read.
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_SLX_Tab)))
+            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_SLX_Tab)
+                Using img As Image = Image.FromStream(s)
+                    Return New Bitmap(img)
+                End Using
+            End Using
         End Get
     End Property
 End Class
