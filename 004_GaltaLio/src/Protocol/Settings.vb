@@ -887,7 +887,7 @@ Public Class Settings
             MyBase.New(My.Resources.Strings.Str_Generate_XML,
                        New Attribute() {CategoryAttribute.Data,
                        New RefreshPropertiesAttribute(RefreshProperties.All),
-                       New DescriptionAttribute(My.Resources.Strings.Str_Sprache),
+                       New DescriptionAttribute(My.Resources.Strings.Str_Generate_XML),
                        New CategoryAttribute(My.Resources.Strings.Str_Einstellungen)})
         End Sub
         Public Overrides Function CanResetValue(ByVal component As Object) As Boolean
