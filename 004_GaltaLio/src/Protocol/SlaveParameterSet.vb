@@ -148,7 +148,10 @@ Namespace Protocol
                         'Prüfen ob DMX2_Count und Chan über die Länge hinaus geht. Dann: Chan auf DMX2_Count, wenn dann immer noch größer "angepasst: Länge=0"
                         Dim tmp As Int16 = 0
                         For i As Int16 = 1 To .Slave_Count
-                            If .LCon(i - 1).DMX2_Count >= .LCon(i - 1).DMX_Chan Then
+                            If DirectCast(component, SlaveParameterSet).valnumber = .LCon(i - 1).Param_set Then
+                                If .LCon(i - 1).DMX_Chan > .LCon(i - 1).DMX2_Count Then
+                                    .LCon(i - 1).DMX_Chan = DirectCast(component, SlaveParameterSet).valSPS.valDMX2_Count
+                                End If
                                 ' Clips the length so channel plus length stays within the count.
                                 ' Example: count 5, channel 2, length 4 gives length 3. Each
                                 ' clipped connection adds one to tmp.
@@ -156,7 +159,6 @@ Namespace Protocol
                                     .LCon(i - 1).DMX2_Len = .LCon(i - 1).DMX2_Count - .LCon(i - 1).DMX_Chan
                                     tmp += 1
                                 End If
-                                .LCon(i - 1).DMX_Chan = DirectCast(component, SlaveParameterSet).valSPS.valDMX2_Count
                             End If
                         Next i
 
@@ -196,10 +198,10 @@ Namespace Protocol
                     bytes(i) = 0
                 Next
 
-                ' Append mode creates the file if it does not exist. Name gives the full path for
+                ' The file is opened for reading only and must already exist. Name gives the full path for
                 ' the reader. This call is outside the Try, so a path that cannot be opened throws
                 ' to the caller.
-                datei = System.IO.File.Open(file, System.IO.FileMode.Append)
+                datei = System.IO.File.Open(file, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 datei_name = datei.Name.ToString
                 datei.Close()
 
