@@ -796,7 +796,7 @@ Public Class SoftwareInfo
         End Function
         Public Overloads Overrides ReadOnly Property ComponentType() As Type
             Get
-                Return GetType(HardwareInfo)
+                Return GetType(SoftwareInfo)
             End Get
         End Property
         Public Overloads Overrides Function GetValue(ByVal component As [Object]) As [Object]
