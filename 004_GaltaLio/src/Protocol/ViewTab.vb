@@ -60,7 +60,11 @@ Public Class ViewTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Return New Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_View_Tab)))
+            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_View_Tab)
+                Using img As Image = Image.FromStream(s)
+                    Return New Bitmap(img)
+                End Using
+            End Using
 
         End Get
     End Property
