@@ -178,14 +178,14 @@ Public Class RCParameterEditor
                     ' The block of DMX1_Abstand channels starting at this device's address must
                     ' end at or below 512. If it would not, the sequence starts again at
                     ' DMX1_Start. For example, with start 1 and spacing 100, devices get 1, 101,
-                    ' 201, 301 and 401. For the sixth device, 1 + 500 + 100 = 601 exceeds 512, so
+                    ' 201, 301 and 401. For the sixth device, 1 + 500 + 100 - 1 = 600 exceeds 512, so
                     ' it gets 1 again.
-                    If Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand + Mainform.RCParameter.DMX1_Abstand > 512 Then fix_verschieb = 0S
+                    If Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand + Mainform.RCParameter.DMX1_Abstand - 1 > 512 Then fix_verschieb = 0S
                     reply.LCon(i).DMX1_Start = Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand
                     fix_verschieb += 1S
                 End If
                 If Mainform.RCParameter.ZusatzRW Then
-                    If Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand + Mainform.RCParameter.DMX2_Abstand > 512 Then zus_verschieb = 0S
+                    If Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand + Mainform.RCParameter.DMX2_Abstand - 1 > 512 Then zus_verschieb = 0S
                     reply.LCon(i).DMX2_Start = Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand
                     zus_verschieb += 1S
                 End If
@@ -197,12 +197,12 @@ Public Class RCParameterEditor
                 reply.LCon(i).DMX2_Len = Mainform.RCParameter.DMX2_Len
             ElseIf Not Mainform.RCParameter.OnlyDataExchange Then
                 If Mainform.RCParameter.FixRW Then
-                    If Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand + Mainform.RCParameter.DMX1_Abstand > 512 Then fix_verschieb = 0
+                    If Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand + Mainform.RCParameter.DMX1_Abstand - 1 > 512 Then fix_verschieb = 0
                     reply.LCon(i).DMX1_Start = Mainform.RCParameter.DMX1_Start + fix_verschieb * Mainform.RCParameter.DMX1_Abstand
                     fix_verschieb += 1S
                 End If
                 If Mainform.RCParameter.ZusatzRW Then
-                    If Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand + Mainform.RCParameter.DMX2_Abstand > 512 Then zus_verschieb = 0
+                    If Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand + Mainform.RCParameter.DMX2_Abstand - 1 > 512 Then zus_verschieb = 0
                     reply.LCon(i).DMX2_Start = Mainform.RCParameter.DMX2_Start + zus_verschieb * Mainform.RCParameter.DMX2_Abstand
                     zus_verschieb += 1S
                 End If
