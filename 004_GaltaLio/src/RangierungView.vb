@@ -1177,10 +1177,10 @@ Friend Class RangierungView
   '****************************************************************************************
   Public Sub pn_paint(sender As Object, e As PaintEventArgs)
     ' Paint events whose clip starts at X = 0 or Y = 0, such as full-panel repaints, draw nothing
-    ' here. The grid is painted only through block invalidations, whose rectangles start at X ≥ 9
-    ' and Y ≥ 29.
-    If e.ClipRectangle.X = 0 Then Exit Sub
-    If e.ClipRectangle.Y = 0 Then Exit Sub
+    ' here; they set leave_monitor so dyntimer_tick redraws all blocks. The grid is painted only
+    ' through block invalidations, whose rectangles start at X ≥ 9 and Y ≥ 29.
+    If e.ClipRectangle.X = 0 Then leave_monitor = True : Exit Sub
+    If e.ClipRectangle.Y = 0 Then leave_monitor = True : Exit Sub
     gr = e.Graphics
     gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.HighSpeed
     gr.TextRenderingHint = System.Drawing.Text.TextRenderingHint.SystemDefault
@@ -1352,6 +1352,9 @@ Friend Class RangierungView
         RemoveHandler jetzt.Tick, AddressOf OnTimedEvent
       End If
       RemoveHandler dyntimer.Tick, AddressOf dyntimer_tick
+      ti.Enabled = False
+      RemoveHandler ti.Tick, AddressOf ti_tick
+      ti.Dispose()
       For i As Short = 1 To 10
         For Each ctrl As Control In Mainform.Controls
           If ctrl.Name.Equals("About") Then
@@ -1681,17 +1684,17 @@ Friend Class RangierungView
 
   ''' <summary>
   ''' Ports are entered 1-based and stored 0-based in slotport. Out-of-range input is replaced by
-  ''' the nearest limit (1 or MAXPORT + 1), which raises this handler again. Clearing the box does
+  ''' the nearest limit (1 or MAXPORT), which raises this handler again. Clearing the box does
   ''' not reset slotport, because empty text is ignored.
   ''' </summary>
   Private Sub TextBox1_Slot_TextChanged(sender As Object, eventArgs As EventArgs) Handles TextBox1_Slot.TextChanged
     If TextBox1_Slot.Text.Length > 0 Then
       If Val(TextBox1_Slot.Text) < 1 Then
-        MsgBox("Port Value out of range!  " + vbCrLf + "Must be between 1 .. " + (MAXPORT + 1).ToString, MsgBoxStyle.Critical, "Error")
+        MsgBox("Port Value out of range!  " + vbCrLf + "Must be between 1 .. " + MAXPORT.ToString, MsgBoxStyle.Critical, "Error")
         TextBox1_Slot.Text = "1"
-      ElseIf Val(TextBox1_Slot.Text) > (MAXPORT + 1) Then
-        MsgBox("Port Value out of range!  " + vbCrLf + "Must be between 1 .. " + (MAXPORT + 1).ToString, MsgBoxStyle.Critical, "Error")
-        TextBox1_Slot.Text = (MAXPORT + 1).ToString
+      ElseIf Val(TextBox1_Slot.Text) > MAXPORT Then
+        MsgBox("Port Value out of range!  " + vbCrLf + "Must be between 1 .. " + MAXPORT.ToString, MsgBoxStyle.Critical, "Error")
+        TextBox1_Slot.Text = MAXPORT.ToString
       End If
       If TextBox1_Slot.Text.Length > 0 Then
         slotport = CShort(Val(TextBox1_Slot.Text) - 1)
@@ -1830,18 +1833,18 @@ Friend Class RangierungView
       my_ip = CType(Mainform.TreeView1.SelectedNode.Tag, ArtReply).LocalIP
     End If
 
-    For Each lb As Control In pn.Controls
-      If TypeOf (lb) Is Button Then
-        If lb.Text.Equals((aktport + 1).ToString) Then
-          lb.BackColor = SystemColors.ControlLight
-          lb.ForeColor = Color.Black
-          lb.Font = New Font(lb.Font.Name, lb.Font.Size, FontStyle.Regular)
-        End If
-      End If
-    Next
     project(aktport) = TextBox3_Project.Text.Trim
     ' senden der neuen patch information an die gewünschte Hardware
     If MsgBox(My.Resources.Strings.Str_Rangierung_Port + (aktport + 1).ToString + My.Resources.Strings.Str_des_Geraetes_ueberschreiben_Fragezeichen, MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+      For Each lb As Control In pn.Controls
+        If TypeOf (lb) Is Button Then
+          If lb.Text.Equals((aktport + 1).ToString) Then
+            lb.BackColor = SystemColors.ControlLight
+            lb.ForeColor = Color.Black
+            lb.Font = New Font(lb.Font.Name, lb.Font.Size, FontStyle.Regular)
+          End If
+        End If
+      Next
       senden_PatchProg(OEM, CCoreHelper.prepare_to_parse(ip), my_ip, project(aktport))
     End If
   End Sub
@@ -1952,9 +1955,6 @@ Friend Class RangierungView
     End Using
     If MsgBox(My.Resources.Strings.Str_vorhandene_lokale_Einstellung_ueberschreiben_Fragezeichen, MsgBoxStyle.Question + MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
     lsspatchreply.LoadBin(fn)
-    project(aktport) = lsspatchreply.ProjectName
-
-    ColorPort(aktport)
 
     ' The file is accepted only for a port that exists on this device (aktport < MAXPORT) and when
     ' its device type matches the OEM of the selected node. Otherwise the message is shown and
@@ -1966,6 +1966,9 @@ Friend Class RangierungView
       pn.Invalidate(New Rectangle(150, 310, 500, 30))
       aktport = aktport2
     Else
+      project(aktport) = lsspatchreply.ProjectName
+
+      ColorPort(aktport)
       For t1 As Short = 0 To 512 - 1
         data(aktport, t1).SPort = lsspatchreply.Entry(t1).Src_Buffer
         data(aktport, t1).SChannel = lsspatchreply.Entry(t1).Src_Position
@@ -2026,15 +2029,15 @@ Friend Class RangierungView
           Unselect_Panels(Button12)
           pn.Cursor = Cursors.Default
       End Select
-    End If
-    ' The header shows only the file name, taken as the last segment after "\".
-    Dim sarr() As String = fn.Split("\"c)
-    Dim sarrCnt As Integer = sarr.Length
-    Dim fname As String = sarr(sarrCnt - 1)
-    kopfzeile(aktport) = "Load from " + fname
-    Label13.Text = kopfzeile(aktport)
+      ' The header shows only the file name, taken as the last segment after "\".
+      Dim sarr() As String = fn.Split("\"c)
+      Dim sarrCnt As Integer = sarr.Length
+      Dim fname As String = sarr(sarrCnt - 1)
+      kopfzeile(aktport) = "Load from " + fname
+      Label13.Text = kopfzeile(aktport)
 
-    TextBox3_Project.Text = project(aktport).Trim
+      TextBox3_Project.Text = project(aktport).Trim
+    End If
 
     fn = Nothing
     lsspatchreply = Nothing
@@ -2099,7 +2102,8 @@ Friend Class RangierungView
 
   ''' <summary>
   ''' Builds a 1088-byte patch packet for the current port and sends it over UDP to port 6454 of
-  ''' rip. Every error is only logged; the caller gets no result.
+  ''' rip. Every error is logged; a failed send is also shown on the panel and the port stays marked
+  ''' as changed. The caller gets no result.
   ''' </summary>
   Public Sub senden_PatchProg(OEM As OEM, rip As String, LocalIP As Net.IPAddress, projekt As String)
     Dim buf(1088) As Byte
@@ -2209,8 +2213,10 @@ Friend Class RangierungView
         Next i
       Catch nrex As NullReferenceException
         CCoreHelper.DebugPrint("NullReferenceException 0xA017E: " + nrex.ToString)
+        ShowSendFailed()
       Catch ex As Exception
         CCoreHelper.DebugPrint("Exception 0xA017F: " + ex.ToString)
+        ShowSendFailed()
       End Try
       buf = Nothing : buflen = Nothing
       name = Nothing
@@ -2220,6 +2226,13 @@ Friend Class RangierungView
       CCoreHelper.DebugPrint("Exception 0xA0181: " + ex.ToString)
     End Try
     buf = Nothing : buflen = Nothing
+  End Sub
+  Private Sub ShowSendFailed()
+    ColorPort(aktport)
+    cannotinfo = True
+    cannotstring = "Cannot send patch informations to the selected device"
+    cannotFarbe.Color = Color.Pink
+    pn.Invalidate(New Rectangle(150, 310, 500, 30))
   End Sub
   Private Sub TextBox3_Project_TextChanged(sender As Object, eventArgs As EventArgs) Handles TextBox3_Project.TextChanged
     ' Non-empty project text marks the current port as changed.
