@@ -28,7 +28,7 @@ Friend Class Settingsbox
 
   Public Sub New(ByRef _bld As String)
     MyBase.New()
-    MS_SANS_SERIF = MS_SANS_SERIF
+    MS_SANS_SERIF = "Microsoft Sans Serif"
     pn = New Panel
     pn_kopf = New Panel
     components = New System.ComponentModel.Container
@@ -269,13 +269,16 @@ Friend Class Settingsbox
   Sub pn_knopf_Paint(ByVal sender As Object, _
    ByVal e As System.Windows.Forms.PaintEventArgs)
 
-    Dim g As Graphics = pn_kopf.CreateGraphics()
-    Dim br As Brush
-    br = New Drawing2D.LinearGradientBrush(pn_kopf.Bounds, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.Horizontal)
+    Using g As Graphics = pn_kopf.CreateGraphics()
+      Using br As Brush = New Drawing2D.LinearGradientBrush(pn_kopf.Bounds, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.Horizontal)
 
-    g.FillRectangle(br, pn_kopf.Bounds)
+        g.FillRectangle(br, pn_kopf.Bounds)
 
-    g.DrawString(My.Resources.Strings.Str_DALDARELTool_Programmeinstellungen, MyFont(MS_SANS_SERIF, 10.0!, FontStyle.Bold), System.Drawing.Brushes.Black, 18, 3)
+        Using f As Font = MyFont(MS_SANS_SERIF, 10.0!, FontStyle.Bold)
+          g.DrawString(My.Resources.Strings.Str_DALDARELTool_Programmeinstellungen, f, System.Drawing.Brushes.Black, 18, 3)
+        End Using
+      End Using
+    End Using
   End Sub
   Private Sub Button_1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
@@ -320,6 +323,8 @@ Friend Class Settingsbox
                 IO.File.Delete(modulefiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             Dim subsysfiles As IO.FileInfo() = directoryInfo.GetFiles("Art_*")
@@ -328,6 +333,8 @@ Friend Class Settingsbox
                 IO.File.Delete(subsysfiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             Dim snapshotfiles As IO.FileInfo() = directoryInfo.GetFiles("DALDARELSnap_*")
@@ -336,6 +343,8 @@ Friend Class Settingsbox
                 IO.File.Delete(snapshotfiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             If cnt = 0 Then
@@ -369,6 +378,8 @@ Friend Class Settingsbox
                 IO.File.Delete(modulefiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             Dim subsysfiles As IO.FileInfo() = directoryInfo.GetFiles("Art_*")
@@ -377,6 +388,8 @@ Friend Class Settingsbox
                 IO.File.Delete(subsysfiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             Dim snapshotfiles As IO.FileInfo() = directoryInfo.GetFiles("DALDARELSnap_*")
@@ -385,6 +398,8 @@ Friend Class Settingsbox
                 IO.File.Delete(snapshotfiles(0).FullName)
                 cnt += 1
               End If
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+              Info(ex.Message, 1000, Color.LightPink)
             Catch
             End Try
             If cnt = 0 Then
