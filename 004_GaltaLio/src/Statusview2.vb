@@ -48,6 +48,7 @@ Public Class Statusview2
     Private portlogcount As Integer = 0
     Private portlogstring As String = String.Empty
     Private protver As Byte
+    Private lockgesetzt As Boolean = False
 #End Region
 
     ''' <summary>
@@ -60,11 +61,12 @@ Public Class Statusview2
         LaufZeit = New TimeSpan(Date.Now.Ticks - Date.Now.Ticks)
         Dim node As TreeNode
         node = Mainform.Treeview1.SelectedNode
-        ' artreply is set only when the selected node is a top-level device node.
+        ' artreply is set here when the selected node is a top-level device node, otherwise from the
+        ' parent's tag further below.
         If node.Parent Is Nothing Then
             artreply = DirectCast(node.Tag, ArtReply)
         End If
-        If node.Nodes(0) Is Nothing Then
+        If node.Nodes.Count = 0 OrElse node.Nodes(0) Is Nothing Then
         Else
             lssreply = DirectCast(node.Nodes(0).Tag, DALDARELReply)
         End If
@@ -83,6 +85,7 @@ Public Class Statusview2
         End If
         If Mainform.Treeview1.SelectedNode.Parent IsNot Nothing Then
             If Mainform.Treeview1.SelectedNode.Parent.Tag IsNot Nothing Then
+                artreply = TryCast(Mainform.Treeview1.SelectedNode.Parent.Tag, ArtReply)
                 Text = My.Resources.Strings.Str_Statusansicht & "   " & artreply.Shortname
             End If
         Else
@@ -90,8 +93,8 @@ Public Class Statusview2
                 Text = My.Resources.Strings.Str_Statusansicht & "   " & artreply.Shortname
             End If
         End If
-        ' protver is read once at load and used for every panel build after that.
-        protver = lssstate.Protver
+        ' protver is read once at load, when a state is present, and used for every panel build after that.
+        If lssstate IsNot Nothing Then protver = lssstate.Protver
 
         ' Lesen der Portzustände im OEM-typischen Array
         ' Behandlung der Ausgabe aller Guertel auf einer Kolonne
@@ -158,7 +161,7 @@ Public Class Statusview2
         Next
         ' portbox was just disabled, and View_MessPanels builds nothing while it is. Selecting the
         ' first item raises SelectedValueChanged, which re-enables portbox before the wait loop.
-        portbox.SelectedItem = portbox.Items.Item(0)
+        If portbox.Items.Count > 0 Then portbox.SelectedItem = portbox.Items.Item(0)
         Mainform.Cursor = Cursors.WaitCursor
         ' pausieren bis alle Werte des States aktualisiert sind 
         Dim zeit As Long = DateTime.Now.TimeOfDay.TotalSeconds
@@ -174,6 +177,7 @@ Public Class Statusview2
                         End If
                     End If
                 End If
+                If DateTime.Now.TimeOfDay.TotalSeconds > zeit + 2 Then Exit While ' Abbruch der Schleife nach 2 Sekunden
                 ' DoEvents lets jetzt_Tick run in the meantime, and jetzt_Tick is what replaces
                 ' lssstate with newer state.
                 Application.DoEvents()
@@ -186,8 +190,9 @@ Public Class Statusview2
         Mainform.Cursor = Cursors.Default
         ' synchronisieren mit Mainformdatenaktualisierung
         Mainform.messagelock += 1
-        ' messagelock was raised just above. Closing and Disposed lower it again, each only while
-        ' it is above zero.
+        lockgesetzt = True
+        ' messagelock was raised just above. Closing or Disposed, whichever runs first, lowers it
+        ' again once.
         CCoreHelper.DebugPrint("Mainform.messagelock314a=" & Mainform.messagelock.ToString)
     End Sub
 
@@ -238,6 +243,11 @@ Public Class Statusview2
         If posx > 0 And posx < 521 Then
             dia.DrawLine(posleiste, posx + 1, 1, posx + 1, 147)
         End If
+        rahmen.Dispose()
+        posleiste.Dispose()
+        posgraph.Dispose()
+        grid.Dispose()
+        zeit.Dispose()
     End Sub
 
 #Region "Timer"
@@ -587,8 +597,8 @@ Public Class Statusview2
     End Sub
 
     ''' <summary>
-    ''' Collects one character per call and writes a line to port.log after every 60 calls that read
-    ''' the state successfully. At one call per 3-second tick that is one line about every 3
+    ''' Collects one entry per call and writes a line to port.log after every 60 calls. At one call
+    ''' per 3-second tick that is one line about every 3
     ''' minutes.
     ''' </summary>
     Public Sub portlog(ByVal portlogval As String)
@@ -598,9 +608,10 @@ Public Class Statusview2
             loggingchar = If(lssstate.DMX_State(portlogval - 1).DMXInMode = DMXMODE.NONE, "x", If(lssstate.DMX_State(portlogval - 1).DMXInMode = DMXMODE.RECORD, ".", String.Empty))
             portlogcount += 1
         Catch ex As Exception
-            ' On failure the exception text goes into the line instead and the count does not
-            ' advance, so one line can hold more than 60 entries.
+            ' On failure the exception text goes into the line instead, and it counts as one of
+            ' the 60 entries.
             loggingchar = ex.Message
+            portlogcount += 1
         End Try
 
         If portlogcount = 60 Then
@@ -637,8 +648,8 @@ Public Class Statusview2
     Private Sub portbox_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles portbox.SelectedValueChanged
         ' löschen aller Steuerelemente in den Kolonnen
         Try
-            For Each ctrl As Control In TLP_Ports.Controls
-                ctrl.Dispose()
+            For i As Integer = TLP_Ports.Controls.Count - 1 To 0 Step -1
+                TLP_Ports.Controls(i).Dispose()
             Next
         Catch
         End Try
@@ -1294,10 +1305,11 @@ Public Class Statusview2
     End Function
 
     ''' <summary>
-    ''' Closing and Disposed both decrement messagelock, each only while it is above zero.
+    ''' Closing or Disposed, whichever runs first, decrements messagelock once if Load raised it.
     ''' </summary>
     Private Sub Statusview2_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        If Mainform.messagelock > 0 Then
+        If lockgesetzt AndAlso Mainform.messagelock > 0 Then
+            lockgesetzt = False
             Mainform.messagelock -= 1
             CCoreHelper.DebugPrint("Mainform.messagelock317a=" & Mainform.messagelock.ToString)
         End If
@@ -1305,7 +1317,8 @@ Public Class Statusview2
 
     Private Sub Statusview2_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' synchronisieren mit Mainformdatenaktualisierung
-        If Mainform.messagelock > 0 Then
+        If lockgesetzt AndAlso Mainform.messagelock > 0 Then
+            lockgesetzt = False
             Mainform.messagelock -= 1
             CCoreHelper.DebugPrint("Mainform.messagelock318a=" & Mainform.messagelock.ToString)
         End If
