@@ -26,6 +26,7 @@ Public Class StringBuffer
     Public Sub Write(data() As Byte)
         Try
             Dim len As Integer = data(16) * 256 + data(17)
+            If len > data.Length - 18 Then len = data.Length - 18
             Dim config As Byte = data(13)
             Dim MsgType As String = String.Empty
             Select Case config
