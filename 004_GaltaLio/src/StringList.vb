@@ -73,6 +73,7 @@ Public Class StringList
                     End If
                 Next
                 writeindex -= 1
+                If writeindex < 0 Then writeindex = TargetDaten.Length - 1
                 Exit For
             End If
         Next
