@@ -73,9 +73,9 @@ Public Class TreeViewDataAccess
         Catch n As NullReferenceException
             DebugPrint("Serialisierungsfehler:")
             DebugPrint(n.ToString)
+        Finally
+            ioStream.Close()
         End Try
-
-        ioStream.Close()
 
     End Sub
 
@@ -166,7 +166,7 @@ Public Class TreeViewDataAccess
             node.ForeColor = Color.DarkRed
             node.Tag = Tag
             Try
-                node.Name = Text.Substring(0, 15)
+                node.Name = Text.Substring(0, Math.Min(15, Text.Length))
             Catch en As NullReferenceException
             Catch ex1 As ArgumentOutOfRangeException
             Catch ex As Exception
