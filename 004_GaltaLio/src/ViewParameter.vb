@@ -193,6 +193,9 @@ Friend Class ViewParameter
         laufschrifttimer.Interval = 250
         laufschrifttimer.Enabled = True
 
+        AddHandler pn.ParentChanged, AddressOf OnPanelParentChanged
+        AddHandler pn.Disposed, AddressOf OnPanelDisposed
+
         _running = True
     End Sub
 
@@ -903,6 +906,19 @@ Friend Class ViewParameter
         Else
             laufschrift_index = 0
         End If
+    End Sub
+
+    Private Sub OnPanelParentChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Dim attached As Boolean = pn.Parent IsNot Nothing AndAlso Not pn.IsDisposed
+        jetzt.Enabled = attached
+        laufschrifttimer.Enabled = attached
+    End Sub
+
+    Private Sub OnPanelDisposed(ByVal sender As Object, ByVal e As EventArgs)
+        jetzt.Stop()
+        laufschrifttimer.Stop()
+        jetzt.Dispose()
+        laufschrifttimer.Dispose()
     End Sub
 
     Public Sub OnTimedEvent(ByVal source As Object, ByVal e As EventArgs)
