@@ -347,10 +347,9 @@ Friend Class Longmessage
                 index = 2
         End Select
         ' Result codes 1 to 7 follow MsgBoxResult (OK, Cancel, Abort, Retry, Ignore, Yes, No). 8
-        ' means Delete and exists only here. Layout 14 has no branch, so a click there leaves
-        ' longmessageresult unchanged but still releases the lock and disposes.
+        ' means Delete and exists only here. Layout 14 shows a single OK and shares the OK branch.
         Select Case butval
-            Case 0 'ok
+            Case 0, 14 'ok
                 retval = 1
                 Mainform.longmessageresult = 1
                 _clickedOK = True
