@@ -282,8 +282,8 @@ Friend Class Ackn_class
         jetzt.Interval = 100 '0.1s
         jetzt.Enabled = True
         _running = True
-        ' Every constructed panel adds one to messagelock. A button click or Escape takes it back
-        ' off, but timer shutdown and Dispose do not.
+        ' Every constructed panel adds one to messagelock. A button click, Escape or the timer
+        ' closing the panel takes it back off; Dispose does not.
         Mainform.messagelock += 1
         Helper.CCoreHelper.DebugPrint("Mainform.messagelock25=" & Mainform.messagelock.ToString)
     End Sub
@@ -304,6 +304,7 @@ Friend Class Ackn_class
                 pn.Visible = False
                 jetzt.Dispose()
                 jetzt = Nothing
+                Mainform.messagelock -= 1
                 _running = False
             End If
         End If
