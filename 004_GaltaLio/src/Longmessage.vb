@@ -264,8 +264,8 @@ Friend Class Longmessage
         jetzt.Interval = 100
         jetzt.Enabled = True
         _running = True
-        ' One increment per open box. It is released by a button click or by Escape, and each path
-        ' decrements exactly once.
+        ' One increment per open box. It is released by a button click, by Escape or by the timer
+        ' hiding the box, and each path decrements exactly once.
         Mainform.messagelock += 1s
 
 
@@ -318,6 +318,7 @@ Friend Class Longmessage
             pn.Visible = False
             jetzt.Dispose()
             jetzt = Nothing
+            Mainform.messagelock -= 1s
             _running = False
         End If
     End Sub
