@@ -659,7 +659,7 @@ Public Class FirmwareGUI
         Dim board As String = Nothing
         Dim version_of_fw As String
 
-        Dim stream As Stream = File.Open(_file, FileMode.Open)
+        Dim stream As Stream = File.Open(_file, FileMode.Open, FileAccess.Read)
 
         Try
             akt_ofd_pfad = _file
@@ -670,6 +670,8 @@ Public Class FirmwareGUI
                 End If
             Loop
             If stream IsNot Nothing Then
+                ' The blocks sent read up to 2 KB past the file's end.
+                If stream.Length + 2048 > FWDatatest.Length Then ReDim FWDatatest(CInt(stream.Length) + 2048)
                 If (_file.EndsWith(".xml") Or _file.EndsWith(".XML")) Then
                     stream.Close()
                 ElseIf (_file.EndsWith(".alf") Or _file.EndsWith(".ALF")) Then
