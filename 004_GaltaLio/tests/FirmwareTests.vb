@@ -106,4 +106,30 @@ Public Class FirmwareTests
         Assert.Equal(before, Reported())
     End Sub
 
+    <Fact>
+    Public Sub AnUpdateThatFailsOnTheProgramsSideLeavesTheWindowClosable()
+        ' A file cut short: its length field announces 1.6 MB, past the program's 1.5 MB buffer.
+        Dim file As String = FirmwareFile("1.40", 5000)
+        Dim img As Byte() = IO.File.ReadAllBytes(file)
+        img(1021) = &HC : img(1022) = &H35 : img(1023) = 0
+        IO.File.WriteAllBytes(file, img)
+        Dim shown As String = Nothing
+        Dim closed As Boolean = fx.Ui(
+            Function()
+                Using t As New Timer With {.Interval = 1}
+                    AddHandler t.Tick, Sub()
+                                           Dim box As Control = fx.Form.Controls("Ackn_class")
+                                           If box Is Nothing Then Return
+                                           shown = box.Controls("lb").Text
+                                           box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                       End Sub
+                    t.Start()
+                    DropOnDevice(file)
+                End Using
+                Return fx.Form.Controls("FirmwareGUI") Is Nothing
+            End Function)
+        Assert.StartsWith(GaltaLio.My.Resources.Strings.Str_FW_Upload_Fehler_fuer, shown)
+        Assert.True(closed)
+    End Sub
+
 End Class
