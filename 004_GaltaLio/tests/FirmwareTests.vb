@@ -75,6 +75,16 @@ Public Class FirmwareTests
     End Sub
 
     <Fact>
+    Public Sub TheUpdateHistoryTakesMoreThan501Entries()
+        Dim his As New GaltaLio.FW_History()
+        For i As Integer = 0 To 501
+            his.Write(Device & "#" & i)
+        Next
+        Assert.Equal(502, his.MaxPos)
+        Assert.Equal(Device & "#501", his.Read(501))
+    End Sub
+
+    <Fact>
     Public Sub ABlockTheDeviceRefusesEndsTheUpdateWithTheUploadError()
         Dim before As String = Reported()
         Dim file As String = FirmwareFile("1.30", 400000)
