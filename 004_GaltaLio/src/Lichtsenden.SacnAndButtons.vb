@@ -445,12 +445,13 @@ Partial Public Class Lichtsenden
                         Dim runter As Boolean = True
                         Me.Btn_Start.Focus()    '##Then Start
                         ' The loop runs on the UI thread and keeps the form responsive through
-                        ' DoEvents. A second click clears aufab_on, and the loop exits at the top
-                        ' of its next pass.
+                        ' DoEvents. A second click clears aufab_on, and the loop stops before it
+                        ' writes the next channel.
                         While True
                             Application.DoEvents()
                             If Not Me.aufab_on Then Exit While
                             For i2 = 0 To maxkreis
+                                If Not Me.aufab_on Then Exit For
                                 If Me.kreis IsNot Nothing And Me.doublekreis IsNot Nothing Then
                                     If runter = True Then                           'runter
                                         ' Each channel steps in proportion to its starting level,
