@@ -252,7 +252,9 @@ Partial Public Class Lichtsenden
         Dim myBrush As Brush = New System.Drawing.Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.ForwardDiagonal)
         e.Graphics.FillRectangle(myBrush, e.ClipRectangle)
         myBrush.Dispose()
-        e.Graphics.DrawString(My.Resources.Strings.Str_Lichtsenden, MS_CODE.MyFont("Microsoft Sans Serif", 10, System.Drawing.FontStyle.Bold), Brushes.Black, 18, 3)
+        Using kopffont As Font = MS_CODE.MyFont("Microsoft Sans Serif", 10, System.Drawing.FontStyle.Bold)
+            e.Graphics.DrawString(My.Resources.Strings.Str_Lichtsenden, kopffont, Brushes.Black, 18, 3)
+        End Using
     End Sub
 #End Region
 
