@@ -85,6 +85,33 @@ Public Class FirmwareTests
     End Sub
 
     <Fact>
+    Public Sub UpdateFromTheContextMenuReadsAFileWhoseExtensionIsInMixedCase()
+        Dim file As String = Path.ChangeExtension(FirmwareFile("1.25", 5000), ".Alf")
+        IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
+        fx.Choose(Device)
+        Dim menu As ContextMenuStrip = fx.ContextMenu(Device)
+        Dim done As IAsyncResult = fx.ClickItem(fx.Ui(Function() menu.Items(7)))
+        ' Mono's file dialog: the name box, then its Open button.
+        Assert.True(fx.WaitFor(Function()
+                                   Dim d As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
+                                   If d Is Nothing Then Return False
+                                   d.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
+                                   d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                   Return True
+                               End Function))
+        fx.Answer("OK")
+        ' The parameters to check, answered with Yes.
+        Assert.True(fx.WaitFor(Function()
+                                   Dim box As Control = fx.Form.Controls("Longmessage")
+                                   If box Is Nothing OrElse Not box.Visible Then Return False
+                                   CType(box.Controls("_taste_0"), Button).PerformClick()
+                                   Return True
+                               End Function))
+        Assert.True(done.AsyncWaitHandle.WaitOne(30000))
+        Assert.StartsWith("1.25", Reported("1.25"))
+    End Sub
+
+    <Fact>
     Public Sub ABlockTheDeviceRefusesEndsTheUpdateWithTheUploadError()
         Dim before As String = Reported()
         Dim file As String = FirmwareFile("1.30", 400000)
