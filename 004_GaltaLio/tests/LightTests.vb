@@ -73,6 +73,31 @@ Public Class LightTests
         Assert.Null(form.Controls("Lichtsenden"))
     End Sub
 
+    <Theory>
+    <InlineData("heartbeat", "Heartbeat")>
+    <InlineData("laola", "Laola")>
+    Public Sub ClosingTheWindowEndsARunningPattern(flag As String, button As String)
+        Dim form As GaltaLio.Mainform = MainWindow()
+        form.SendenToolStripMenuItem1.PerformClick()
+        Dim pn As Control = form.Controls("Lichtsenden")
+        Dim sender As Object = GetType(GaltaLio.Mainform).GetField("lichtsender", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        ' The pattern runs inside its click; the close button is clicked while it runs.
+        Dim running As IAsyncResult = form.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()))
+        form.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()))
+        ' Should the pattern still run after 10 s, it is stopped here, so that the test ends.
+        Dim stuck As Boolean = False
+        Using t As New Timer With {.Interval = 10000}
+            AddHandler t.Tick, Sub()
+                                   stuck = True
+                                   GetType(GaltaLio.Lichtsenden).GetField(flag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(sender, False)
+                               End Sub
+            t.Start()
+            Pump(Function() running.IsCompleted)
+        End Using
+        Assert.False(stuck)
+        Assert.Null(form.Controls("Lichtsenden"))
+    End Sub
+
     <Fact>
     Public Sub ReceivedArtDmxAndSacnShowTheirLevels()
         Dim form As GaltaLio.Mainform = MainWindow()
