@@ -130,4 +130,43 @@ Public Class LightTests
         Assert.Null(form.Controls("Lichtempfangen"))
     End Sub
 
+    <Fact>
+    Public Sub ReceivedLevelsAreShownAgainAfterTheWholePanelIsRepainted()
+        Dim form As GaltaLio.Mainform = MainWindow()
+        form.EmpfangenToolStripMenuItem1.PerformClick()
+        Dim pn As Control = form.Controls("Lichtempfangen")
+        Dim tbox As TreeView = CType(pn.Controls("tbox"), TreeView)
+        ' Channel 3 is the third cell of the grid's first block; a cell is filled with the gray of its level.
+        Dim cell As Func(Of Integer) = Function()
+                                           Using bmp As New Drawing.Bitmap(1, 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
+                                               g.CopyFromScreen(pn.PointToScreen(New Drawing.Point(83, 171)), Drawing.Point.Empty, New Drawing.Size(1, 1))
+                                               Return bmp.GetPixel(0, 0).R
+                                           End Using
+                                       End Function
+        Try
+            Dim art(529) As Byte
+            Encoding.ASCII.GetBytes("Art-Net").CopyTo(art, 0)
+            art(9) = &H50 : art(11) = 14 : art(14) = &H15 : art(16) = 2 : art(20) = 200
+            Using gw As New UdpClient(New IPEndPoint(IPAddress.Parse("127.0.0.21"), 0))
+                Pump(Function()
+                         gw.Send(art, art.Length, New IPEndPoint(IPAddress.Loopback, 6454))
+                         Threading.Thread.Sleep(100)
+                         Return tbox.Nodes.Cast(Of TreeNode)().Any(Function(n) n.Text.Contains("Subn:1  Univ:5 "))
+                     End Function)
+            End Using
+            ' Chosen with the mouse, the node's levels are drawn.
+            tbox.SelectedNode = tbox.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.Contains("Subn:1  Univ:5 "))
+            Dim r As Drawing.Rectangle = tbox.SelectedNode.Bounds
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tbox, {New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)})
+            Pump(Function() cell() = 200)
+            Assert.Equal(200, cell())
+            ' As when another window has covered it.
+            pn.Refresh()
+            Pump(Function() cell() = 200)
+            Assert.Equal(200, cell())
+        Finally
+            pn.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+        End Try
+    End Sub
+
 End Class
