@@ -145,11 +145,14 @@ Partial Public Class Mainform
                             ausendebild(201 + i2) = ausgabe(i2)
                         Next
                         SendSocket = New UdpClient
-                        SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'So können wir mehrere Instanzen zum Laufen bekommen
-                        Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                        SendSocket.Client.Bind(SockEndPkt1)
-                        SendSocket.Send(ausendebild, index, rAddr)
-                        SendSocket.Close()
+                        Try
+                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'So können wir mehrere Instanzen zum Laufen bekommen
+                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                            SendSocket.Client.Bind(SockEndPkt1)
+                            SendSocket.Send(ausendebild, index, rAddr)
+                        Finally
+                            SendSocket.Close()
+                        End Try
                     End If
                 End If
             Next
@@ -236,30 +239,36 @@ Partial Public Class Mainform
                 If wine = True Then
                     If SameSubnet(Kompare, KompareMask, myread.TargetDaten) Then
                         SendSocket = New UdpClient
-                        ' Windows 7-Antwort
-                        SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                        Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                        SendSocket.Client.Bind(SockEndPkt1)
-                        If DoDiag.Equals(myread.TargetDaten) Then
-                            SendSocket.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        Else
-                            SendSocket.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        End If
-                        SendSocket.Close()
+                        Try
+                            ' Windows 7-Antwort
+                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                            SendSocket.Client.Bind(SockEndPkt1)
+                            If DoDiag.Equals(myread.TargetDaten) Then
+                                SendSocket.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            Else
+                                SendSocket.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            End If
+                        Finally
+                            SendSocket.Close()
+                        End Try
                     End If
                 Else
                     If SameSubnet(Kompare, KompareMask, myread.TargetDaten) And localIP_temp.Equals(Kompare) Then
                         SendSocket = New UdpClient
-                        ' Windows 7-Antwort
-                        SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                        Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                        SendSocket.Client.Bind(SockEndPkt1)
-                        If DoDiag.Equals(myread.TargetDaten) Then
-                            SendSocket.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        Else
-                            SendSocket.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
-                        End If
-                        SendSocket.Close()
+                        Try
+                            ' Windows 7-Antwort
+                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                            SendSocket.Client.Bind(SockEndPkt1)
+                            If DoDiag.Equals(myread.TargetDaten) Then
+                                SendSocket.Send(Pollbytes(True, DoDiag), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            Else
+                                SendSocket.Send(Pollbytes(True, IPAddress.None), 14, New IPEndPoint(myread.TargetDaten, 6454)) 'Für jedes einzelne gerät mit IP & Port 6454
+                            End If
+                        Finally
+                            SendSocket.Close()
+                        End Try
                     End If
                 End If
             Next x
@@ -308,22 +317,28 @@ Partial Public Class Mainform
                     If wine = True Then
                         If SameSubnet(Kompare, KompareMask, source) Then
                             SendSocket = New UdpClient
-                            ' Windows 7-Antwort
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                            SendSocket.Client.Bind(SockEndPkt1)
-                            SendSocket.Send(ausendebild, index, rAddr)
-                            SendSocket.Close()
+                            Try
+                                ' Windows 7-Antwort
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                                Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                                SendSocket.Client.Bind(SockEndPkt1)
+                                SendSocket.Send(ausendebild, index, rAddr)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         If SameSubnet(Kompare, KompareMask, source) And localIP_temp.Equals(Kompare) Then
                             SendSocket = New UdpClient
-                            ' Windows 7-Antwort
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                            SendSocket.Client.Bind(SockEndPkt1)
-                            SendSocket.Send(ausendebild, index, rAddr)
-                            SendSocket.Close()
+                            Try
+                                ' Windows 7-Antwort
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                                Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                                SendSocket.Client.Bind(SockEndPkt1)
+                                SendSocket.Send(ausendebild, index, rAddr)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
@@ -383,22 +398,28 @@ Partial Public Class Mainform
                     If wine = True Then
                         If SameSubnet(Kompare, KompareMask, source) Then
                             SendSocket = New UdpClient
-                            ' Windows 7-Antwort
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                            SendSocket.Client.Bind(SockEndPkt1)
-                            SendSocket.Send(ausendebild, index, rAddr)
-                            SendSocket.Close()
+                            Try
+                                ' Windows 7-Antwort
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                                Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                                SendSocket.Client.Bind(SockEndPkt1)
+                                SendSocket.Send(ausendebild, index, rAddr)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         If SameSubnet(Kompare, KompareMask, source) And localIP_temp.Equals(Kompare) Then
                             SendSocket = New UdpClient
-                            ' Windows 7-Antwort
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-                            Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
-                            SendSocket.Client.Bind(SockEndPkt1)
-                            SendSocket.Send(ausendebild, index, rAddr)
-                            SendSocket.Close()
+                            Try
+                                ' Windows 7-Antwort
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+                                Dim SockEndPkt1 As New IPEndPoint(IPAddress.Parse(CCoreHelper.prepare_to_parse(alleaddr(x).ipaddr)), 6454) 'Für jedes einzelne gerät mit IP & Port 6454
+                                SendSocket.Client.Bind(SockEndPkt1)
+                                SendSocket.Send(ausendebild, index, rAddr)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
