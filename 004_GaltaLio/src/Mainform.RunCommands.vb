@@ -86,11 +86,14 @@ Partial Public Class Mainform
                         ' interfaces outside the target's subnet.
                         If SameSubnet(hupx, hupxb, hupxc) And hupy.Equals(hupx) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
@@ -153,20 +156,26 @@ Partial Public Class Mainform
                     If wine Then
                         If SameSubnet(hupx, hupxb, hupxc) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         If SameSubnet(hupx, hupxb, hupxc) And hupy.Equals(hupx) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
@@ -226,20 +235,26 @@ Partial Public Class Mainform
                     If wine Then
                         If SameSubnet(hupx, hupxb, hupxc) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         If SameSubnet(hupx, hupxb, hupxc) And hupy.Equals(hupx) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
@@ -306,20 +321,26 @@ Partial Public Class Mainform
                     If wine Then
                         If SameSubnet(hupx, hupxb, hupxc) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     Else
                         If SameSubnet(hupx, hupxb, hupxc) And hupy.Equals(hupx) Then
                             SendSocket = New UdpClient
-                            SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
-                            Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
-                            SendSocket.Client.Bind(h1)
-                            SendSocket.Send(SendPacket, PacketSize, Remote)
-                            SendSocket.Close()
+                            Try
+                                SendSocket.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True) 'ändert alles
+                                Dim h1 As New IPEndPoint(IPAddress.Parse(prepare_to_parse(alleaddr(i).ipaddr)), 6454)
+                                SendSocket.Client.Bind(h1)
+                                SendSocket.Send(SendPacket, PacketSize, Remote)
+                            Finally
+                                SendSocket.Close()
+                            End Try
                         End If
                     End If
                 Next
