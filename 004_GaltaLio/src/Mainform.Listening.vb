@@ -231,9 +231,7 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = e
-                    state.u = ListenSocket(0)
-                    ListenSocket(0).BeginReceive(AddressOf ProcessPacket0, state)
+                    ListenSocket(0).BeginReceive(AddressOf ProcessPacket0, New UdpState(e, ListenSocket(0)))
                 Catch
                 End Try
             End Try
@@ -310,9 +308,7 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = e
-                    state.u = ListenSocket(1)
-                    ListenSocket(1).BeginReceive(AddressOf ProcessPacket1, state)
+                    ListenSocket(1).BeginReceive(AddressOf ProcessPacket1, New UdpState(e, ListenSocket(1)))
                 Catch
                 End Try
             End Try
@@ -372,9 +368,7 @@ Partial Public Class Mainform
             Catch
             Finally
                 Try
-                    state.e = e
-                    state.u = ListenSocket(2)
-                    ListenSocket(2).BeginReceive(AddressOf ProcessPacket2, state)
+                    ListenSocket(2).BeginReceive(AddressOf ProcessPacket2, New UdpState(e, ListenSocket(2)))
                 Catch
                 End Try
             End Try
