@@ -283,8 +283,7 @@ Partial Public Class Mainform
     Private Sub Timer6_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer6.Tick
         ' Dividing by 5 gives packets per second only if this timer fires every 5 seconds. CInt
         ' rounds, so 12 packets show as 2.
-        lb_counter.Text = "Art Packets/s : " & CInt(packetcounter / 5).ToString
-        packetcounter = 0
+        lb_counter.Text = "Art Packets/s : " & CInt(System.Threading.Interlocked.Exchange(packetcounter, 0) / 5).ToString
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\DALDAREL", "AktOFDPath", akt_ofd_pfad)
     End Sub
 
