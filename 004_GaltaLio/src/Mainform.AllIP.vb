@@ -264,7 +264,7 @@ Public Class AllIP
             Dim subs_a() As String = Adapter2.GetPropertyValue("IPSubnet")
             Dim mac As String = Adapter2.GetPropertyValue("MACAddress")
 
-            For i_1 As Int16 = 0 To ips_a.Length - 1
+            For i_1 As Int16 = 0 To If(ips_a Is Nothing, -1, ips_a.Length - 1)
                 Dim ipString As String = String.Empty
                 Dim subnetMask As String = String.Empty
 
