@@ -484,11 +484,13 @@ Partial Public Class Mainform
             Try
                 SendSocket.Client.Bind(SourceEndPoint)
             Catch ex As Exception
-                ' Any bind, send or close failure ends the whole refresh and opens the messages
-                ' view. Remaining interfaces are skipped and Timer5 stays off.
+                ' Any bind, send or close failure opens the messages view. A failed bind skips
+                ' only this interface; a send or close failure ends the whole refresh, the
+                ' remaining interfaces are skipped and Timer5 stays off.
                 DebugPrint("Exception 0x101FB: " & ex.ToString)
                 MessagesToolStripMenuItem.PerformClick()
-                Exit Sub
+                SendSocket.Close()
+                Continue For
             End Try
 
             Try
