@@ -75,6 +75,22 @@ Public Class DiscoveryTests
         Assert.True(fx.WaitFor(Function() LastPoll() <> before))
     End Sub
 
+    <Fact>
+    Public Sub BroadcastPollGoesOutAfterAnAdapterWhoseAddressIsGone()
+        Dim f As GaltaLio.Mainform = fx.Form
+        fx.Ui(Sub() f.Button_Polloff.PerformClick())
+        Try
+            Threading.Thread.Sleep(500)
+            Dim before As String = LastPoll()
+            ' An adapter address this machine no longer has comes before the program's own.
+            Dim gone As New GaltaLio.Mainform.Addr With {.ipaddr = "192.0.2.1", .subnetaddr = "255.255.255.0", .bcastaddr = "192.0.2.255"}
+            fx.Ui(Sub() f.SendPoll_Broadcast({gone, f.alleaddr(0)}))
+            Assert.True(fx.WaitFor(Function() LastPoll() <> before))
+        Finally
+            fx.Ui(Sub() f.Button_Polloff.PerformClick())
+        End Try
+    End Sub
+
     ''' <summary>When this program last polled device 2, as the stand-in tells.</summary>
     Private Function LastPoll() As String
         Return fx.Device(GatewayFixture.Ip(2)).Split(" "c).Last().Split(","c).FirstOrDefault(Function(p) p.StartsWith(GatewayFixture.ProgramIp & "@"))
