@@ -169,4 +169,12 @@ Public Class FirmwareTests
         Assert.True(closed)
     End Sub
 
+    <Fact>
+    Public Sub AnImageShorterThanItsBlocksEndsTheUpdateAndLeavesTheWindowUnlocked()
+        Dim before As Short = fx.Ui(Function() fx.Form.messagelock)
+        ' 512 bytes announced and held, but each block reads 1024.
+        Assert.Equal(255S, fx.Ui(Function() fx.Form.SendArtFWMaster(0, GatewayFixture.Ip(3), New Byte(511) {}, 512, 0)))
+        Assert.Equal(before, fx.Ui(Function() fx.Form.messagelock))
+    End Sub
+
 End Class
