@@ -1104,7 +1104,7 @@ Public Class ArtReply
 
                     If Mainform.SameSubnet(myip, mysubnet, destip) Then
 
-                        Dim Sender As New System.Net.Sockets.UdpClient
+                        Using Sender As New System.Net.Sockets.UdpClient
 
                         ' ReuseAddress is set before Bind, so the bind to local port 6454 can
                         ' succeed while another socket already holds that address and port.
@@ -1114,12 +1114,12 @@ Public Class ArtReply
                         ' Binding fixes the packet's source to this local address and port 6454.
                         Sender.Client.Bind(ep)
                         Sender.Send(data, 107, empf)
-                        Sender.Close()
+                        End Using
                     End If
                 Else
                     If Mainform.SameSubnet(myip, mysubnet, destip) And destip_org.Equals(myip) Then
 
-                        Dim Sender As New System.Net.Sockets.UdpClient
+                        Using Sender As New System.Net.Sockets.UdpClient
 
                         Sender.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
                         Dim ep As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(prepare_to_parse(Mainform.alleaddr(i).ipaddr)), 6454)
@@ -1127,7 +1127,7 @@ Public Class ArtReply
                         Sender.Client.Bind(ep)
 
                         Sender.Send(data, 107, empf)
-                        Sender.Close()
+                        End Using
                     End If
 
                 End If
