@@ -1168,6 +1168,8 @@ Public Class ArtReply
                 ' result.
                 If CType(Mainform.TreeView1.SelectedNode.Nodes(0).Tag, DALDARELReply).ArtnetRemote_Control = anaus.off Then
                     CCoreHelper.Info(My.Resources.Strings.Str_Updatefehler_Remote_Steuerung_aus, 1500, Color.LightPink)
+                ElseIf Not ret Then
+                    CCoreHelper.Info(My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, 1000, Color.LightPink)
                 Else
                     CCoreHelper.Info(My.Resources.Strings.Str_Update_fertig, 1000, Color.LightGreen)
                 End If
