@@ -374,17 +374,21 @@ Partial Public Class DALDARELDimReply
             ' The report reads the remote-control state from the first child of the selected
             ' node's parent, then falls back to the selected node's own first child. It runs
             ' whether or not the send succeeded. Remote control off is reported as an update
-            ' error.
+            ' error, and a failed send as an update that cannot be done.
             If report Then
                 Try
                     If DirectCast(Mainform.TreeView1.SelectedNode.Parent.Nodes.Item(0).Tag, DALDARELReply).ArtnetRemote_Control = anaus.off Then
                         CCoreHelper.Info(My.Resources.Strings.Str_Updatefehler_Remote_Steuerung_aus, 1500, Color.LightPink)
+                    ElseIf Not sent Then
+                        CCoreHelper.Info(My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, 1000, Color.LightPink)
                     Else : CCoreHelper.Info(My.Resources.Strings.Str_Update_fertig, 1000, Color.LightGreen)
                     End If
                 Catch ex As Exception
                     Try
                         If DirectCast(Mainform.TreeView1.SelectedNode.Nodes.Item(0).Tag, DALDARELReply).ArtnetRemote_Control = anaus.off Then
                             CCoreHelper.Info(My.Resources.Strings.Str_Updatefehler_Remote_Steuerung_aus, 1500, Color.LightPink)
+                        ElseIf Not sent Then
+                            CCoreHelper.Info(My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, 1000, Color.LightPink)
                         Else : CCoreHelper.Info(My.Resources.Strings.Str_Update_fertig, 1000, Color.LightGreen)
                         End If
                     Catch ex2 As Exception
