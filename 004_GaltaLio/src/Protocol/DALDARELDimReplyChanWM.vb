@@ -194,11 +194,12 @@ Public Class DALDARELDimReplyChanWM
         ' Substring(2, 1) below relies on that leading "0,".
         pre = data(131 + mypos * 40) / 256
         Dim str As String
-        str = CStr(pre)
+        str = pre.ToString(Globalization.CultureInfo.InvariantCulture).Replace(".", ",")
 
-        ' Under a culture with a comma decimal separator, the text splits into two parts and
-        ' Substring(2, 1) takes the first digit after "0,". The stored string is the integer byte
-        ' at block offset 30, a comma, and that one digit, so the value is truncated, not rounded.
+        ' Written in the invariant culture with the dot replaced by a comma, the text splits into
+        ' two parts and Substring(2, 1) takes the first digit after "0,". The stored string is the
+        ' integer byte at block offset 30, a comma, and that one digit, so the value is truncated,
+        ' not rounded.
         ' Example: integer byte 42 and fraction byte 200 give 200 / 256 = 0.78125, text "0,78125",
         ' stored "42,7". A fraction byte of 0 gives the text "0" with no comma, so the else branch
         ' stores "42,0".
@@ -712,10 +713,9 @@ Public Class DALDARELDimReplyChanWM
 
     Public ReadOnly Property Cube_Temp() As Double
         Get
-            ' The stored string is converted to Double on every read using the current culture, so
-            ' the comma in "42,7" is read as the decimal separator only under a culture that uses
-            ' it.
-            Return valCube_Temp
+            ' The stored string is converted to Double on every read, with the comma in "42,7"
+            ' taken as the decimal separator whatever the culture.
+            Return Double.Parse(valCube_Temp.Replace(",", "."), Globalization.CultureInfo.InvariantCulture)
         End Get
     End Property
 
