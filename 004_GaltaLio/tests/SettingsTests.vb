@@ -121,6 +121,14 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub MdnsSwitchedOnLeavesTheRdmModeAsItWas()
+        Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
+        Dim rdm As RDMoverEth = fx.Ui(Function() CType(dal.Tag, DALDARELReply).RDM_over_Eth)
+        Assert.Equal(onoff._on, SendAndRefresh(dal, "Descriptor_mDNS_on", onoff._on))
+        Assert.Equal(rdm, fx.Ui(Function() CType(dal.Tag, DALDARELReply).RDM_over_Eth))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
         Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
