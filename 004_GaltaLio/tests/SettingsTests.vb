@@ -233,4 +233,20 @@ Public Class SettingsTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub DimmerChannelsReadTheTemperatureUnderADotCulture()
+        fx.Ui(Sub()
+                  Dim culture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+                  Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+                  Try
+                      ' Channel 1: whole degrees at 130, 1/256 steps at 131.
+                      Dim d As New DALDARELDimReply(Packet(&H4C57, 1136, 130, 25, 131, 128))
+                      Assert.Equal(25.5, d.DimmerReply(0).Cube_Temp)
+                      Assert.Equal(25.5, d.DimmerReplyWM(0).Cube_Temp)
+                  Finally
+                      Thread.CurrentThread.CurrentCulture = culture
+                  End Try
+              End Sub)
+    End Sub
+
 End Class
