@@ -78,6 +78,18 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub LongNameOverTheFieldIsCutAndReachesTheDevice()
+        fx.Choose(GatewayFixture.Key(2))
+        Dim name As New String("N"c, 70)
+        fx.Ui(Sub()
+                  CType(fx.Node(GatewayFixture.Key(2)).Tag, GaltaLio.Protocol.ArtReply).Longname = name
+                  fx.Form.UpdateToolStripMenuItem.PerformClick()
+              End Sub)
+        ' Name and location share the 61 characters before "#$".
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(2), "long") = name.Remove(61) & "#$"))
+    End Sub
+
+    <Fact>
     Public Sub SubmenusShowTheirButtonsAtEveryOpening()
         fx.Choose(GatewayFixture.Key(3))
         For opening As Integer = 1 To 2
