@@ -220,14 +220,13 @@ Namespace Protocol
                 valDmxConfigMG1 = DMX_ConfigMG1.physIN
                 valDmxConfigMG1_en = DMX_ConfigMG1_en.physIN
             ElseIf valDMXInConfig = DMXPortConfig.Physical_DMX And valDMXOutConfig = DMXPortConfig.Physical_DMX Then
-                ' Here a physical input combined with a physical or virtual output yields
-                ' not_available, which differs from the default constructor's mapping of the same
-                ' pair.
+                ' Here a physical input combined with a physical output yields not_available,
+                ' which differs from the default constructor's mapping of the same pair.
                 valDmxConfigMG1 = DMX_ConfigMG1.not_available
                 valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
             ElseIf valDMXInConfig = DMXPortConfig.Physical_DMX And valDMXOutConfig = DMXPortConfig.Virtual_DMX Then
-                valDmxConfigMG1 = DMX_ConfigMG1.not_available
-                valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
+                valDmxConfigMG1 = DMX_ConfigMG1.physIN
+                valDmxConfigMG1_en = DMX_ConfigMG1_en.physIN
             Else
                 valDmxConfigMG1 = DMX_ConfigMG1.not_available
                 valDmxConfigMG1_en = DMX_ConfigMG1_en.not_available
