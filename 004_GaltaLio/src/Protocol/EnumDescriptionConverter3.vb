@@ -132,6 +132,7 @@ Namespace Protocol
 					Return GetEnumDescription(MyType,DirectCast(value, String))
 				End If
 			End If
+			If destinationType IsNot GetType(String) Then Return MyBase.ConvertTo(context, culture, value, destinationType)
 			' Negative values are moved into the unsigned 32-bit range, so -1 becomes 4294967295.
 			If value < 0
 				value = 4294967296 + CLng(value)
