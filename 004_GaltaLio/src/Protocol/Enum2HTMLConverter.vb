@@ -344,6 +344,8 @@ Namespace Protocol
 
         Public Overrides Function ConvertFrom(ByVal context As ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As [Object]) As [Object]
             If TypeOf value Is String Then
+                Dim retVal As Object = EnumDescriptionConverter2.GetEnumValue(MyType, CStr(value))
+                If Not TypeOf retVal Is String Then Return retVal
                 ' Only a lowercase "0x" prefix is removed. Longer input keeps its first 8 digits,
                 ' so "123456789" becomes "12345678".
                 If (CStr(value).StartsWith("0x")) Then value = CStr(value).Substring(2)
