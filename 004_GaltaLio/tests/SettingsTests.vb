@@ -129,6 +129,18 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub FanModePickedInTheEnglishListReachesTheDeviceAsThatMode()
+        ' The rack model's English row, as the grid shows it in English: slow is the device's slow.
+        Dim dal As TreeNode = Open(GatewayFixture.Key(5), 0)
+        Dim old As Object = dal.Tag
+        fx.Ui(Sub()
+                  Call New DALDARELReply.Descriptor_FanControl_RM_en("").SetValue(dal.Tag, FanControl_RM_en.Slow)
+                  fx.Form.UpdateToolStripMenuItem.PerformClick()
+              End Sub)
+        Assert.True(fx.WaitAsking(Function() dal, Function() dal.Tag IsNot old AndAlso CType(dal.Tag, DALDARELReply).FanControl_RM = FanControl_RM.Slow))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
         Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
