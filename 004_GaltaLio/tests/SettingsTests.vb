@@ -261,4 +261,16 @@ Public Class SettingsTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub MergeConfigEditedOnAProtocol17PortIsKept()
+        ' The merge tab's row of port 1 takes what its editor returns.
+        fx.Ui(Sub()
+                  Dim rm As New LSSMPRMReply(Packet(&H4C59, 1501, 17, &H11))
+                  Dim row As New LSSMPRMReply.Descriptor_RMMerge2_Prot17("Port 1", 0)
+                  Dim edited As RMMergeConfig = rm.RMPort_Prot17(1).DMXOutMerge
+                  row.SetValue(rm, edited)
+                  Assert.Same(edited, row.GetValue(rm))
+              End Sub)
+    End Sub
+
 End Class
