@@ -20,8 +20,8 @@ Public Class PSUTab
             Case TypeOf component Is GaltaLio.Protocol.PSU_Output
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
-                If Not tc Is Nothing Then
-                    Return tc.GetProperties(context, attributes)
+                If Not tc Is Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                    Return tc.GetProperties(context, component, attributes)
                 Else
                     Return TypeDescriptor.GetProperties(component, attributes)
                 End If
