@@ -17,7 +17,7 @@ Public Class SLXTab
     End Function
     Public Overloads Overrides Function GetProperties(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal component As Object, ByVal attributes() As System.Attribute) As System.ComponentModel.PropertyDescriptorCollection
         ' The listed types fall through to the scene-memory list below. Any other object gets its
-        ' converter's properties, or the default ones if it has no converter.
+        ' converter's properties, or the default ones if its converter gives none.
         Select Case True
             Case TypeOf component Is GaltaLio.Protocol.DALDARELReply
             Case TypeOf component Is GaltaLio.Protocol.HardwareInfo
@@ -26,8 +26,8 @@ Public Class SLXTab
             Case TypeOf component Is GaltaLio.Protocol.NetworkInfo
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
-                If Not tc Is Nothing Then
-                    Return tc.GetProperties(context, attributes)
+                If Not tc Is Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                    Return tc.GetProperties(context, component, attributes)
                 Else
                     Return TypeDescriptor.GetProperties(component, attributes)
                 End If
