@@ -18,8 +18,8 @@ Public Class ViewTab
         ' ones.
         If TypeOf component Is DALDARELReply = False Then
             Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
-            If Not tc Is Nothing Then
-                Return tc.GetProperties(context, attributes)
+            If Not tc Is Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                Return tc.GetProperties(context, component, attributes)
             Else
                 Return TypeDescriptor.GetProperties(component, attributes)
             End If
