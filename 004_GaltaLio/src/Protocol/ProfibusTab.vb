@@ -17,8 +17,8 @@ Public Class ProfibusTab
 
         If TypeOf component Is DALDARELReply = False Then
             Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
-            If Not tc Is Nothing Then
-                Return tc.GetProperties(context, attributes)
+            If Not tc Is Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                Return tc.GetProperties(context, component, attributes)
             Else
                 Return TypeDescriptor.GetProperties(component, attributes)
             End If
@@ -77,8 +77,8 @@ Public Class ProfibusTabRC
 
         If TypeOf component Is LSSRCReply = False Then
             Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
-            If Not tc Is Nothing Then
-                Return tc.GetProperties(context, attributes)
+            If Not tc Is Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                Return tc.GetProperties(context, component, attributes)
             Else
                 Return TypeDescriptor.GetProperties(component, attributes)
             End If
