@@ -46,8 +46,8 @@ Public Class RangierungTab
             Case Else
                 Dim tc As TypeConverter = TypeDescriptor.GetConverter(component)
 
-                If tc IsNot Nothing Then
-                    Return tc.GetProperties(context, attributes)
+                If tc IsNot Nothing AndAlso tc.GetPropertiesSupported(context) Then
+                    Return tc.GetProperties(context, component, attributes)
                 Else
                     Return TypeDescriptor.GetProperties(component, attributes)
                 End If
