@@ -47,7 +47,7 @@ Namespace Protocol
                     ' Do nothing
                 Case Else
                     Dim pIconverter As TypeConverter = TypeDescriptor.GetConverter(component)
-                    If (pIconverter Is Nothing) Then Return TypeDescriptor.GetProperties(component, attributes)
+                    If (pIconverter Is Nothing) OrElse Not pIconverter.GetPropertiesSupported(context) Then Return TypeDescriptor.GetProperties(component, attributes)
                     Return pIconverter.GetProperties(context, component, attributes)
             End Select
 
