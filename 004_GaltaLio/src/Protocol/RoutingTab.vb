@@ -22,7 +22,11 @@ Public Class RoutingTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Return New System.Drawing.Bitmap(Image.FromStream(Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Routing_Tab)))
+            Using lStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Routing_Tab)
+                Using lImage As Image = Image.FromStream(lStream)
+                    Return New System.Drawing.Bitmap(lImage)
+                End Using
+            End Using
         End Get
     End Property
 
