@@ -370,9 +370,9 @@ Public Class Lichtrangierung
                     If valLichtrangierung.Slave_Count >= valConfigNumber + 1 Then
                         Mainform.errStr &= My.Resources.Strings.Str_LichtConfiguration & (valConfigNumber + 1).ToString & ": " & My.Resources.Strings.Name_LCon_DMX2_Len & ": " & My.Resources.Strings.Str_Maximalwert_ueberschritten & " 235" & vbNewLine
                     End If
-                ElseIf Value < 0 Or Value > (valDMX2_Count - valDMX_Chan) Then
+                ElseIf Value < 0 Or Value > Math.Max(0, CInt(valDMX2_Count) - CInt(valDMX_Chan)) Then
                     If valLichtrangierung.Slave_Count >= valConfigNumber + 1 Then
-                        Mainform.errStr &= My.Resources.Strings.Str_LichtConfiguration & (valConfigNumber + 1).ToString & ": " & My.Resources.Strings.Name_LCon_DMX2_Len & ": " & My.Resources.Strings.Str_Verfuegbare_Kanaele & (valDMX2_Count - valDMX_Chan).ToString & vbNewLine
+                        Mainform.errStr &= My.Resources.Strings.Str_LichtConfiguration & (valConfigNumber + 1).ToString & ": " & My.Resources.Strings.Name_LCon_DMX2_Len & ": " & My.Resources.Strings.Str_Verfuegbare_Kanaele & Math.Max(0, CInt(valDMX2_Count) - CInt(valDMX_Chan)).ToString & vbNewLine
                     End If
                 Else
                     valLichtrangierung.DMX2_Len = Value
