@@ -141,6 +141,16 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub LightConfigTakesAnEmptyParameterSet()
+        ' Set 0 has 5 channels, set 1 none; 5 dimmer channels (1052); the first light config has 3 extra channels (1067).
+        Dim rc As New LSSRCReply(Packet(&H4C55, 1501, 79, 5, 1052, 5, 1067, 3))
+        Dim light As Lichtrangierung = rc.LCon(0)
+        fx.Ui(Sub() Row(light, "Descriptor_LCon_Param_set").SetValue(light, "1"))
+        Assert.Equal(CByte(1), light.Param_set)
+        Assert.Equal(CByte(0), light.DMX2_Len)
+    End Sub
+
+    <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
         Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
