@@ -165,6 +165,51 @@ Public Class InfoTests
         End Try
     End Sub
 
+    ''' <summary>Opens the MasterGate's patching editor (8 ports), runs the steps on its panel and closes it, confirming the close.</summary>
+    Private Sub InPatchingEditor(steps As Action(Of Control))
+        Dim f As GaltaLio.Mainform = fx.Form
+        MasterGate()
+        ContextMenuClick(10)
+        Dim pn As Control = fx.Ui(Function() f.Controls("Rangierung"))
+        Try
+            steps(pn)
+        Finally
+            f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "X").PerformClick()))
+            Assert.True(fx.WaitFor(Function()
+                                       Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+                                       If box IsNot Nothing Then box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                       Return f.Controls("Rangierung") Is Nothing AndAlso f.messagelock = 0
+                                   End Function))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PatchingEditorKeepsAPortUnsentWhenItsSendIsDeclined()
+        InPatchingEditor(Sub(pn)
+                             Dim port1 As Button = fx.Ui(Function() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "1"))
+                             fx.Ui(Sub()
+                                       port1.PerformClick()
+                                       pn.Controls("TextBox3_Project").Text = "Unsent"
+                                   End Sub)
+                             Dim send As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "Send").PerformClick()))
+                             Answer("No")
+                             Assert.True(fx.WaitFor(Function() send.IsCompleted))
+                             ' Red marks a port with changes not yet sent or saved.
+                             Assert.Equal(Drawing.Color.Red, fx.Ui(Function() port1.ForeColor))
+                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PatchingEditorRefusesASourcePortTheDeviceLacks()
+        InPatchingEditor(Sub(pn)
+                             Dim slot As Control = fx.Ui(Function() pn.Controls("TextBox1_Slot"))
+                             Dim typed As IAsyncResult = fx.Form.BeginInvoke(New Action(Sub() slot.Text = "9"))
+                             Answer("OK")
+                             Assert.True(fx.WaitFor(Function() typed.IsCompleted))
+                             Assert.Equal("8", fx.Ui(Function() slot.Text))
+                         End Sub)
+    End Sub
+
     <Fact>
     Public Sub ProgramSettingsAreSavedToTheRegistryAndReadAtTheNextStart()
         Dim f As GaltaLio.Mainform = fx.Form
