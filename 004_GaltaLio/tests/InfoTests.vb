@@ -184,6 +184,26 @@ Public Class InfoTests
     End Sub
 
     <Fact>
+    Public Sub PatchingEditorDrawsItsGridAgainAfterAWholeRepaint()
+        InPatchingEditor(Sub(pn)
+                             ' Channel 201's cell (block 50: x 9 + 2 * 104, y 29 + 6 * 26), its lower right corner clear of its numbers.
+                             Dim corner As Drawing.Point = fx.Ui(Function() pn.PointToScreen(New Drawing.Point(217 + 22, 185 + 22)))
+                             Dim black As Func(Of Boolean) = Function()
+                                                                 Using b As New Drawing.Bitmap(1, 1)
+                                                                     Using g As Drawing.Graphics = Drawing.Graphics.FromImage(b)
+                                                                         g.CopyFromScreen(corner, Drawing.Point.Empty, New Drawing.Size(1, 1))
+                                                                     End Using
+                                                                     Return b.GetPixel(0, 0).ToArgb() = Drawing.Color.Black.ToArgb()
+                                                                 End Using
+                                                             End Function
+                             Assert.True(fx.WaitFor(black), "drawn at the start")
+                             ' What a window uncovering the whole panel causes: the panel is erased and painted.
+                             fx.Ui(Sub() pn.Refresh())
+                             Assert.True(fx.WaitFor(black), "drawn again")
+                         End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PatchingEditorKeepsAPortUnsentWhenItsSendIsDeclined()
         InPatchingEditor(Sub(pn)
                              Dim port1 As Button = fx.Ui(Function() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "1"))
