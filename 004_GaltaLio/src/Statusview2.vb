@@ -654,14 +654,14 @@ Public Class Statusview2
         Catch
         End Try
         Try
-            For Each ctrl As Control In TLP_MGParams_links.Controls
-                ctrl.Dispose()
+            For i As Integer = TLP_MGParams_links.Controls.Count - 1 To 0 Step -1
+                TLP_MGParams_links.Controls(i).Dispose()
             Next
         Catch
         End Try
         Try
-            For Each ctrl As Control In TLP_MGParams_rechts.Controls
-                ctrl.Dispose()
+            For i As Integer = TLP_MGParams_rechts.Controls.Count - 1 To 0 Step -1
+                TLP_MGParams_rechts.Controls(i).Dispose()
             Next
         Catch
         End Try
