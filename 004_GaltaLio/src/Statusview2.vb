@@ -690,7 +690,11 @@ Public Class Statusview2
         Dim posgraph As New Pen(Color.DarkBlue, 1)
         Dim grid As New Pen(Color.Black, 1)
         Dim zeit As New Font("Arial", 8, FontStyle.Bold)
-
+        rahmen.Dispose()
+        posleiste.Dispose()
+        posgraph.Dispose()
+        grid.Dispose()
+        zeit.Dispose()
     End Sub
 
     ''' <summary>
