@@ -115,6 +115,36 @@ Public Class InfoTests
     End Function
 
     <Fact>
+    Public Sub StatusViewOpensForADeviceThatListsNoPort()
+        Dim f As GaltaLio.Mainform = fx.Form
+        fx.Choose(Key(6))
+        Dim root As TreeNode = fx.Node(Key(6))
+        Assert.True(fx.WaitFor(Function() root.Nodes.Count > 0 AndAlso TypeOf root.Nodes(0).Tag Is GaltaLio.Protocol.DALDARELReply))
+        ' Under Mono an exception in Load ends the program: the handler keeps the test run going.
+        Dim failed As Threading.ThreadExceptionEventHandler = Sub(s, e) Console.WriteLine(e.Exception)
+        fx.Ui(Sub() AddHandler Application.ThreadException, failed)
+        ' The RailController as it replies with all eight buffers switched off.
+        fx.Post(Sub()
+                    Dim reply As GaltaLio.Protocol.DALDARELReply = root.Nodes(0).Tag
+                    For Each b As GaltaLio.Protocol.BufferProperty In {reply.Buffer_1, reply.Buffer_2, reply.Buffer_3, reply.Buffer_4, reply.Buffer_5, reply.Buffer_6, reply.Buffer_7, reply.Buffer_8}
+                        b.valBuffers.Config = 0
+                    Next
+                    ContextMenuClick(0)
+                End Sub)
+        Try
+            ' Loaded, it holds the lock as for any device, with an empty port list.
+            Assert.True(fx.WaitFor(Function() f.messagelock = 1 AndAlso Application.OpenForms.OfType(Of GaltaLio.Statusview2)().Any()))
+            Assert.Equal(0, fx.Ui(Function() CType(Application.OpenForms.OfType(Of GaltaLio.Statusview2)().Single().Controls.Find("portbox", True)(0), ComboBox).Items.Count))
+        Finally
+            fx.Ui(Sub()
+                      RemoveHandler Application.ThreadException, failed
+                      Application.OpenForms.OfType(Of GaltaLio.Statusview2)().SingleOrDefault()?.Close()
+                  End Sub)
+        End Try
+        Assert.True(fx.WaitFor(Function() f.messagelock = 0))
+    End Sub
+
+    <Fact>
     Public Sub PatchingEditorReadsThePatchAndWritesAChangedOneBack()
         Dim f As GaltaLio.Mainform = fx.Form
         Dim root As TreeNode = MasterGate()
