@@ -24,14 +24,14 @@ Partial Public Class Mainform
 
 
     ''' <summary>
-    ''' Escape here disposes the form directly, without going through BeendenToolStripMenuItem_Click
+    ''' Escape here closes the form directly, without going through BeendenToolStripMenuItem_Click
     ''' as the button handlers do.
     ''' </summary>
     Private Sub Dev_choice_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Dev_Choice.KeyDown
 
         If e.KeyCode = Keys.Escape Then
             If Helper.CCoreHelper.Ackn(My.Resources.Strings.Str_Beenden_Frage, My.Resources.Strings.Str_Achtung, False, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                MyBase.Dispose()
+                Me.Close()
             End If
         End If
     End Sub
@@ -46,7 +46,7 @@ Partial Public Class Mainform
     Private Sub CB_Dev_Ort_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CB_Dev_Ort.KeyDown
         If e.KeyCode = Keys.Escape Then
             If Helper.CCoreHelper.Ackn(My.Resources.Strings.Str_Beenden_Frage, My.Resources.Strings.Str_Achtung, False, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                MyBase.Dispose()
+                Me.Close()
             End If
         End If
     End Sub
@@ -347,7 +347,7 @@ Partial Public Class Mainform
     Private Sub Chk_t2me_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Escape Then
             If Helper.CCoreHelper.Ackn(My.Resources.Strings.Str_Beenden_Frage, My.Resources.Strings.Str_Achtung, False, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                MyBase.Dispose()
+                Me.Close()
             End If
         End If
     End Sub
