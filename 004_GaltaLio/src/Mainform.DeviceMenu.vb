@@ -13,11 +13,11 @@ Partial Public Class Mainform
         If messagelock > 0 Then Exit Sub
 
         Dim n1 As Boolean = False
-        ' A selected child also passes this test when its index under its parent is below the root
-        ' count. With no selection, SelectedNode.Index throws and n1 stays False.
+        ' Any selected node, root or child, passes this test. With no selection, or an empty tree,
+        ' n1 stays False.
         For n As Int16 = 0 To TreeView1.Nodes.Count - 1
             Try
-                If TreeView1.SelectedNode.Index = n Then
+                If TreeView1.SelectedNode IsNot Nothing Then
                     n1 = True
                     Exit For
                 End If
