@@ -177,10 +177,10 @@ Partial Public Class Mainform
         Next ctrl
         For Each ctrl As Control In tlp_Choices.Controls
             If TypeOf ctrl Is ComboBox Then
-                If CSng(TreeView1.Height / 33) < CSng(TreeView1.Height / 35) Then
+                If CSng(TreeView1.Height / 33) < CSng(TreeView1.Width / 35) Then
                     ctrl.Font = New Font(ctrl.Font.Name, CSng(TreeView1.Height / 33), ctrl.Font.Style)
                 Else
-                    ctrl.Font = New Font(ctrl.Font.Name, CSng(TreeView1.Height / 35), ctrl.Font.Style)
+                    ctrl.Font = New Font(ctrl.Font.Name, CSng(TreeView1.Width / 35), ctrl.Font.Style)
                 End If
             End If
         Next ctrl
