@@ -149,9 +149,15 @@ Partial Public Class Mainform
             Next
             tsmi_property.DropDownItems.Add(btn_save)
             tsmi_property.DropDownItems.Add(btn_restore)
-            ' AddHandler runs on every opening and nothing here removes it, so a button can hold
-            ' several copies of the same handler. The news and long-name handlers rely on
-            ' sendnachricht to act only once.
+            ' Each handler is removed before it is added, so a button holds one copy of it however
+            ' often the menu opens. The news and long-name handlers send once per opening
+            ' (sendnachricht).
+            RemoveHandler btn_save.Click, AddressOf Btn_save_Click
+            RemoveHandler btn_restore.Click, AddressOf Btn_Restore_Click
+            RemoveHandler btn_langname.Click, AddressOf Btn_langname_Click
+            RemoveHandler tbset.KeyDown, AddressOf tbset_keydown
+            RemoveHandler tbnews.KeyDown, AddressOf tbnews_keydown
+            RemoveHandler btn_news.Click, AddressOf Btn_news_Click
             AddHandler btn_save.Click, AddressOf Btn_save_Click
             AddHandler btn_restore.Click, AddressOf Btn_Restore_Click
 
