@@ -20,6 +20,25 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub IdentifyOfTheSecondChildOfTheOnlyDeviceLightsIt()
+        fx.Choose(GatewayFixture.Key(6))
+        Assert.True(fx.WaitFor(Function() fx.Node(GatewayFixture.Key(6)).Nodes.Count > 1))
+        ' A network with this one device: its second child's index is not below the number of devices.
+        Dim done As IAsyncResult = fx.Post(Sub()
+                                               Dim device As TreeNode = fx.Node(GatewayFixture.Key(6))
+                                               For Each other As TreeNode In fx.Form.TreeView1.Nodes.Cast(Of TreeNode)().Where(Function(n) n IsNot device).ToList()
+                                                   other.Remove()
+                                               Next
+                                               fx.Form.TreeView1.SelectedNode = device.Nodes(1)
+                                               fx.Form.Button_Identify.PerformClick()
+                                           End Sub)
+        Assert.True(fx.WaitFor(Function() fx.Field(GatewayFixture.Ip(6), "status") = "0x60"))
+        fx.Answer("OK")
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
+        fx.Ui(Sub() fx.Form.Button_new.PerformClick())
+    End Sub
+
+    <Fact>
     Public Sub RightClickOnIdentifyMutesTheDevice()
         fx.Choose(GatewayFixture.Key(4))
         fx.Handler("Button_Identify_MouseDown_1", fx.Form.Button_Identify, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
