@@ -151,6 +151,17 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub UpdateWithNoDeviceSelectedIsRefused()
+        ' In one go, so that no timer selects a device in between.
+        Dim done As IAsyncResult = fx.Post(Sub()
+                                               fx.Form.TreeView1.SelectedNode = Nothing
+                                               fx.Form.UpdateToolStripMenuItem.PerformClick()
+                                           End Sub)
+        Assert.True(fx.WaitFor(Function() fx.Form.Controls.OfType(Of Panel)().Any(Function(p) p.Visible AndAlso p.Controls.OfType(Of Label)().Any(Function(l) l.Text = GaltaLio.My.Resources.Strings.Str_Kein_Geraet_ausgewaehlt))))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileRestoresTheDevicesSettings()
         Dim file As String = Path.Combine(dir, "gate.xml")
         Dim dal As TreeNode = Open(GatewayFixture.Key(3), 0)
