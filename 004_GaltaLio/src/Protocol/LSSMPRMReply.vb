@@ -1814,7 +1814,7 @@ Public Class LSSMPRMReply
                 End If
                 If MainForm.wine Then
                     If MainForm.SameSubnet(ip, subnet, ipdest) Then
-                        Dim client As New UdpClient
+                        Using client As New UdpClient
                         ' ReuseAddress lets this socket bind to port 6454 on the interface address
                         ' while another socket in the program may already hold that port. The
                         ' packet then leaves from that interface with source port 6454.
@@ -1822,16 +1822,16 @@ Public Class LSSMPRMReply
                         Dim outgoing As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(prepare_to_parse(MainForm.alleaddr(i).ipaddr)), 6454)
                         client.Client.Bind(outgoing)
                         client.Send(sendData, datalen, testrm)
-                        client.Close()
+                        End Using
                     End If
                 Else
                     If MainForm.SameSubnet(ip, subnet, ipdest) And deststrippedadd.Equals(ip) Then
-                        Dim client As New UdpClient
+                        Using client As New UdpClient
                         client.Client.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReuseAddress, True)
                         Dim outgoing As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(prepare_to_parse(MainForm.alleaddr(i).ipaddr)), 6454)
                         client.Client.Bind(outgoing)
                         client.Send(sendData, datalen, testrm)
-                        client.Close()
+                        End Using
                     End If
                 End If
             Next
