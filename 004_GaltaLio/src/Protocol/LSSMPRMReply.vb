@@ -1863,6 +1863,8 @@ Public Class LSSMPRMReply
                 ' error even if the packet was sent.
                 If laknotenanfrage.ArtnetRemote_Control = anaus.off Then
                     Call Helper.CCoreHelper.Info(My.Resources.Strings.Str_Updatefehler_Remote_Steuerung_aus, 1500, Drawing.Color.LightPink)
+                ElseIf Not retval Then
+                    Call Helper.CCoreHelper.Info(My.Resources.Strings.Str_Update_kann_nicht_ausgefuehrt_werden, 1000, Drawing.Color.LightPink)
                 Else
                     Call Helper.CCoreHelper.Info(My.Resources.Strings.Str_Update_fertig, 1000, Drawing.Color.LightGreen)
                 End If
