@@ -2192,22 +2192,28 @@ Friend Class RangierungView
           If Mainform.wine = True Then
             If Mainform.SameSubnet(ipad, snad, zieladr) Then
               Mainform.SendSocket = New System.Net.Sockets.UdpClient
-              ' ReuseAddress lets the bind to port 6454 succeed while another socket already holds
-              ' it. Binding to the interface address makes that interface the sender.
-              Mainform.SendSocket.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
-              Dim endPoint As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(Mainform.alleaddr(i).ipaddr)), 6454)
-              Mainform.SendSocket.Client.Bind(endPoint)
-              Mainform.SendSocket.Send(buf, buflen, BCV)
-              Mainform.SendSocket.Close()
+              Try
+                ' ReuseAddress lets the bind to port 6454 succeed while another socket already holds
+                ' it. Binding to the interface address makes that interface the sender.
+                Mainform.SendSocket.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
+                Dim endPoint As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(Mainform.alleaddr(i).ipaddr)), 6454)
+                Mainform.SendSocket.Client.Bind(endPoint)
+                Mainform.SendSocket.Send(buf, buflen, BCV)
+              Finally
+                Mainform.SendSocket.Close()
+              End Try
             End If
           Else
             If Mainform.SameSubnet(ipad, snad, zieladr) And (localAdr.Equals(ipad)) Then
               Mainform.SendSocket = New System.Net.Sockets.UdpClient
-              Mainform.SendSocket.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
-              Dim endPoint As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(Mainform.alleaddr(i).ipaddr)), 6454)
-              Mainform.SendSocket.Client.Bind(endPoint)
-              Mainform.SendSocket.Send(buf, buflen, BCV)
-              Mainform.SendSocket.Close()
+              Try
+                Mainform.SendSocket.Client.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
+                Dim endPoint As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(Mainform.alleaddr(i).ipaddr)), 6454)
+                Mainform.SendSocket.Client.Bind(endPoint)
+                Mainform.SendSocket.Send(buf, buflen, BCV)
+              Finally
+                Mainform.SendSocket.Close()
+              End Try
             End If
           End If
         Next i
