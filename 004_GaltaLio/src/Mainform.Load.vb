@@ -613,12 +613,14 @@ Partial Public Class Mainform
                     Helper.CCoreHelper.DebugPrint(ex.Message.ToString)
                     WindowState = FormWindowState.Normal
                     MessagesToolStripMenuItem.PerformClick()
+                    SendSocket.Close()
                     Exit Sub
                 Catch ex As Exception
                     Helper.CCoreHelper.DebugPrint("Exception 0x101C6: " & ex.ToString)
                     Helper.CCoreHelper.DebugPrint(ex.Message.ToString)
                     WindowState = FormWindowState.Normal
                     MessagesToolStripMenuItem.PerformClick()
+                    SendSocket.Close()
                     Exit Sub
                 End Try
                 Try
@@ -632,12 +634,14 @@ Partial Public Class Mainform
                     Helper.CCoreHelper.DebugPrint(ex.Message.ToString)
                     WindowState = FormWindowState.Normal
                     MessagesToolStripMenuItem.PerformClick()
+                    SendSocket.Close()
                     Exit Sub
                 Catch ex As Exception
                     Helper.CCoreHelper.DebugPrint("Exception 0x101C2: " & ex.ToString)
                     Helper.CCoreHelper.DebugPrint(ex.Message.ToString)
                     WindowState = FormWindowState.Normal
                     MessagesToolStripMenuItem.PerformClick()
+                    SendSocket.Close()
                     Exit Sub
                 End Try
 
