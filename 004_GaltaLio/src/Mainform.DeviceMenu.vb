@@ -506,14 +506,17 @@ Partial Public Class Mainform
             Catch ne As NullReferenceException
                 DebugPrint("NullReferenceException 0x10123: " & ne.ToString)
                 MessagesToolStripMenuItem.PerformClick()
+                SendSocket.Close()
                 Exit Sub
             Catch se As Net.Sockets.SocketException
                 DebugPrint("SocketException 0x10124: " & se.ToString)
                 MessagesToolStripMenuItem.PerformClick()
+                SendSocket.Close()
                 Exit Sub
             Catch ex As Exception
                 DebugPrint("Exception 0x10125: " & ex.ToString)
                 MessagesToolStripMenuItem.PerformClick()
+                SendSocket.Close()
                 Exit Sub
             End Try
 
