@@ -50,10 +50,10 @@ Namespace Protocol
                                         Case Else
                                             ' Components outside the four types are handed to
                                             ' their own converter, or to TypeDescriptor when no
-                                            ' converter is returned. The context is passed along
-                                            ' unchanged.
+                                            ' converter is returned or it supplies no properties.
+                                            ' The context is passed along unchanged.
                                             Dim objConverter As System.ComponentModel.TypeConverter = TypeDescriptor.GetConverter(component)
-                                            If objConverter Is Nothing Then
+                                            If objConverter Is Nothing OrElse Not objConverter.GetPropertiesSupported(context) Then
                                                 Return TypeDescriptor.GetProperties(component, attributes)
                                             Else
                                                 Return objConverter.GetProperties(context, component, attributes)
