@@ -3124,7 +3124,7 @@ Public Class ArtReply
 
         Public Overrides ReadOnly Property ComponentType() As System.Type
             Get
-                Return GetType(DALDARELReply)
+                Return GetType(ArtReply)
             End Get
         End Property
 
