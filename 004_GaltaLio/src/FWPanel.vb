@@ -61,7 +61,7 @@ Public Class FWPanel
         Try
             ' Only .alf and .alu files are read. Any other file leaves length at 0, so the size
             ' check below rejects it.
-            If file.EndsWith(".alf") Or file.EndsWith(".ALF") Or file.EndsWith(".alu") Or file.EndsWith(".ALU") Then
+            If file.EndsWith(".alf", StringComparison.OrdinalIgnoreCase) Or file.EndsWith(".alu", StringComparison.OrdinalIgnoreCase) Then
                 Using rd As System.IO.Stream = System.IO.File.Open(file, IO.FileMode.Open, IO.FileAccess.Read)
                     Mainform.akt_ofd_pfad = FileString
                     ' Strips characters until the path ends in "\", leaving the folder. For
@@ -73,7 +73,7 @@ Public Class FWPanel
                         If rd.Length > mybyte.Length Then ReDim mybyte(CInt(rd.Length))
                         If file.EndsWith(".xml") Or file.EndsWith(".XML") Then
                             rd.Close()
-                        ElseIf file.EndsWith(".alf") Or file.EndsWith(".ALF") Then
+                        ElseIf file.EndsWith(".alf", StringComparison.OrdinalIgnoreCase) Then
                             ALFFlag = 0
                             ' When the loop ends, length equals rd.Length, and the size check
                             ' below relies on this.
@@ -82,7 +82,7 @@ Public Class FWPanel
                             Next
                             rd.Close()
                             pn.Visible = True
-                        ElseIf file.EndsWith(".alu") Or file.EndsWith(".ALU") Then
+                        ElseIf file.EndsWith(".alu", StringComparison.OrdinalIgnoreCase) Then
                             ALFFlag = 1
                             For length = 0 To rd.Length - 1
                                 mybyte(length) = rd.ReadByte
