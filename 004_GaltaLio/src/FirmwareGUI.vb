@@ -674,14 +674,14 @@ Public Class FirmwareGUI
                 If stream.Length + 2048 > FWDatatest.Length Then ReDim FWDatatest(CInt(stream.Length) + 2048)
                 If (_file.EndsWith(".xml") Or _file.EndsWith(".XML")) Then
                     stream.Close()
-                ElseIf (_file.EndsWith(".alf") Or _file.EndsWith(".ALF")) Then
+                ElseIf (_file.EndsWith(".alf", StringComparison.OrdinalIgnoreCase)) Then
                     Contenttype = 0
                     For c As Long = 0 To stream.Length - 1 'Dateiänge=stream.Length
                         FWDatatest(c) = stream.ReadByte
                     Next
                     stream.Close()
 
-                ElseIf (_file.EndsWith(".alu") Or _file.EndsWith(".ALU")) Then
+                ElseIf (_file.EndsWith(".alu", StringComparison.OrdinalIgnoreCase)) Then
                     Contenttype = 1
                     For d As Long = 0 To stream.Length - 1 'Dateiänge=stream.Length
                         FWDatatest(d) = stream.ReadByte
@@ -828,7 +828,7 @@ Public Class FirmwareGUI
 
             End If
 
-            If ((_file.EndsWith(".alu") Or _file.EndsWith(".ALU"))) Then
+            If (_file.EndsWith(".alu", StringComparison.OrdinalIgnoreCase)) Then
                 Return editionversionsstring
             Else
                 Return version_of_fw
