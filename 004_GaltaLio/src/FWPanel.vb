@@ -209,10 +209,12 @@ Public Class FWPanel
         End If
         brush.Dispose()
         Dim words() As String = (trimmed_username + "  ").Split(" ")
-        e.Graphics.DrawString(words(0), MyFont("Microsoft Sans Serif", 8, FontStyle.Bold), Brushes.Black, 6, 3)
-        e.Graphics.DrawString(words(1), MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), Brushes.Maroon, 40, 18)
-        e.Graphics.DrawString(words(2), MyFont("Microsoft Sans Serif", 8, FontStyle.Italic), Brushes.Black, 80, 18)
-        e.Graphics.DrawString(ALUFlag, MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), Brushes.Black, 6, 18)
+        Using fb As Font = MyFont("Microsoft Sans Serif", 8, FontStyle.Bold), fr As Font = MyFont("Microsoft Sans Serif", 8, FontStyle.Regular), fi As Font = MyFont("Microsoft Sans Serif", 8, FontStyle.Italic)
+            e.Graphics.DrawString(words(0), fb, Brushes.Black, 6, 3)
+            e.Graphics.DrawString(words(1), fr, Brushes.Maroon, 40, 18)
+            e.Graphics.DrawString(words(2), fi, Brushes.Black, 80, 18)
+            e.Graphics.DrawString(ALUFlag, fr, Brushes.Black, 6, 18)
+        End Using
     End Sub
     ''' <summary>
     ''' Only one tile among the sibling "FWPanel" controls stays selected. All are cleared before
