@@ -287,7 +287,10 @@ Public Class FirmwareGUI
     Private Sub pn_paint_kopf(sender As Object, e As PaintEventArgs)
         Dim brush As Brush = New Drawing2D.LinearGradientBrush(e.ClipRectangle, SystemColors.Control, SystemColors.ControlDarkDark, Drawing2D.LinearGradientMode.ForwardDiagonal)
         e.Graphics.FillRectangle(brush, e.ClipRectangle)
-        e.Graphics.DrawString("Firmware Update GUI", MyFont("Microsoft Sans Serif", 10, FontStyle.Bold), Brushes.Black, 18.0F, 3.0F)
+        brush.Dispose()
+        Using f As Font = MyFont("Microsoft Sans Serif", 10, FontStyle.Bold)
+            e.Graphics.DrawString("Firmware Update GUI", f, Brushes.Black, 18.0F, 3.0F)
+        End Using
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
