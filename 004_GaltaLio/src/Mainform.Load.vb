@@ -653,10 +653,10 @@ Partial Public Class Mainform
 
                 ' Messages are pumped for about 10 ms after each adapter's broadcast. This spaces
                 ' the sends and keeps the UI responsive.
-                Dim loadedtime As Long = Helper.CCoreHelper.MyMilliSecTimer()
+                Dim loadedtime As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
                 Do
                     Application.DoEvents()
-                Loop Until CCoreHelper.MyMilliSecTimer() > loadedtime + 10
+                Loop Until loadedtime.ElapsedMilliseconds > 10
             Next
             Button_new.PerformClick()
             Helper.CCoreHelper.DebugPrint("Starte Timer für Unicastpolling")
