@@ -164,25 +164,25 @@ Public Class Statusview2
         If portbox.Items.Count > 0 Then portbox.SelectedItem = portbox.Items.Item(0)
         Mainform.Cursor = Cursors.WaitCursor
         ' pausieren bis alle Werte des States aktualisiert sind 
-        Dim zeit As Long = DateTime.Now.TimeOfDay.TotalSeconds
-        ' zeit is the time of day in whole seconds; the loop gives up roughly 2 seconds after it.
+        Dim zeit As Stopwatch = Stopwatch.StartNew()
+        ' zeit measures the wait; the loop gives up 2 seconds after it starts.
         While (True)
             Try
                 If artreply.OEM = lssstate.OEM Then
                     If View_MessPanels(1, If(portbox.SelectedItem.Contains("Input") Or portbox.SelectedItem.Contains("physIN") Or portbox.SelectedItem.Contains("In-Port"), "In", "Out"), protver) Then
                         Exit While
                     Else
-                        If DateTime.Now.TimeOfDay.TotalSeconds > zeit + 2 Then ' Abbruch der Schleife nach 2 Sekunden 
+                        If zeit.ElapsedMilliseconds > 2000 Then ' Abbruch der Schleife nach 2 Sekunden 
                             Exit While
                         End If
                     End If
                 End If
-                If DateTime.Now.TimeOfDay.TotalSeconds > zeit + 2 Then Exit While ' Abbruch der Schleife nach 2 Sekunden
+                If zeit.ElapsedMilliseconds > 2000 Then Exit While ' Abbruch der Schleife nach 2 Sekunden
                 ' DoEvents lets jetzt_Tick run in the meantime, and jetzt_Tick is what replaces
                 ' lssstate with newer state.
                 Application.DoEvents()
             Catch ex4 As Exception
-                If DateTime.Now.TimeOfDay.TotalSeconds > zeit + 2 Then ' Abbruch der Schleife nach 2 Sekunden 
+                If zeit.ElapsedMilliseconds > 2000 Then ' Abbruch der Schleife nach 2 Sekunden 
                     Exit While
                 End If
             End Try
