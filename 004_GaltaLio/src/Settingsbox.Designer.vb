@@ -233,7 +233,7 @@ Friend Class Settingsbox
   End Sub
   Protected Overridable Overloads Sub dispose(ByVal disposing As Boolean)
     If disposing Then
-      RemoveHandler jetzt.Tick, AddressOf Me.OnTimedEvent
+      If jetzt IsNot Nothing Then RemoveHandler jetzt.Tick, AddressOf Me.OnTimedEvent
       RemoveHandler button_1.Click, AddressOf Me.Button_1_Click
       RemoveHandler btn_default.Click, AddressOf Me.btn_default_Click
       RemoveHandler btn_save.Click, AddressOf Me.btn_save_Click
@@ -253,7 +253,7 @@ Friend Class Settingsbox
 
       pn.Dispose()
       pn = Nothing
-      jetzt.Dispose()
+      If jetzt IsNot Nothing Then jetzt.Dispose()
       jetzt = Nothing
     End If
   End Sub
