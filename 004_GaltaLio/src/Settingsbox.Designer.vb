@@ -255,6 +255,8 @@ Friend Class Settingsbox
       pn = Nothing
       If jetzt IsNot Nothing Then jetzt.Dispose()
       jetzt = Nothing
+      If _running Then Mainform.messagelock -= 1
+      _running = False
     End If
   End Sub
   Sub OnTimedEvent(ByVal source As Object, _
@@ -263,6 +265,7 @@ Friend Class Settingsbox
       pn.Visible = False
       jetzt.Dispose()
       jetzt = Nothing
+      Mainform.messagelock -= 1
       _running = False
     End If
   End Sub
