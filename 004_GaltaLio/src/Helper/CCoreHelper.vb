@@ -449,6 +449,7 @@ Namespace Helper
                     ' The OEM comes from parnode. Val reads the leading number of the revision
                     ' text, so "12b" gives 12 and MasterPort revisions of 11 and above show the
                     ' newer picture.
+                    Dim oldImage As System.Drawing.Image = Mainform.Picture1.Image
                     Select Case parnode.Tag.OEM
                         Case GaltaLio.Protocol.OEM.OemDaldarelMasterGate : Mainform.Picture1.Image = System.Drawing.Image.FromStream(Mainform.GetPictureFromRessource("MG.bmp"))
                         Case GaltaLio.Protocol.OEM.OemDaldarelRailController : Mainform.Picture1.Image = System.Drawing.Image.FromStream(Mainform.GetPictureFromRessource("RC.bmp"))
@@ -467,6 +468,7 @@ Namespace Helper
                         Case GaltaLio.Protocol.OEM.OemUnknownOrNotRegistred : If Val(revision) >= 90 Then Mainform.Picture1.Image = System.Drawing.Image.FromStream(Mainform.GetPictureFromRessource("Bootloader.bmp")) Else Mainform.Picture1.Image = System.Drawing.Image.FromStream(Mainform.GetPictureFromRessource("Unknown.bmp"))
                         Case Else : Mainform.Picture1.Image = System.Drawing.Image.FromStream(Mainform.GetPictureFromRessource("Unknown.bmp"))
                     End Select
+                    If oldImage IsNot Nothing AndAlso Mainform.Picture1.Image IsNot oldImage Then oldImage.Dispose()
                     parnode = Nothing
                 End If
 
