@@ -75,6 +75,14 @@ Public Class FirmwareTests
     End Sub
 
     <Fact>
+    Public Sub UpdateFromTheWindowReadsAFileWhoseExtensionIsInMixedCase()
+        Dim file As String = Path.ChangeExtension(FirmwareFile("1.22", 5000), ".Alf")
+        IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
+        Assert.Contains("(1.22)", fx.Ui(Function() DropOnDevice(file)))
+        Assert.StartsWith("1.22", Reported("1.22"))
+    End Sub
+
+    <Fact>
     Public Sub TheUpdateHistoryTakesMoreThan501Entries()
         Dim his As New GaltaLio.FW_History()
         For i As Integer = 0 To 501
