@@ -586,9 +586,9 @@ Namespace Helper
         End Sub
 
         Public Shared Function MyTimer() As Long 'seconds
-            ' Time of day, so the value falls back to 0 at midnight. Fractions are rounded into
-            ' Long.
-            Return DateTime.Now.TimeOfDay.TotalSeconds
+            ' Whole seconds of a clock that runs on across midnight, so the waits that compare
+            ' two readings never spin.
+            Return Stopwatch.GetTimestamp() \ Stopwatch.Frequency
         End Function
 
         Public Shared Function MyMilliSecTimer() As Long 'milli seconds
