@@ -185,13 +185,7 @@ Public Class InfoTests
             Answer("Yes")
             Assert.True(fx.WaitFor(Function() project.Text = name))
         Finally
-            ' Closing asks first when a port shows unsent changes.
-            f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "X").PerformClick()))
-            Assert.True(fx.WaitFor(Function()
-                                       Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
-                                       If box IsNot Nothing Then box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
-                                       Return f.Controls("Rangierung") Is Nothing AndAlso f.messagelock = 0
-                                   End Function))
+            ClosePatchingEditor(pn)
         End Try
     End Sub
 
@@ -204,13 +198,19 @@ Public Class InfoTests
         Try
             steps(pn)
         Finally
-            f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "X").PerformClick()))
-            Assert.True(fx.WaitFor(Function()
-                                       Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
-                                       If box IsNot Nothing Then box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
-                                       Return f.Controls("Rangierung") Is Nothing AndAlso f.messagelock = 0
-                                   End Function))
+            ClosePatchingEditor(pn)
         End Try
+    End Sub
+
+    ''' <summary>Closes the patching editor with its X, confirming the close where a port shows unsent changes.</summary>
+    Private Sub ClosePatchingEditor(pn As Control)
+        Dim f As GaltaLio.Mainform = fx.Form
+        f.BeginInvoke(New Action(Sub() pn.Controls.OfType(Of Button)().First(Function(b) b.Text = "X").PerformClick()))
+        Assert.True(fx.WaitFor(Function()
+                                   Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+                                   If box IsNot Nothing Then box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                   Return f.Controls("Rangierung") Is Nothing AndAlso f.messagelock = 0
+                               End Function))
     End Sub
 
     <Fact>
