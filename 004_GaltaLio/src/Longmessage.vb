@@ -238,13 +238,8 @@ Friend Class Longmessage
 
 
         If pict <> "" Then
-            ' The stream comes from Mainform.GetPictureFromRessource. It is read only when a
-            ' picture name is given.
-            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(pict)
-                Using img As Image = Image.FromStream(s)
-                    Me.Picture1.Image = New System.Drawing.Bitmap(img)
-                End Using
-            End Using
+            ' The picture is read from the program's resources only when a picture name is given.
+            Me.Picture1.Image = Mainform.GetBitmapFromRessource(pict)
         End If
         text_Renamed.Text = [prompt]
         Text1.Visible = False

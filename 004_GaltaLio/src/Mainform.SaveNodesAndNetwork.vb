@@ -784,6 +784,18 @@ Partial Public Class Mainform
         Return img
     End Function
 
+    ''' <summary>
+    ''' The named resource picture as a new Bitmap, which does not depend on the resource stream:
+    ''' the stream and the image read from it are disposed here.
+    ''' </summary>
+    Public Function GetBitmapFromRessource(ByVal Name As String) As Bitmap
+        Using s As Stream = GetPictureFromRessource(Name)
+            Using img As Image = Image.FromStream(s)
+                Return New Bitmap(img)
+            End Using
+        End Using
+    End Function
+
     Public Function SameSubnet(ByVal localIP As IPAddress, ByVal localSubMask As IPAddress, ByVal remoteIP As IPAddress) As Boolean
 
         Dim lIPaddr() As Byte = localIP.GetAddressBytes()

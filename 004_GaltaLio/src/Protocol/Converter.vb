@@ -24,11 +24,7 @@ Namespace Protocol
             Get
                 ' A new Bitmap is built on every read of this property. Copying the stream image
                 ' into a new Bitmap gives a bitmap that no longer depends on the source stream.
-                Using stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_RMProtlen_Tab)
-                    Using img As Image = Image.FromStream(stream)
-                        Return New Bitmap(img)
-                    End Using
-                End Using
+                Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_RMProtlen_Tab)
             End Get
         End Property
 

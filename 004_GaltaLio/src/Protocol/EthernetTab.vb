@@ -483,11 +483,7 @@ Public Class EthernetTab : Inherits System.Windows.Forms.Design.PropertyTab
         Get
             ' A new Bitmap is built on every access. Copying into a new Bitmap gives an image that
             ' does not depend on the resource stream staying open.
-            Using stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Netzwerk_Tab)
-                Using img As System.Drawing.Image = Image.FromStream(stream)
-                    Return New System.Drawing.Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Netzwerk_Tab)
         End Get
     End Property
 End Class

@@ -34,11 +34,7 @@ Namespace Protocol
         Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
             Get
                 ' A new Bitmap is built from the resource stream on every read of this property.
-                Using pStream As IO.Stream = Mainform.GetPictureFromRessource(Strings.Str_licht_tab)
-                    Using pImage As Image = Bitmap.FromStream(pStream)
-                        Return New Bitmap(pImage)
-                    End Using
-                End Using
+                Return Mainform.GetBitmapFromRessource(Strings.Str_licht_tab)
             End Get
         End Property
 

@@ -29,11 +29,7 @@ Public Class OptionenTab
     Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
         Get
             ' A new Bitmap is built from the resource stream on each read of this property.
-            Using resStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Einstellungen_Tab)
-                Using resImage As Image = Image.FromStream(resStream)
-                    Return New Bitmap(resImage)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Einstellungen_Tab)
         End Get
     End Property
 

@@ -99,11 +99,7 @@ Public Class PSUTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Using picstream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_PSU_Tab)
-                Using img As Image = Image.FromStream(picstream)
-                    Return New Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_PSU_Tab)
 
         End Get
     End Property

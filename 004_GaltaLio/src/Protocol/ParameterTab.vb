@@ -23,11 +23,7 @@ Public Class ParameterTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Using lTmp_Stream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Parameter_Tab)
-                Using lTmp_Image As Image = Image.FromStream(lTmp_Stream)
-                    Return New System.Drawing.Bitmap(lTmp_Image)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Parameter_Tab)
         End Get
     End Property
 

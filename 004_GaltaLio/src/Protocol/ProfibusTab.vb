@@ -51,11 +51,7 @@ Public Class ProfibusTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)
-                Using img As Image = Image.FromStream(s)
-                    Return New Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Profibus_Tab)
 
         End Get
     End Property
@@ -137,11 +133,7 @@ Public Class ProfibusTabRC
 
         Get
             ' Reuses the Profibus tab icon, so only the tab name tells it apart from ProfibusTab.
-            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Profibus_Tab)
-                Using img As Image = Image.FromStream(s)
-                    Return New Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Profibus_Tab)
 
         End Get
     End Property

@@ -29,11 +29,7 @@ Namespace Protocol
 
         Public Overrides ReadOnly Property Bitmap() As System.Drawing.Bitmap
             Get
-                Using pStream As System.IO.Stream = Mainform.GetPictureFromRessource(Strings.Str_RMMerge_Tab)
-                    Using pImage As Image = Bitmap.FromStream(pStream)
-                        Return New Bitmap(pImage)
-                    End Using
-                End Using
+                Return Mainform.GetBitmapFromRessource(Strings.Str_RMMerge_Tab)
             End Get
         End Property
 

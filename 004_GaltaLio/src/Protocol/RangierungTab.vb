@@ -25,11 +25,7 @@ Public Class RangierungTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Using lStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Rangierung_Tab_Bitmap)
-                Using lImage As Image = Image.FromStream(lStream)
-                    Return New System.Drawing.Bitmap(lImage)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Rangierung_Tab_Bitmap)
         End Get
     End Property
     #End Region

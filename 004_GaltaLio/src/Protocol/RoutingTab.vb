@@ -22,11 +22,7 @@ Public Class RoutingTab
 
     Public Overrides ReadOnly Property Bitmap As System.Drawing.Bitmap
         Get
-            Using lStream As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_Routing_Tab)
-                Using lImage As Image = Image.FromStream(lStream)
-                    Return New System.Drawing.Bitmap(lImage)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_Routing_Tab)
         End Get
     End Property
 

@@ -95,11 +95,7 @@ Public Class SLXTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
         Get
             ' Builds a new Bitmap on every read.
-            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_SLX_Tab)
-                Using img As Image = Image.FromStream(s)
-                    Return New Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_SLX_Tab)
         End Get
     End Property
 End Class

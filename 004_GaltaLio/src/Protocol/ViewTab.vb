@@ -60,11 +60,7 @@ Public Class ViewTab
     Public Overrides ReadOnly Property Bitmap() As Bitmap
 
         Get
-            Using s As System.IO.Stream = Mainform.GetPictureFromRessource(My.Resources.Strings.Str_View_Tab)
-                Using img As Image = Image.FromStream(s)
-                    Return New Bitmap(img)
-                End Using
-            End Using
+            Return Mainform.GetBitmapFromRessource(My.Resources.Strings.Str_View_Tab)
 
         End Get
     End Property
