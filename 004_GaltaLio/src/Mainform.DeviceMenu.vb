@@ -531,10 +531,10 @@ Partial Public Class Mainform
 
             ' Waits 1500 ms per interface while pumping messages so replies can be processed.
             ' Three interfaces take at least 4.5 s.
-            Dim wicker As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
+            Dim wicker As Long = MyMilliSecTimer()
             Do 'antworten sammeln
                 Application.DoEvents()
-            Loop Until wicker.ElapsedMilliseconds > 1500
+            Loop Until MyMilliSecTimer() > (wicker + 1500)
 
 
         Next

@@ -653,10 +653,10 @@ Partial Public Class Mainform
 
                 ' Messages are pumped for about 10 ms after each adapter's broadcast. This spaces
                 ' the sends and keeps the UI responsive.
-                Dim loadedtime As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
+                Dim loadedtime As Long = Helper.CCoreHelper.MyMilliSecTimer()
                 Do
                     Application.DoEvents()
-                Loop Until loadedtime.ElapsedMilliseconds > 10
+                Loop Until CCoreHelper.MyMilliSecTimer() > loadedtime + 10
             Next
             Button_new.PerformClick()
             Helper.CCoreHelper.DebugPrint("Starte Timer für Unicastpolling")

@@ -555,12 +555,12 @@ Namespace Helper
             InfoText.Left = (InfoPanel.Width - System.Windows.Forms.TextRenderer.MeasureText(InfoText.Text, InfoText.Font).Width) / 2
             InfoPanel.Controls.Add(InfoText)
             InfoText.BringToFront()
-            ' Blocks the caller for time ms measured by a stopwatch. DoEvents keeps the form responsive, so
+            ' Blocks the caller for time ms. DoEvents keeps the form responsive, so
             ' other event handlers can run during the wait.
-            Dim vorher As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
+            Dim vorher As Long = MyMilliSecTimer()
             While True
                 Application.DoEvents()
-                If vorher.ElapsedMilliseconds > time Then Exit While
+                If MyMilliSecTimer() > vorher + time Then Exit While
             End While
             InfoText.Dispose() : InfoText = Nothing
             InfoPanel.Dispose() : InfoPanel = Nothing
@@ -592,7 +592,8 @@ Namespace Helper
         End Function
 
         Public Shared Function MyMilliSecTimer() As Long 'milli seconds
-            Return DateTime.Now.TimeOfDay.TotalMilliseconds
+            ' The same clock as MyTimer, in milliseconds.
+            Return Stopwatch.GetTimestamp() \ (Stopwatch.Frequency \ 1000)
         End Function
 
         Public Shared Function GetSec(ByVal millis As Integer) As Integer
