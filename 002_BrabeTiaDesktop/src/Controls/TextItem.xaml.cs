@@ -22,10 +22,10 @@ namespace BrabeTia.Desktop.Controls
         public static readonly DependencyProperty MaxLengthProperty = DependencyProperty.Register("MaxLength", typeof(int), typeof(TextItem));
         public int MaxLength { get => (int)GetValue(MaxLengthProperty); set => SetValue(MaxLengthProperty, value); }
 
-        public static readonly DependencyProperty IsNumericOnlyProperty = DependencyProperty.Register("IsNumericOnly", typeof(bool), typeof(TextItem), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsNumericOnlyProperty = DependencyProperty.Register("IsNumericOnly", typeof(bool), typeof(TextItem), new PropertyMetadata(false));
         public bool IsNumericOnly { get => (bool)GetValue(IsNumericOnlyProperty); set => SetValue(IsNumericOnlyProperty, value); }
 
-        public static readonly DependencyProperty IsHexOnlyProperty = DependencyProperty.Register("IsHexOnly", typeof(bool), typeof(TextItem), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsHexOnlyProperty = DependencyProperty.Register("IsHexOnly", typeof(bool), typeof(TextItem), new PropertyMetadata(false));
         public bool IsHexOnly { get => (bool)GetValue(IsHexOnlyProperty); set => SetValue(IsHexOnlyProperty, value); }
     }
 }
