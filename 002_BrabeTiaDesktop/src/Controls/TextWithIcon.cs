@@ -15,7 +15,7 @@ namespace BrabeTia.Desktop.Controls
             }
         }
 
-        public static readonly DependencyProperty IconProperty = DependencyProperty.Register("Icon", typeof(PackIconKind), typeof(TextWithIcon), new PropertyMetadata(null));
+        public static readonly DependencyProperty IconProperty = DependencyProperty.Register("Icon", typeof(PackIconKind), typeof(TextWithIcon), new PropertyMetadata(default(PackIconKind)));
         public PackIconKind Icon { get => (PackIconKind)GetValue(IconProperty); set => SetValue(IconProperty, value); }
 
         public static readonly DependencyProperty IconForegroundProperty = DependencyProperty.Register("IconForeground", typeof(Brush), typeof(TextWithIcon), new PropertyMetadata(null));
