@@ -8,13 +8,13 @@ namespace BrabeTia.Desktop.Controls
     /// </summary>
     public class TextItemPassword : TextControlBase
     {
-        public static readonly DependencyProperty DisplayValueProperty = DependencyProperty.Register("DisplayValue", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(null));
+        public static readonly DependencyProperty DisplayValueProperty = DependencyProperty.Register("DisplayValue", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(false));
         public bool DisplayValue { get => (bool)GetValue(DisplayValueProperty); set => SetValue(DisplayValueProperty, value); }
 
-        public static readonly DependencyProperty CanPeekProperty = DependencyProperty.Register("CanPeek", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(null));
+        public static readonly DependencyProperty CanPeekProperty = DependencyProperty.Register("CanPeek", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(false));
         public bool CanPeek { get => (bool)GetValue(CanPeekProperty); set => SetValue(CanPeekProperty, value); }
 
-        public static readonly DependencyProperty IsNumericOnlyProperty = DependencyProperty.Register("IsNumericOnly", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsNumericOnlyProperty = DependencyProperty.Register("IsNumericOnly", typeof(bool), typeof(TextItemPassword), new PropertyMetadata(false));
         public bool IsNumericOnly { get => (bool)GetValue(IsNumericOnlyProperty); set => SetValue(IsNumericOnlyProperty, value); }
 
         public static readonly DependencyProperty MaxLengthProperty = DependencyProperty.Register("MaxLength", typeof(int), typeof(TextItemPassword));
