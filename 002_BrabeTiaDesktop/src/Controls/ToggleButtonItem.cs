@@ -8,7 +8,7 @@ namespace BrabeTia.Desktop.Controls
     /// </summary>
     public class ToggleButtonItem : System.Windows.Controls.Primitives.ToggleButton
     {
-        public static readonly DependencyProperty IsValidProperty = DependencyProperty.Register("IsValid", typeof(bool), typeof(ToggleButtonItem), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsValidProperty = DependencyProperty.Register("IsValid", typeof(bool), typeof(ToggleButtonItem), new PropertyMetadata(false));
         public bool IsValid { get => (bool)GetValue(IsValidProperty); set => SetValue(IsValidProperty, value); }
 
         public static readonly DependencyProperty TextProperty = DependencyProperty.Register("Text", typeof(string), typeof(ToggleButtonItem), new PropertyMetadata(null));
@@ -20,7 +20,7 @@ namespace BrabeTia.Desktop.Controls
         public static readonly DependencyProperty ToggleButtonTextProperty = DependencyProperty.Register("ToggleButtonText", typeof(string), typeof(ToggleButtonItem), new PropertyMetadata(null));
         public string ToggleButtonText { get => (string)GetValue(ToggleButtonTextProperty); set => SetValue(ToggleButtonTextProperty, value); }
 
-        public static readonly DependencyProperty IsInactiveProperty = DependencyProperty.Register("IsInactive", typeof(bool), typeof(ToggleButtonItem), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsInactiveProperty = DependencyProperty.Register("IsInactive", typeof(bool), typeof(ToggleButtonItem), new PropertyMetadata(false));
         public bool IsInactive { get => (bool)GetValue(IsInactiveProperty); set => SetValue(IsInactiveProperty, value); }
 
         /// <summary>
