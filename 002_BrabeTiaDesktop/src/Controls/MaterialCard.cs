@@ -17,10 +17,10 @@ namespace BrabeTia.Desktop.Controls
         public static readonly DependencyProperty HeaderContentProperty = DependencyProperty.Register("HeaderContent", typeof(object), typeof(MaterialCard), new PropertyMetadata(null));
         public object HeaderContent { get => GetValue(HeaderContentProperty); set => SetValue(HeaderContentProperty, value); }
 
-        public static readonly DependencyProperty ContentMarginProperty = DependencyProperty.Register("ContentMargin", typeof(Thickness), typeof(MaterialCard), new PropertyMetadata(null));
+        public static readonly DependencyProperty ContentMarginProperty = DependencyProperty.Register("ContentMargin", typeof(Thickness), typeof(MaterialCard), new PropertyMetadata(new Thickness(0)));
         public Thickness ContentMargin { get => (Thickness)GetValue(ContentMarginProperty); set => SetValue(ContentMarginProperty, value); }
 
-        public static readonly DependencyProperty ContentBorderMarginProperty = DependencyProperty.Register("ContentBorderMargin", typeof(Thickness), typeof(MaterialCard), new PropertyMetadata(null));
+        public static readonly DependencyProperty ContentBorderMarginProperty = DependencyProperty.Register("ContentBorderMargin", typeof(Thickness), typeof(MaterialCard), new PropertyMetadata(new Thickness(0)));
         public Thickness ContentBorderMargin { get => (Thickness)GetValue(ContentBorderMarginProperty); set => SetValue(ContentBorderMarginProperty, value); }
     }
 }
