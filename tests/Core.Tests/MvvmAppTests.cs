@@ -76,6 +76,18 @@ namespace Core.Tests
         }
 
         [Fact]
+        public void RangeSliderIsFoundByItsUpperValue()
+        {
+            var group = new GroupListItemModel { Text = "Dimmer" };
+            group.Items.Add(new RangeSliderListItemModel { Min = 1, Max = 100, Value = 80, LowerValue = 20, Text = "Brightness" });
+            var found = new SearchedElementsGroup();
+
+            new SettingsPage().AddGroup(group, found, "brightness: 80");
+
+            Assert.Equal("Dimmer -> Brightness: 80", Assert.Single(found.SearchedElements).Message);
+        }
+
+        [Fact]
         public void HidingACheckedOptionHidesTheSettingsUnderIt()
         {
             var group = new GroupListItemModel { Text = "Link control" };

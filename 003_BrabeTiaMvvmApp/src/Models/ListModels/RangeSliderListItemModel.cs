@@ -6,7 +6,6 @@ namespace BrabeTia.MvvmApp.Models.ListModels
     public class RangeSliderListItemModel : SliderListItemModel, IValuedRangedListItem<long>
     {
         private long _lowerValue;
-        private long _value;
 
         public long LowerValue
         {

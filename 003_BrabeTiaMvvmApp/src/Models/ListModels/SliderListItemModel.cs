@@ -13,7 +13,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
     /// </summary>
     public class SliderListItemModel : ListItemModel, IValuedBorderedListItem<long>, IRestorableListItem
     {
-        private long _value;
+        protected long _value;
         public long Value
         {
             get => IsVisible ? _value : 0;
