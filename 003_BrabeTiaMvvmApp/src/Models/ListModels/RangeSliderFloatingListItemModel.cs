@@ -6,7 +6,6 @@ namespace BrabeTia.MvvmApp.Models.ListModels
     public class RangeSliderFloatingListItemModel : SliderFloatingListItemModel, IValuedRangedListItem<double>
     {
         private double _lowerValue;
-        private double _value;
 
         public double LowerValue
         {

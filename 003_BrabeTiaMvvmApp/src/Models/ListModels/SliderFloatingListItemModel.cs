@@ -13,7 +13,7 @@ namespace BrabeTia.MvvmApp.Models.ListModels
     /// </summary>
     public class SliderFloatingListItemModel : ListItemModel, IValuedBorderedListItem<double>, IRestorableListItem
     {
-        private double _value;
+        protected double _value;
         public double Value
         {
             // A hidden row reads as 0, while ObservableValue keeps showing the stored value.
