@@ -364,8 +364,10 @@ Partial Public Class Mainform
                             Waittime(100)
                             ' DoDiag is set again on every pass, so diagnostics follow the current
                             ' tree selection. Changing to another device clears the text back to
-                            ' "wait...".
-                            If TreeView1.SelectedNode.Parent Is Nothing Then  'umschalten zwischen nodes
+                            ' "wait...". With no node selected (a refresh empties the tree) DoDiag
+                            ' stays on the last device.
+                            If TreeView1.SelectedNode Is Nothing Then
+                            ElseIf TreeView1.SelectedNode.Parent Is Nothing Then  'umschalten zwischen nodes
                                 DoDiag = Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(DirectCast(TreeView1.SelectedNode.Tag, Protocol.ArtReply).IP))
                                 If TreeView1.SelectedNode.Text.Equals(DiagInfo.Text) = False Then
                                     DiagInfo.Text = TreeView1.SelectedNode.Text

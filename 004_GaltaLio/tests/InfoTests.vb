@@ -68,6 +68,21 @@ Public Class InfoTests
         Assert.True(fx.WaitFor(Function() f.DoDiag.Equals(Net.IPAddress.None)))
     End Sub
 
+    <Fact>
+    Public Sub DiagnoseGoesOnWithNoNodeSelectedAndEndsWhenItsWindowCloses()
+        Dim f As GaltaLio.Mainform = fx.Form
+        MasterGate()
+        f.BeginInvoke(New Action(Sub() f.DiagnoseToolStripMenuItem.PerformClick()))
+        Assert.True(fx.WaitFor(Function() f.DiagTextBox IsNot Nothing AndAlso f.DiagTextBox.Text.Contains("MasterGate: up"), 30))
+        Dim seen As Integer = fx.Ui(Function()
+                                        f.TreeView1.SelectedNode = Nothing
+                                        Return f.DiagTextBox.Lines.Length
+                                    End Function)
+        Assert.True(fx.WaitFor(Function() f.DiagTextBox.Lines.Length > seen, 30))
+        fx.Ui(Sub() f.DiagInfo.Close())
+        Assert.True(fx.WaitFor(Function() f.DoDiag.Equals(Net.IPAddress.None)))
+    End Sub
+
     ''' <summary>Opens the selected node's context menu (Shift+F10) and clicks its entry at index.</summary>
     Private Sub ContextMenuClick(index As Integer)
         fx.Ui(Sub()
