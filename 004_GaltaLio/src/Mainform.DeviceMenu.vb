@@ -425,7 +425,8 @@ Partial Public Class Mainform
                                 Exit While
                             End If
                             Waittime(100)
-                            If TreeView1.SelectedNode.Parent Is Nothing Then  'umschalten zwischen nodes
+                            If TreeView1.SelectedNode Is Nothing Then
+                            ElseIf TreeView1.SelectedNode.Parent Is Nothing Then  'umschalten zwischen nodes
                                 DoDiag = Net.IPAddress.Parse(CCoreHelper.prepare_to_parse(DirectCast(TreeView1.SelectedNode.Tag, Protocol.ArtReply).IP))
                                 If TreeView1.SelectedNode.Text.Equals(DiagInfo.Text) = False Then
                                     DiagInfo.Text = TreeView1.SelectedNode.Text
