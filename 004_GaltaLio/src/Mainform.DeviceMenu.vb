@@ -270,8 +270,9 @@ Partial Public Class Mainform
     Private Sub bt_click(ByVal sender As Object, ByVal e As EventArgs)
 
         ' This fills the main PropertyGrid1, not RInfoGrid. It uses the node selected now, which
-        ' may differ from the one the window was opened for.
-        If TreeView1.SelectedNode.Nodes.Count > 0 Then
+        ' may differ from the one the window was opened for, or be none.
+        If TreeView1.SelectedNode Is Nothing Then
+        ElseIf TreeView1.SelectedNode.Nodes.Count > 0 Then
             If TypeOf (TreeView1.SelectedNode.Nodes(0).Tag) Is Protocol.DALDARELReply Then ' = nur bei  geräten mit >= 4 Universen
                 PropertyGrid1.SelectedObject = DirectCast(TreeView1.SelectedNode.Nodes(0).Tag, Protocol.DALDARELReply)
             End If

@@ -58,6 +58,21 @@ Public Class InfoTests
     End Sub
 
     <Fact>
+    Public Sub RoutingUpdateWithNoNodeSelectedLeavesTheMainGridAsItIs()
+        Dim f As GaltaLio.Mainform = fx.Form
+        MasterGate()
+        fx.Ui(Sub() f.RoutinginformationToolStripMenuItem.PerformClick())
+        Dim shown As Object = fx.Ui(Function()
+                                        f.TreeView1.SelectedNode = Nothing
+                                        Dim before As Object = f.PropertyGrid1.SelectedObject
+                                        f.RInfo.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+                                        f.RInfo.Close()
+                                        Return before
+                                    End Function)
+        Assert.Same(shown, fx.Ui(Function() f.PropertyGrid1.SelectedObject))
+    End Sub
+
+    <Fact>
     Public Sub DiagnoseShowsTheDiagnosticDataTheDeviceSends()
         Dim f As GaltaLio.Mainform = fx.Form
         MasterGate()
