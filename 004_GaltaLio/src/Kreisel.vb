@@ -26,6 +26,7 @@ Public Class Kreisel
     Private radierer As Pen
     Private col As Integer = 0
     Private _stopped As Boolean = False
+    Private painting As Boolean = False           ' the loop of the first paint runs; a paint that comes in through its DoEvents returns at once
     Dim Timer1 As System.Windows.Forms.Timer               ' Timer
 
     Protected Overridable Shadows Sub dispose(ByVal disposing As Boolean)
@@ -86,6 +87,8 @@ Public Class Kreisel
         End If
     End Sub
     Private Sub pn_paint(sender As Object, e As PaintEventArgs)
+        If painting Then Exit Sub
+        painting = True
         gr = e.Graphics
         gr.SmoothingMode = SmoothingMode.HighSpeed
         gr.TextRenderingHint = Drawing.Text.TextRenderingHint.SystemDefault
@@ -107,6 +110,7 @@ Public Class Kreisel
                 Exit While
             End If
         End While
+        painting = False
         If _stopped = True AndAlso pn IsNot Nothing Then
             pn.Dispose()
         End If
