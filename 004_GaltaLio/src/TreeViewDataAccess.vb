@@ -28,6 +28,7 @@ Public Class TreeViewDataAccess
         ' Create a BinaryFormatter and use it to deserialize the data
         ' into a new TreeViewData object.
         Dim formatter As New BinaryFormatter()
+        formatter.Binder = New DeviceListBinder()
         ioStream.Position = 0
 
         Dim data As New TreeViewData()
@@ -79,6 +80,32 @@ Public Class TreeViewDataAccess
 
     End Sub
 
+
+    ''// <summary>
+    ''// Lets a device-list file name only the types the program writes into it: its own
+    ''// serializable types, the framework values their fields hold, and arrays of these.
+    ''// Any other type refuses the file with a SerializationException.
+    ''// </summary>
+    Private NotInheritable Class DeviceListBinder
+        Inherits SerializationBinder
+
+        Private Shared ReadOnly Framework As Type() = {GetType(String), GetType(Boolean), GetType(Byte), GetType(SByte), GetType(Int16), GetType(UInt16), GetType(Int32), GetType(UInt32), GetType(Int64), GetType(TimeSpan), GetType(Net.IPAddress), GetType(Net.Sockets.AddressFamily)}
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim found As Type = Nothing
+            For Each a As Reflection.Assembly In {GetType(TreeViewDataAccess).Assembly, GetType(Object).Assembly, GetType(Net.IPAddress).Assembly}
+                If a.GetName().Name = New Reflection.AssemblyName(assemblyName).Name Then found = a.GetType(typeName)
+            Next
+            Dim element As Type = found
+            Do While element IsNot Nothing AndAlso element.IsArray
+                element = element.GetElementType()
+            Loop
+            If element Is Nothing OrElse Not (Framework.Contains(element) OrElse (element.Assembly Is GetType(TreeViewDataAccess).Assembly AndAlso element.IsSerializable)) Then
+                Throw New SerializationException("Type not in a device list: " & typeName)
+            End If
+            Return found
+        End Function
+    End Class
 
     ''// <summary>
     ''// The serializable object that holds TreeView data.

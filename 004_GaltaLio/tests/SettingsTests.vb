@@ -233,6 +233,19 @@ Public Class SettingsTests
         Assert.IsType(Of DALDARELReply)(gate.Nodes(0).Tag)
     End Sub
 
+    <Fact>
+    Public Sub DeviceListHoldingATypeTheProgramDoesNotWriteIsRefused()
+        Dim file As String = Path.Combine(dir, "other.bin")
+        fx.Ui(Sub()
+                  Dim tree As New TreeView()
+                  tree.Nodes.Add(New TreeNode("other") With {.Tag = New Version(1, 0)})
+                  GaltaLio.TreeViewDataAccess.SaveTreeViewData(tree, file)
+                  tree.Nodes.Clear()
+                  GaltaLio.TreeViewDataAccess.LoadTreeViewData(tree, file)
+                  Assert.Equal(0, tree.Nodes.Count)
+              End Sub)
+    End Sub
+
     ''' <summary>A reply packet as a device sends it, with these bytes set.</summary>
     Private Shared Function Packet(op As Integer, len As Integer, ParamArray at As Integer()) As Byte()
         Dim p(len - 1) As Byte
