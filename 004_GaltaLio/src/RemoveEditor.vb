@@ -231,8 +231,9 @@ Public Class RemoveTypeEditor
   End Property
 
   ''' <summary>
-  ''' One RemoveEditor is created on first use and reused for later edits. A missing or mistyped
-  ''' reply Tag is logged and Nothing is returned without opening the drop-down.
+  ''' A RemoveEditor is built from the config being edited and dropped once its drop-down closes.
+  ''' A missing or mistyped reply Tag is logged and Nothing is returned without opening the
+  ''' drop-down.
   ''' </summary>
   Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
 
@@ -275,6 +276,9 @@ Public Class RemoveTypeEditor
 
     'Call return method, pass new value
     oRC.Univ_List = RE.GetValue()
+    ' Dropping the editor makes the next edit build a new one for its own config, so that
+    ' GetValue writes no other port's config.
+    RE = Nothing
     Return oRC
 
   End Function

@@ -307,4 +307,46 @@ Public Class SettingsTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub RemoveListEditedOnASecondPortLeavesTheFirstPortsList()
+        fx.Ui(Sub()
+                  Dim rm As New LSSMPRMReply(Packet(&H4C59, 1501, 17, &H11))
+                  ' A device node without a reply of its own (its selection polls nothing), its reply second.
+                  Dim device As New TreeNode("remove list")
+                  device.Nodes.Add(New TreeNode())
+                  device.Nodes.Add(New TreeNode() With {.Tag = rm})
+                  fx.Form.TreeView1.Nodes.Add(device)
+                  fx.Form.TreeView1.SelectedNode = device
+                  Try
+                      Dim editor As New RemoveTypeEditor()
+                      Dim first As RemoveConfig = rm.RMPort_Prot17(0).RemoveConfig
+                      editor.EditValue(Nothing, New ClosedDropDown(), first)
+                      Dim kept As Integer() = first.Univ_List
+                      editor.EditValue(Nothing, New ClosedDropDown(), rm.RMPort_Prot17(1).RemoveConfig)
+                      Assert.Same(kept, first.Univ_List)
+                  Finally
+                      fx.Form.TreeView1.Nodes.Remove(device)
+                  End Try
+              End Sub)
+    End Sub
+
+    ''' <summary>The grid's editor service, with a drop-down that the user closes at once.</summary>
+    Private Class ClosedDropDown
+        Implements IServiceProvider, Design.IWindowsFormsEditorService
+
+        Public Function GetService(t As Type) As Object Implements IServiceProvider.GetService
+            Return Me
+        End Function
+
+        Public Sub CloseDropDown() Implements Design.IWindowsFormsEditorService.CloseDropDown
+        End Sub
+
+        Public Sub DropDownControl(c As Control) Implements Design.IWindowsFormsEditorService.DropDownControl
+        End Sub
+
+        Public Function ShowDialog(d As Form) As DialogResult Implements Design.IWindowsFormsEditorService.ShowDialog
+            Return DialogResult.None
+        End Function
+    End Class
+
 End Class
