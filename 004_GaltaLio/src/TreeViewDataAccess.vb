@@ -22,7 +22,7 @@ Public Class TreeViewDataAccess
     Public Shared Sub LoadTreeViewData(treeView As TreeView, path As String)
 
         ' Let's use a FileStream to open our file (for reading)
-        Dim ioStream As New FileStream(path, FileMode.Open)
+        Dim ioStream As New FileStream(path, FileMode.Open, FileAccess.Read)
         Dim bself As New StreamReader(CType(ioStream, Stream))
 
         ' Create a BinaryFormatter and use it to deserialize the data
