@@ -1,7 +1,9 @@
 namespace GaltaLio.Services
 {
     using Newtonsoft.Json;
+    using Newtonsoft.Json.Serialization;
     using System;
+    using System.Reflection;
 
     public class JsonSerializeService : IJsonSerializeService
     {
@@ -19,7 +21,7 @@ namespace GaltaLio.Services
             {
                 try
                 {
-                    res = (T)JsonConvert.DeserializeObject(data, typeof(T), new JsonSerializerSettings() { TypeNameHandling = TypeNameHandling.Auto});
+                    res = (T)JsonConvert.DeserializeObject(data, typeof(T), new JsonSerializerSettings() { TypeNameHandling = TypeNameHandling.Auto, SerializationBinder = new OwnTypesBinder()});
                 }
                 catch (Exception)
                 {
@@ -31,6 +33,20 @@ namespace GaltaLio.Services
             }
 
             return res;
+        }
+
+        /// <summary>
+        /// Type names in the text bind only to the program's own types, the ones Serialize writes;
+        /// any other name throws before its assembly is loaded, and Deserialize returns default.
+        /// </summary>
+        private class OwnTypesBinder : DefaultSerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                if (assemblyName == null || !new AssemblyName(assemblyName).Name.StartsWith("GaltaLio"))
+                    throw new JsonSerializationException("Type not allowed: " + typeName);
+                return base.BindToType(assemblyName, typeName);
+            }
         }
     }
 }

@@ -88,6 +88,16 @@ namespace Core.Tests
             Assert.Equal(type, _devices.GetDeviceType(device.Config));
         }
 
+        // A template whose type metadata names a type outside the program is refused, not built with that type.
+        [Fact]
+        public void TemplateNamingAForeignTypeIsRefused()
+        {
+            var file = _assets.GetResourceTextAssets(_devices.GetAllSupportedDevices().First(d => d.Type == DeviceType.CPX300W).Properties.BlankFileName)
+                .Replace("\"SmartTags\": []", "\"SmartTags\": {\"$type\": \"System.Collections.ObjectModel.Collection`1[[GaltaLio.Domain.SmartTag.SmartTag, GaltaLio.Domain]], System.Private.CoreLib\", \"$values\": []}");
+
+            Assert.Null(_devices.DeserializeDevice(DeviceType.CPX300W, file));
+        }
+
         [Fact]
         public void SavedCmiOpensBackToTheSameConfiguration()
         {
