@@ -1,8 +1,16 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
+using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
+using GaltaLio.Domain.MonitoringEvent;
+using GaltaLio.Models;
+using GaltaLio.Models.MonitoringEvent;
 using GaltaLio.Resources;
+using GaltaLio.Services;
+using MvvmCross;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using Xunit;
 
@@ -38,6 +46,20 @@ namespace Core.Tests
             Appear(opened);
             Assert.True(opened.IsVisible);
             Assert.False(Item<CheckableListItemModel>(opened, "Input 1 off", "EventsGroup").Checked);
+        }
+
+        // The RS232 test timer's pair in a transmitter's event catalogue, listed as the other timer pairs: the timeout
+        // entry is the timer timeout event, then the update entry the timer update event.
+        [Theory]
+        [InlineData(DeviceType.EPX400)]
+        public void Rs232TestTimerEntriesAreTheTimeoutThenTheUpdateEvent(DeviceType type)
+        {
+            NewConfiguration(type);
+            var groups = Mvx.IoCProvider.Resolve<IEventMonitoringService>().GetEvents(Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext);
+            IEnumerable<MonitoringEventModelBase> All(IEnumerable<MonitoringEventGroupModel> g) => g.SelectMany(e => e.MonitoringEvents.Concat(All(e.SubGroups)));
+
+            Assert.Equal(new[] { MonitoringEventType.TimerTimeout, MonitoringEventType.TimerUpdate },
+                All(groups).Where(e => e.Name == Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__RS232_TEST).Select(e => e.DeviceEvent.EventType));
         }
     }
 }

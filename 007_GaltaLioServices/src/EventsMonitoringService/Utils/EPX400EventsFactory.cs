@@ -237,12 +237,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0)
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 0)
             });
             list.Add(new TransmitterMonitoringEventModel()
             {
