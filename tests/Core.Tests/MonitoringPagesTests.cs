@@ -52,6 +52,7 @@ namespace Core.Tests
         // entry is the timer timeout event, then the update entry the timer update event.
         [Theory]
         [InlineData(DeviceType.EPX400)]
+        [InlineData(DeviceType.LX20B)]
         public void Rs232TestTimerEntriesAreTheTimeoutThenTheUpdateEvent(DeviceType type)
         {
             NewConfiguration(type);

@@ -234,13 +234,13 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0),
             });
 
             result.Add(new TransmitterMonitoringEventModel
             {
                 Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__RS232_TEST,
-                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, 0),
+                DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, 0),
             });
 
             // Bearers come in lost/restore pairs that share a number: 0, 1, 2, 3, 7, 8 and 9.
