@@ -53,6 +53,7 @@ namespace Core.Tests
         [Theory]
         [InlineData(DeviceType.EPX400)]
         [InlineData(DeviceType.LX20B)]
+        [InlineData(DeviceType.PX200NB)]
         public void Rs232TestTimerEntriesAreTheTimeoutThenTheUpdateEvent(DeviceType type)
         {
             NewConfiguration(type);

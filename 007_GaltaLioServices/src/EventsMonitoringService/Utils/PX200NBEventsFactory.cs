@@ -224,12 +224,12 @@ namespace GaltaLio.Services.EventsMonitoringService.Utils
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_TIMEOUT__TimerItems__RS232_TEST,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte)TransmitterTimerItem.Rs232)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte)TransmitterTimerItem.Rs232)
                 },
                 new TransmitterMonitoringEventModel
                 {
                     Name = Resource.MonitorEventEvent_TIMER_UPDATE__TimerItems__RS232_TEST,
-                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerTimeout, (byte)TransmitterTimerItem.Rs232)
+                    DeviceEvent = new MonitoringEventBase(MonitoringEventType.TimerUpdate, (byte)TransmitterTimerItem.Rs232)
                 },
 
                 new TransmitterMonitoringEventModel
