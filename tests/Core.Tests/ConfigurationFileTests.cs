@@ -1,6 +1,9 @@
+using System;
+using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
+using BrabeTia.Desktop.Services;
 using BrabeTia.MvvmApp.Models.ListModels;
 using GaltaLio.DataContext;
 using GaltaLio.Domain.Connection;
@@ -8,6 +11,7 @@ using GaltaLio.Domain.Device;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
 using GaltaLio.Exceptions;
 using GaltaLio.Services;
+using GaltaLio.Services.OsmCommandClient;
 using MvvmCross;
 using MvvmCross.Navigation;
 using MvvmCross.Plugin.Messenger;
@@ -126,6 +130,24 @@ namespace Core.Tests
             var opened = _devices.CreateNewDevice(emiConfig, access.AuthorizationType, true);
             Assert.Equal(DeviceType.CPX300W, opened.Type);
             Assert.Equal(4321u, InputDelay(opened));
+        }
+
+        // The simulated remote panel opens a saved .emi from its device folder, MockOsmDevices/<type><serial number>.
+        [Fact]
+        public void SavedEmiOpensInTheSimulatedRemotePanel()
+        {
+            _context.FileContext = NewConfiguration(DeviceType.CPX230NWB);
+            var serial = Guid.NewGuid().ToString("N");
+            var folder = Directory.CreateDirectory(Path.Combine("MockOsmDevices", "CP" + serial)).FullName;
+            File.WriteAllBytes(Path.Combine(folder, "config.emi"), _configuration.GetFileContent(true));
+            File.WriteAllText(Path.Combine(folder, "attributes.txt"), "27: 0\n28: 16\n");
+            File.WriteAllText(Path.Combine(folder, "efifo.txt"), "");
+            var panel = new NetConnectionEmi(new FileDesktopService());
+
+            try { panel.Open(new OsmDeviceConnection { DeviceType = OsmDeviceType.CP, SerialNumber = serial }); }
+            finally { Directory.Delete(folder, true); }
+
+            Assert.True(panel.Connected);
         }
 
         [Fact]

@@ -55,8 +55,9 @@ namespace GaltaLio.Services.OsmCommandClient
         private readonly IUserService _userService;
         private readonly NLog.Logger _logger;
 
-        public NetConnectionEmi()
+        public NetConnectionEmi(IFileService fileService)
         {
+            _fileService = fileService;
             IDataContext dataContext = null;
             CrcService crcService = new CrcService();
             BinarySerializeService binarySerializeService = new BinarySerializeService();
@@ -116,8 +117,6 @@ namespace GaltaLio.Services.OsmCommandClient
             _logger.Info("Opening " + devicePath + @"/config.emi");
 
             string configFilePath = Path.Combine(_devicesFolder, devicePath, configFile);
-            // _fileService is never assigned in the constructor, so this call depends on it being
-            // set elsewhere before Open.
             byte[] bytes = _fileService.LoadBinaryFile(configFilePath);
             EmiConfig emiConfig = _emiService.Deserialize(bytes);
             _device = _deviceService.CreateNewDevice(emiConfig, AuthorizationType.Installer, false);
