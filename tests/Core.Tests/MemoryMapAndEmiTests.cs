@@ -1,7 +1,9 @@
 using System.Collections.Generic;
+using System.Linq;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.MemoryMap;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Domain.MemoryMap.Params;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Domain.SmartDevices;
 using GaltaLio.Domain.Users;
@@ -42,6 +44,18 @@ namespace Core.Tests
 
             Assert.Equal(DeviceType.CPX200NB, read.DeviceType);
             Assert.Equal(3000u, InputDelay(read));
+        }
+
+        // A string setting lies in the image as the device reads it: its text, then 0, then the padding.
+        [Fact]
+        public void StringSettingIsWrittenTextFirst()
+        {
+            var config = SmallConfig();
+            config.SetParam(new CpxInstallerCode { Value = "1234" });
+            var bytes = _memoryMap.Serialize(config);
+            var begin = (int)_memoryMap.Deserialize(bytes, true).ConfigHeader.SectionRanges.ElementAt((int)ParamType.Str8).Begin;
+
+            Assert.Equal(new byte[] { (byte)'1', (byte)'2', (byte)'3', (byte)'4', 0 }, bytes.Skip(begin + 8).Take(5));
         }
 
         [Fact]

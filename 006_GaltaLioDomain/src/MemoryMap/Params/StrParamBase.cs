@@ -43,7 +43,6 @@ namespace GaltaLio.Domain.MemoryMap.Params
         public override void Deserialize(BinaryReader reader)
         {
             byte[] bufferToConvert = reader.ReadBytes(Length); //it will always read static length
-            Array.Reverse(bufferToConvert); // undoes the reversed byte order Serialize writes
             string temp = Encoding.UTF8.GetString(bufferToConvert);
             int length = temp.IndexOf('\0');
             temp = temp.Substring(0, length < 0 ? temp.Length : length);
@@ -54,15 +53,13 @@ namespace GaltaLio.Domain.MemoryMap.Params
         }
 
         /// <summary>
-        /// Value, then 0, then MemoryEmptyValue padding up to Length, and the whole buffer is
-        /// written in reverse byte order.
+        /// Value, then 0, then MemoryEmptyValue padding up to Length.
         /// </summary>
         public override void Serialize(BinaryWriter writer)
         {
             List<byte> data = (new List<byte>(Encoding.UTF8.GetBytes(Value)) { 0x0 });
 
             data.AddRange(Enumerable.Repeat(MemoryMap.MemoryEmptyValue, Math.Max(0, Length - data.Count)));
-            data.Reverse();
             writer.Write(data.ToArray());
         }
 
