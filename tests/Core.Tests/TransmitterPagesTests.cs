@@ -2,9 +2,12 @@ using System;
 using System.Linq;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
+using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Inputs;
+using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Resources;
+using MvvmCross;
 using VALNOTEC.Config.Two.Core.Utils;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using Xunit;
@@ -20,6 +23,20 @@ namespace Core.Tests
         [InlineData(DeviceType.PX200NB, typeof(TransmitterEventsModifiersViewModel), "SendWithAllTestsGroup", nameof(Resource.SignalQuality))]
         public void TransmitterPageChangeIsInTheSavedFile(DeviceType type, Type pageType, string group, string text)
             => PageChangeIsInTheSavedFile(type, pageType, null, group, text, null);
+
+        // A box of the events modifiers page keeps the other bits that the device holds in the same setting.
+        [Fact]
+        public void TransmitterEventsModifierKeepsTheOtherBitsOfItsSetting()
+        {
+            NewConfiguration(DeviceType.PX200NB);
+            ((DwordParam)Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext.Config.GetParam(new DwordParam(90))).Value |= 0x100;
+            Change(Item<ListItemModel>(Open<TransmitterEventsModifiersViewModel>(), Resource.SignalQuality, "SendWithAllTestsGroup"), null);
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            Reopen<TransmitterEventsModifiersViewModel>();
+            Assert.Equal(0x100u, ((DwordParam)Mvx.IoCProvider.Resolve<IDataContext>().CurrentContext.Config.GetParam(new DwordParam(90))).Value & 0x100);
+        }
 
         // The cellular network channel of a PX200NB: its connection settings, kept beside the profiles, saved and reopened.
         [Fact]

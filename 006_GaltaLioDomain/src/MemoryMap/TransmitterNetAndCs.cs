@@ -23,31 +23,27 @@ namespace GaltaLio.Domain.MemoryMap
         public bool IsSignalQuality
         {
             get => (Value & SignalQualityMask) != 0;
-            // The cast to byte drops bits 8 to 31 on every set, so only the low byte of Value
-            // survives any setter.
-            set => Value = (byte)(value ? (Value | SignalQualityMask) : (Value & ~SignalQualityMask));
+            set => Value = value ? (Value | SignalQualityMask) : (Value & ~SignalQualityMask);
         }
 
         public bool IsConnectionStatus
         {
             get => (Value & ConnectionStatusMask) != 0;
-            // The byte cast also clears the high bits; for example, 0x104 becomes 0x04 after
-            // setting this flag.
-            set => Value = (byte)(value ? (Value | ConnectionStatusMask) : (Value & ~ConnectionStatusMask));
+            set => Value = value ? (Value | ConnectionStatusMask) : (Value & ~ConnectionStatusMask);
         }
 
         public bool IsBatteryVoltage
         {
             get => (Value & BatteryVoltageMask) != 0;
-            // Bit 4 is mask 16; the setter truncates Value to 8 bits as well.
-            set => Value = (byte)(value ? (Value | BatteryVoltageMask) : (Value & ~BatteryVoltageMask));
+            // Bit 4 is mask 16.
+            set => Value = value ? (Value | BatteryVoltageMask) : (Value & ~BatteryVoltageMask);
         }
 
         public bool IsPowerSupplyVoltage
         {
             get => (Value & PowerSupplyVoltageMask) != 0;
             // Bit 5 is mask 32; with all four flags set the low byte is 60.
-            set => Value = (byte)(value ? (Value | PowerSupplyVoltageMask) : (Value & ~PowerSupplyVoltageMask));
+            set => Value = value ? (Value | PowerSupplyVoltageMask) : (Value & ~PowerSupplyVoltageMask);
         }
     }
 
@@ -66,8 +62,7 @@ namespace GaltaLio.Domain.MemoryMap
         public bool IsConnectionMode
         {
             get => (Value & ConnectionModeMask) != 0;
-            // The cast to byte discards any bits above 7 on each set.
-            set => Value = (byte)(value ? (Value | ConnectionModeMask) : (Value & ~ConnectionModeMask));
+            set => Value = value ? (Value | ConnectionModeMask) : (Value & ~ConnectionModeMask);
         }
     }
 }
