@@ -15,20 +15,20 @@ namespace GaltaLio.Domain.MemoryMap.Parameters.Transmitter.CustomParams
         {
             // Inverted bit: a cleared 0x02 means CRC checking is on.
             get => (Value & CrcCheckingMask) == 0;
-            set => Value = (byte) (value ? Value & ~CrcCheckingMask : Value | CrcCheckingMask);
+            set => Value = (uint) (value ? Value & ~CrcCheckingMask : Value | CrcCheckingMask);
         }
 
         public bool IsAllowSmsSending
         {
             get => (Value & AllowSmsSendingMask) != 0;
-            set => Value = (byte) (value ? Value | AllowSmsSendingMask : Value & ~AllowSmsSendingMask);
+            set => Value = (uint) (value ? Value | AllowSmsSendingMask : Value & ~AllowSmsSendingMask);
         }
 
         public bool IsTransmitDataWhenExternalPhoneLineIsAvaliable
         {
             // Inverted bit: a cleared 0x08 means the option is on.
             get => (Value & TransmitDataWhenExternalPhoneLineIsAvaliableMask) == 0;
-            set => Value = (byte) (!value ? Value | TransmitDataWhenExternalPhoneLineIsAvaliableMask : Value & ~TransmitDataWhenExternalPhoneLineIsAvaliableMask);
+            set => Value = (uint) (!value ? Value | TransmitDataWhenExternalPhoneLineIsAvaliableMask : Value & ~TransmitDataWhenExternalPhoneLineIsAvaliableMask);
         }
 
         public TransmitterDtmfPhoneNumberOptions(int index) : base(index)
