@@ -9,6 +9,7 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Device.CpxDevice;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
+using GaltaLio.Domain.Outputs;
 using GaltaLio.Domain.Users;
 using GaltaLio.Services;
 using MvvmCross;
@@ -100,6 +101,16 @@ namespace Core.Tests
             Assert.Equal("Hall", saved.WiredInputs.Single(i => i.Id == 0).Name);
         }
     
+        // The copy of the configuration kept on save, read and write holds a wired output's emergency buttons.
+        [Fact]
+        public void DeviceCopyKeepsAWiredOutputsEmergencyButtons()
+        {
+            var output = NewConfiguration(DeviceType.CPX230NWB).WiredOutputs.OfType<ICpxOutput>().First();
+            output.IsEmergencyButtonFire = true;
+
+            Assert.Equal(output, Mvx.IoCProvider.Resolve<IDeviceService>().GetDeviceClone(_context.CurrentContext).WiredOutputs.First());
+        }
+
         [Fact]
         public async System.Threading.Tasks.Task WiredZoneCannotBeAddedWhenEveryWiredLineIsTaken()
         {

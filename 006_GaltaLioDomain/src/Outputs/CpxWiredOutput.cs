@@ -14,9 +14,6 @@ namespace GaltaLio.Domain.Outputs
         /// </summary>
         public const int SNAPL_ID_OFFSET = 2000;
 
-        /// <summary>
-        /// The emergency-button flags are not copied and take their default values in the copy.
-        /// </summary>
         public override object Clone()
         {
             ICpxOutput item = this;
@@ -27,7 +24,11 @@ namespace GaltaLio.Domain.Outputs
                 Name = item.Name.StringClone(),
                 Partitions = new Dictionary<short, bool>(item.Partitions),
                 Type = item.Type,
-                SnapLSections = SnapLSections.Select(e => e.Clone() as SectionValue).ToList()
+                SnapLSections = SnapLSections.Select(e => e.Clone() as SectionValue).ToList(),
+                IsEmergencyButtonFire = item.IsEmergencyButtonFire,
+                IsEmergencyButtonHelp = item.IsEmergencyButtonHelp,
+                IsEmergencyButtonPanic = item.IsEmergencyButtonPanic,
+                IsEmergencyButtonSilentAlarm = item.IsEmergencyButtonSilentAlarm
             };
         }
     }
