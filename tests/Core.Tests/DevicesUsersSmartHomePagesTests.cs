@@ -111,6 +111,16 @@ namespace Core.Tests
             Assert.Equal(output, Mvx.IoCProvider.Resolve<IDeviceService>().GetDeviceClone(_context.CurrentContext).WiredOutputs.First());
         }
 
+        // The wired output page stores its output as the factory's copy.
+        [Fact]
+        public void OutputPagesCopyKeepsTheSilentAlarmButton()
+        {
+            var output = NewConfiguration(DeviceType.CPX230NWB).WiredOutputs.OfType<ICpxOutput>().First();
+            output.IsEmergencyButtonSilentAlarm = true;
+
+            Assert.True(GaltaLio.Factories.OutputFactory.GetCpxWiredOutput(output).IsEmergencyButtonSilentAlarm);
+        }
+
         [Fact]
         public async System.Threading.Tasks.Task WiredZoneCannotBeAddedWhenEveryWiredLineIsTaken()
         {

@@ -33,7 +33,8 @@ namespace GaltaLio.Factories
                 SnapLSections = output.SnapLSections.Select(e => e.Clone() as SectionValue).ToList(),
                 IsEmergencyButtonFire = output.IsEmergencyButtonFire,
                 IsEmergencyButtonPanic = output.IsEmergencyButtonPanic,
-                IsEmergencyButtonHelp = output.IsEmergencyButtonHelp
+                IsEmergencyButtonHelp = output.IsEmergencyButtonHelp,
+                IsEmergencyButtonSilentAlarm = output.IsEmergencyButtonSilentAlarm
             };
         }
 
