@@ -154,6 +154,9 @@ namespace Core.Tests
 
             Assert.Equal(15.0, converter.Convert(20.0, typeof(double), "-5", CultureInfo.InvariantCulture));
             Assert.Equal(20.0, converter.ConvertBack(15.0, typeof(double), "-5", CultureInfo.InvariantCulture));
+
+            var firstAndLast = new CombiningConverter { Converter1 = new MathConverter(), Converter3 = new MathConverter() };
+            Assert.Equal(20.0, firstAndLast.ConvertBack(10.0, typeof(double), "-5", CultureInfo.InvariantCulture));
         }
     }
 }
