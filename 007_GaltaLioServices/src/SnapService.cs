@@ -272,8 +272,8 @@ namespace GaltaLio.Services
             {
                 Type = device.Type,
                 SerialNumber = serialNiumberString.HexToUInt().ToString(),
-                HardwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(bootLoaderVersion)),
-                FirmwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(hardwareVersion)),
+                HardwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(hardwareVersion)),
+                FirmwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(GetDeviceInfo(DeviceInfo.FirmwareVersion).HexToUInt())),
                 FifoVersion = fifoVersion
             };
         }
