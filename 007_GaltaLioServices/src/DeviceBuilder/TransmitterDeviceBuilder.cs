@@ -433,10 +433,9 @@ namespace GaltaLio.Services.DeviceBuilder
                 if (_device.Properties.Support.BidirectionalIO)
                 {
                     var isNewStaticOutput = false;
-                    // Strict greater-than here, unlike the greater-or-equal test for inputs, so
-                    // the output at exactly StaticWiredOutputs is still decided by the
-                    // configured/output flags.
-                    if (_device.Counts.StaticWiredInOutTotal > 0 && _device.Counts.StaticWiredOutputs > 0 && i > _device.Counts.StaticWiredOutputs)
+                    // Lines at or past the static output count lie in the switchable range and are
+                    // always taken as outputs here, as inputs are from the static input count on.
+                    if (_device.Counts.StaticWiredInOutTotal > 0 && _device.Counts.StaticWiredOutputs > 0 && i >= _device.Counts.StaticWiredOutputs)
                     {
                         isNewStaticOutput = true;
                     }
