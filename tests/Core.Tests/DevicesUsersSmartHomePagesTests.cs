@@ -13,6 +13,8 @@ using GaltaLio.Domain.Outputs;
 using GaltaLio.Domain.Users;
 using GaltaLio.Services;
 using MvvmCross;
+using MvvmCross.Plugin.Messenger;
+using VALNOTEC.Config.Two.Core.Messages;
 using VALNOTEC.Config.Two.Core.Services.ConfigurationService;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using VALNOTEC.Config.Two.Desktop.ViewModels;
@@ -223,9 +225,11 @@ namespace Core.Tests
             var page = Open<PartitionsViewModel>();
             var last = page.PartitionViewModels.OrderBy(p => p.Partition.Id).Last();
 
+            var removed = false;
+            using var token = Mvx.IoCProvider.Resolve<IMvxMessenger>().Subscribe<PartitionsChangedMessage>(m => removed |= m.Sender == page);
             page.RemovePartitionsCommand(new[] { last });
             Dialog<RemoveItemsDialogViewModel>().OpenCommand();
-            Wait(() => !page.PartitionViewModels.Contains(last));
+            Wait(() => removed);
             page.AddPartitionCommand();
             var partition = page.PartitionViewModels.Single(p => p.Partition.Id == last.Partition.Id);
             Assert.NotSame(last, partition);
