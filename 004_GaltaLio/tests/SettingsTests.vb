@@ -330,6 +330,19 @@ Public Class SettingsTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub PerformanceGroupWhoseNameStartsWithADigitIsStored()
+        Dim here As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(dir)
+        Try
+            Dim groups As New PerfGroupEntry()
+            groups.Add("1st floor", "02:4C:53:3F:01:03", "127.0.0.3")
+            Assert.Equal("1st floor", groups.Getgroup("02:4C:53:3F:01:03", "127.0.0.3"))
+        Finally
+            Directory.SetCurrentDirectory(here)
+        End Try
+    End Sub
+
     ''' <summary>The grid's editor service, with a drop-down that the user closes at once.</summary>
     Private Class ClosedDropDown
         Implements IServiceProvider, Design.IWindowsFormsEditorService

@@ -31,10 +31,11 @@ Public Class PerfGroupEntry
         Dim appended As Boolean = False
 
         Try
-            ' Spaces become underscores so the group name fits an element name. If the group
-            ' element is missing, newnode is Nothing and Append throws. The catch then falls
-            ' through to create the group below.
-            newnode = xmldoc.SelectSingleNode("/GaltaLio_MSPerf/" & perfgroup.Replace(" ", "_"))
+            ' Spaces become underscores and any other character an element name cannot hold is
+            ' encoded, so the group name fits an element name. If the group element is missing,
+            ' newnode is Nothing and Append throws. The catch then falls through to create the
+            ' group below.
+            newnode = xmldoc.SelectSingleNode("/GaltaLio_MSPerf/" & XmlConvert.EncodeLocalName(perfgroup.Replace(" ", "_")))
             Dim groupnodeAttr As XmlAttribute = xmldoc.CreateAttribute("_" + strIP.Replace(".", "_") + "_" + strMAC.Replace(":", "_"))
             ' The value keeps the group name with its spaces. Getgroup and get_macs_of_group read
             ' this value.
@@ -53,7 +54,7 @@ Public Class PerfGroupEntry
         If appended Then Return
 
         Dim strnode As String
-        strnode = perfgroup.Replace(" ", "_")
+        strnode = XmlConvert.EncodeLocalName(perfgroup.Replace(" ", "_"))
         Dim groupnode As XmlElement = xmldoc.CreateElement(strnode)
         With groupnode
             Dim createdNode As XmlElement = xmldoc.CreateElement("created")
