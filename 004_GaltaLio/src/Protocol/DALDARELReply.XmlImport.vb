@@ -176,6 +176,7 @@ Namespace Protocol
 
                             positions = 0
 
+                            reader.Close()
                             reader = Nothing
 
                             xml_ok2 = False
@@ -193,6 +194,7 @@ Namespace Protocol
 
                         positions = 0
 
+                        reader.Close()
                         reader = Nothing
 
                         xml_ok2 = False
@@ -208,6 +210,7 @@ Namespace Protocol
 
                         positions = 0
 
+                        reader.Close()
                         reader = Nothing
 
                         xml_ok2 = False
