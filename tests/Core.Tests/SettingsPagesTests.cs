@@ -203,6 +203,23 @@ namespace Core.Tests
             Assert.Equal(6, Item<NumericListItemModel>(opened, Resource.AccessCodeLength).Value);
         }
 
+        // Remote user management toggled on a panel without an administrator while an admin code is kept: the admin code
+        // is asked for, and the box goes back when the dialog is closed.
+        [Fact]
+        public async System.Threading.Tasks.Task RemoteUserManagementWithoutAnAdministratorAsksForTheAdminCode()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            var users = Mvx.IoCProvider.Resolve<IDataContext>().ObservableDevice.Users;
+            users.Remove(users.Single(u => u.Category == GaltaLio.Domain.Users.UserCategoryType.Administrator));
+            Mvx.IoCProvider.Resolve<IAppConfigurationService>().SetAdminCode("1111");
+            var box = Item<CheckableListItemModel>(Open<ControlPanelSettingsViewModel>(), Resource.UsersRemoteManagementEnable);
+            var was = box.Checked;
+
+            AsyncVoidCall.Start(() => box.Checked = !was);
+            await Assert.IsType<AccessToModifyUsersDialogViewModel>(_setup.Shown.Last()).CloseCommand();
+            Assert.True(SpinWait.SpinUntil(() => box.Checked == was, 10000));
+        }
+
         // The SMS settings page's Add notification: the dialog takes a number and the chosen events, the page lists the
         // notification, and the saved file carries it.
         [Fact]

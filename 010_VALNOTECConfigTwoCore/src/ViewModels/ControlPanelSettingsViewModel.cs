@@ -636,8 +636,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // Clearing the flag before the await blocks re-entry. The revert below changes Checked
             // again and would trigger this method a second time.
             _canShowAccessToModifyUsersDialog = false;
-            // If the device has no user in the Admin category, this is null and CheckCode reads
-            // adminUser.Code.
+            // If the device has no user in the Admin category, this is null and CheckCode shows
+            // the dialog.
             IUser adminCode = _context.ObservableDevice.Users.FirstOrDefault(user => user.Category == UserCategoryType.Administrator);
             // A refused or cancelled check restores the previous checkbox state, so the option
             // changes only with a valid admin code.
@@ -657,7 +657,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var devicePassword = _appConfigurationService.GetAdminCode();
             // A null stored code never matches, even if the user's code is also null, so the
             // dialog is shown instead.
-            if (devicePassword != null && devicePassword == adminUser.Code)
+            if (devicePassword != null && devicePassword == adminUser?.Code)
                 return true;
             // The dialog view model is built through the IoC container so its dependencies are
             // injected. The title is set before navigation.
