@@ -80,6 +80,25 @@ namespace Core.Tests
             Assert.Equal(InputResponseType.Delayed, Item<ComboBoxListItemModel>(opened, Resource.ResponseType).SelectedItem);
         }
 
+        // A delayed input locked on its page is still delayed under the lock in the reopened file: unlocked there, it is
+        // delayed again.
+        [Fact]
+        public void LockedTransmitterInputKeepsItsDelayedType()
+        {
+            NewConfiguration(DeviceType.EPX400);
+            var input = Open<InputsOutputsTransmitterViewModel>().InputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().First();
+            Appear(input);
+            var responseType = Item<ComboBoxListItemModel>(input, Resource.ResponseType);
+            responseType.SelectedItem = InputResponseType.Delayed;
+            responseType.SelectedItem = InputResponseType.Locked;
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            var opened = Reopen<InputsOutputsTransmitterViewModel>().InputsOutputsViewModels.OfType<WiredInputTransmitterViewModel>().First();
+            Item<CheckableListItemModel>(opened, Resource.Locked).Checked = false;
+            Assert.Equal(InputResponseType.Delayed, Item<ComboBoxListItemModel>(opened, Resource.ResponseType).SelectedItem);
+        }
+
         // The transmitter SMS page's Add notification: the dialog takes a number, the page lists the notification,
         // and the reopened file carries it.
         [Fact]

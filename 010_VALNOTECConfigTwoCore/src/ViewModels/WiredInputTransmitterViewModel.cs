@@ -402,9 +402,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
               _memoryMapService.GetParam<TransmitterInputLock>(config);
 
             // If nothing is selected, the nullable comparison is false and the delayed flag is
-            // cleared.
+            // cleared. A locked input keeps the delayed flag of its underlying response type.
             inputDelayedParam.Set(id,
-                ((InputResponseType?) _responseType.SelectedItem == InputResponseType.Delayed));
+                ((Input.IsLocked ? Input.ResponseType : (InputResponseType?) _responseType.SelectedItem) == InputResponseType.Delayed));
 
             // The lock bit comes from the input model, not from the combo box, because a locked
             // input keeps its underlying response type.
