@@ -184,6 +184,21 @@ namespace Core.Tests
             Assert.True(keypad.Partitions[1]);
         }
 
+        // A wireless keypad's response type is in the section that the write to the panel sends.
+        [Fact]
+        public void WirelessKeypadResponseTypeIsInItsWriteSection()
+        {
+            var device = NewConfiguration(DeviceType.CPX230NWB);
+            var page = Open<ZonesAndDevicesViewModel>();
+            AddWireless(page, "9100001").AddCommand();
+            var keypad = page.ZonesAndDevicesViewModelsSortedAndFiltered.OfType<WirelessKeypadViewModel>().Single();
+            keypad.GeneralOptionsGroup.Items.OfType<ComboBoxListItemModel>().Single(c => c.Text == GaltaLio.Resources.Resource.ResponseTypeZone).SelectedItem = GaltaLio.Domain.Inputs.InputResponseType.Delayed;
+            Open<SummaryViewModel>();
+
+            var section = device.WirelessInputs.Single().SnapLSections.Single(s => s.Type == GaltaLio.Domain.Snap.Packets.SectionType.InputData_ResponseType);
+            Assert.Equal((byte)GaltaLio.Domain.Inputs.InputResponseType.Delayed, System.Convert.ToByte(section.Values[0]));
+        }
+
         [Fact]
         public void RemoteAndSmartTagGivenToAUserAreInTheSavedFile()
         {

@@ -493,7 +493,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             responseType.Value = (byte)Input.ResponseType;
 
             _memoryMapService.SetParam(device.Config, responseType);
-            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_ResponseType, 0));
+            Input.AddOrUpdateSection(new SectionValue(SectionType.InputData_ResponseType, responseType.Value));
 
             // InputName
             CpxInputName inputName = _memoryMapService.GetParam<CpxInputName>(device.Config, id);
