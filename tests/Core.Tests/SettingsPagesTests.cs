@@ -203,6 +203,19 @@ namespace Core.Tests
             Assert.Equal(6, Item<NumericListItemModel>(opened, Resource.AccessCodeLength).Value);
         }
 
+        // A lock ticked on the panel settings page is listed on the summary of the reopened file.
+        [Fact]
+        public void LockOfTheReopenedFileIsOnTheSummary()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            Item<CheckableListItemModel>(Open<ControlPanelSettingsViewModel>(), Resource.PremisesArming).Checked = true;
+
+            Assert.True(Save());
+
+            Reopen<ControlPanelSettingsViewModel>();
+            Assert.Contains(Resource.PremisesArming, Open<SummaryViewModel>().Locks);
+        }
+
         // Remote user management toggled on a panel without an administrator while an admin code is kept: the admin code
         // is asked for, and the box goes back when the dialog is closed.
         [Fact]

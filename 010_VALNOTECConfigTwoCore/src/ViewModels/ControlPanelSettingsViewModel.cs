@@ -800,6 +800,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
             _serviceCode.Value = _memoryMapService.GetParam<CpxServiceCode>(config).Value;
             _intallerCode.Value = _memoryMapService.GetParam<CpxInstallerCode>(config).Value;
+            // Resets all summary lock flags to unlocked on every new configuration, before the
+            // locks load. The change actions set them again when the checkboxes change.
+            bool lockValue = false;
+            SummaryHelper.IsPremisesLocked = 
+            SummaryHelper.IsEmbeddedWWWServerLocked = 
+            SummaryHelper.IsDefaultsRestoralLocked = 
+            SummaryHelper.IsCommunicationParametersLocked = lockValue;
             if (Support.Locks.Contains(LockType.EmbeddedWWWServer))
             {
                 // The WWW lock checkbox is the inverse of the panel's embedded HTTP server flag.
@@ -959,13 +966,6 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 KeypadGroup.Items.Remove(_alarmHistoryNotificationDisablingDelay);
             }
 
-            // Resets all summary lock flags to unlocked on every new configuration. The change
-            // actions set them again when the checkboxes change.
-            bool lockValue = false;
-            SummaryHelper.IsPremisesLocked = 
-            SummaryHelper.IsEmbeddedWWWServerLocked = 
-            SummaryHelper.IsDefaultsRestoralLocked = 
-            SummaryHelper.IsCommunicationParametersLocked = lockValue;
             // Change actions are attached again after loading. Because the values above are
             // assigned before this call, the earlier handlers from the constructor still run
             // during loading. Anything added to AddActions here runs twice.
