@@ -38,6 +38,18 @@ namespace Core.Tests
             Assert.Equal(Shown(action), Shown(All(opened.WiredOutputViewModel.EventsControlGroup.Items).OfType<ComboBoxListItemModel>().First(i => i.ExtraData.ToString() == action.ExtraData.ToString())));
         }
 
+        // A line chosen in the static list keeps its index for the list view to go back to.
+        [Fact]
+        public void LineChosenInTheStaticListKeepsItsIndex()
+        {
+            NewConfiguration(DeviceType.LX3NB);
+            var page = Open<InputsOutputsDynamicViewModel>();
+
+            page.SelectedIndexStatic = 0;
+
+            Assert.Equal(0, page.SavedIndex);
+        }
+
         // An output's action on an event (its events control group) is written to the outputs' control table and read back.
         [Fact]
         public void OutputEventControlIsInTheSavedFile()

@@ -70,13 +70,14 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             get => _selectedIndex;
             set
             {
-                // SavedIndex keeps the last index written by either list, including -1.
-                SavedIndex = value;
                 // If this thin is selected, amd there is other item from static collection selected, deselect static
                 if (value >= 0)
                 {
                     SelectedIndexStatic = -1;
                 }
+                // SavedIndex keeps the last index written by either list, including -1. It is set
+                // after the other list is cleared, so that clearing does not overwrite it.
+                SavedIndex = value;
                 SetProperty(ref _selectedIndex, value);
             }
         }
@@ -86,11 +87,11 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             get => _selectedIndexStatic;
             set
             {
-                SavedIndex = value;
                 if (value >= 0)
                 {
                     SelectedIndex = -1;
                 }
+                SavedIndex = value;
                 SetProperty(ref _selectedIndexStatic, value);
             }
         }
