@@ -108,8 +108,6 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			get => _selectedIndexSmsForward;
 			set
 			{
-				// SavedIndex records the last index set on any of the four lists, including -1.
-				SavedIndex = value;
 				// Setting any list's selection to a valid index clears the other three, so only
 				// one list is selected at a time. Setting -1 does not cascade, which stops the
 				// setters from calling each other in a loop.
@@ -119,6 +117,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 					SelectedIndexSmsNotification = -1;
 					SelectedIndexSmsMessage = -1;
 				}
+				// SavedIndex records the last index set on any of the four lists, including -1. It
+				// is set after the other lists are cleared, so that clearing does not overwrite it.
+				SavedIndex = value;
 
 				SetProperty(ref _selectedIndexSmsForward, value);
 			}
@@ -129,13 +130,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			get => _selectedIndexAuthorizedNumber;
 			set
 			{
-				SavedIndex = value;
 				if (value >= 0)
 				{
 					SelectedIndexSmsForward = -1;
 					SelectedIndexSmsNotification = -1;
 					SelectedIndexSmsMessage = -1;
 				}
+				SavedIndex = value;
 
 				SetProperty(ref _selectedIndexAuthorizedNumber, value);
 			}
@@ -146,13 +147,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			get => _selectedIndexSmsNotification;
 			set
 			{
-				SavedIndex = value;
 				if (value >= 0)
 				{
 					SelectedIndexAuthorizedNumber = -1;
 					SelectedIndexSmsForward = -1;
 					SelectedIndexSmsMessage = -1;
 				}
+				SavedIndex = value;
 
 				SetProperty(ref _selectedIndexSmsNotification, value);
 			}
@@ -163,13 +164,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 			get => _selectedIndexSmsMessage;
 			set
 			{
-				SavedIndex = value;
 				if (value >= 0)
 				{
 					SelectedIndexAuthorizedNumber = -1;
 					SelectedIndexSmsForward = -1;
 					SelectedIndexSmsNotification = -1;
 				}
+				SavedIndex = value;
 
 				SetProperty(ref _selectedIndexSmsMessage, value);
 			}
