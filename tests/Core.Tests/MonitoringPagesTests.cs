@@ -48,6 +48,20 @@ namespace Core.Tests
             Assert.False(Item<CheckableListItemModel>(opened, "Input 1 off", "EventsGroup").Checked);
         }
 
+        // A group whose chosen events all lie in its subgroups is ticked on the page built for the configuration.
+        [Theory]
+        [InlineData(DeviceType.EPX400, typeof(TransmitterTcpIpMonitoringViewModel))]
+        public void MonitoringGroupIsTickedByTheChosenEventsOfItsSubgroups(DeviceType type, Type pageType)
+        {
+            NewConfiguration(type);
+            var page = _main.LeftMenuTabs.Select(m => m.Content).First(pageType.IsInstanceOfType);
+            var groups = ((GroupListItemModel)pageType.GetProperty("EventsGroup").GetValue(page)).Items.OfType<MonitoringGroupListItemModel>();
+
+            var group = groups.First(g => !g.Items.OfType<CheckableListItemModel>().Any() && g.GetAllCheckBoxes().Any(c => c.CheckedObservable));
+
+            Assert.True(group.CheckedObservable);
+        }
+
         // The RS232 test timer's pair in a transmitter's event catalogue, listed as the other timer pairs: the timeout
         // entry is the timer timeout event, then the update entry the timer update event.
         [Theory]

@@ -386,13 +386,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     IsReadOnly = IsReadOnly,
                     IsInactive = IsReadOnly,
                 };
+                AddSubGroupsAndEvents(newSubGroup, monitoringEventSubGroup);
                 // A checked child marks its parent checked without running the parent's actions,
                 // which would otherwise cascade onto siblings.
                 if (newSubGroup.CheckedObservable)
                 {
                     (newSubGroup.Parent as MonitoringGroupListItemModel)?.SetCheckedWithNoActions(newSubGroup.CheckedObservable);
                 }
-                AddSubGroupsAndEvents(newSubGroup, monitoringEventSubGroup);
                 if (newSubGroup.Items.Count > 0)
                 {
                     mainGroup.Items.Add(newSubGroup);
