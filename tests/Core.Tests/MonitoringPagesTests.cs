@@ -51,6 +51,7 @@ namespace Core.Tests
         // A group whose chosen events all lie in its subgroups is ticked on the page built for the configuration.
         [Theory]
         [InlineData(DeviceType.EPX400, typeof(TransmitterTcpIpMonitoringViewModel))]
+        [InlineData(DeviceType.CPX300W, typeof(TcpIpMonitoringViewModel))]
         public void MonitoringGroupIsTickedByTheChosenEventsOfItsSubgroups(DeviceType type, Type pageType)
         {
             NewConfiguration(type);

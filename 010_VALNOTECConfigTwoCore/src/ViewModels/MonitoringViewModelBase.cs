@@ -280,6 +280,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     Parent = mainGroup
                 };
 
+                AddSubGroupsAndEvents(newGroup, subMonitoringEventGroup);
+
                 if (newGroup.CheckedObservable)
                 {
                     // Marks the parent checked without firing its actions, so loading does not
@@ -287,8 +289,6 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     if (newGroup.Parent is MonitoringGroupListItemModel group)
                         group.SetCheckedWithNoActions(newGroup.CheckedObservable);
                 }
-
-                AddSubGroupsAndEvents(newGroup, subMonitoringEventGroup);
 
                 if (newGroup.Items.Count > 0)
                     mainGroup.Items.Add(newGroup);
