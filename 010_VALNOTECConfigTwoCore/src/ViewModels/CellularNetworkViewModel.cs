@@ -71,8 +71,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         /// <summary>
         /// Replaced in DualSimAdjustControls and UpdateContext by the cellular channel of the
-        /// observed device; if the device has none, by null in DualSimAdjustControls and by a new
-        /// channel in UpdateContext. The instance created in the constructor only serves until then.
+        /// observed device, or by a new channel if the device has none. The instance created in the
+        /// constructor only serves until then.
         /// </summary>
         private CellularNetworkChannel _channel;
 
@@ -663,7 +663,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             _channel = _context
                 .ObservableDevice
                 .MonitoringChannels
-                .SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) as CellularNetworkChannel;
+                .SingleOrDefault(e => e.Type == ChannelType.CellularNetwork) as CellularNetworkChannel ?? new CellularNetworkChannel();
         }
 
         /// <summary>
