@@ -179,8 +179,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
         public override void ViewAppearing()
         {
             // SingleOrDefault throws if the device has more than one SMS channel and yields null
-            // if it has none; the phone-number actions and UpdateContext then dereference
-            // _channel.
+            // if it has none; the phone-number actions then dereference _channel.
             _channel = (SmsModeChannel) _context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type.Equals(ChannelType.Sms));
             
             var isAnyMonitoringChannel = _context.ObservableDevice.MonitoringChannels.Any(ch => !ch.Type.Equals(ChannelType.Sms));
@@ -296,8 +295,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             }
 
             // The channel is read again here because the device's channel list may have changed
-            // since the screen last appeared.
-            _channel = (SmsModeChannel) _context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type.Equals(ChannelType.Sms));
+            // since the screen last appeared; a device with no SMS channel gets an empty one.
+            _channel = (SmsModeChannel) _context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type.Equals(ChannelType.Sms)) ?? new SmsModeChannel();
 
             var config = device.Config;
 
