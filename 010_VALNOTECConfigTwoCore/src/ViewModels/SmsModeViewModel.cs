@@ -178,9 +178,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         public override void ViewAppearing()
         {
-            // SingleOrDefault throws if the device has more than one SMS channel and yields null
-            // if it has none; the phone-number actions then dereference _channel.
-            _channel = (SmsModeChannel) _context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type.Equals(ChannelType.Sms));
+            // SingleOrDefault throws if the device has more than one SMS channel; a device with
+            // none gets an empty channel, which the phone-number actions then write to.
+            _channel = (SmsModeChannel) _context.ObservableDevice.MonitoringChannels.SingleOrDefault(e => e.Type.Equals(ChannelType.Sms)) ?? new SmsModeChannel();
             
             var isAnyMonitoringChannel = _context.ObservableDevice.MonitoringChannels.Any(ch => !ch.Type.Equals(ChannelType.Sms));
 
