@@ -72,7 +72,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             if (!validates || ValidatorAssistant.FieldValidates(_primaryServerPhoneNumber))
             {
                 _memoryMapService.SetParam<TransmitterPrimaryServerPhoneNumber>(config, smsPriority);
-                _channel.PrimaryServer.PhoneNumber = smsPriority;
+                if (_channel != null)
+                    _channel.PrimaryServer.PhoneNumber = smsPriority;
             }
 
             _logger.Info($"{this} updated context");
