@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Threading;
 using BrabeTia.MvvmApp.Models.ListModels;
 using BrabeTia.MvvmApp.Utils;
 using GaltaLio.DataContext;
@@ -118,6 +119,25 @@ namespace Core.Tests
             Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
 
             Assert.Equal("+48600100200", Assert.Single(Reopen<SmsSettingsTransmitterViewModel>().SmsNotifications).PhoneNumber);
+        }
+
+        // The custom messages share the device's budget of 2000 bytes: after twelve of 160 letters, 80 letters of two bytes
+        // each do not fit.
+        [Fact]
+        public void TransmitterSmsCustomMessagePastTheByteBudgetIsRefused()
+        {
+            NewConfiguration(DeviceType.LX2NB);
+            var page = Open<SmsSettingsTransmitterViewModel>();
+            foreach (var text in Enumerable.Repeat(new string('a', 160), 12).Append(new string('\u0105', 80)))
+            {
+                var add = AsyncVoidCall.Start(page.AddSmsMessageCustomCommand);
+                var dialog = _setup.Shown.OfType<AddSmsMessageCustomDialogTransmitterViewModel>().Last();
+                ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = text;
+                dialog.AddCommand();
+                Assert.True(SpinWait.SpinUntil(() => add.Ended, 60000));
+            }
+
+            Assert.Equal(12, page.SmsMessagesCustom.Count);
         }
     }
 }

@@ -695,8 +695,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             // The byte total is checked again once the dialog returns, because the new message may
             // fit the earlier free-space check but not the remaining budget. As above, the new
-            // message is measured in characters.
-            if (result.Message.Length + smsMessagesLength > _context.ObservableDevice.Counts.SmsMessagesTotal)
+            // message is measured in UTF-8 bytes.
+            if (System.Text.Encoding.UTF8.GetBytes(result.Message).Length + smsMessagesLength > _context.ObservableDevice.Counts.SmsMessagesTotal)
             {
                 _messenger.Publish(new BrabeTia.MvvmApp.Messages.SnackBarMessage(this,
                     SnackBarMessageFactory.AlertMessage(Resource.AllSmsMessagesCustomAreOccupied)));
