@@ -736,9 +736,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             var oldMessagesLength = SmsMessagesCustom
                 .Except(new [] { SmsMessagesCustom[editingItemIndex] })
                 .Sum(m => System.Text.Encoding.UTF8.GetBytes(m.Message).Length);
-            // Message.Length counts characters, while the other totals count UTF-8 bytes. For text
-            // outside ASCII the two differ.
-            if (result.Message.Length + oldMessagesLength >
+            // The edited message is counted in UTF-8 bytes, as the other totals are.
+            if (System.Text.Encoding.UTF8.GetBytes(result.Message).Length + oldMessagesLength >
                 _context.ObservableDevice.Counts.SmsMessagesTotal)
             {
                 _messenger.Publish(new BrabeTia.MvvmApp.Messages.SnackBarMessage(this,
