@@ -194,6 +194,26 @@ namespace Core.Tests
             Assert.IsType<SnapConnectionService>(Mvx.IoCProvider.Resolve<IConnectionService>());
         }
 
+        // The window shows the list that the dialog announces as changed: after an add it is the list the dialog holds.
+        [Fact]
+        public void ConnectionAddedIsInTheListTheWindowShows()
+        {
+            var setup = Start(Panel());
+            var dialog = ConnectionSettings(Environment.GetEnvironmentVariable("XDG_CONFIG_HOME"), out _);
+            var shown = dialog.ConnectionsGroup;
+            dialog.PropertyChanged += (s, e) => { if (e.PropertyName == nameof(dialog.ConnectionsGroup)) shown = dialog.ConnectionsGroup; };
+
+            dialog.AddConnectionCommand();
+            var add = Shown<AddConnectionDesktopViewModel>(setup);
+            add.SpProgSelectedCommand();
+            ((TextListItemModel)add.ConnectionDefinitionGroup[0]).Value = "Panel";
+            add.Ports.SelectedItem = add.Ports.ComboBoxItems[0];
+            add.AddConnectionCommand();
+            Assert.True(SpinWait.SpinUntil(() => dialog.ConnectionsGroup.Any(c => c.IsSelected), 60000));
+
+            Assert.Same(dialog.ConnectionsGroup, shown);
+        }
+
         [Fact]
         public async Task RestoreDefaultsLockedByTheCodeReturnsThePanelsMemoryToTheBlankConfiguration()
         {

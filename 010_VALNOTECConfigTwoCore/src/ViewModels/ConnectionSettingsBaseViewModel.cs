@@ -232,9 +232,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             AddedItem = true;
             _lastConnectionType = newConnection.Type;
             ConnectionsGroup.Add(newConnection);
-            await RaisePropertyChanged(() => ConnectionsGroup);
 
             ValidateGroup();
+            await RaisePropertyChanged(() => ConnectionsGroup);
             SetSelectedIndex(ConnectionsGroup.IndexOf(newConnection));
         }
 
