@@ -210,7 +210,13 @@ namespace Core.Tests
             add.Ports.SelectedItem = add.Ports.ComboBoxItems[0];
             add.AddConnectionCommand();
             Assert.True(SpinWait.SpinUntil(() => dialog.ConnectionsGroup.Any(c => c.IsSelected), 60000));
+            Assert.Same(dialog.ConnectionsGroup, shown);
 
+            // The same after the connection is edited.
+            var added = dialog.ConnectionsGroup.Single();
+            var edit = AsyncVoidCall.Start(() => dialog.EditConnectionCommand(added));
+            Shown<AddConnectionDesktopViewModel>(setup).AddConnectionCommand();
+            Assert.True(SpinWait.SpinUntil(() => edit.Ended, 60000));
             Assert.Same(dialog.ConnectionsGroup, shown);
         }
 

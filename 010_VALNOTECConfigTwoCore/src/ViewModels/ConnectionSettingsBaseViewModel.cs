@@ -210,8 +210,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             // IndexOf compares against the item that was passed to the edit dialog. If that item
             // is no longer in the list, the index is -1 and the assignment throws.
             ConnectionsGroup[connIndex] = newConnection;
-            await RaisePropertyChanged(() => ConnectionsGroup);
             ValidateGroup();
+            await RaisePropertyChanged(() => ConnectionsGroup);
             // Looked up again after ValidateGroup, because sorting by Type can move the edited
             // item to another index.
             SetSelectedIndex(ConnectionsGroup.IndexOf(newConnection));
