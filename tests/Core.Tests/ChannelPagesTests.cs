@@ -90,6 +90,28 @@ namespace Core.Tests
             Assert.Equal("+48600100200", Shown(Item<ListItemModel>(Server(opened), Resource.PhoneNumber, "ServerGroup")));
         }
 
+        // The summary shows the Wi-Fi backup server as the page leaves it, also when the primary server's address is cleared.
+        [Fact]
+        public void SummaryShowsTheWifiBackupServerTurnedOffWithThePrimaryAddressCleared()
+        {
+            NewConfiguration(DeviceType.CPX300W);
+            SelectChannels(Resource.Wifi);
+            var page = Open<WifiViewModel>();
+            Item<CheckableListItemModel>(page, Resource.BackupServer, "ServersGroup").Checked = true;
+            var fields = All(new[] { page.ServersGroup }).OfType<TextListItemModel>().ToList();
+            foreach (var field in fields)
+                field.Value = field.Text == Resource.Port ? "4711" : "127.0.0.2";
+            var summary = Open<SummaryViewModel>();
+            Assert.True(summary.WiFiBackupActive);
+
+            Open<WifiViewModel>();
+            fields.First().Value = "";
+            Item<CheckableListItemModel>(page, Resource.BackupServer, "ServersGroup").Checked = false;
+            Open<SummaryViewModel>();
+
+            Assert.False(summary.WiFiBackupActive);
+        }
+
         // The page that holds the SMS server's number: a profiles page holds it in its default profile.
         private static BaseViewModel Server(BaseViewModel page)
         {

@@ -291,9 +291,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     if (string.IsNullOrEmpty(wifiChannel.PrimaryServer.Address) ||
                         string.IsNullOrEmpty(wifiChannel.PrimaryServer.Port))
                     {
-                        WiFiPrimaryActive = false;
-                        // An incomplete primary server ends the method early, so the backup values
-                        // keep whatever they held from the last refresh.
+                        WiFiPrimaryActive = WiFiBackupActive = false;
+                        // An incomplete primary server ends the method early and shows the channel
+                        // as off; the server strings are not cleared, as below.
                         return;
                     }
                     else
