@@ -341,8 +341,8 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     if (string.IsNullOrEmpty(ethernetChannel.PrimaryServer.Address) ||
                         string.IsNullOrEmpty(ethernetChannel.PrimaryServer.Port))
                     {
-                        EthernetPrimaryActive = false;
-                        // Same early return as Wi-Fi: the backup values stay stale when the
+                        EthernetPrimaryActive = EthernetBackupActive = false;
+                        // Same early return as Wi-Fi: the channel is shown as off when the
                         // primary server is incomplete.
                         return;
                     }
