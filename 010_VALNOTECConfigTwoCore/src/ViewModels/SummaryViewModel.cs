@@ -388,8 +388,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                     if (string.IsNullOrEmpty(cellularNetworkChannel.PrimaryServer.Address) ||
                         string.IsNullOrEmpty(cellularNetworkChannel.PrimaryServer.Port))
                     {
-                        CellularPrimaryActive = false;
-                        // Returns before the backup server is read, as for the other channels.
+                        CellularPrimaryActive = CellularBackupActive = false;
+                        // Returns before the backup server is read and shows the channel as off,
+                        // as for the other channels.
                         return;
                     }
                     else
