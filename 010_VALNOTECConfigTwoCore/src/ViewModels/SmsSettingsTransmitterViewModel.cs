@@ -128,20 +128,21 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         /// <summary>
         /// The four list selections are mutually exclusive: selecting in one list (value &gt;= 0)
-        /// clears the other three. SavedIndex keeps the most recent value set, including -1.
+        /// clears the other three. SavedIndex keeps the most recent value set, including -1; it is
+        /// set after the other lists are cleared, so that clearing does not overwrite it.
         /// </summary>
         public int SelectedIndexSmsForward
         {
             get => _selectedIndexSmsForward;
             set
             {
-                SavedIndex = value;
                 if (value >= 0)
                 {
                     SelectedIndexAuthorizedNumber = -1;
                     SelectedIndexSmsMessage = -1;
                     SelectedIndexSmsNotification = -1;
                 }
+                SavedIndex = value;
                 SetProperty(ref _selectedIndexSmsForward, value);
             }
         }
@@ -151,13 +152,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             get => _selectedIndexAuthorizedNumber;
             set
             {
-                SavedIndex = value;
                 if (value >= 0)
                 {
                     SelectedIndexSmsForward = -1;
                     SelectedIndexSmsMessage = -1;
                     SelectedIndexSmsNotification = -1;
                 }
+                SavedIndex = value;
                 SetProperty(ref _selectedIndexAuthorizedNumber, value);
             }
         }
@@ -622,13 +623,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             get => _selectedIndexSmsMessage;
             set
             {
-                SavedIndex = value;
                 if (value >= 0)
                 {
                     SelectedIndexAuthorizedNumber = -1;
                     SelectedIndexSmsForward = -1;
                     SelectedIndexSmsNotification = -1;
                 }
+                SavedIndex = value;
                 SetProperty(ref _selectedIndexSmsMessage, value);
             }
         }
@@ -870,13 +871,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             get => _selectedIndexSmsNotification;
             set
             {
-                SavedIndex = value;
                 if (value >= 0)
                 {
                     SelectedIndexAuthorizedNumber = -1;
                     SelectedIndexSmsForward = -1;
                     SelectedIndexSmsMessage = -1;
                 }
+                SavedIndex = value;
                 SetProperty(ref _selectedIndexSmsNotification, value);
             }
         }
