@@ -257,8 +257,8 @@ namespace GaltaLio.Services
             // HW (IntStringHex) (ver) - hardwareVersion
             var hardwareVersion = GetDeviceInfo(DeviceInfo.ScmdIdBoardVer).HexToUInt();
 
-            // BootLoader Version
-            var bootLoaderVersion = GetDeviceInfo(DeviceInfo.ScmdIdBootVersion).HexToUInt();
+            // Firmware version
+            var firmwareVersion = GetDeviceInfo(DeviceInfo.FirmwareVersion).HexToUInt();
 
             // (IntAscii) (fix) (ver) - serial
             var serialNiumberString = GetDeviceInfo(DeviceInfo.ScmdIdSerial);
@@ -273,7 +273,7 @@ namespace GaltaLio.Services
                 Type = device.Type,
                 SerialNumber = serialNiumberString.HexToUInt().ToString(),
                 HardwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(hardwareVersion)),
-                FirmwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(GetDeviceInfo(DeviceInfo.FirmwareVersion).HexToUInt())),
+                FirmwareVersion = _firmwareService.ParseVersionNumber(_firmwareService.GetFirmware(firmwareVersion)),
                 FifoVersion = fifoVersion
             };
         }
