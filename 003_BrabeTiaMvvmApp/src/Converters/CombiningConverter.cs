@@ -29,9 +29,8 @@ namespace BrabeTia.MvvmApp.Converters
         {
             // Walks the converters in reverse order, 3 then 2 then 1, each skipped when null.
             var value1 = Converter3 != null ? Converter3.ConvertBack(value, targetType, parameter, culture) : value;
-            // When Converter3 is absent, the original value is handed straight to Converter2.
             value1 = Converter2 != null ?
-                                 Converter2.ConvertBack(Converter3 != null ? value1 : value, targetType, parameter, culture) : value1;
+                                 Converter2.ConvertBack(value1, targetType, parameter, culture) : value1;
             value1 = Converter1 != null ?
                                  Converter1.ConvertBack(value1, targetType, parameter, culture) : value1;
             return value1;
