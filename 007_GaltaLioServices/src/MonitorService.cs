@@ -117,12 +117,15 @@ namespace GaltaLio.Services
                         {
                             if (logEvent.ShowOnLog || logEvent.SaveToFile)
                             {
-                                if (_loggedEvents.Count >= Constants.LogEventsLimit)
+                                lock (_loggedEvents)
                                 {
-                                    _loggedEvents.RemoveAt(0);
-                                }
+                                    if (_loggedEvents.Count >= Constants.LogEventsLimit)
+                                    {
+                                        _loggedEvents.RemoveAt(0);
+                                    }
 
-                                _loggedEvents.Add(logEvent);
+                                    _loggedEvents.Add(logEvent);
+                                }
                                 if (logEvent.ShowOnLog)
                                 {
                                     onLogAction?.Invoke(logEvent);
@@ -165,7 +168,7 @@ namespace GaltaLio.Services
             _monitorState.UpdateDeviceInfo(device);
         }
 
-        private IEnumerable<LogEvent> _loggedEventsOnLog => _loggedEvents.Where(e => e.ShowOnLog);
+        private IEnumerable<LogEvent> _loggedEventsOnLog { get { lock (_loggedEvents) { return _loggedEvents.Where(e => e.ShowOnLog).ToList(); } } }
 
         public int GetLogEventsCount()
         {
@@ -174,7 +177,7 @@ namespace GaltaLio.Services
 
         public IEnumerable<LogEvent> GetAllMonitorEvents()
         {
-            return _loggedEvents;
+            lock (_loggedEvents) { return _loggedEvents.ToList(); }
         }
 
         public IEnumerable<LogEvent> GetLogEvents(int index, int count)
@@ -194,7 +197,7 @@ namespace GaltaLio.Services
 
         public void ClearLogEvents()
         {
-            _loggedEvents.Clear();
+            lock (_loggedEvents) { _loggedEvents.Clear(); }
         }
 
         public ICollection<MonitorFilteringEventType> GetMonitorFilteringEventTypes(Action filteringChanged)
@@ -276,12 +279,15 @@ namespace GaltaLio.Services
                             {
                                 if (logEvent.ShowOnLog || logEvent.SaveToFile)
                                 {
-                                    if (_loggedEvents.Count >= Constants.LogEventsLimit)
+                                    lock (_loggedEvents)
                                     {
-                                        _loggedEvents.RemoveAt(0);
-                                    }
+                                        if (_loggedEvents.Count >= Constants.LogEventsLimit)
+                                        {
+                                            _loggedEvents.RemoveAt(0);
+                                        }
 
-                                    _loggedEvents.Add(logEvent);
+                                        _loggedEvents.Add(logEvent);
+                                    }
                                     if (logEvent.ShowOnLog)
                                     {
                                         onLogAction?.Invoke(logEvent);

@@ -352,6 +352,36 @@ namespace Core.Tests
         }
 
         [Fact]
+        public async Task LogIsListedWhileTheListeningLoopAddsAnEvent()
+        {
+            var panel = Panel();
+            Start(panel);
+            var monitor = Mvx.IoCProvider.Resolve<IMonitorService>();
+            async Task Receive(bool initDevice)
+            {
+                panel.Describe();
+                panel.Report(0, new byte[] { 0, 30, 1, 0 });
+                monitor.FeedRawData(panel.InformationPort.Read());
+                await monitor.ForceConsumeEvents(null, null, initDevice);
+            }
+            panel.InformationPort.OpenPort();
+            await Receive(true);
+            await Receive(false);
+            var before = monitor.GetLogEventsCount();
+
+            var listed = new List<LogEvent>();
+            foreach (var e in monitor.GetLogEvents(e => true))
+            {
+                listed.Add(e);
+                if (listed.Count == 1)
+                    await Receive(false);
+            }
+
+            Assert.Equal(before, listed.Count);
+            Assert.True(monitor.GetLogEventsCount() > before);
+        }
+
+        [Fact]
         public async Task WrongMonitorCodeYieldsNoDecodedEvents()
         {
             var panel = Panel();
