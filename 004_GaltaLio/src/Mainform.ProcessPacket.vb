@@ -37,13 +37,20 @@ Partial Public Class Mainform
             Catch
             Finally
                 ' The re-arm sits in Finally so one bad datagram does not stop listening. If the
-                ' socket is closed, BeginReceive throws, this catch swallows it, and the callback
-                ' chain ends.
+                ' socket is closed, BeginReceive throws, the last catch swallows it, and the callback
+                ' chain ends. A reset that an earlier send to a port with no listener left on the
+                ' socket fails only this call (Windows reports it to the next receive), so the
+                ' receive is armed again; any other socket error is logged.
+rearm3:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote3
                     st.u = ListenSocket(3)
                     ListenSocket(3).BeginReceive(AddressOf ProcessPacket3, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm3
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(3): " & ex.ToString)
                 Catch
 
                 End Try
@@ -122,11 +129,16 @@ Partial Public Class Mainform
                 TempPacket4 = ListenSocket(4).EndReceive(ar, Remote4) 'read the data from the UdpClient object
             Catch
             Finally
+rearm4:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote4
                     st.u = ListenSocket(4)
                     ListenSocket(4).BeginReceive(AddressOf ProcessPacket4, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm4
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(4): " & ex.ToString)
                 Catch
 
                 End Try
@@ -190,11 +202,16 @@ Partial Public Class Mainform
                 TempPacket5 = ListenSocket(5).EndReceive(ar, Remote5) 'read the data from the UdpClient object
             Catch
             Finally
+rearm5:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote5
                     st.u = ListenSocket(5)
                     ListenSocket(5).BeginReceive(AddressOf ProcessPacket5, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm5
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(5): " & ex.ToString)
                 Catch
 
                 End Try
@@ -259,11 +276,16 @@ Partial Public Class Mainform
                 TempPacket6 = ListenSocket(6).EndReceive(ar, Remote6) 'read the data from the UdpClient object
             Catch
             Finally
+rearm6:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote6
                     st.u = ListenSocket(6)
                     ListenSocket(6).BeginReceive(AddressOf ProcessPacket6, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm6
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(6): " & ex.ToString)
                 Catch
 
                 End Try
@@ -328,11 +350,16 @@ Partial Public Class Mainform
                 TempPacket7 = ListenSocket(7).EndReceive(ar, Remote7) 'read the data from the UdpClient object
             Catch
             Finally
+rearm7:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote7
                     st.u = ListenSocket(7)
                     ListenSocket(7).BeginReceive(AddressOf ProcessPacket7, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm7
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(7): " & ex.ToString)
                 Catch
 
                 End Try
@@ -397,11 +424,16 @@ Partial Public Class Mainform
                 TempPacket8 = ListenSocket(8).EndReceive(ar, Remote8) 'read the data from the UdpClient object
             Catch
             Finally
+rearm8:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote8
                     st.u = ListenSocket(8)
                     ListenSocket(8).BeginReceive(AddressOf ProcessPacket8, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm8
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(8): " & ex.ToString)
                 Catch
 
                 End Try
@@ -466,11 +498,16 @@ Partial Public Class Mainform
                 TempPacket9 = ListenSocket(9).EndReceive(ar, Remote9) 'read the data from the UdpClient object
             Catch
             Finally
+rearm9:
                 Try
                     Dim st As New UdpState()
                     st.e = Remote9
                     st.u = ListenSocket(9)
                     ListenSocket(9).BeginReceive(AddressOf ProcessPacket9, st)
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm9
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(9): " & ex.ToString)
                 Catch
 
                 End Try
