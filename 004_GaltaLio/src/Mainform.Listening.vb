@@ -222,7 +222,10 @@ Partial Public Class Mainform
         UDPread = New Byte() {}
         ' EndReceive and the re-arm both run under this slot's lock. The re-arm sits in Finally so
         ' that a failed EndReceive still queues the next receive. In that case UDPread stays an
-        ' empty array, and the packet is still passed on with only the trailer filled.
+        ' empty array, and the packet is still passed on with only the trailer filled. A reset
+        ' that an earlier send to a port with no listener left on the socket fails only the
+        ' re-arm (Windows reports it to the next receive), so the receive is armed again; any
+        ' other socket error is logged.
         SyncLock UDPReadLock(0)
             Try
                 ' EndReceive overwrites e with the sender's endpoint, replacing the local endpoint
@@ -230,8 +233,13 @@ Partial Public Class Mainform
                 UDPread = ListenSocket(0).EndReceive(ar, e)
             Catch
             Finally
+rearm0:
                 Try
                     ListenSocket(0).BeginReceive(AddressOf ProcessPacket0, New UdpState(e, ListenSocket(0)))
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm0
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(0): " & ex.ToString)
                 Catch
                 End Try
             End Try
@@ -307,8 +315,13 @@ Partial Public Class Mainform
                 UDPread = ListenSocket(1).EndReceive(ar, e)
             Catch
             Finally
+rearm1:
                 Try
                     ListenSocket(1).BeginReceive(AddressOf ProcessPacket1, New UdpState(e, ListenSocket(1)))
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm1
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(1): " & ex.ToString)
                 Catch
                 End Try
             End Try
@@ -367,8 +380,13 @@ Partial Public Class Mainform
                 UDPread = ListenSocket(2).EndReceive(ar, e)
             Catch
             Finally
+rearm2:
                 Try
                     ListenSocket(2).BeginReceive(AddressOf ProcessPacket2, New UdpState(e, ListenSocket(2)))
+                Catch ex As SocketException When ex.SocketErrorCode = SocketError.ConnectionReset
+                    GoTo rearm2
+                Catch ex As SocketException
+                    DebugPrint("SocketException in BeginReceive(2): " & ex.ToString)
                 Catch
                 End Try
             End Try
