@@ -10,6 +10,7 @@ using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Device.CpxDevice;
 using GaltaLio.Domain.MemoryMap.Parameters.CPX;
 using GaltaLio.Domain.Outputs;
+using GaltaLio.Domain.Snap.Packets;
 using GaltaLio.Domain.Users;
 using GaltaLio.Services;
 using MvvmCross;
@@ -121,6 +122,20 @@ namespace Core.Tests
             output.IsEmergencyButtonSilentAlarm = true;
 
             Assert.True(GaltaLio.Factories.OutputFactory.GetCpxWiredOutput(output).IsEmergencyButtonSilentAlarm);
+        }
+
+        // A wired output left with its silent alarm box unchecked carries no silent alarm in its emergency buttons section.
+        [Fact]
+        public void WiredOutputWithoutTheSilentAlarmHasNoSilentAlarmInItsSection()
+        {
+            var device = NewConfiguration(DeviceType.CPX300W);
+            var output = Open<ZonesAndDevicesViewModel>().ZonesAndDevicesViewModelsSortedAndFiltered.OfType<WiredOutputViewModel>().First();
+            Assert.False(output.Output.IsEmergencyButtonSilentAlarm);
+            Open<SummaryViewModel>();
+
+            var sections = device.WiredOutputs.OfType<ICpxOutput>().Single(o => o.Id == output.Output.Id).SnapLSections;
+            var buttons = (OutputEmergency.EventButton)SectionValue.GetValueIfAny<int>(sections, SectionType.OutputData_EmergencyButtons);
+            Assert.False(buttons.HasFlag(OutputEmergency.EventButton.Silent));
         }
 
         [Fact]

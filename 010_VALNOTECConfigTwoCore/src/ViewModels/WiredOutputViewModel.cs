@@ -593,9 +593,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
             if (Support.EmergencyButtons)
             {
-                // The packet value starts with SilentAlarm already set, and the checked buttons
-                // are added to it.
-                var emergencyButtonMemoryMapService = new OutputEmergency { Value = OutputEmergency.EventButton.Silent };
+                // Without the SilentAlarm box the packet value starts with SilentAlarm set, as for
+                // wireless outputs; with the box it starts empty. The checked buttons are added to it.
+                var emergencyButtonMemoryMapService = new OutputEmergency { Value = Support.NewWirelessKeypad ? 0 : OutputEmergency.EventButton.Silent };
 
                 // Each button table is a panel-wide param with one bit per output. Only this
                 // output's bit is changed, and the table is marked enabled.
