@@ -269,20 +269,23 @@ Partial Public Class Mainform
 
     Private Sub bt_click(ByVal sender As Object, ByVal e As EventArgs)
 
-        ' This fills the main PropertyGrid1, not RInfoGrid. It uses the node selected now, which
-        ' may differ from the one the window was opened for, or be none.
+        ' This fills RInfoGrid again, as opening the window does, and leaves the main grid as it
+        ' is. It uses the node selected now, which may differ from the one the window was opened
+        ' for, or be none.
         If TreeView1.SelectedNode Is Nothing Then
         ElseIf TreeView1.SelectedNode.Nodes.Count > 0 Then
             If TypeOf (TreeView1.SelectedNode.Nodes(0).Tag) Is Protocol.DALDARELReply Then ' = nur bei  geräten mit >= 4 Universen
-                PropertyGrid1.SelectedObject = DirectCast(TreeView1.SelectedNode.Nodes(0).Tag, Protocol.DALDARELReply)
+                RInfo.Text = TreeView1.SelectedNode.Text
+                FilteredProps(TreeView1.SelectedNode.Nodes(0), New String() {"Routing"}, RInfoGrid)
             End If
         Else
             If TypeOf (TreeView1.SelectedNode.Tag) Is Protocol.DALDARELReply Then ' = nur bei geräten mit <4 Universen
-                PropertyGrid1.SelectedObject = DirectCast(TreeView1.SelectedNode.Tag, Protocol.DALDARELReply)
+                RInfo.Text = TreeView1.SelectedNode.Parent.Text
+                FilteredProps(TreeView1.SelectedNode, New String() {"Routing"}, RInfoGrid)
             End If
         End If
 
-        PropertyGrid1.Refresh()
+        RInfoGrid.Refresh()
     End Sub
 
     Private Sub DiagnoseToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DiagnoseToolStripMenuItem.Click

@@ -43,17 +43,21 @@ Public Class InfoTests
     <Fact>
     Public Sub RoutingInformationShowsTheRoutingProperties()
         Dim f As GaltaLio.Mainform = fx.Form
-        Dim root As TreeNode = MasterGate()
+        MasterGate()
         fx.Ui(Sub() f.RoutinginformationToolStripMenuItem.PerformClick())
         Dim rows As String() = fx.Ui(Function() f.RInfoGrid.SelectedGridItem.Parent.GridItems.Cast(Of GridItem)().Select(Function(g) g.Label).ToArray())
         Assert.Equal(Key(3) & "    MasterGate", fx.Ui(Function() f.RInfo.Text))
         Assert.Equal(8, rows.Length)
         Assert.StartsWith("Buffer", rows(0))
-        ' Its Update button hands the reply to the main grid, from where Update sends it.
-        Assert.Same(root.Nodes(0).Tag, fx.Ui(Function()
-                                                  f.RInfo.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
-                                                  Return f.PropertyGrid1.SelectedObject
-                                              End Function))
+        ' Its Update button shows the routing again and leaves the main grid on the device.
+        Dim grids As Object() = fx.Ui(Function()
+                                          Dim main As Object = f.PropertyGrid1.SelectedObject
+                                          f.RInfoGrid.SelectedObject = Nothing
+                                          f.RInfo.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+                                          Return {main, f.PropertyGrid1.SelectedObject, f.RInfoGrid.SelectedObject}
+                                      End Function)
+        Assert.Same(grids(0), grids(1))
+        Assert.NotNull(grids(2))
         fx.Ui(Sub() f.RInfo.Close())
     End Sub
 
