@@ -255,9 +255,11 @@ Partial Public Class Mainform
         Dim btn As Button = sender
         Dim fw, fh As Single
         ' Font size is the smaller of width/6 and height/3. For a 300 x 40 button this gives 50
-        ' and 13.3, so 13.3 pt. A zero height gives size 0, which the Font constructor rejects.
+        ' and 13.3, so 13.3 pt. A zero width or height (window minimized or shrunk) would give size
+        ' 0, which the Font constructor rejects: the font then stays until the button has a size.
         fw = btn.Width / 6
         fh = btn.Height / 3
+        If fw <= 0 Or fh <= 0 Then Exit Sub
         If fw < fh Then
             sender.Font = New Font(btn.Font.Name, fw, btn.Font.Style)
 

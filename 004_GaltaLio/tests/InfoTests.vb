@@ -427,4 +427,29 @@ Public Class InfoTests
         Return title
     End Function
 
+    <Fact>
+    Public Sub RoutingWindowShrunkUntilItsButtonHasNoHeightKeepsItsButtonFont()
+        Dim f As GaltaLio.Mainform = fx.Form
+        MasterGate()
+        fx.Ui(Sub() f.RoutinginformationToolStripMenuItem.PerformClick())
+        Dim button As Button = fx.Ui(Function() f.RInfo.Controls(0).Controls.OfType(Of Button)().Single())
+        Dim font As Drawing.Font = fx.Ui(Function() button.Font)
+        ' Under Mono an exception in a window's handler ends the program: this one notes it.
+        Dim failed As Exception = Nothing
+        Dim note As Threading.ThreadExceptionEventHandler = Sub(s, e) failed = e.Exception
+        fx.Ui(Sub() AddHandler Application.ThreadException, note)
+        Try
+            ' The button's 10 % row of a 40 px window is less than its margins.
+            fx.Ui(Sub() f.RInfo.ClientSize = New Drawing.Size(f.RInfo.ClientSize.Width, 40))
+            Assert.Equal(0, fx.Ui(Function() button.Height))
+            Assert.Null(failed)
+            Assert.Same(font, fx.Ui(Function() button.Font))
+        Finally
+            fx.Ui(Sub()
+                      RemoveHandler Application.ThreadException, note
+                      f.RInfo.Close()
+                  End Sub)
+        End Try
+    End Sub
+
 End Class
