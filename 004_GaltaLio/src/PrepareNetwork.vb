@@ -38,9 +38,9 @@ Public Class PrepareNetwork
     Private Keyescape As Keys = Keys.Escape
     Private _RootKey As RegistryKey = Registry.CurrentUser
 
-    Public ReadOnly Property AdapterNo() As Integer
+    Public ReadOnly Property AdapterNo() As String
         Get
-            Return CInt(dgv.Rows.Item(dgv.CurrentCellAddress.Y.ToString()).Cells(2).Value)
+            Return dgv.Rows.Item(dgv.CurrentCellAddress.Y.ToString()).Cells(0).Value.ToString()
         End Get
     End Property
     Public Property AdapterName() As String
