@@ -7,6 +7,7 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Inputs;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
+using GaltaLio.Domain.Sms;
 using GaltaLio.Resources;
 using MvvmCross;
 using VALNOTEC.Config.Two.Core.Utils;
@@ -119,6 +120,26 @@ namespace Core.Tests
             Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
 
             Assert.Equal("+48600100200", Assert.Single(Reopen<SmsSettingsTransmitterViewModel>().SmsNotifications).PhoneNumber);
+        }
+
+        // An authorized number added, then SMS commands accepted from anyone: the reopened file accepts them from anyone.
+        [Fact]
+        public void TransmitterSmsCommandsFromAnyoneStayFromAnyoneWithANumberListed()
+        {
+            NewConfiguration(DeviceType.LX20B);
+            var page = Open<SmsSettingsTransmitterViewModel>();
+            var kind = Item<ComboBoxListItemModel>(page, Resource.AcceptSMSCommands);
+            kind.SelectedItem = RestrictionKind.FromSelectedNumbers;
+            page.AddAuthorizedPhoneNumberCommand();
+            var dialog = _setup.Shown.OfType<AddAuthorizedNumberDialogViewModel>().Single();
+            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup[0]).Value = "+48600100200";
+            dialog.AddCommand();
+            WindowHelper.WaitUntil(() => page.AuthorizedPhoneNumbers.Count == 1, 10);
+            kind.SelectedItem = RestrictionKind.FromAnyone;
+
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+
+            Assert.Equal(RestrictionKind.FromAnyone, Item<ComboBoxListItemModel>(Reopen<SmsSettingsTransmitterViewModel>(), Resource.AcceptSMSCommands).SelectedItem);
         }
 
         // The custom messages share the device's budget of 2000 bytes: after twelve of 160 letters, 80 letters of two bytes

@@ -1770,13 +1770,13 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             authorizedNumbers.Messages.Clear();
 
             // Deny is stored as the single DoNotAcceptValue marker and any listed numbers are
-            // dropped. With AcceptFromAll the list is written as it stands; it is empty only if
-            // the user removed all numbers.
+            // dropped. Only the selected-numbers mode writes the list; accept from all leaves it
+            // empty, which is how it is read back.
             if ((RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.DoNotAccept)
             {
                 authorizedNumbers.Messages.Add(TransmitterSmsAuthorizedNumbers.DoNotAcceptValue);
             }
-            else
+            else if ((RestrictionKind)_restrictionKind.SelectedItem == RestrictionKind.FromSelectedNumbers)
             {
                 foreach (var number in AuthorizedPhoneNumbers)
                 {
