@@ -8,6 +8,8 @@ using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Inputs;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
 using GaltaLio.Domain.Sms;
+using GaltaLio.Models;
+using GaltaLio.Models.MonitoringEvent;
 using GaltaLio.Resources;
 using MvvmCross;
 using VALNOTEC.Config.Two.Core.Utils;
@@ -140,6 +142,38 @@ namespace Core.Tests
             Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
 
             Assert.Equal(RestrictionKind.FromAnyone, Item<ComboBoxListItemModel>(Reopen<SmsSettingsTransmitterViewModel>(), Resource.AcceptSMSCommands).SelectedItem);
+        }
+
+        // An output line's status message on the SMS page follows the line when its number is changed on the lines page.
+        [Fact]
+        public void TransmitterSmsStatusMessageFollowsARenumberedOutputLine()
+        {
+            NewConfiguration(DeviceType.LX3NB);
+            var lines = Open<InputsOutputsDynamicViewModel>();
+            lines.AddInputOutputCommand();
+            _setup.Shown.OfType<AddLineBidirectionalDialogViewModel>().Single().AddCommand();
+            WindowHelper.WaitUntil(() => lines.InputsOutputsViewModels.Count == 1, 10);
+            var line = (WiredInputOutputTransmitterViewModel)lines.InputsOutputsViewModels.Single();
+            Appear(line);
+            Item<ComboBoxListItemModel>(line, Resource.Role).SelectedItem = Resource.Output;
+            var page = Open<SmsSettingsTransmitterViewModel>();
+            var add = AsyncVoidCall.Start(page.AddSmsMessageCustomCommand);
+            var dialog = _setup.Shown.OfType<AddSmsMessageCustomDialogTransmitterViewModel>().Last();
+            ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = "on";
+            dialog.AddCommand();
+            Assert.True(SpinWait.SpinUntil(() => add.Ended, 60000));
+            ComboBoxListItemModel Status(int number) => All(page.StatusMessagesGroup.Items).OfType<ComboBoxListItemModel>()
+                .First(c => c.ExtraData is TransmitterMonitoringEventModel e && e.MonitoringGroupType == MonitoringGroupType.Output && e.DeviceEvent.EventNumber == number);
+            var message = page.SmsMessagesCustom.Single();
+            Status(line.Id + 1).SelectedItem = message;
+
+            Open<InputsOutputsDynamicViewModel>();
+            Appear(line);
+            var order = Item<ComboBoxListItemModel>(line, Resource.OrderNumber);
+            order.SelectedItem = order.ComboBoxItems.First(n => (int)n != line.Id + 1);
+            Open<SmsSettingsTransmitterViewModel>();
+
+            Assert.Equal(message, Status(line.Id + 1).SelectedItem);
         }
 
         // The custom messages share the device's budget of 2000 bytes: after twelve of 160 letters, 80 letters of two bytes

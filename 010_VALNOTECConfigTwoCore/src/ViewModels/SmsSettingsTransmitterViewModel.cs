@@ -1490,11 +1490,10 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
             {
                 if (message.OldId != message.NewId)
                 {
-                    // With no role change, the line's current role is used to pick the opposite
-                    // group, as the code stands.
+                    // With no role change, the line's current role picks its own group, as above.
                     var usedGroup = message.ViewModel.LineRoleIsOutput
-                        ? MonitoringGroupType.Zone
-                        : MonitoringGroupType.Output;
+                        ? MonitoringGroupType.Output
+                        : MonitoringGroupType.Zone;
 
                     comboBoxes = comboBoxes.Where(c =>
                         ((TransmitterMonitoringEventModel) c.ExtraData).MonitoringGroupType == usedGroup).ToList();
