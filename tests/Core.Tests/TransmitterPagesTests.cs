@@ -7,11 +7,14 @@ using GaltaLio.DataContext;
 using GaltaLio.Domain.Device;
 using GaltaLio.Domain.Inputs;
 using GaltaLio.Domain.MemoryMap.Params.ParamTypes;
+using GaltaLio.Domain.Monitoring.MonitoringEvent;
+using GaltaLio.Domain.MonitoringEvent;
 using GaltaLio.Domain.Sms;
 using GaltaLio.Models;
 using GaltaLio.Models.MonitoringEvent;
 using GaltaLio.Resources;
 using MvvmCross;
+using VALNOTEC.Config.Two.Core.Models;
 using VALNOTEC.Config.Two.Core.Utils;
 using VALNOTEC.Config.Two.Core.ViewModels;
 using Xunit;
@@ -149,31 +152,74 @@ namespace Core.Tests
         public void TransmitterSmsStatusMessageFollowsARenumberedOutputLine()
         {
             NewConfiguration(DeviceType.LX3NB);
+            var line = OutputLine(Open<InputsOutputsDynamicViewModel>());
+            var page = Open<SmsSettingsTransmitterViewModel>();
+            var message = CustomMessage(page);
+            ComboBoxListItemModel Status(int number) => All(page.StatusMessagesGroup.Items).OfType<ComboBoxListItemModel>()
+                .First(c => c.ExtraData is TransmitterMonitoringEventModel e && e.MonitoringGroupType == MonitoringGroupType.Output && e.DeviceEvent.EventNumber == number);
+            Status(line.Id + 1).SelectedItem = message;
+
+            Renumber(line);
+            Open<SmsSettingsTransmitterViewModel>();
+
+            Assert.Equal(message, Status(line.Id + 1).SelectedItem);
+        }
+
+        // A notification on two output lines: when one line's number is changed on the lines page, only its event moves.
+        [Fact]
+        public void TransmitterSmsNotificationKeepsTheOtherLineWhenALineIsRenumbered()
+        {
+            NewConfiguration(DeviceType.LX3NB);
             var lines = Open<InputsOutputsDynamicViewModel>();
+            var line = OutputLine(lines);
+            var other = OutputLine(lines);
+            var page = Open<SmsSettingsTransmitterViewModel>();
+            var message = CustomMessage(page);
+            page.AddSmsNotificationCommand();
+            var dialog = _setup.Shown.OfType<AddTransmitterSmsNotificationDialogViewModel>().Single();
+            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup[0]).Value = "+48600100200";
+            foreach (var box in All(dialog.EventsGroup).OfType<ComboBoxListItemModel>().Where(b => b.ExtraData is MonitoringEventBase e
+                && e.EventType == MonitoringEventType.OutputOn && (e.EventNumber == line.Id + 1 || e.EventNumber == other.Id + 1)))
+                box.SelectedItem = message;
+            dialog.AddCommand();
+            WindowHelper.WaitUntil(() => page.SmsNotifications.Count == 1, 10);
+
+            Renumber(line);
+
+            Assert.Equal(new[] { line.Id + 1, other.Id + 1 }.OrderBy(n => n), page.SmsNotifications.Single().SelectedEvents.Select(e => (int)e.Event.EventNumber).OrderBy(n => n));
+        }
+
+        // A line added on the LX3NB's lines page and turned into an output there.
+        private WiredInputOutputTransmitterViewModel OutputLine(InputsOutputsDynamicViewModel lines)
+        {
+            var before = lines.InputsOutputsViewModels.ToList();
             lines.AddInputOutputCommand();
-            _setup.Shown.OfType<AddLineBidirectionalDialogViewModel>().Single().AddCommand();
-            WindowHelper.WaitUntil(() => lines.InputsOutputsViewModels.Count == 1, 10);
-            var line = (WiredInputOutputTransmitterViewModel)lines.InputsOutputsViewModels.Single();
+            _setup.Shown.OfType<AddLineBidirectionalDialogViewModel>().Last().AddCommand();
+            WindowHelper.WaitUntil(() => lines.InputsOutputsViewModels.Count > before.Count, 10);
+            var line = (WiredInputOutputTransmitterViewModel)lines.InputsOutputsViewModels.Except(before).Single();
             Appear(line);
             Item<ComboBoxListItemModel>(line, Resource.Role).SelectedItem = Resource.Output;
-            var page = Open<SmsSettingsTransmitterViewModel>();
+            return line;
+        }
+
+        // The line's page: the first other number offered is chosen.
+        private void Renumber(WiredInputOutputTransmitterViewModel line)
+        {
+            Open<InputsOutputsDynamicViewModel>();
+            Appear(line);
+            var order = Item<ComboBoxListItemModel>(line, Resource.OrderNumber);
+            order.SelectedItem = order.ComboBoxItems.First(n => (int)n != line.Id + 1);
+        }
+
+        // A custom message added through its dialog on the SMS page.
+        private SmsCustomMessageModel CustomMessage(SmsSettingsTransmitterViewModel page)
+        {
             var add = AsyncVoidCall.Start(page.AddSmsMessageCustomCommand);
             var dialog = _setup.Shown.OfType<AddSmsMessageCustomDialogTransmitterViewModel>().Last();
             ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = "on";
             dialog.AddCommand();
             Assert.True(SpinWait.SpinUntil(() => add.Ended, 60000));
-            ComboBoxListItemModel Status(int number) => All(page.StatusMessagesGroup.Items).OfType<ComboBoxListItemModel>()
-                .First(c => c.ExtraData is TransmitterMonitoringEventModel e && e.MonitoringGroupType == MonitoringGroupType.Output && e.DeviceEvent.EventNumber == number);
-            var message = page.SmsMessagesCustom.Single();
-            Status(line.Id + 1).SelectedItem = message;
-
-            Open<InputsOutputsDynamicViewModel>();
-            Appear(line);
-            var order = Item<ComboBoxListItemModel>(line, Resource.OrderNumber);
-            order.SelectedItem = order.ComboBoxItems.First(n => (int)n != line.Id + 1);
-            Open<SmsSettingsTransmitterViewModel>();
-
-            Assert.Equal(message, Status(line.Id + 1).SelectedItem);
+            return page.SmsMessagesCustom.Last();
         }
 
         // The custom messages share the device's budget of 2000 bytes: after twelve of 160 letters, 80 letters of two bytes

@@ -974,9 +974,9 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
 
         /// <summary>
         /// Rebuilds each notification's selected events after a line change. Events that are not
-        /// line events are kept. Line events follow a renumber to the matching new event number of
-        /// the same type when one exists, and are otherwise kept only if the old event still
-        /// exists. On a role change every line selection is dropped.
+        /// line events are kept. The renumbered line's events follow it to the new event number of
+        /// the same type when one exists; line events are otherwise kept only if the old event
+        /// still exists. On a role change every line selection is dropped.
         /// </summary>
         public void UpdateSmsNotificationLines(TransmitterLinesChangedMessage message)
         {
@@ -1001,7 +1001,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                             e.DeviceEvent.EventNumber == message.OldId && e.DeviceEvent.EventType == oldSelection.Event.EventType);
                         var newEvent = allEvents.FirstOrDefault(e =>
                             e.DeviceEvent.EventNumber == message.NewId && e.DeviceEvent.EventType == oldSelection.Event.EventType);
-                        if (newEvent != null)
+                        if (newEvent != null && oldSelection.Event.EventNumber == message.OldId)
                         {
                             var newSelection = new TransmitterSmsNotificationModel.SelectedEventModel
                                 { Event = newEvent.DeviceEvent, Message = oldSelection.Message };
