@@ -174,19 +174,41 @@ namespace Core.Tests
             var line = OutputLine(lines);
             var other = OutputLine(lines);
             var page = Open<SmsSettingsTransmitterViewModel>();
-            var message = CustomMessage(page);
-            page.AddSmsNotificationCommand();
-            var dialog = _setup.Shown.OfType<AddTransmitterSmsNotificationDialogViewModel>().Single();
-            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup[0]).Value = "+48600100200";
-            foreach (var box in All(dialog.EventsGroup).OfType<ComboBoxListItemModel>().Where(b => b.ExtraData is MonitoringEventBase e
-                && e.EventType == MonitoringEventType.OutputOn && (e.EventNumber == line.Id + 1 || e.EventNumber == other.Id + 1)))
-                box.SelectedItem = message;
-            dialog.AddCommand();
-            WindowHelper.WaitUntil(() => page.SmsNotifications.Count == 1, 10);
+            Notification(page, line, other);
 
             Renumber(line);
 
             Assert.Equal(new[] { line.Id + 1, other.Id + 1 }.OrderBy(n => n), page.SmsNotifications.Single().SelectedEvents.Select(e => (int)e.Event.EventNumber).OrderBy(n => n));
+        }
+
+        // A notification on an output line, saved and reopened: it follows the line when the line's number is changed.
+        [Fact]
+        public void TransmitterSmsNotificationOfTheReopenedFileFollowsARenumberedLine()
+        {
+            NewConfiguration(DeviceType.LX3NB);
+            var line = OutputLine(Open<InputsOutputsDynamicViewModel>());
+            Notification(Open<SmsSettingsTransmitterViewModel>(), line);
+            Assert.True(Save(), ValidatorAssistant.FirstWrongField?.Text);
+            var opened = (WiredInputOutputTransmitterViewModel)Reopen<InputsOutputsDynamicViewModel>().InputsOutputsViewModels.Single();
+
+            Renumber(opened);
+
+            var notification = Assert.Single(Open<SmsSettingsTransmitterViewModel>().SmsNotifications);
+            Assert.Equal(opened.Id + 1, Assert.Single(notification.SelectedEvents).Event.EventNumber);
+        }
+
+        // The SMS page's Add notification: a custom message on the given output lines' on events.
+        private void Notification(SmsSettingsTransmitterViewModel page, params WiredInputOutputTransmitterViewModel[] lines)
+        {
+            var message = CustomMessage(page);
+            page.AddSmsNotificationCommand();
+            var dialog = _setup.Shown.OfType<AddTransmitterSmsNotificationDialogViewModel>().Last();
+            ((PhoneNumberListItemModel)dialog.PhoneNumberGroup[0]).Value = "+48600100200";
+            foreach (var box in All(dialog.EventsGroup).OfType<ComboBoxListItemModel>().Where(b => b.ExtraData is MonitoringEventBase e
+                && e.EventType == MonitoringEventType.OutputOn && lines.Any(l => e.EventNumber == l.Id + 1)))
+                box.SelectedItem = message;
+            dialog.AddCommand();
+            WindowHelper.WaitUntil(() => page.SmsNotifications.Count == 1, 10);
         }
 
         // A line added on the LX3NB's lines page and turned into an output there.

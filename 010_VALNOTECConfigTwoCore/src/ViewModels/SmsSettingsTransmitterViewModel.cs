@@ -991,7 +991,7 @@ namespace VALNOTEC.Config.Two.Core.ViewModels
                 var selectedEvents = new List<TransmitterSmsNotificationModel.SelectedEventModel>();
                 foreach (var oldSelection in smsNotification.SelectedEvents)
                 {
-                    if (allEvents.FirstOrDefault(e => e.DeviceEvent == oldSelection.Event) == null)
+                    if (allEvents.FirstOrDefault(e => e.DeviceEvent.Equals(oldSelection.Event)) == null)
                     {
                         selectedEvents.Add(oldSelection);
                     }
