@@ -234,11 +234,11 @@ namespace Core.Tests
         }
 
         // A custom message added through its dialog on the SMS page.
-        private SmsCustomMessageModel CustomMessage(SmsSettingsTransmitterViewModel page)
+        private SmsCustomMessageModel CustomMessage(SmsSettingsTransmitterViewModel page, string text = "on")
         {
             var add = AsyncVoidCall.Start(page.AddSmsMessageCustomCommand);
             var dialog = _setup.Shown.OfType<AddSmsMessageCustomDialogTransmitterViewModel>().Last();
-            ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = "on";
+            ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = text;
             dialog.AddCommand();
             Assert.True(SpinWait.SpinUntil(() => add.Ended, 60000));
             return page.SmsMessagesCustom.Last();
@@ -253,11 +253,7 @@ namespace Core.Tests
             var page = Open<SmsSettingsTransmitterViewModel>();
             foreach (var text in Enumerable.Repeat(new string('a', 160), 12).Append(new string('\u0105', 80)))
             {
-                var add = AsyncVoidCall.Start(page.AddSmsMessageCustomCommand);
-                var dialog = _setup.Shown.OfType<AddSmsMessageCustomDialogTransmitterViewModel>().Last();
-                ((TextListItemModel)dialog.SmsMessageGroup[0]).Value = text;
-                dialog.AddCommand();
-                Assert.True(SpinWait.SpinUntil(() => add.Ended, 60000));
+                CustomMessage(page, text);
             }
 
             Assert.Equal(12, page.SmsMessagesCustom.Count);
