@@ -777,7 +777,7 @@ Public Class FirmwareGUI
                         Exit For
                     End If
                     If firmwarevers.Trim(ChrW(0)).Equals(blockversion.Trim(ChrW(0))) Then
-                        num_of_sockets = SendArtFWMaster(0, ipoffirmwaredevice, FWDatatest, FWLengthtest, sock)
+                        num_of_sockets = SendArtFWMaster(Contenttype, ipoffirmwaredevice, FWDatatest, FWLengthtest, sock)
                         Exit For
                     ElseIf firmwarevers.Trim(ChrW(0)).Equals("3") And blockversion.Trim(ChrW(0)).Equals("01") Then
                         num_of_sockets = SendArtFWMaster(0, ipoffirmwaredevice, FWDatatest, FWLengthtest, sock)

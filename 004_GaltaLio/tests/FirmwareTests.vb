@@ -92,10 +92,9 @@ Public Class FirmwareTests
         Assert.Equal(Device & "#501", his.Read(501))
     End Sub
 
-    <Fact>
-    Public Sub UpdateFromTheContextMenuReadsAFileWhoseExtensionIsInMixedCase()
-        Dim file As String = Path.ChangeExtension(FirmwareFile("1.25", 5000), ".Alf")
-        IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
+    ''' <summary>The update from the device's context menu: the file in Mono's file dialog, then OK
+    ''' and Yes to the two questions; returns once the update has ended.</summary>
+    Private Sub UpdateFromTheContextMenu(file As String)
         fx.Choose(Device)
         Dim menu As ContextMenuStrip = fx.ContextMenu(Device)
         Dim done As IAsyncResult = fx.ClickItem(fx.Ui(Function() menu.Items(7)))
@@ -116,7 +115,36 @@ Public Class FirmwareTests
                                    Return True
                                End Function))
         Assert.True(done.AsyncWaitHandle.WaitOne(30000))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFromTheContextMenuReadsAFileWhoseExtensionIsInMixedCase()
+        Dim file As String = Path.ChangeExtension(FirmwareFile("1.25", 5000), ".Alf")
+        IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
+        UpdateFromTheContextMenu(file)
         Assert.StartsWith("1.25", Reported("1.25"))
+    End Sub
+
+    ''' <summary>A .alu file of the device's own board revision, from the window and from the context
+    ''' menu, is installed as the UBEA (its version's minor number), not as the firmware.</summary>
+    <Fact>
+    Public Sub AUbeaFileOfTheDevicesRevisionIsSentAsTheUbea()
+        Dim ubea As FieldInfo = GetType(GaltaLio.Protocol.ArtReply).GetField("valUbeaVersion", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim senders As New Dictionary(Of Integer, Action(Of String)) From {
+            {41, Sub(f) fx.Ui(Function() DropOnDevice(f))},
+            {42, AddressOf UpdateFromTheContextMenu}}
+        For Each minor As Integer In senders.Keys
+            Dim file As String = Path.ChangeExtension(FirmwareFile("1." & minor, 5000), ".alu")
+            IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
+            senders(minor)(file)
+            Dim reply As GaltaLio.Protocol.ArtReply = Nothing
+            Assert.True(fx.WaitFor(Function()
+                                       fx.Form.AktualisierenToolStripMenuItem.PerformClick()
+                                       reply = CType(fx.Node(Device)?.Tag, GaltaLio.Protocol.ArtReply)
+                                       Return reply IsNot Nothing AndAlso CByte(ubea.GetValue(reply)) = minor
+                                   End Function, 30))
+            Assert.False(reply.FirmwareVersion.StartsWith("1." & minor))
+        Next
     End Sub
 
     <Fact>

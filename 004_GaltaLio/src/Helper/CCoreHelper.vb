@@ -1122,7 +1122,7 @@ Namespace Helper
                                         ' this one list the accepted device/file pairs beyond an
                                         ' exact match.
                                         If akt_node_art_rev.Trim(Chr(0)).Equals(arti_rev.Trim(Chr(0))) Then
-                                            still_running = Mainform.SendArtFWMaster(0, akt_node_str, FWImage, Filelen, akt_byte)
+                                            still_running = Mainform.SendArtFWMaster(Daten_type, akt_node_str, FWImage, Filelen, akt_byte)
                                             Exit For
                                         ElseIf ((akt_node_art_rev.Trim(Chr(0)).Equals("3")) And (arti_rev.Trim(Chr(0)).Equals("01"))) Then
                                             still_running = Mainform.SendArtFWMaster(0, akt_node_str, FWImage, Filelen, akt_byte)
@@ -1158,9 +1158,9 @@ Namespace Helper
                                             enable_controls(True)
                                             Exit Sub
                                         Else
-                                            ' Only this fallback passes 1 for .alu files. The
-                                            ' matching cases above always pass 0, whatever the
-                                            ' file type.
+                                            ' Only this fallback and the exact match pass 1 for
+                                            ' .alu files. The other matching cases above always
+                                            ' pass 0, whatever the file type.
                                             If Daten_type = 0 Then
                                                 still_running = Mainform.SendArtFWMaster(0, akt_node_str, FWImage, Filelen, akt_byte)
                                                 Exit For
@@ -1240,7 +1240,7 @@ Namespace Helper
                                     Exit For
                                 End If
                                 If akt_node_art_rev.Trim(Chr(0)).Equals(arti_rev.Trim(Chr(0))) Then
-                                    still_running = Mainform.SendArtFWMaster(0, akt_node_str, FWImage, Filelen, akt_byte)
+                                    still_running = Mainform.SendArtFWMaster(Daten_type, akt_node_str, FWImage, Filelen, akt_byte)
                                     Exit For
                                 ElseIf ((akt_node_art_rev.Trim(Chr(0)).Equals("3")) And (arti_rev.Trim(Chr(0)).Equals("01"))) Then
                                     still_running = Mainform.SendArtFWMaster(0, akt_node_str, FWImage, Filelen, akt_byte)
