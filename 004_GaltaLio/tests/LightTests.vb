@@ -136,10 +136,11 @@ Public Class LightTests
         form.EmpfangenToolStripMenuItem1.PerformClick()
         Dim pn As Control = form.Controls("Lichtempfangen")
         Dim tbox As TreeView = CType(pn.Controls("tbox"), TreeView)
-        ' Channel 3 is the third cell of the grid's first block; a cell is filled with the gray of its level.
+        ' Channel 3 is the third cell of the grid's first block; a cell is filled with the gray of its level,
+        ' read at its top right, clear of its number and of its level's text, whatever their font.
         Dim cell As Func(Of Integer) = Function()
                                            Using bmp As New Drawing.Bitmap(1, 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
-                                               g.CopyFromScreen(pn.PointToScreen(New Drawing.Point(83, 171)), Drawing.Point.Empty, New Drawing.Size(1, 1))
+                                               g.CopyFromScreen(pn.PointToScreen(New Drawing.Point(80, 151)), Drawing.Point.Empty, New Drawing.Size(1, 1))
                                                Return bmp.GetPixel(0, 0).R
                                            End Using
                                        End Function
