@@ -40,6 +40,15 @@ Public Class LightTests
         Return got
     End Function
 
+    ''' <summary>Closes the receive window with its close button, then keeps the window's messages going
+    ''' until its receive thread has ended: the closed socket ends it, and its last log line goes through
+    ''' the main window, which the test's thread owns.</summary>
+    Private Shared Sub CloseReceiving(form As GaltaLio.Mainform, pn As Control)
+        Dim receiver As GaltaLio.Lichtempfangen = CType(GetType(GaltaLio.Mainform).GetField("Lichtempfaenger", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), GaltaLio.Lichtempfangen)
+        pn.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+        Pump(Function() Not receiver.thd_sACN.IsAlive)
+    End Sub
+
     Private Shared Function Shared127(port As Integer) As UdpClient
         Dim u As New UdpClient()
         u.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -125,7 +134,7 @@ Public Class LightTests
             Dim acnNode As TreeNode = nodes.Single(Function(n) n.Text.Contains("Univ:7"))
             Assert.Equal(100, New GaltaLio.Protocol.sACN_DMX(acnNode.Tag.sACN).DMX(2))
         Finally
-            pn.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+            CloseReceiving(form, pn)
         End Try
         Assert.Null(form.Controls("Lichtempfangen"))
     End Sub
@@ -166,7 +175,7 @@ Public Class LightTests
             Pump(Function() cell() = 200)
             Assert.Equal(200, cell())
         Finally
-            pn.Controls(0).Controls.OfType(Of Button)().Single().PerformClick()
+            CloseReceiving(form, pn)
         End Try
     End Sub
 
