@@ -55,16 +55,22 @@ Public Class FirmwareTests
         Return line
     End Function
 
-    ''' <summary>The firmware version in the device's poll reply after a refresh, refreshed again until it
-    ''' starts with the expected text (a reply from before can come first).</summary>
-    Private Function Reported(Optional expected As String = "") As String
-        Dim version As String = Nothing
+    ''' <summary>The device's poll reply after a refresh, refreshed again until it holds (a reply from
+    ''' before can come first); the last reply seen if it never does.</summary>
+    Private Function Refreshed(holds As Func(Of GaltaLio.Protocol.ArtReply, Boolean)) As GaltaLio.Protocol.ArtReply
+        Dim reply As GaltaLio.Protocol.ArtReply = Nothing
         fx.WaitFor(Function()
                        fx.Form.AktualisierenToolStripMenuItem.PerformClick()
-                       version = CType(fx.Node(Device)?.Tag, GaltaLio.Protocol.ArtReply)?.FirmwareVersion
-                       Return version IsNot Nothing AndAlso version.StartsWith(expected)
+                       reply = CType(fx.Node(Device)?.Tag, GaltaLio.Protocol.ArtReply)
+                       Return reply IsNot Nothing AndAlso holds(reply)
                    End Function, 30)
-        Return version
+        Return reply
+    End Function
+
+    ''' <summary>The firmware version in the device's poll reply, refreshed until it starts with the
+    ''' expected text.</summary>
+    Private Function Reported(Optional expected As String = "") As String
+        Return Refreshed(Function(r) r.FirmwareVersion IsNot Nothing AndAlso r.FirmwareVersion.StartsWith(expected))?.FirmwareVersion
     End Function
 
     <Fact>
@@ -137,12 +143,8 @@ Public Class FirmwareTests
             Dim file As String = Path.ChangeExtension(FirmwareFile("1." & minor, 5000), ".alu")
             IO.File.Move(Path.ChangeExtension(file, ".alf"), file)
             senders(minor)(file)
-            Dim reply As GaltaLio.Protocol.ArtReply = Nothing
-            Assert.True(fx.WaitFor(Function()
-                                       fx.Form.AktualisierenToolStripMenuItem.PerformClick()
-                                       reply = CType(fx.Node(Device)?.Tag, GaltaLio.Protocol.ArtReply)
-                                       Return reply IsNot Nothing AndAlso CByte(ubea.GetValue(reply)) = minor
-                                   End Function, 30))
+            Dim reply As GaltaLio.Protocol.ArtReply = Refreshed(Function(r) CByte(ubea.GetValue(r)) = minor)
+            Assert.Equal(CByte(minor), ubea.GetValue(reply))
             Assert.False(reply.FirmwareVersion.StartsWith("1." & minor))
         Next
     End Sub
